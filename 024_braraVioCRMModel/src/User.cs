@@ -1,0 +1,54 @@
+namespace braraVio.CRM.Model
+{
+    public class User
+    {
+        public string Name { get; private set; }
+        public string FullName { get; private set; }
+
+        public User(string name, string fullName)
+        {
+            this.Name = name;
+            this.FullName = fullName;
+        }
+
+        public override string ToString()
+        {
+            if (!string.IsNullOrEmpty(this.FullName))
+            {
+                return this.FullName;
+            }
+            return this.Name;
+        }
+
+        /// <summary>
+        /// The hash is per instance while Equals compares Name, so two equal users can land in
+        /// different hash buckets.
+        /// </summary>
+        public override int GetHashCode()
+        {
+            return base.GetHashCode();
+        }
+
+        public override bool Equals(object obj)
+        {
+            var other = obj as User;
+            if (other == null)
+            {
+                return false;
+            }
+            return this.Equals(other);
+        }
+
+        /// <summary>
+        /// Users are equal when their Name matches; FullName is ignored.
+        /// </summary>
+        private bool Equals(User other)
+        {
+            if (this.Name != other.Name)
+            {
+                return false;
+            }
+            return true;
+        }
+    }
+}

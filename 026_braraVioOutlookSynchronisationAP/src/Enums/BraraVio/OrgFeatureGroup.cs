@@ -1,0 +1,10 @@
+namespace braraVio.Outlook.Synchronisation.API.Enums.BraraVio
+{
+    /// <summary>
+    /// Feature group names; the members are used as group values.
+    /// </summary>
+    public enum OrgFeatureGroup
+    {
+        Standard,
+    }
+}

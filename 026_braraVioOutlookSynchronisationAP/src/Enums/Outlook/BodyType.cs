@@ -1,0 +1,11 @@
+namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
+{
+    /// <summary>
+    /// Body format of a mail item.
+    /// </summary>
+    public enum BodyType
+    {
+        HTML,
+        TXT,
+    }
+}

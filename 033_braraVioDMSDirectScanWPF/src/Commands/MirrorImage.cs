@@ -1,0 +1,41 @@
+using System;
+using System.Windows.Input;
+
+using ImageComponents.WPF.ImgEdit;
+
+
+namespace braraVio.DMS_DirectScanWPF.Commands
+{
+    /// <summary>
+    /// Mirrors the current image.
+    /// </summary>
+    class MirrorImage : ICommand
+    {
+        private ViewModel viewModel;
+
+
+        public event EventHandler CanExecuteChanged
+        {
+            add { CommandManager.RequerySuggested += value; }
+            remove { CommandManager.RequerySuggested -= value; }
+        }
+
+        public MirrorImage(ViewModel viewModel)
+        {
+            this.viewModel = viewModel;
+        }
+
+        public bool CanExecute(object parameter)
+        {
+
+            return (viewModel.ImageProperties != null) && !viewModel.LockAllUiElementsDuringThreadExecution;
+        }
+
+        public void Execute(object parameter)
+        {
+            // The description is set first so the progress display names the running step.
+            viewModel.ActualProcessDescription = "Spiegeln";
+            viewModel.ICImgEdit.Mirror();
+        }
+    }
+}

@@ -1,0 +1,69 @@
+using System;
+using System.Text.RegularExpressions;
+
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+
+namespace braraVio.Data.Common.ComponentModel
+{
+  public class DecimalJsonConverter : JsonConverter
+  {
+    #region Fields
+
+    /// <summary>
+    /// Matches only unsigned whole numbers of 1 to 29 digits with an m suffix, for example "42m".
+    /// "1.5m" and "-3m" stay strings.
+    /// </summary>
+    private readonly Regex _decimalFilter = new Regex(@"^\d{1,29}m$");
+
+    #endregion
+
+    #region Overrides of JsonConverter
+
+    public override bool CanConvert(Type objectType)
+    {
+      // Claiming string lets the reader turn suffixed strings back into decimals.
+      return objectType == typeof(decimal) ||
+             objectType == typeof(decimal ?) ||
+             objectType == typeof(string);
+    }
+
+    public override object ReadJson
+    (JsonReader reader, Type objectType, object existingValue, JsonSerializer serializer)
+    {
+      var jToken = JToken.Load(reader);
+      if ( jToken.Type == JTokenType.Float || jToken.Type == JTokenType.Integer )
+        return jToken.ToObject<decimal>();
+      if ( jToken.Type == JTokenType.String ) {
+        if ( _decimalFilter.IsMatch(jToken.ToString()) ) {
+          var stringValue = jToken.ToString();
+          // Drops the trailing m, so "42m" becomes "42" and then 42m.
+          stringValue = stringValue.Remove(stringValue.Length - 1);
+
+          return Convert.ToDecimal(stringValue);
+        }
+
+        // Strings without the suffix pass through unchanged, even when the target type is decimal.
+        return jToken.ToString();
+      }
+
+      if ( jToken.Type == JTokenType.Null && objectType == typeof(decimal ?) ) return null;
+
+      throw new JsonSerializationException("Unexpected token type: " + jToken.Type);
+    }
+
+    public override void WriteJson(JsonWriter writer, object value, JsonSerializer serializer)
+    {
+      decimal?
+        nullableDecimal = null;
+      if ( value != null ) {
+        nullableDecimal = value as decimal?;
+        // Writes decimals as strings with an m suffix, for example 1.5 becomes "1.5m". Non-decimal
+        // values, strings included, write nothing.
+        if ( nullableDecimal.HasValue ) writer.WriteValue(Convert.ToString(nullableDecimal) + "m");
+      }
+    }
+
+    #endregion
+  }
+}

@@ -1,0 +1,14 @@
+namespace braraVio.Search
+{
+    /// <summary>
+    /// Unknown covers column types outside the other four categories.
+    /// </summary>
+    public enum SQLFieldType
+    {
+        Digit,
+        Text,
+        Date,
+        Uniqueidentifier,
+        Unknown
+    }
+}

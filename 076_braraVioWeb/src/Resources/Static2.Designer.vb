@@ -1,0 +1,94 @@
+Option Strict On
+Option Explicit On
+
+Imports System
+
+Namespace braraVio.Web.Resources
+    
+    '''<summary>
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
+    '''</summary>
+    <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Web.Application.StronglyTypedResourceProxyBuilder", "11.0.0.0"),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+    Friend Class Static2
+        
+        Private Shared resourceMan As Global.System.Resources.ResourceManager
+        
+        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
+        
+        <Global.System.Diagnostics.CodeAnalysis.SuppressMessageAttribute("Microsoft.Performance", "CA1811:AvoidUncalledPrivateCode")>  _
+        Friend Sub New()
+            MyBase.New
+        End Sub
+        
+        '''<summary>
+        '''  Returns the cached ResourceManager instance used by this class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Resources.Static2", Global.System.Reflection.Assembly.Load("App_GlobalResources"))
+                    resourceMan = temp
+                End If
+                Return resourceMan
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Overrides the current thread's CurrentUICulture property for all
+        '''  resource lookups using this strongly typed resource class.
+        '''</summary>
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)>  _
+        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
+            Get
+                Return resourceCulture
+            End Get
+            Set
+                resourceCulture = value
+            End Set
+        End Property
+        
+        Friend Shared ReadOnly Property Adressen() As String
+            Get
+                Return ResourceManager.GetString("Adressen", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property AdressenMini() As String
+            Get
+                Return ResourceManager.GetString("AdressenMini", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Aktivitaeten() As String
+            Get
+                Return ResourceManager.GetString("Aktivitaeten", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Ansprechpartner() As String
+            Get
+                Return ResourceManager.GetString("Ansprechpartner", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property AnsprechpartnerMini() As String
+            Get
+                Return ResourceManager.GetString("AnsprechpartnerMini", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Config() As String
+            Get
+                Return ResourceManager.GetString("Config", resourceCulture)
+            End Get
+        End Property
+        
+        Friend Shared ReadOnly Property Vorgaenge() As String
+            Get
+                Return ResourceManager.GetString("Vorgaenge", resourceCulture)
+            End Get
+        End Property
+    End Class
+End Namespace

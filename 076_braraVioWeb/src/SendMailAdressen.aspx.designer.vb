@@ -1,0 +1,27 @@
+Option Strict On
+Option Explicit On
+
+
+Namespace braraVio.Web
+    
+    Partial Public Class SendMailAdressen
+        
+        '''<summary>
+        '''form1-Steuerelement.
+        '''</summary>
+        '''<remarks>
+        '''Automatisch generiertes Feld.
+        '''Zum Modifizieren verschieben Sie die Felddeklaration aus der Designerdatei in die Code-Behind-Datei.
+        '''</remarks>
+        Protected WithEvents form1 As Global.System.Web.UI.HtmlControls.HtmlForm
+        
+        '''<summary>
+        '''sendMail1-Steuerelement.
+        '''</summary>
+        '''<remarks>
+        '''Automatisch generiertes Feld.
+        '''Zum Modifizieren verschieben Sie die Felddeklaration aus der Designerdatei in die Code-Behind-Datei.
+        '''</remarks>
+        Protected WithEvents sendMail1 As Global.braraVio.Web.ctl_SendMailAdressen
+    End Class
+End Namespace

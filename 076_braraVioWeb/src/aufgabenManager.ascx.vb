@@ -1,0 +1,6 @@
+Namespace braraVio.Web
+Partial Public Class AufgabenManager
+    Inherits System.Web.UI.UserControl
+
+End Class
+End Namespace

@@ -1,0 +1,34 @@
+using Castle.Facilities.FactorySupport;
+using Castle.Windsor;
+
+using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;
+using braraVio.Outlook.Synchronisation.DataAccess.Providers;
+using Castle.MicroKernel.Registration;
+using Castle.MicroKernel.SubSystems.Configuration;
+
+namespace braraVio.Outlook.Synchronisation.DataAccess.Installers {
+
+  /// <summary>
+  /// Responsible for bootstrapping database and sessions providers.
+  /// </summary>
+  public class ProvidersInstaller : IWindsorInstaller {
+
+    /// <summary>
+    /// Installs the providers components.
+    /// </summary>
+    /// <param name="container">
+    /// IoC container instance.
+    /// </param>
+    /// <param name="store">
+    /// Configuration pool.
+    /// </param>
+    public void Install(IWindsorContainer container, IConfigurationStore store) {
+      // Both providers are singletons, so every component resolving them shares one instance for
+      // the container's lifetime. Their state must therefore tolerate concurrent use.
+      container.Register(Component.For<IDatabaseProvider>().ImplementedBy<DatabaseProvider>().LifeStyle.Singleton);
+      // Registering ISessionProvider a second time in the same container throws a component
+      // registration exception, so this installer must run only once.
+      container.Register(Component.For<ISessionProvider>().ImplementedBy<SessionProvider>().LifeStyle.Singleton);
+    }
+  }
+}

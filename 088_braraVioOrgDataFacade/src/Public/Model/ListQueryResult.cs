@@ -1,0 +1,162 @@
+namespace braraVio.OrgDataFacade.Public.Model
+{
+    using System;
+	using System.Collections;
+    using System.Collections.Generic;
+    using System.IO;
+    using System.Linq;
+    using System.Runtime.Serialization;
+	using System.Runtime.Serialization.Formatters.Binary;
+    using Common.Diagnostics;
+    using log4net;
+    using Newtonsoft.Json;
+    using ComponentModel;
+
+	[Serializable]
+	[DataContract]
+    public class ListQueryResult<T> : ListQueryResult, IListQueryResult<T> where T : class, IOrgDataIdentification
+    {
+		private static readonly ILog _logger = LoggerExtensions.Logger(typeof(ListQueryResult<T>));
+
+        [IgnoreDataMember]
+        [JsonIgnore]
+        public new IEnumerable<T> List
+        {
+            get { return base.List.Cast<T>(); }
+            set { base.List = value; }
+        }
+
+		public static new ListQueryResult<T> CreateFrom(byte[] byteArray)
+        {
+            try
+            {
+                var formatter = new BinaryFormatter();
+                using (var stream = new MemoryStream(byteArray))
+                    return formatter.Deserialize(stream) as ListQueryResult<T>;
+            }
+            catch (Exception ex)
+            {
+                _logger.Error(ex, "FAILED de-serializing from byte array string!");
+                throw;
+            }
+        }
+
+		public static new ListQueryResult<T> CreateFrom(string jsonString)
+		{
+            try
+            {
+				return new ListQueryResult<T>(ListQueryResult.CreateFrom(jsonString));
+            }
+            catch(Exception ex)
+            {
+                _logger.Error(ex, "FAILED de-serializing from JSON string!");
+                throw;
+            }
+		}
+
+        public ListQueryResult()
+        {
+            Type = typeof(T);
+        }
+
+        public ListQueryResult(IListQueryResult result) 
+        {
+            CurrentRecord = result.CurrentRecord;
+            Index = result.Index;
+            Oid = result.Oid;
+            CountRecords = result.CountRecords;
+            Success = result.Success;
+            Table = result.Table;
+            Value = result.Value;
+            Type = result.Type;
+            base.List = result.List;
+        }
+	}
+
+    [Serializable]
+    [DataContract]
+    public class ListQueryResult : IListQueryResult
+    {
+        private static readonly ILog _logger = LoggerExtensions.Logger(typeof(ListQueryResult));
+
+        [DataMember]
+        public int CurrentRecord { get; set; }
+        [DataMember]
+        public string Index { get; set; }
+        [DataMember]
+        public string Oid { get; set; }
+        [DataMember]
+        public int CountRecords { get; set; }
+		[DataMember]
+		public bool Success { get; set; }
+        [DataMember]
+        public string Table { get; set; }
+        [DataMember]
+        public string Value { get; set; }
+        [DataMember]
+        public IEnumerable List { get; set; }
+        [DataMember]
+        public Type Type { get; protected set; }
+		
+				public static ListQueryResult CreateFrom(byte[] byteArray)
+        {
+            try
+            {
+                var formatter = new BinaryFormatter();
+                using (var stream = new MemoryStream(byteArray))
+                    return formatter.Deserialize(stream) as ListQueryResult;
+            }
+            catch (Exception ex)
+            {
+                _logger.Error(ex, "FAILED de-serializing from byte array string!");
+                throw;
+            }
+        }
+
+		public static ListQueryResult CreateFrom(string jsonString)
+        {
+            try
+            {
+                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.Objects };
+                return JsonConvert.DeserializeObject<ListQueryResult>(jsonString, serializerSettings);
+            }
+            catch(Exception ex)
+            {
+                _logger.Error(ex, "FAILED de-serializing from JSON string!");
+                throw;
+            }
+        }
+
+		public byte[] ToBinaryArray()
+        {
+            try
+            {
+                var formatter = new BinaryFormatter();
+                using (var stream = new MemoryStream())
+                {
+                    formatter.Serialize(stream, this);
+                    return stream.ToArray();
+                }
+            }
+            catch (Exception ex)
+            {
+                _logger.Error(ex, "FAILED serializing to binary array!");
+                throw;
+            }
+        }
+
+        public string ToJson()
+        {
+            try
+            {
+                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.Objects };
+                return JsonConvert.SerializeObject(this, serializerSettings);
+            }
+            catch (Exception ex)
+            {
+                _logger.Error(ex, "FAILED serializing to JSON string!");
+                throw;
+            }
+        }
+    }
+}

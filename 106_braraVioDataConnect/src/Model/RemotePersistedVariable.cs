@@ -1,0 +1,151 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Runtime.Serialization.Formatters.Binary;
+using log4net;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+using braraVio.Common.Diagnostics;
+using braraVio.OrgDataFacade.Public.Model;
+
+namespace braraVio.DataConnect.Model
+{
+   public class RemotePersistedVariable : Common.ServiceModel.MessageBodyBase<RemotePersistedVariable>,
+                                          IOrgDataPersistedVariable
+   {
+      private static readonly ILog _logger = LoggerExtensions.Logger(typeof(RemotePersistedVariable));
+
+      public bool CanWrite { get; set; }
+
+      public string Comment { get; set; }
+
+      /// <summary>
+      /// Gets/Sets the index value of this <see cref="RemotePersistedVariable"/>.
+      /// </summary>
+      /// <value>
+      /// A <see cref="int"/> value
+      /// </value>
+      public int ItemIndex { get; set; }
+
+      public string Name { get; set; }
+
+      public string Oid { get; set; }
+
+      public OrgDataValueTypes Type { get; set; }
+
+      public bool UsedInIndex { get; set; }
+
+      public object Value
+      {
+         get; set;
+      }
+
+      public Array ValueAsArray
+      {
+         get; set;
+      }
+
+      public void Drop()
+      {
+         throw new NotImplementedException();
+      }
+
+      public void Select(object varValue)
+      {
+         throw new NotImplementedException();
+      }
+
+      public void SelectIndex(int index)
+      {
+         throw new NotImplementedException();
+      }
+
+      /// <summary>
+      /// Refactored de-serialization from binary array
+      /// </summary>
+      /// <param name="binaryData">
+      /// A <see cref="Byte"/> array holding binary serialized data
+      /// </param>
+      /// <returns>
+      /// A <see cref="RemotePersistedVariable"/> instance or NULL
+      /// </returns>
+      /// <exception cref="Exception">
+      /// On processing errors
+      /// </exception>
+      /// <remarks>
+      /// <para>
+      ///    - WILL NOT modify the value of the de-serialized RemotePersistedVariable
+      /// </para>
+      /// </remarks>
+      public static RemotePersistedVariable CreateFrom(byte[] binaryData)
+      {
+         try
+         {
+            var bf = new BinaryFormatter();
+            using (var ms = new MemoryStream(binaryData))
+            {
+               var obj = bf.Deserialize(ms) as RemotePersistedVariable;
+
+               if (obj == null)
+                  return null;
+
+               // if this is an array then convert the loaded strings to a string array
+               if (((obj.Type & OrgDataValueTypes.Binary) == OrgDataValueTypes.Binary) &&
+                   ((obj.Type & OrgDataValueTypes.Array) == OrgDataValueTypes.Array))
+               {
+                  var s = ((string) obj.Value)
+                     .Trim(new []{'[', ']', '{', '}', ' '})
+                     .Split(new[] {','});
+                  var ar = new string[s.Length];
+                  Array.Copy(s, ar, s.Length);
+
+                  obj.ValueAsArray = ar;
+               }
+
+               return obj;
+            }
+         }
+         catch (Exception ex)
+         {
+            _logger.Error(ex, "FAILED de-serializing from binary array!");
+            throw;
+         }
+      }
+
+      public static RemotePersistedVariable CreateFrom(string jsonString)
+      {
+         try
+         {
+            var remoteVariable = JsonConvert.DeserializeObject<RemotePersistedVariable>(jsonString,
+                                                                                        new JsonSerializerSettings()
+                                                                                        {
+                                                                                           // be prepared to handle subclasses ;-)
+                                                                                           //    e.g. ValueCountVariable
+                                                                                           TypeNameHandling =
+                                                                                              TypeNameHandling
+                                                                                                 .All
+                                                                                        });
+
+            // if this is an array then convert the loaded strings to a string array
+            if (((remoteVariable.Type & OrgDataValueTypes.Binary) == OrgDataValueTypes.Binary) &&
+                ((remoteVariable.Type & OrgDataValueTypes.Array) == OrgDataValueTypes.Array))
+            {
+               var token = remoteVariable.Value as JArray;
+
+               if (token != null)
+               {
+                  var jstrings = (from jToken in token select jToken.Value<string>()).ToList();
+                  remoteVariable.ValueAsArray = jstrings.ToArray();
+               }
+            }
+            return remoteVariable;
+
+         }
+         catch (Exception ex)
+         {
+            _logger.Error(ex, "FAILED de-serializing from JSON string!");
+            throw;
+         }
+      }
+   }
+}

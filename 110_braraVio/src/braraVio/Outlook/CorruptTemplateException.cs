@@ -1,0 +1,43 @@
+using System;
+using System.IO;
+using braraVio.Outlook.Properties;
+
+namespace braraVio.Outlook
+{
+	/// <summary>
+	/// Message and InnerException hide the base members, so they are seen only through this type;
+	/// through Exception the base values apply.
+	/// </summary>
+	public class CorruptTemplateException : Exception
+	{
+		private readonly FileInfo _template;
+		private readonly Exception _innerEx;
+
+
+		public CorruptTemplateException(string templatePath, Exception innerException)
+		{
+			_template = new FileInfo(templatePath);
+			_innerEx = innerException;
+		}
+
+		public FileInfo TemplateInfo
+		{
+			get { return _template; }
+		}
+
+		public new Exception InnerException
+		{
+			get { return _innerEx; }
+		}
+
+		public new string Message
+		{
+			get
+			{
+				// Only the file name, not the full path, is added to the message.
+				string message = Resources.CorruptTemplateExceptionMessage + " (" + _template.Name + ")";
+				return message;
+			}
+		}
+	}
+}

@@ -1,0 +1,13 @@
+using Microsoft.Extensions.DependencyInjection;
+
+namespace braraVio.Launcher.UIInfrastructure.Installers
+{
+    public static class ViewModelsInstaller
+    {
+        /// <summary>
+        /// Transient, so each resolve creates a new view model whose commands are still unassigned.
+        /// </summary>
+        public static IServiceCollection ViewModelsInstall(this IServiceCollection services) => services
+            .AddTransient<Contracts.UIInfrastructure.ViewModels.IUsageViewModel, ViewModels.UsageViewModel>();
+    }
+}

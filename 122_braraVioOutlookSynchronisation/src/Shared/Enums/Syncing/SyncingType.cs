@@ -1,0 +1,12 @@
+namespace braraVio.Outlook.Synchronisation.Shared.Enums.Syncing
+{
+    public enum SyncingType : int
+    {
+        /// <summary>
+        /// None is zero, so a default value means no syncing.
+        /// </summary>
+        None = 0,
+        Single = 1,
+        Bulk = 2
+    }
+}
