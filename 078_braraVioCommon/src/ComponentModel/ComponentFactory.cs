@@ -173,7 +173,7 @@ public static class ComponentFactory
         object? o = AppDomain.CurrentDomain.GetData(name);
         // Returns default when the value is missing or UniversalTypeConverter cannot convert it to
         // T.
-        return o == null || !o.IsConvertibleTo<T>() ? default : o.To<T>();
+        return o == null || !o.CanConvertTo<T>() ? default : o.ConvertTo<T>();
     }
     public static object? SetValue(string name, object? value)
     {

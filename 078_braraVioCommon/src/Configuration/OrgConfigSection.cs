@@ -48,7 +48,7 @@ namespace braraVio.Common.Configuration
 
         #region Statics
 
-        public static ConfigurationSection GetSection(string subsection)
+        public static ConfigurationSection GetSection(string subsection = null)
         {
             string uri;
 

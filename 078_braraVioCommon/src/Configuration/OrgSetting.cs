@@ -183,6 +183,12 @@ public class OrgSetting :
                 case "name":
                     Name = attribute.Value;
                     break;
+                case "value":
+                    Value = attribute.Value;
+                    break;
+                case "comment":
+                    Comment = attribute.Value;
+                    break;
                 case "userobjectid":
                     // A userObjectId that does not parse as a Guid is skipped, and UserObjectId
                     // stays null.

@@ -1,0 +1,10 @@
+namespace braraVio.Common.Contracts.Messaging;
+
+public enum MessagePrecedence
+{
+    None,
+    Information,
+    Warning,
+    Error,
+    Critical
+}
