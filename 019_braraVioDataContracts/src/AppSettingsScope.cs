@@ -6,6 +6,7 @@ namespace braraVio.Data.Contracts
     public enum AppSettingsScope
     {
         User,
-        Application
+        Application,
+        CurrentUser = User
     }
 }

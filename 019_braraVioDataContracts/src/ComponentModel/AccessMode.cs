@@ -32,7 +32,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		/// All leaves out CanExecute; use AllExecute to include it.
 		/// </summary>
 		All = CanRead | CanUpdate | CanCreate | CanDelete,
-		AllExecute = All | CanExecute
+		AllExecute = All | CanExecute,
+		Read = CanRead, Update = CanUpdate, Create = CanCreate, Delete = CanDelete, Execute = CanExecute, Write = CanUpdate, Full = All
 	}
 
 	#endregion // AccessMode
@@ -69,7 +70,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		/// AllInternal = 0x107 leaves out Internet; Everywhere = 0x307.
 		/// </summary>
 		AllInternal = Desktop | Mobile | Web | Intranet,
-		Everywhere = Desktop | Mobile | Web | Intranet | Internet
+		Everywhere = Desktop | Mobile | Web | Intranet | Internet,
+		Client = Desktop, Server = Web, Local = Intranet, Public = Internet, Global = Everywhere, System = 0x1000, Instance = 0x2000
 	}
 
 	#endregion ApplicationScope
@@ -86,7 +88,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		GreaterThan,
 		GreaterThanOrEqual,
 		Equal,
-		NotEqual
+		NotEqual,
+		Less = LessThan, LessEqual = LessThanOrEqual, Greater = GreaterThan, GreaterEqual = GreaterThanOrEqual, Undefined = -1
 	}
 
 	#endregion ComparisionType
@@ -254,7 +257,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		/// 160 | 1 = 161, matching InvalidLicenseReason.LicenseNotFound (61) + 100.
 		/// </summary>
 		LicenseNotFound = LicenseExpired | 0x01,
-		LicenseLocked = LicenseInvalid + 0x3C
+		LicenseLocked = LicenseInvalid + 0x3C,
+		None = Success, Valid = Success, UserUnknown = UserIsUnknown, UserLocked = UserIsLocked, UserRetired = UserIsRetired, InvalidCredentials = Authentication, Cancelled = UserCanceled, NoMembershipAssignment = NoPermission, Logoff = UserIsUnknown
 	}
 
 	#endregion InvalidCredentialReason
@@ -275,7 +279,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		MissingFeature = 40,
 		LicenseExpired = 60,
 		LicenseNotFound = 61,
-		LicenseLocked = 70
+		LicenseLocked = 70,
+		Valid = Success, InvalidChecksum = Invalid, LicensedUserExceeded = MaxUsers, LicensedUserConcurrentExceeded = MaxUsersConcurrent, LicensedLocked = LicenseLocked
 	}
 
 	#endregion InvalidLicenseReason
@@ -299,7 +304,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		Permanent = 1,
 		Concurrent,
 
-		Locked = 0
+		Locked = 0,
+		None = Locked, Undefined = Locked, Named = Permanent, Active = Permanent, Passive = Concurrent, Any = Permanent | Concurrent
 	}
 
 	#endregion LicenseModel
@@ -310,6 +316,7 @@ namespace braraVio.Data.Contracts.ComponentModel
 	{
 		Default = 0,
 		Alltenants = 1,
+		OptIn = Alltenants,
 	}
 
 	#endregion MultiTenancyOptions
@@ -333,7 +340,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		[DataMember] String = 8,
 		[DataMember] Boolean = 11,
 		[DataMember] Document = 13,
-		[DataMember] TypeArray = 8192
+		[DataMember] TypeArray = 8192,
+		None = Nothing, Null = Nothing, Integer = Long, IntegerValue = Long, Float = Double, FloatValue = Double, FixedFloatValue = Decimal, DateTime = Date, DateTimeValue = Date, Text = String, StringValue = String, AnsiString = String, Varchar = String, CharVar = String, BooleanValue = Boolean, Array = TypeArray, MultiText = TypeArray | String
 	}
 
 	#endregion PropertyType
@@ -346,7 +354,8 @@ namespace braraVio.Data.Contracts.ComponentModel
 		Verbose,
 		Warning,
 		Error,
-		Fatal
+		Fatal,
+		Info = Normal, Information = Normal, Trace = Verbose, Stop = Error
 	}
 
 	#endregion // UserMessageSeverity

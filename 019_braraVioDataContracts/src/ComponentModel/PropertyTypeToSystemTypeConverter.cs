@@ -14,29 +14,27 @@ namespace braraVio.Data.Contracts.ComponentModel
         {
             // Any value that is not a PropertyType is returned unchanged instead of throwing.
             if (!(value is PropertyType)) return value;
-            // Switches on the enum member's name, so renaming a member sends it to the
-            // InvalidCastException branch.
-            var enumName = Enum.GetName(typeof(PropertyType), value);
-            switch (enumName)
+            // Switches on the value, not on Enum.GetName: the alias members share these values.
+            switch ((PropertyType)value)
             {
-                case "Boolean":
+                case PropertyType.Boolean:
                     return typeof(bool);
-            case "Date":
+            case PropertyType.Date:
                     return typeof(DateTime);
-            case "Decimal":
+            case PropertyType.Decimal:
                     return typeof(decimal);
-            case "Double":
+            case PropertyType.Double:
                     return typeof(double);
             // Long maps to int here, and ConvertToSystemType does the same.
-            case "Long":
+            case PropertyType.Long:
                     return typeof(int);
             // Document and Nothing both map to object, so converting back from object always gives
             // Document.
-            case "Document":
+            case PropertyType.Document:
                     return typeof(object);
-            case "Nothing":
+            case PropertyType.Nothing:
                     return typeof(object);
-            case "String":
+            case PropertyType.String:
                     return typeof(string);
             default:
                     throw new InvalidCastException();
