@@ -10,6 +10,8 @@ namespace braraVio.Shared.Logging.Model
         Xml      = 0,
         Text,
         XmlAndText,
+        XML      = Xml,
+        XML_Text = XmlAndText,
     }
     #endregion
 
