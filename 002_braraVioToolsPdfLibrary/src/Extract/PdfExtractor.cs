@@ -70,7 +70,7 @@ namespace braraVio.Tools.Pdf.Library.Extract
                             {
                                 // UF is the Unicode name and wins over F; when neither is present
                                 // the file is named "unnamed".
-                                string ufName = fileSpec.Elements.GetString("/UF") ?? fileSpec.Elements.GetString("/F") ?? "unnamed";
+                                string ufName = GetFileSpecName(fileSpec);
                                 AddAttachmentFromFileSpec(result, fileSpec, ufName);
                             }
                         }
@@ -97,7 +97,7 @@ namespace braraVio.Tools.Pdf.Library.Extract
                                     var fileSpec = annot.Elements.GetDictionary("/FS") ?? AsDictionary(annot.Elements.TryGetValue("/FS", out var fsObj) ? fsObj : null);
                                     if (fileSpec != null)
                                     {
-                                        string ufName = fileSpec.Elements.GetString("/UF") ?? fileSpec.Elements.GetString("/F") ?? "unnamed";
+                                        string ufName = GetFileSpecName(fileSpec);
                                         AddAttachmentFromFileSpec(result, fileSpec, ufName);
                                     }
                                 }
@@ -123,6 +123,16 @@ namespace braraVio.Tools.Pdf.Library.Extract
             if (item is PdfDictionary dict) return dict;
             if (item is PdfReference reference) return reference.Value as PdfDictionary;
             return null;
+        }
+
+        /// <summary>
+        /// PDFsharp's GetString gives "" for a missing key, so an empty UF falls back to F.
+        /// </summary>
+        private static string GetFileSpecName(PdfDictionary fileSpec)
+        {
+            var name = fileSpec.Elements.GetString("/UF");
+            if (string.IsNullOrEmpty(name)) name = fileSpec.Elements.GetString("/F");
+            return string.IsNullOrEmpty(name) ? "unnamed" : name;
         }
 
         private static PdfArray AsArray(PdfItem item)
@@ -190,7 +200,7 @@ namespace braraVio.Tools.Pdf.Library.Extract
             var stream = stmDict.Stream;
             if (stream == null) return;
 
-            var bytes = stream.Value ?? Array.Empty<byte>();
+            var bytes = stream.UnfilteredValue ?? Array.Empty<byte>();
             // The decoded byte count is the default size; a /Size entry in Params overrides it
             // even if the two disagree.
             long fileSize = bytes.Length;

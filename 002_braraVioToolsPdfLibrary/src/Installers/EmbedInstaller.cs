@@ -24,6 +24,9 @@ namespace braraVio.Tools.Pdf.Library.Installers
 
             container.Register(inserter,
                                nameof(IPdfInserter));
+
+            IPdfEmbed embed = new PdfEmbed();
+            container.Register(embed, nameof(IPdfEmbed));
         }
 
         #endregion

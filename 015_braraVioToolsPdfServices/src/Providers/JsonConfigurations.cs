@@ -23,6 +23,9 @@ internal class JsonConfigurations : IJsonConfigurations
         // The instance comes from the container and is filled in place, so every caller gets that
         // same object back.
         var config = _provider.GetRequiredService<IAppConfig>();
+        // The binder cannot create the interface-typed sections, so they come from the container.
+        config.Metadata ??= _provider.GetRequiredService<IMetadataSection>();
+        config.Logging ??= _provider.GetRequiredService<braraVio.Logging.Contracts.Models.Config.ILoggingSection>();
         _configuration.Bind(instance: config);
         var logOptions = config.Logging?.File;
         if (logOptions != null && !string.IsNullOrWhiteSpace(value: logOptions.Path))
@@ -73,6 +76,6 @@ internal class JsonConfigurations : IJsonConfigurations
         return new ConfigurationBuilder()
                 .SetBasePath(basePath: path)
                 .AddJsonFile(path: ConfigFiles.BaseJson, optional: true, reloadOnChange: true)
-                .AddJsonFile(path: ConfigFiles.GetJsonFile(configurationMode: configuration), optional: true, reloadOnChange: true);
+                .AddJsonFile(path: ConfigFiles.GetJsonFile(configuration: configuration), optional: true, reloadOnChange: true);
     }
 }

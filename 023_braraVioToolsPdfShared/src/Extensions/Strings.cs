@@ -3,7 +3,7 @@ using System.IO;
 
 namespace braraVio.Tools.Pdf.Shared.Extensions;
 
-public static class Strings
+public static class StringsExtensions
 {
     public static string GetFilePath(this string directory, string parameter, string subDirectory = null) 
     => string.IsNullOrEmpty(subDirectory) 

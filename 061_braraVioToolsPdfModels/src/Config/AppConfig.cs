@@ -1,5 +1,6 @@
 using braraVio.Logging.Contracts.Models.Config;
 using braraVio.Tools.Pdf.Contracts.Models.Config;
+using IAppConfig = braraVio.Tools.Pdf.Contracts.Models.Config.IAppConfig;
 
 namespace braraVio.Tools.Pdf.Models.Config;
 

@@ -1,0 +1,7 @@
+namespace braraVio.Tools.Pdf.Contracts.Library.Verifiers;
+
+public interface IArgumentValidator
+{
+    /// <summary>Each entry is a pair of value and parameter name.</summary>
+    bool ValidateArguments(params object[][] args);
+}

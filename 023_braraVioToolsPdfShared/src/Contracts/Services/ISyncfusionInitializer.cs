@@ -1,0 +1,6 @@
+namespace braraVio.Tools.Pdf.Contracts.Services.Prerequisite;
+
+public interface ISyncfusionInitializer
+{
+    void EnsureLicenseRegistered();
+}
