@@ -161,7 +161,7 @@ Friend Class clsEventLoggerSettings
       Try
          Settings_LoadFilterList = New HashSet(Of String)()
          ' Upper-cased here and again at lookup, so filter matching ignores case.
-         sFiltersList = modRegistry_EventLogger.GetRegValueHKCU_HKLM_EventLog_Assembly(Me.AssemblyRootRegPath, "", _sRegName, "").ToUpper
+         sFiltersList = modRegistry_EventLogger.GetRegValueHKCU_HKLM_EventLog(Me.AssemblyRootRegPath, "", _sRegName, "").ToUpper
 
          Dim asFiltersArray() As String = sFiltersList.Split(";"c)
 
