@@ -5,6 +5,7 @@ using braraVio.Common.Themes;
 using braraVio.Launcher.Contracts.Launcher.Startup;
 using braraVio.Launcher.Managers;
 using braraVio.Logging.Shared.Extensions;
+using braraVio.Shared.Windows;
 
 using System.Windows;
 

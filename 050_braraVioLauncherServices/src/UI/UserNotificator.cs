@@ -165,10 +165,11 @@ internal class UserNotificator : IUserNotificator
         message.AppendLine();
         message.AppendLine("Möchten Sie es erneut versuchen?");
 
-        // The caller gets Retry or Cancel back and decides itself whether to try again.
+        // The caller gets OK (try again) or Cancel back and decides itself whether to try again;
+        // .NET Framework's MessageBox has no Retry button.
         return MessageBox.Show(message.ToString(),
             "braraVio Launch - Dateifehler",
-            MessageBoxButton.RetryCancel,
+            MessageBoxButton.OKCancel,
             MessageBoxImage.Warning);
     }
 
@@ -238,8 +239,8 @@ internal class UserNotificator : IUserNotificator
                 $"Fehler: {ex.Message}\n\n" +
                 $"Möchten Sie es erneut versuchen?",
                 "braraVio Launch",
-                MessageBoxButton.RetryCancel,
-                MessageBoxImage.Warning) == MessageBoxResult.Retry;
+                MessageBoxButton.OKCancel,
+                MessageBoxImage.Warning) == MessageBoxResult.OK;
     }
     #endregion - - - - - - IUserNotificator Implementation - - - - - -
 }

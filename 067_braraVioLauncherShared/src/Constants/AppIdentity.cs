@@ -1,4 +1,4 @@
-namespace braraVio.Launcher.Shared.Constants
+namespace braraVio.Launcher.Contracts.Constants
 {
     /// <summary>
     /// Defines the application identity constants for the braraVio Launcher.

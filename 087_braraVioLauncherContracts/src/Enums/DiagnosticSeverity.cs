@@ -7,5 +7,6 @@ public enum DiagnosticSeverity
 {
     Info,
     Warning,
-    Critical
+    Critical,
+    Error = Critical
 }

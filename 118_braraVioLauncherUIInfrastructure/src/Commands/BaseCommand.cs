@@ -1,10 +1,10 @@
 using System;
 using System.Windows.Input;
 
-using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 namespace braraVio.Launcher.UIInfrastructure.Commands
 {
+    using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
     /// <summary>
     /// Command base that routes ICommand calls through replaceable callbacks, defaulting in
     /// subclasses to their own subscriber methods.

@@ -1,9 +1,9 @@
 using System;
 
-using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 namespace braraVio.Launcher.UIInfrastructure.Commands
 {
+    using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
     /// <summary>
     /// Closes the dialog by raising RequestClose; the command does not close anything itself.
     /// </summary>

@@ -8,10 +8,10 @@ using braraVio.Launcher.Contracts.Services.UI;
 using braraVio.Logging.Contracts.Models.Config;
 using braraVio.Logging.Shared.Extensions;
 
-using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 namespace braraVio.Launcher.UIInfrastructure.Commands
 {
+    using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
     /// <summary>
     /// Copies the configured log file path to the clipboard and tells the user the outcome.
     /// </summary>

@@ -6,10 +6,10 @@ using braraVio.Launcher.Contracts.Services.UI;
 
 using braraVio.Logging.Shared.Extensions;
 
-using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 namespace braraVio.Launcher.UIInfrastructure.Commands
 {
+    using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
     /// <summary>
     /// Starts the diagnostics report from the help dialog.
     /// </summary>

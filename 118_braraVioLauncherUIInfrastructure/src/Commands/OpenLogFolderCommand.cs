@@ -9,10 +9,10 @@ using braraVio.Launcher.Contracts.Services.UI;
 using braraVio.Logging.Contracts.Models.Config;
 using braraVio.Logging.Shared.Extensions;
 
-using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 namespace braraVio.Launcher.UIInfrastructure.Commands
 {
+    using Contracts = braraVio.Launcher.Contracts.UIInfrastructure.Commands;
     /// <summary>
     /// Opens the folder containing the log file.
     /// </summary>

@@ -1,5 +1,6 @@
 using System.Runtime.CompilerServices;
 
+using braraVio.Launcher.Contracts.Services.Builders;
 using braraVio.Launcher.Contracts.UIInfrastructure.Commands;
 
 using braraVio.Launcher.UIInfrastructure.Components;
@@ -7,11 +8,16 @@ using braraVio.Launcher.UIInfrastructure.Components;
 namespace braraVio.Launcher.UIInfrastructure.ViewModels
 {
     /// <summary>
-    /// View model for the help dialog; the command properties are settable and nothing here assigns
-    /// them, so they must be set before use.
+    /// View model for the help dialog; the container hands in the registered commands and the
+    /// usage text builder.
     /// </summary>
     internal sealed class UsageViewModel : Notifier, Contracts.UIInfrastructure.ViewModels.IUsageViewModel
     {
+        public UsageViewModel(IDiagnoseCommand diagnoseCommand, IOpenLogCommand openLogCommand, IOpenLogFolderCommand openLogFolderCommand,
+                              ICopyLogPathCommand copyLogPathCommand, ICloseCommand closeCommand, ITextBuilder textBuilder)
+            => (DiagnoseCommand, OpenLogCommand, OpenLogFolderCommand, CopyLogPathCommand, CloseCommand, UsageText)
+             = (diagnoseCommand, openLogCommand, openLogFolderCommand, copyLogPathCommand, closeCommand, textBuilder.ShowUsage());
+
         private string _usageText;
         public string UsageText { get => _usageText; set => _usageText = value; }
 

@@ -7,5 +7,7 @@ public enum RegistryRepairStatus
     Skipped,
     AlreadyOk,
     Fixed,
-    Failed
+    Failed,
+    AlreadyCorrect = AlreadyOk,
+    Repaired = Fixed
 }
