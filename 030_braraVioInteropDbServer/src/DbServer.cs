@@ -4,6 +4,7 @@ namespace braraVio.Interop.DbServer
 	using System.Runtime.CompilerServices;
 	using System.Runtime.InteropServices;
 	
+#if !ORGDB_STANDIN
 	/// <summary>
 	/// The coclass raises events through both a dispatch-only and a dual source interface, so
 	/// handlers can be attached through either generated event interface. ClassInterfaceType.None
@@ -13,7 +14,7 @@ namespace braraVio.Interop.DbServer
 	[ComImport, ComSourceInterfaces(typeof(
 	braraVio.Interop.DbServer.DatabaseEventsDisp), typeof(
 	braraVio.Interop.DbServer.DatabaseEventsDual)), Guid("4D20771F-76D3-4AFB-BE35-2875DB4B2F44"), ClassInterface(ClassInterfaceType.None), TypeLibType(TypeLibTypeFlags.FCanCreate)]
-	public class DatabaseClass : braraVio.Interop.DbServer._Database, Database, braraVio.Interop.DbServer.DatabaseEventsDisp_Event, braraVio.Interop.DbServer.DatabaseEventsDual_Event
+	public partial class DatabaseClass : braraVio.Interop.DbServer._Database, Database, braraVio.Interop.DbServer.DatabaseEventsDisp_Event, braraVio.Interop.DbServer.DatabaseEventsDual_Event
 	{
 		/// <summary>
 		/// Every extern member here is bound to the COM object by the runtime. Its DispId is the
@@ -192,6 +193,7 @@ namespace braraVio.Interop.DbServer
 		[DispId(0x6002006e), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
 		public virtual extern void Reconnect([In] OrgDbReconnectTypesEnum Type = OrgDbReconnectTypesEnum.ORGDB_RECONNECT_ALL);
 	}
+#endif
 	
 	/// <summary>
 	/// PreserveSig on a dispatch source interface makes the server's Invoke reach handlers
@@ -221,7 +223,7 @@ namespace braraVio.Interop.DbServer
 		/// server to abort the operation that is reporting progress.
 		/// </summary>
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), PreserveSig, DispId(6)]
-		void Progress([In] OrgDbProgressEnum ProgressId, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, out bool pbAbort);
+		void Progress([In] OrgDbProgressEnum ProgressId, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, [In, Out] ref bool pbAbort);
 		
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), PreserveSig, DispId(7)]
 		void ShutdownWarning(DateTime Timeout);
@@ -231,7 +233,7 @@ namespace braraVio.Interop.DbServer
 		/// refers to.
 		/// </summary>
 		[PreserveSig, DispId(8), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void Aborting([In] int hrError, [In] int lCookie, out bool pbContinue);
+		void Aborting([In] int hrError, [In] int lCookie, [In, Out] ref bool pbContinue);
 		
 		[DispId(9), PreserveSig, MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
 		void Error();
@@ -251,7 +253,7 @@ namespace braraVio.Interop.DbServer
 		/// by the added description string.
 		/// </summary>
 		[DispId(12), PreserveSig, TypeLibFunc(TypeLibFuncFlags.FRestricted | TypeLibFuncFlags.FHidden), MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-		void Progress2([In] OrgDbProgressEnum ProgressId, [MarshalAs(UnmanagedType.BStr), In] string bstrProgressDescription, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, out bool pbAbort);
+		void Progress2([In] OrgDbProgressEnum ProgressId, [MarshalAs(UnmanagedType.BStr), In] string bstrProgressDescription, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, [In, Out] ref bool pbAbort);
 	}
 	
 	/// <summary>

@@ -19,7 +19,7 @@ namespace braraVio.Interop.DbServer
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(1)]
         void MsgBox([In, MarshalAs(UnmanagedType.Struct)] object varDisplayValue);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(2)]
-        void ClientText([In, MarshalAs(UnmanagedType.BStr)] string bstrId, [MarshalAs(UnmanagedType.BStr)] out string pbstrClientText);
+        void ClientText([In, MarshalAs(UnmanagedType.BStr)] string bstrId, [MarshalAs(UnmanagedType.BStr), In, Out] ref string pbstrClientText);
     }
 
     /// <summary>
@@ -93,7 +93,7 @@ namespace braraVio.Interop.DbServer
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void MsgBox([MarshalAs(UnmanagedType.Struct), In] object varDisplayValue);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void ClientText([In, MarshalAs(UnmanagedType.BStr)] string bstrId, [MarshalAs(UnmanagedType.BStr)] out string pbstrClientText);
+        void ClientText([In, MarshalAs(UnmanagedType.BStr)] string bstrId, [MarshalAs(UnmanagedType.BStr), In, Out] ref string pbstrClientText);
     }
 
     public enum OrgDbMakeConsistentOptionsEnum

@@ -3,7 +3,6 @@ using System.Reflection;
 using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Security;
-using ADODB;
 using System.Collections;
 
 namespace braraVio.Interop.DbServer

@@ -1,6 +1,5 @@
 using System.Runtime.InteropServices;
 using System.Runtime.CompilerServices;
-using ADODB;
 
 namespace braraVio.Interop.DbServer {
 	/// <summary>

@@ -11,7 +11,7 @@ namespace braraVio.Interop.DbServer {
 	[ClassInterface(ClassInterfaceType.None)]
 	[ComSourceInterfaces("braraVio.Interop.DbServer.PersistVarEventsDisp\0braraVio.Interop.DbServer.PersistVarEventsDual\0\0")]
 	[DefaultMember("Value")]
-	public class PersistVarClass : _PersistVar, PersistVar, PersistVarEventsDisp_Event, PersistVarEventsDual_Event 
+	public partial class PersistVarClass : _PersistVar, PersistVar, PersistVarEventsDisp_Event, PersistVarEventsDual_Event 
 	{
 		//	Methods
 		/// <summary>

@@ -10,7 +10,7 @@ namespace braraVio.Interop.DbServer
     /// </summary>
     [ComImport]
     [Guid("C8410554-3416-4E7D-8003-CDBB6EEEFC2F"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface _Database
+    public partial interface _Database
     {
         /// <summary>
         /// If Timeout is omitted, the fixed tick constant from DateTimeConstant is passed, not

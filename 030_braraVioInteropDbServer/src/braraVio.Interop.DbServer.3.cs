@@ -3,7 +3,6 @@ using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 using System.Threading;
 
-using ADODB;
 
 namespace braraVio.Interop.DbServer
 {
@@ -842,7 +841,7 @@ namespace braraVio.Interop.DbServer
         {
             // Runs Finalize directly, then stops the garbage collector from calling it a second
             // time.
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(this, null);
             GC.SuppressFinalize(this);
         }
     }
@@ -1005,7 +1004,7 @@ namespace braraVio.Interop.DbServer
 
         public void Dispose()
         {
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(this, null);
             GC.SuppressFinalize(this);
         }
     }
@@ -1167,11 +1166,12 @@ namespace braraVio.Interop.DbServer
 
         public void Dispose()
         {
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(this, null);
             GC.SuppressFinalize(this);
         }
     }
 
+#if !ORGDB_STANDIN
     /// <summary>
     /// The Guid is the class ID the runtime uses to create the engine object. Method bodies live in
     /// the COM object, not here.
@@ -1217,4 +1217,5 @@ namespace braraVio.Interop.DbServer
         [DispId(1610743816)]
         public virtual extern void BeginTransaction([In] bool bLockNow = false);
     }
+#endif
 }

@@ -35,7 +35,7 @@ namespace braraVio.Interop.DbServer
         /// it is an out parameter, every handler must assign it.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Progress([In] OrgDbProgressEnum ProgressId, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, out bool pbAbort);
+        void Progress([In] OrgDbProgressEnum ProgressId, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, [In, Out] ref bool pbAbort);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         void ShutdownWarning(DateTime Timeout);
@@ -45,7 +45,7 @@ namespace braraVio.Interop.DbServer
         /// on whether the server carries on after hrError.
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
-        void Aborting([In] int hrError, [In] int lCookie, out bool pbContinue);
+        void Aborting([In] int hrError, [In] int lCookie, [In, Out] ref bool pbContinue);
 
         [MethodImpl(MethodImplOptions.InternalCall)]
         void Error();
@@ -62,7 +62,7 @@ namespace braraVio.Interop.DbServer
         /// </summary>
         [MethodImpl(MethodImplOptions.InternalCall)]
         [TypeLibFunc(TypeLibFuncFlags.FHidden | TypeLibFuncFlags.FRestricted)]
-        void Progress2([In] OrgDbProgressEnum ProgressId, [MarshalAs(UnmanagedType.BStr), In] string bstrProgressDescription, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, out bool pbAbort);
+        void Progress2([In] OrgDbProgressEnum ProgressId, [MarshalAs(UnmanagedType.BStr), In] string bstrProgressDescription, [In] double dblProgress, [In] DateTime TimeRemaining, [In, MarshalAs(UnmanagedType.IDispatch)] object pObject, [In, Out] ref bool pbAbort);
     }
 
     /// <summary>

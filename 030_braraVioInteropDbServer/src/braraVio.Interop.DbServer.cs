@@ -1255,7 +1255,7 @@ namespace braraVio.Interop.DbServer
         {
             // Runs the finalizer's cleanup now. SuppressFinalize then keeps the GC from calling
             // the finalizer again for this object.
-            this.Finalize();
+            typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(this, null);
             global::System.GC.SuppressFinalize((object)this);
         }
     }

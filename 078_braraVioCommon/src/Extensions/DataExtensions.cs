@@ -18,3 +18,26 @@ namespace braraVio.Common.Extensions
         public static string ToStringWithoutBraces(this Guid? value) => value?.ToString("D");
     }
 }
+
+namespace braraVio.Common.Extensions.Data
+{
+    using TB.ComponentModel;
+
+    /// <summary>
+    /// Value conversions of the data parts, handed on to UniversalTypeConverter.
+    /// </summary>
+    public static class DataConversionExtensions
+    {
+        public static bool IsConvertibleTo<T>(this object value) => value.CanConvertTo<T>();
+
+        public static bool IsConvertibleTo(this object value, Type destinationType) =>
+            UniversalTypeConverter.CanConvert(value, destinationType);
+
+        public static T To<T>(this object value) => value.ConvertTo<T>();
+
+        public static T To<T>(this object value, System.Globalization.CultureInfo culture) => value.ConvertTo<T>(culture);
+
+        public static object To(this object value, Type destinationType) =>
+            UniversalTypeConverter.Convert(value, destinationType);
+    }
+}

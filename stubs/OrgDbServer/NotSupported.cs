@@ -1,0 +1,399 @@
+// Stand-in: the members of the OrgDb server's interfaces that no caller uses. They are not part of
+// the stand-in and throw NotSupportedException.
+namespace braraVio.Interop.DbServer
+{
+    using System;
+
+    public partial class AccessClass
+    {
+        void _Access.BeginTransaction1() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    public partial class DatabaseClass
+    {
+        void _Database.Analyse(string bstrRootPath) => throw NotSupported();
+        void _Database.BeginRead() => throw NotSupported();
+        void _Database.BeginTransaction1() => throw NotSupported();
+        void _Database.ClearErrorLog() => throw NotSupported();
+        void _Database.Commit1() => throw NotSupported();
+        void _Database.Compact(bool bReindexAllTables) => throw NotSupported();
+        void _Database.ConvertToKeyStorage() => throw NotSupported();
+        void _Database.ConvertToSql(string bstrConnectionString) => throw NotSupported();
+        void _Database.Create(string bstrFileName, int lcid, string bstrUserName, string bstrPassword, string bstrLicense) => throw NotSupported();
+        void _Database.CreateFromTemplate(string bstrTemplateFileName, string bstrNewFileName, string bstrUserName, string bstrPassword, string bstrLicense) => throw NotSupported();
+        void _Database.Drop() => throw NotSupported();
+        void _Database.EndRead() => throw NotSupported();
+        Permission _Database.get_DefaultReadPermission() => throw NotSupported();
+        Permission _Database.get_DefaultWritePermission() => throw NotSupported();
+        Permission _Database.get_ReadPermission() => throw NotSupported();
+        ParserRequest _Database.get_TitlePrq() => throw NotSupported();
+        Permission _Database.get_WritePermission() => throw NotSupported();
+        void _Database.GetJournalOptions(out string pbstrJournalPath, out int plJournalSize) => throw NotSupported();
+        bool _Database.IsPermitted(object varPermission) => throw NotSupported();
+        void _Database.MakeSqlStructureConsistent(OrgDbMakeConsistentOptionsEnum Options) => throw NotSupported();
+        void _Database.MakeSqlStructureConsistent1() => throw NotSupported();
+        Database _Database.NewSession1() => throw NotSupported();
+        void _Database.Reconnect(OrgDbReconnectTypesEnum Type) => throw NotSupported();
+        void _Database.ResetFieldSqlNames() => throw NotSupported();
+        void _Database.Rollback1() => throw NotSupported();
+        Database _Database.SaveAs(string bstrPath, OrgDbSaveAsEnum Options, string bstrNewAdminUserName, object varsaTablesToSave) => throw NotSupported();
+        void _Database.set_DefaultReadPermission(object ppDefaultReadPermission) => throw NotSupported();
+        void _Database.set_DefaultWritePermission(object ppDefaultWritePermission) => throw NotSupported();
+        void _Database.set_ReadPermission(object ppPermission) => throw NotSupported();
+        void _Database.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
+        void _Database.set_WritePermission(object ppPermission) => throw NotSupported();
+        void _Database.SetJournalOptions(string bstrJournalPath, int lJournalSize) => throw NotSupported();
+        void _Database.Shutdown(global::System.DateTime Timeout, bool bRetainThisSession) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_Aborting(DatabaseEventsDisp_AbortingEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_DocumentClosed(DatabaseEventsDisp_DocumentClosedEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_DocumentCreated(DatabaseEventsDisp_DocumentCreatedEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_DocumentOpen(DatabaseEventsDisp_DocumentOpenEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_DocumentVerb(DatabaseEventsDisp_DocumentVerbEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_Error(DatabaseEventsDisp_ErrorEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_Progress(DatabaseEventsDisp_ProgressEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_Progress2(DatabaseEventsDisp_Progress2EventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_Shutdown(DatabaseEventsDisp_ShutdownEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_ShutdownEx(DatabaseEventsDisp_ShutdownExEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_ShutdownWarning(DatabaseEventsDisp_ShutdownWarningEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.add_SqlStructureConsistency(DatabaseEventsDisp_SqlStructureConsistencyEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_Aborting(DatabaseEventsDisp_AbortingEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_DocumentClosed(DatabaseEventsDisp_DocumentClosedEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_DocumentCreated(DatabaseEventsDisp_DocumentCreatedEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_DocumentOpen(DatabaseEventsDisp_DocumentOpenEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_DocumentVerb(DatabaseEventsDisp_DocumentVerbEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_Error(DatabaseEventsDisp_ErrorEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_Progress(DatabaseEventsDisp_ProgressEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_Progress2(DatabaseEventsDisp_Progress2EventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_Shutdown(DatabaseEventsDisp_ShutdownEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_ShutdownEx(DatabaseEventsDisp_ShutdownExEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_ShutdownWarning(DatabaseEventsDisp_ShutdownWarningEventHandler A_1) => throw NotSupported();
+        void DatabaseEventsDisp_Event.remove_SqlStructureConsistency(DatabaseEventsDisp_SqlStructureConsistencyEventHandler A_1) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class DocumentImpl
+    {
+        void Document._GetInfo(out OrgDbDocTypesEnum pType, out string pbstrUserClassId, out string pbstrLinkName, out string pbstrPackageName, out bool pbIsUrl) => throw NotSupported();
+        string Document._Oid { get => throw NotSupported(); }
+        object Document._OleObject { get => throw NotSupported(); }
+        string Document._RecordOid { get => throw NotSupported(); }
+        string Document._UserClassId { get => throw NotSupported(); }
+        bool Document.CanRead { get => throw NotSupported(); }
+        bool Document.CanWrite { get => throw NotSupported(); }
+        Document Document.Clone() => throw NotSupported();
+        void Document.Close1() => throw NotSupported();
+        global::System.DateTime Document.CreationTime { get => throw NotSupported(); }
+        bool Document.Dirty { get => throw NotSupported(); }
+        void Document.DoVerb1(OrgDbStdVerbsEnum VerbId) => throw NotSupported();
+        void Document.DoVerb2(OrgDbStdVerbsEnum VerbId, OrgDbDoVerbEnum Options) => throw NotSupported();
+        Field Document.Field { get => throw NotSupported(); }
+        User Document.get_Owner() => throw NotSupported();
+        Permission Document.get_ReadPermission() => throw NotSupported();
+        Permission Document.get_WritePermission() => throw NotSupported();
+        string Document.HostAppName { set => throw NotSupported(); }
+        bool Document.IsOpenInOtherSession { get => throw NotSupported(); }
+        bool Document.IsUrl { get => throw NotSupported(); }
+        string Document.LinkName { get => throw NotSupported(); }
+        global::System.DateTime Document.ModificationTime { get => throw NotSupported(); }
+        object Document.OleObject { get => throw NotSupported(); }
+        string Document.PackedFileName { get => throw NotSupported(); }
+        Documents Document.Parent { get => throw NotSupported(); }
+        object Document.Picture { get => throw NotSupported(); }
+        string Document.ProgId { get => throw NotSupported(); }
+        global::System.Array Document.ReadHeader() => throw NotSupported();
+        string Document.RecordOid { get => throw NotSupported(); }
+        void Document.Refresh() => throw NotSupported();
+        void Document.Save() => throw NotSupported();
+        void Document.set_Owner(object ppOwner) => throw NotSupported();
+        void Document.set_ReadPermission(object ppPermission) => throw NotSupported();
+        void Document.set_WritePermission(object ppPermission) => throw NotSupported();
+        int Document.Size { get => throw NotSupported(); }
+        string Document.Text { get => throw NotSupported(); }
+        string Document.this[OrgDbDocSaveAsEnum Options] { get => throw NotSupported(); }
+        OrgDbDocTypesEnum Document.Type { get => throw NotSupported(); }
+        string Document.UserClassId { get => throw NotSupported(); }
+        string Document.UserType { get => throw NotSupported(); }
+        Verbs Document.Verbs { get => throw NotSupported(); }
+        bool Document.Visible { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class FieldImpl
+    {
+        string Field._Oid { get => throw NotSupported(); }
+        bool Field.CanRead { get => throw NotSupported(); }
+        bool Field.CanWrite { get => throw NotSupported(); }
+        string Field.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        ParserRequest Field.DefaultValuePrq1 { set => throw NotSupported(); }
+        void Field.Drop() => throw NotSupported();
+        ParserRequest Field.get_DefaultValuePrq() => throw NotSupported();
+        PersistVar Field.get_LookupValues() => throw NotSupported();
+        Permission Field.get_ReadPermission() => throw NotSupported();
+        ParserRequest Field.get_SaveCheckErrorMessagePrq() => throw NotSupported();
+        ParserRequest Field.get_SaveCheckPrq() => throw NotSupported();
+        ParserRequest Field.get_SaveValuePrq() => throw NotSupported();
+        object Field.get_SpecialValue(OrgDbFieldEvalModesEnum Mode) => throw NotSupported();
+        Document Field.get_SpecialValueAsDocument(OrgDbFieldEvalModesEnum Mode) => throw NotSupported();
+        Permission Field.get_WritePermission() => throw NotSupported();
+        int Field.ItemIndex { get => throw NotSupported(); }
+        object Field.LookupValueList { get => throw NotSupported(); }
+        void Field.Modify(string bstrName, OrgDbFieldTypesEnum Type, int lStringLength) => throw NotSupported();
+        bool Field.NoInput { get => throw NotSupported(); set => throw NotSupported(); }
+        bool Field.NoUpdate { get => throw NotSupported(); set => throw NotSupported(); }
+        ParserRequest Field.SaveCheckErrorMessagePrq1 { set => throw NotSupported(); }
+        ParserRequest Field.SaveCheckPrq1 { set => throw NotSupported(); }
+        ParserRequest Field.SaveValuePrq1 { set => throw NotSupported(); }
+        void Field.SelectLookupIndex(int lIndex) => throw NotSupported();
+        void Field.SelectLookupValue(object varValue) => throw NotSupported();
+        void Field.set_DefaultValuePrq(object ppParserRequest) => throw NotSupported();
+        void Field.set_LookupValues(object ppPersistVar) => throw NotSupported();
+        void Field.set_ReadPermission(object ppPermission) => throw NotSupported();
+        void Field.set_SaveCheckErrorMessagePrq(object ppParserRequest) => throw NotSupported();
+        void Field.set_SaveCheckPrq(object ppParserRequest) => throw NotSupported();
+        void Field.set_SaveValuePrq(object ppParserRequest) => throw NotSupported();
+        void Field.set_WritePermission(object ppPermission) => throw NotSupported();
+        string Field.SqlExpression { get => throw NotSupported(); }
+        string Field.SqlName { get => throw NotSupported(); }
+        int Field.StringLength { get => throw NotSupported(); }
+        object Field.this[bool bStrict] { get => throw NotSupported(); }
+        Document Field.ValueAsDocument { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class FieldsImpl
+    {
+        Field Fields.Create(string bstrName, OrgDbFieldTypesEnum Type, int lStringLength) => throw NotSupported();
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class IndexesImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class LicensesImpl
+    {
+        License Licenses.Create(string bstrLicenseKey) => throw NotSupported();
+        License Licenses.DbLicense { get => throw NotSupported(); }
+        int Licenses.IndexOfItem(object varItem) => throw NotSupported();
+        Database Licenses.Parent { get => throw NotSupported(); }
+        void Licenses.Refresh() => throw NotSupported();
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class ParserImpl
+    {
+        ParserRequest _Parser.CreateRequest1(string bstrExpr) => throw NotSupported();
+        event ParserEventsDisp_ClientTextEventHandler ParserEventsDisp_Event.ClientText { add => throw NotSupported(); remove => throw NotSupported(); }
+        event ParserEventsDisp_MsgBoxEventHandler ParserEventsDisp_Event.MsgBox { add => throw NotSupported(); remove => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class ParserRequestImpl
+    {
+        object ParserRequest._EvaluateDummy() => throw NotSupported();
+        bool ParserRequest.Deterministic { get => throw NotSupported(); }
+        object ParserRequest.Evaluate1() => throw NotSupported();
+        string ParserRequest.get_SqlExpression(OrgDbSqlExpressionEnum Options) => throw NotSupported();
+        bool ParserRequest.get_UsesCoreFunction(object varCoreFunction) => throw NotSupported();
+        bool ParserRequest.get_UsesCustomFunction(object varCustomFunction) => throw NotSupported();
+        bool ParserRequest.get_UsesPersistVar(object varPersistVar) => throw NotSupported();
+        bool ParserRequest.OneField { get => throw NotSupported(); }
+        string ParserRequest.SqlExpression1 { get => throw NotSupported(); }
+        bool ParserRequest.this[object varField] { get => throw NotSupported(); }
+        global::System.Array ParserRequest.UsedCoreFunctions { get => throw NotSupported(); }
+        global::System.Array ParserRequest.UsedCustomFunctions { get => throw NotSupported(); }
+        global::System.Array ParserRequest.UsedFields { get => throw NotSupported(); }
+        global::System.Array ParserRequest.UsedPersistVars { get => throw NotSupported(); }
+        bool ParserRequest.UsesAnyField { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    public partial class PersistVarClass
+    {
+        ParserRequest _PersistVar.get_ParserRequest() => throw NotSupported();
+        void _PersistVar.SelectIndex(int lIndex) => throw NotSupported();
+        void _PersistVar.set_ParserRequest(object ppParserRequest) => throw NotSupported();
+        void PersistVarEventsDisp_Event.add_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
+        void PersistVarEventsDisp_Event.remove_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class PersistVarsImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        PersistVar PersistVars.Create(string bstrName, object varValue, Table pTable, object varParserRequest) => throw NotSupported();
+        PersistVar PersistVars.Create1(string bstrName, object varValue) => throw NotSupported();
+        PersistVar PersistVars.Create2(string bstrName, object varValue, Table pTable, ParserRequest pParserRequest) => throw NotSupported();
+        int PersistVars.IndexOfItem(object varItem) => throw NotSupported();
+        Parser PersistVars.Parent { get => throw NotSupported(); }
+        void PersistVars.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class PropertiesImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class PropertyImpl
+    {
+        string Property._Oid { get => throw NotSupported(); }
+        string Property.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        int Property.ItemIndex { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class RelatedRelationsImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        Table RelatedRelations.Parent { get => throw NotSupported(); }
+        void RelatedRelations.Refresh() => throw NotSupported();
+        Relation RelatedRelations.this[object varItem] { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class RelationImpl
+    {
+        string Relation._Oid { get => throw NotSupported(); }
+        string Relation.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        Index Relation.DetailIndex { get => throw NotSupported(); }
+        void Relation.Drop() => throw NotSupported();
+        int Relation.ItemIndex { get => throw NotSupported(); }
+        Index Relation.MasterIndex { get => throw NotSupported(); }
+        Relations Relation.Parent { get => throw NotSupported(); }
+        bool Relation.Primary { get => throw NotSupported(); set => throw NotSupported(); }
+        Properties Relation.Properties { get => throw NotSupported(); }
+        string Relation.SqlExpression { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class RelationsImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        Relation Relations.Create(Index pMasterIndex, Index pDetailIndex, bool bPrimary) => throw NotSupported();
+        int Relations.IndexOfItem(object varItem) => throw NotSupported();
+        Database Relations.Parent { get => throw NotSupported(); }
+        void Relations.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class TableImpl
+    {
+        Table _Table.ActiveMaster { get => throw NotSupported(); }
+        bool _Table.CanDelete { get => throw NotSupported(); }
+        bool _Table.CanDeleteRecord { get => throw NotSupported(); }
+        bool _Table.CanInsert { get => throw NotSupported(); }
+        bool _Table.CanRead { get => throw NotSupported(); }
+        bool _Table.CanWrite { get => throw NotSupported(); }
+        bool _Table.CanWriteRecord { get => throw NotSupported(); }
+        ParserRequest _Table.get_FilterPrq() => throw NotSupported();
+        global::System.Array _Table.GetValues(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options, object varPrqCondition) => throw NotSupported();
+        global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
+        Field _Table.LastSaveErrorField { get => throw NotSupported(); }
+        object _Table.Record { set => throw NotSupported(); }
+        void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
+        void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
+        void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
+        global::System.Array _Table.Sum(object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
+        global::System.Array _Table.this[bool bStrict] { get => throw NotSupported(); }
+        int _Table.VisibleRecCount { get => throw NotSupported(); }
+        event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_BeforeWriteEventHandler TableEventsDisp_Event.BeforeWrite { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_ChangedEventHandler TableEventsDisp_Event.Changed { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_LookupValueListChangedEventHandler TableEventsDisp_Event.LookupValueListChanged { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_ModifyingFieldsEventHandler TableEventsDisp_Event.ModifyingFields { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_ReindexingEventHandler TableEventsDisp_Event.Reindexing { add => throw NotSupported(); remove => throw NotSupported(); }
+        event TableEventsDisp_SearchingTextEventHandler TableEventsDisp_Event.SearchingText { add => throw NotSupported(); remove => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class TablesImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        Table Tables.Connect(string bstrName, string bstrCommand, int lOptions) => throw NotSupported();
+        Table Tables.Create(string bstrName) => throw NotSupported();
+        void Tables.FireChangedEvents() => throw NotSupported();
+        Tenant Tables.get_ActiveTenant() => throw NotSupported();
+        Table Tables.ImportDbf(string bstrDbfFileName, string bstrTableName) => throw NotSupported();
+        int Tables.IndexOfItem(object varItem) => throw NotSupported();
+        void Tables.Refresh() => throw NotSupported();
+        void Tables.set_ActiveTenant(object ppTenant) => throw NotSupported();
+        bool Tables.ShowRecordsForAllTenants { get => throw NotSupported(); set => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class TenantImpl
+    {
+        string Tenant._Oid { get => throw NotSupported(); }
+        string Tenant.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        void Tenant.Drop() => throw NotSupported();
+        Permission Tenant.get_Permission() => throw NotSupported();
+        ParserRequest Tenant.get_TitlePrq() => throw NotSupported();
+        int Tenant.ItemIndex { get => throw NotSupported(); }
+        Properties Tenant.Properties { get => throw NotSupported(); }
+        void Tenant.set_Permission(object ppPermission) => throw NotSupported();
+        void Tenant.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
+        int Tenant.SqlCookie { get => throw NotSupported(); }
+        string Tenant.StaticTitle { get => throw NotSupported(); set => throw NotSupported(); }
+        string Tenant.this[OrgDbDisplayNameEnum Options] { get => throw NotSupported(); }
+        AuthorizedUsers Tenant.Users { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class TenantsImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        Tenant Tenants.Append(string bstrName) => throw NotSupported();
+        Tenant Tenants.Create(object lIndex, string bstrName) => throw NotSupported();
+        Tenant Tenants.Create1(string bstrName) => throw NotSupported();
+        int Tenants.IndexOfItem(object varItem) => throw NotSupported();
+        Database Tenants.Parent { get => throw NotSupported(); }
+        void Tenants.Refresh() => throw NotSupported();
+        void Tenants.SetOrder(ref global::System.Array ppsaTenants) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class UserImpl
+    {
+        string User._Oid { get => throw NotSupported(); }
+        bool User.Active { get => throw NotSupported(); set => throw NotSupported(); }
+        OrgDbUserActivityEnum User.Activity1 { get => throw NotSupported(); set => throw NotSupported(); }
+        OrgDbAdminRightsEnum User.AdminRights { get => throw NotSupported(); set => throw NotSupported(); }
+        string User.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        string User.DisplayName1 { get => throw NotSupported(); }
+        void User.Drop() => throw NotSupported();
+        string User.FullName { get => throw NotSupported(); set => throw NotSupported(); }
+        bool User.get_IsPermitted(object varPermission) => throw NotSupported();
+        ActiveLicenses User.get_Licenses(OrgDbUserActivityEnum Activity) => throw NotSupported();
+        GrantedPermissions User.get_Permissions(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
+        bool User.IsCurrentUser { get => throw NotSupported(); }
+        int User.ItemIndex { get => throw NotSupported(); }
+        Users User.Parent { get => throw NotSupported(); }
+        int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
+        GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
+        Properties User.PublicProperties { get => throw NotSupported(); }
+        AuthorizingTenants User.Tenants { get => throw NotSupported(); }
+        PermittedTenants User.Tenants1 { get => throw NotSupported(); }
+        OrgDbUserActivityEnum User.this[object varLicense] { get => throw NotSupported(); set => throw NotSupported(); }
+        string User.WindowsName { get => throw NotSupported(); set => throw NotSupported(); }
+        string User.WindowsSID { get => throw NotSupported(); set => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class UsersImpl
+    {
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        User Users.Create(string bstrName, OrgDbUserActivityEnum Activity) => throw NotSupported();
+        User Users.Create1(string bstrName, bool bActive) => throw NotSupported();
+        int Users.IndexOfItem(object varItem) => throw NotSupported();
+        void Users.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+}

@@ -1,0 +1,26 @@
+// Stand-in for the OrgDb server coclasses ServerClass and VersionIndependentServerClass: they open
+// an XML database file through DatabaseClass. The server is a licence server too, and refuses.
+namespace braraVio.Interop.DbServer
+{
+    public partial class ServerClass : Server
+    {
+        public Database Open(string bstrFileName, string bstrUserName, string bstrPassword, OrgDbOpenEnum Options = OrgDbOpenEnum.ORGDB_OPEN_NORMAL)
+        {
+            var db = new DatabaseClass();
+            db.Open(bstrFileName, bstrUserName, bstrPassword, Options);
+            return db;
+        }
+
+        public Database NewDatabaseSession(Database pDatabase, OrgDbNewSessionEnum Options = OrgDbNewSessionEnum.ORGDB_NEWSESSION_NORMAL) => pDatabase.NewSession(Options);
+
+        public string Version => "OrgDb stand-in";
+    }
+
+    public partial class VersionIndependentServerClass : VersionIndependentServer
+    {
+        public object Open(string bstrFileName, string bstrUserName, string bstrPassword, OrgDbOpenEnum Options = OrgDbOpenEnum.ORGDB_OPEN_NORMAL)
+            => new ServerClass().Open(bstrFileName, bstrUserName, bstrPassword, Options);
+
+        public string Version => "OrgDb stand-in";
+    }
+}
