@@ -17,7 +17,7 @@ using braraVio.Interop.DbServer;
 [ComSourceInterfaces("braraVio.Interop.Data.FormControlEventsDisp\0braraVio.Interop.Data.FormControlEventsDual\0\0")]
 [Guid("6f1b1215-f614-461d-aecb-8fd75c1dacae")]
 [DefaultMember("Value")]
-public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp_Event, FormControlEventsDual_Event
+public partial class FormControlClass : _FormControl, FormControl, FormControlEventsDisp_Event
 {
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743811)]
@@ -27,11 +27,8 @@ public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp
     /// A getter and setter that share a DispId make up one COM property. Their signatures differ:
     /// the getter returns a typed ParserRequest, while the setter takes a VARIANT object.
     /// </summary>
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743815)]
-    [return: MarshalAs(UnmanagedType.Interface)]
-    [SpecialName]
-    public virtual extern braraVio.Interop.DbServer.ParserRequest get_ParserRequest();
+    public virtual extern braraVio.Interop.DbServer.ParserRequest ParserRequest { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
     /// <summary>
     /// The optional defaults of 0 and false are written into the metadata, so callers that leave
@@ -62,10 +59,8 @@ public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp
     [DispId(1610743850)]
     public virtual extern void SaveIcon([In][MarshalAs(UnmanagedType.BStr)] string bstrFileName);
 
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743857)]
-    [SpecialName]
-    public virtual extern System.Array get_CustomProps();
+    public virtual extern System.Array CustomProps { [MethodImpl(MethodImplOptions.InternalCall)] get; }
 
     /// <summary>
     /// The array is passed by ref as a SAFEARRAY, so the callee may replace it and the caller sees
@@ -80,12 +75,8 @@ public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp
     /// Hidden in the type library, but it keeps the same DispId as its setter, so the two still act
     /// as one property.
     /// </summary>
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743861)]
-    [TypeLibFunc(TypeLibFuncFlags.FHidden)]
-    [SpecialName]
-    [return: MarshalAs(UnmanagedType.Interface)]
-    public virtual extern braraVio.Interop.DbServer.ParserRequest get_ToolTipParserRequest();
+    public virtual extern braraVio.Interop.DbServer.ParserRequest ToolTipParserRequest { [MethodImpl(MethodImplOptions.InternalCall), TypeLibFunc(TypeLibFuncFlags.FHidden)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743863)]
@@ -111,22 +102,16 @@ public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp
     [SpecialName]
     public virtual extern void set_ViewStateParserRequest([In][MarshalAs(UnmanagedType.Struct)] object ppParserRequest);
 
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743874)]
-    [SpecialName]
-    [return: MarshalAs(UnmanagedType.Interface)]
-    public virtual extern braraVio.Interop.DbServer.ParserRequest get_FontPrq();
+    public virtual extern braraVio.Interop.DbServer.ParserRequest FontPrq { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743874)]
     [SpecialName]
     public virtual extern void set_FontPrq([In][MarshalAs(UnmanagedType.Struct)] object ppFontPrq);
 
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743877)]
-    [SpecialName]
-    [return: MarshalAs(UnmanagedType.Interface)]
-    public virtual extern braraVio.Interop.DbServer.PersistVar get_LookupValues();
+    public virtual extern braraVio.Interop.DbServer.PersistVar LookupValues { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743877)]
@@ -152,11 +137,8 @@ public class FormControlClass : _FormControl, FormControl, FormControlEventsDisp
     [SpecialName]
     public virtual extern void set_ToolTipPrq([In][MarshalAs(UnmanagedType.Struct)] object ppPrq);
 
-    [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743887)]
-    [SpecialName]
-    [return: MarshalAs(UnmanagedType.Interface)]
-    public virtual extern braraVio.Interop.DbServer.ParserRequest get_ViewStatePrq();
+    public virtual extern braraVio.Interop.DbServer.ParserRequest ViewStatePrq { [MethodImpl(MethodImplOptions.InternalCall)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
     [MethodImpl(MethodImplOptions.InternalCall)]
     [DispId(1610743887)]

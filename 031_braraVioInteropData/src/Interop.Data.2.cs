@@ -39,6 +39,34 @@ namespace braraVio.Interop.Data
         ORGDATA_CONTROL_ACTIVEX = 17,
         ORGDATA_CONTROL_TABSTRIP = 18,
         ORGDATA_CONTROL_LOOKUPPERMISSIONS = 19,
+        OrgDataControlTypesEnumOrgLabel = ORGDATA_CONTROL_STATICTEXT,
+        OrgDataControlTypesEnumOrgThinLabel = ORGDATA_CONTROL_DYNAMICTEXT,
+        OrgDataControlTypesEnumOrgBorder = ORGDATA_CONTROL_FRAME,
+        OrgDataControlTypesEnumOrgTextbox = ORGDATA_CONTROL_TEXTBOX,
+        OrgDataControlTypesEnumOrgMemo = ORGDATA_CONTROL_MULTILINETEXTBOX,
+        OrgDataControlTypesEnumOrgPopupEdit = ORGDATA_CONTROL_POPUPTEXTBOX,
+        OrgDataControlTypesEnumOrgCheckbox = ORGDATA_CONTROL_CHECKBOX,
+        OrgDataControlTypesEnumOrgDatePicker = ORGDATA_CONTROL_DATE,
+        OrgDataControlTypesEnumOrgTimePicker = ORGDATA_CONTROL_TIME,
+        OrgDataControlTypesEnumOrgDateTimePicker = ORGDATA_CONTROL_DATEANDTIME,
+        OrgDataControlTypesEnumOrgCombobox = ORGDATA_CONTROL_LOOKUPLIST,
+        OrgDataControlTypesEnumOrgListBox = ORGDATA_CONTROL_LOOKUPEDIT,
+        OrgDataControlTypesEnumOrgBinaryLookupList = ORGDATA_CONTROL_LOOKUPUSERS,
+        OrgDataControlTypesEnumOrgOptions = ORGDATA_CONTROL_RADIOBUTTONS,
+        OrgDataControlTypesEnumForm = ORGDATA_CONTROL_DOCUMENT,
+        OrgDataControlTypesEnumOrgCommandButton = ORGDATA_CONTROL_COMMANDBUTTON,
+        OrgDataControlTypesEnumOrgActiveXCtrl = ORGDATA_CONTROL_ACTIVEX,
+        OrgDataControlTypesEnumOrgTabstrip = ORGDATA_CONTROL_TABSTRIP,
+        OrgDataControlTypesEnumOrgLookupList = ORGDATA_CONTROL_LOOKUPPERMISSIONS,
+        orgDataControlTypeText = ORGDATA_CONTROL_TEXTBOX,
+        orgDataControlTypeButton = ORGDATA_CONTROL_COMMANDBUTTON,
+        orgDataControlTypeDate = ORGDATA_CONTROL_DATE,
+        orgDataControlTypeTime = ORGDATA_CONTROL_TIME,
+        orgDataControlTypeRadioButton = ORGDATA_CONTROL_RADIOBUTTONS,
+        orgDataControlTypeListbox = ORGDATA_CONTROL_LOOKUPEDIT,
+        orgDataControlTypeCombobox = ORGDATA_CONTROL_LOOKUPLIST,
+        orgDataControlTypeCurrency = ORGDATA_CONTROL_EURO,
+        orgDataControlTypeForm = ORGDATA_CONTROL_DOCUMENT,
     }
 
     /// <summary>
@@ -155,6 +183,7 @@ namespace braraVio.Interop.Data
     {
         ORGDATA_MODE_USE = 1,
         ORGDATA_MODE_CFG = 2,
+        orgDataModeDesign = ORGDATA_MODE_CFG,
     }
 
     public enum OrgDataSelectViewOptionsEnum : int
@@ -202,6 +231,16 @@ namespace braraVio.Interop.Data
         ORGDATA_WSFTYPE_EMPTY = 0,
         ORGDATA_WSFTYPE_TABLELAYOUT = 1,
         ORGDATA_WSFTYPE_COLUMNS = 2,
+        orgDataWorkspaceFrameTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
+        orgDataWsFrameTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
+        OrgDataWorkspaceFrameTypeContent = ORGDATA_WSFTYPE_TABLELAYOUT,
+        orgDataWorkspaceFrameGroup = ORGDATA_WSFTYPE_COLUMNS,
+        orgDataWsFrameTabs = ORGDATA_WSFTYPE_COLUMNS,
+        OrgDataWorkspaceFrameTypeWorkspace = ORGDATA_WSFTYPE_COLUMNS,
+        orgDataWorkspaceFrameTypeDetail = ORGDATA_WSFTYPE_COLUMNS,
+        orgDataWorkspaceFrameTypeTable = ORGDATA_WSFTYPE_TABLELAYOUT,
+        orgDataWorkspaceFrameTypeTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
+        orgDataWorkspaceFrameTypeColumns = ORGDATA_WSFTYPE_COLUMNS,
     }
 
     /// <summary>

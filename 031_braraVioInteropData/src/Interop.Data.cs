@@ -8,7 +8,7 @@ namespace braraVio.Interop.Data {
     [ClassInterface(ClassInterfaceType.None)]
     [ComImport()]
     [Guid("D333E1C0-AF20-4E12-A66E-375737850471")]
-    public class ImageListClass : braraVio.Interop.Data._ImageList, braraVio.Interop.Data.ImageList, mscomctl.IImageList {
+    public partial class ImageListClass : braraVio.Interop.Data._ImageList, braraVio.Interop.Data.ImageList, mscomctl.IImageList {
         
         // Methods:
         /// <summary>

@@ -20,11 +20,11 @@ namespace braraVio.Interop.Data
         /// CommandAvailableEx is DispId 11 and appears first here only by declaration order.
         /// </summary>
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(11)]
-        void CommandAvailableEx([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable, out bool pbDontCare);
+        void CommandAvailableEx([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable, [In, Out] ref bool pbDontCare);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(2)]
         void CommandAvailable([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(3)]
-        void Command([In] OrgDataCommandEnum CommandId, out bool pbProceed);
+        void Command([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbProceed);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(4)]
         void DocTemplateSelected([In, MarshalAs(UnmanagedType.Interface)] FormControl pFormCtrl, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string pbstrDocTemplate, [In, Out] ref bool pbProceed);
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(5)]
@@ -80,7 +80,7 @@ namespace braraVio.Interop.Data
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void CommandAvailable([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void Command([In] OrgDataCommandEnum CommandId, out bool pbProceed);
+        void Command([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbProceed);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void DocTemplateSelected([In, MarshalAs(UnmanagedType.Interface)] FormControl pFormCtrl, [In, Out, MarshalAs(UnmanagedType.BStr)] ref string pbstrDocTemplate, [In, Out] ref bool pbProceed);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
@@ -96,7 +96,7 @@ namespace braraVio.Interop.Data
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
         void MessageConfirmed([In] int lMessageId, [In] OrgDataShowMessageEnum Response);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]
-        void CommandAvailableEx([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable, out bool pbDontCare);
+        void CommandAvailableEx([In] OrgDataCommandEnum CommandId, [In, Out] ref bool pbAvailable, [In, Out] ref bool pbDontCare);
     }
 
     /// <summary>

@@ -15,7 +15,17 @@ namespace braraVio.Interop.Data
         ORGDATA_ALIGN_VERT_TOP = 0,
         ORGDATA_ALIGN_VERT_CENTER = 0x10,
         ORGDATA_ALIGN_VERT_BOTTOM = 0x20,
-        ORGDATA_ALIGN_NORMAL = 0
+        ORGDATA_ALIGN_NORMAL = 0,
+        horizontalAlignLeft = ORGDATA_ALIGN_HORZ_LEFT,
+        horizontalAlignCenter = ORGDATA_ALIGN_HORZ_CENTER,
+        horizontalAlignRight = ORGDATA_ALIGN_HORZ_RIGHT,
+        verticalAlignTop = ORGDATA_ALIGN_VERT_TOP,
+        verticalAlignCenter = ORGDATA_ALIGN_VERT_CENTER,
+        verticalAlignBottom = ORGDATA_ALIGN_VERT_BOTTOM,
+        orgDataAlignLeft = ORGDATA_ALIGN_HORZ_LEFT,
+        orgDataAlignCenter = ORGDATA_ALIGN_HORZ_CENTER,
+        orgDataAlignRight = ORGDATA_ALIGN_HORZ_RIGHT,
+        orgDataAlignVCenter = ORGDATA_ALIGN_VERT_CENTER,
 
     }
 

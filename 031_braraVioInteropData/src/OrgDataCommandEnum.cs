@@ -24,6 +24,8 @@ namespace braraVio.Interop.Data
         /// 0x25e4 (9700).
         /// </summary>
         CMD_ALL_FILE_EXIT = 0x2328,
+        orgDataCommandAppQuit = CMD_ALL_FILE_EXIT,
+        Close = CMD_ALL_FILE_EXIT,
 
         CMD_ALL_FILE_RECONNECT = 0x2329,
 
@@ -85,6 +87,7 @@ namespace braraVio.Interop.Data
         CMD_USE_FILE_SYNCHRONIZE = 0x2716,
 
         CMD_USE_EDIT_NEWRECORD = 0x2774,
+        EDIT_NEW_RECORD = CMD_USE_EDIT_NEWRECORD,
 
         CMD_USE_EDIT_DUPLICATERECORD = 0x2775,
 

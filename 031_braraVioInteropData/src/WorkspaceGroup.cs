@@ -124,11 +124,8 @@ public interface WorkspaceGroup
 	/// Same get/set split as Permission, for the same reason. The getter is typed, and the setter
 	/// passes its argument as a VARIANT.
 	/// </summary>
-	[MethodImpl(MethodImplOptions.InternalCall)]
-	[SpecialName]
 	[DispId(1610743820)]
-	[return: MarshalAs(UnmanagedType.Interface)]
-	global::braraVio.Interop.DbServer.ParserRequest get_TitlePrq();
+	global::braraVio.Interop.DbServer.ParserRequest TitlePrq { [MethodImpl(MethodImplOptions.InternalCall), DispId(1610743820)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 
 	[MethodImpl(MethodImplOptions.InternalCall)]
 	[SpecialName]

@@ -70,20 +70,12 @@ public interface WorkspaceGroups : OrgCollection
 	[return: MarshalAs(UnmanagedType.Interface)]
 	WorkspaceGroup Create([In] int lIndex, [In][MarshalAs(UnmanagedType.BStr)] string bstrName);
 
-	[MethodImpl(MethodImplOptions.InternalCall)]
-	[DispId(1610809348)]
-	[SpecialName]
-	[return: MarshalAs(UnmanagedType.Interface)]
-	WorkspaceGroup get_ActiveWorkspaceGroup();
-
 	/// <summary>
 	/// The setter takes the new active group as a VARIANT, while the getter returns the typed
 	/// interface.
 	/// </summary>
-	[MethodImpl(MethodImplOptions.InternalCall)]
-	[SpecialName]
 	[DispId(1610809348)]
-	void set_ActiveWorkspaceGroup([In][MarshalAs(UnmanagedType.Struct)] object ppWorkspaceGroup);
+	WorkspaceGroup ActiveWorkspaceGroup { [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809348)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809348)] [param: In, MarshalAs(UnmanagedType.Struct)] set; }
 
 	[DispId(1610809350)]
 	[MethodImpl(MethodImplOptions.InternalCall)]

@@ -68,20 +68,12 @@ public interface Workspaces : OrgCollection
 	[return: MarshalAs(UnmanagedType.Interface)]
 	Workspace Create([In][MarshalAs(UnmanagedType.BStr)] string bstrName);
 
-	[DispId(1610809348)]
-	[SpecialName]
-	[MethodImpl(MethodImplOptions.InternalCall)]
-	[return: MarshalAs(UnmanagedType.Interface)]
-	Workspace get_ActiveWorkspace();
-
 	/// <summary>
-	/// The active workspace is passed as a VARIANT. This setter shares its DispId with
-	/// get_ActiveWorkspace, and together they form one COM property.
+	/// The active workspace is passed as a VARIANT. Getter and setter share one DispId
+	/// and form one COM property.
 	/// </summary>
-	[MethodImpl(MethodImplOptions.InternalCall)]
 	[DispId(1610809348)]
-	[SpecialName]
-	void set_ActiveWorkspace([In][MarshalAs(UnmanagedType.Struct)] object ppWorkspace);
+	Workspace ActiveWorkspace { [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809348)] [return: MarshalAs(UnmanagedType.Interface)] get; [MethodImpl(MethodImplOptions.InternalCall), DispId(1610809348)] [param: In, MarshalAs(UnmanagedType.Struct)] set; }
 
 	[DispId(1610809350)]
 	[MethodImpl(MethodImplOptions.InternalCall)]

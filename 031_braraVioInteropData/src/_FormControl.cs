@@ -14,7 +14,7 @@ namespace braraVio.Interop.Data
 	[TypeLibType(4176)]
 	[DefaultMember("Value")]
 	[ComImport]
-	public interface _FormControl
+	public partial interface _FormControl
 	{
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030003)]
 		void Drop();
@@ -22,9 +22,8 @@ namespace braraVio.Interop.Data
 		/// A getter and its setter share one DispId, as with 0x60030007 here and in
 		/// set_ParserRequest, so late-bound callers see a single property.
 		/// </summary>
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)]
-		[return: MarshalAs(UnmanagedType.Interface)]
-		ParserRequest get_ParserRequest();
+		[DispId(0x60030007)]
+		ParserRequest ParserRequest { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030007)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 		/// <summary>
 		/// When lIndex and bLargeIcon are omitted, index 0 and the small icon are passed.
 		/// </summary>
@@ -43,8 +42,8 @@ namespace braraVio.Interop.Data
 		void SetMacroName([In, MarshalAs(UnmanagedType.BStr)] string bstrMacroName, [In, Optional] bool bUserMacro);
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003002a)]
 		void SaveIcon([In, MarshalAs(UnmanagedType.BStr)] string bstrFileName);
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030031)]
-		Array get_CustomProps();
+		[DispId(0x60030031)]
+		Array CustomProps { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030031)] get; }
 		/// <summary>
 		/// The array is passed by reference, so the callee may replace the caller's array.
 		/// </summary>
@@ -53,10 +52,8 @@ namespace braraVio.Interop.Data
 		/// <summary>
 		/// TypeLibFunc 0x40 hides this member from object browsers; it stays callable.
 		/// </summary>
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030035)]
-		[TypeLibFunc(0x40)]
-		[return: MarshalAs(UnmanagedType.Interface)]
-		ParserRequest get_ToolTipParserRequest();
+		[DispId(0x60030035)]
+		ParserRequest ToolTipParserRequest { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030035), TypeLibFunc(0x40)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030037)]
 		[TypeLibFunc(0x40)]
 		[return: MarshalAs(UnmanagedType.Interface)]
@@ -73,14 +70,12 @@ namespace braraVio.Interop.Data
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030037)]
 		[TypeLibFunc(0x40)]
 		void set_ViewStateParserRequest([In, MarshalAs(UnmanagedType.Struct)] object ppParserRequest);
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030042)]
-		[return: MarshalAs(UnmanagedType.Interface)]
-		ParserRequest get_FontPrq();
+		[DispId(0x60030042)]
+		ParserRequest FontPrq { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030042)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030042)]
 		void set_FontPrq([In, MarshalAs(UnmanagedType.Struct)] object ppFontPrq);
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030045)]
-		[return: MarshalAs(UnmanagedType.Interface)]
-		PersistVar get_LookupValues();
+		[DispId(0x60030045)]
+		PersistVar LookupValues { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030045)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x60030045)]
 		void set_LookupValues([In, MarshalAs(UnmanagedType.Struct)] object ppPersistVar);
 		/// <summary>
@@ -93,9 +88,8 @@ namespace braraVio.Interop.Data
 		ParserRequest get_ToolTipPrq();
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003004d)]
 		void set_ToolTipPrq([In, MarshalAs(UnmanagedType.Struct)] object ppPrq);
-		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003004f)]
-		[return: MarshalAs(UnmanagedType.Interface)]
-		ParserRequest get_ViewStatePrq();
+		[DispId(0x6003004f)]
+		ParserRequest ViewStatePrq { [MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003004f)] [return: MarshalAs(UnmanagedType.Interface)] get; }
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(0x6003004f)]
 		void set_ViewStatePrq([In, MarshalAs(UnmanagedType.Struct)] object ppPrq);
 	}
