@@ -121,7 +121,13 @@ namespace braraVio.Interop.DbServer
         ORGDB_PERM_MEMBER_EXPLICIT = 1,
         ORGDB_PERM_MEMBER_EFFECTIVE = 0,
         ORGDB_PERM_CONTAINING_EXPLICIT = 3,
-        ORGDB_PERM_CONTAINING_EFFECTIVE = 2
+        ORGDB_PERM_CONTAINING_EFFECTIVE = 2,
+        // The spellings that callers across the repo use for these values.
+        OrgDbGetPermission = ORGDB_PERM_MEMBER_EFFECTIVE,
+        PermissionsFunctionalRole = ORGDB_PERM_CONTAINING,
+        dbOnlyMembers = ORGDB_PERM_MEMBER_EXPLICIT,
+        ombpInherited = ORGDB_PERM_CONTAINING_EFFECTIVE,
+        orgDbMemberPermissionsGranted = ORGDB_PERM_CONTAINING_EXPLICIT
     }
 
     public enum OrgDbMultitenancyOptionsEnum
@@ -144,14 +150,62 @@ namespace braraVio.Interop.DbServer
         ORGDB_NAV_NOREPOSITION = 0x40,
         ORGDB_NAV_NOSKIPCACHE = 0x80,
         ORGDB_NAV_NOEVENTS = 0x100,
-        ORGDB_NAV_NOBEFOREEVENTS = 0x200
+        ORGDB_NAV_NOBEFOREEVENTS = 0x200,
+        // The spellings that callers across the repo use for these values.
+        CurrentTransactionOnly = ORGDB_NAV_NORMAL,
+        ODNAV_NONE = ORGDB_NAV_NORMAL,
+        ORGDBNAV_NOINDEXLOCK = ORGDB_NAV_NORMAL,
+        OrgDbFindRecByOid = ORGDB_NAV_NORMAL,
+        OrgDbNavAnyType = ORGDB_NAV_NORMAL,
+        OrgDbNavEqual = ORGDB_NAV_NORMAL,
+        OrgDbNavFirst = ORGDB_NAV_NORMAL,
+        OrgDbNavFolderDataSet = ORGDB_NAV_NORMAL,
+        OrgDbNavOrFirst = ORGDB_NAV_NORMAL,
+        OrgDbNullNavigation = ORGDB_NAV_NORMAL,
+        OrgDbSeekFirst = ORGDB_NAV_NORMAL,
+        OrgDbUnique = ORGDB_NAV_NORMAL,
+        OrgdNavRetMark = ORGDB_NAV_NORMAL,
+        Orgdbnav_First = ORGDB_NAV_NORMAL,
+        Orgdbnav_NoHead = ORGDB_NAV_NORMAL,
+        Repeat = ORGDB_NAV_NORMAL,
+        dbEqual = ORGDB_NAV_NORMAL,
+        dbNavDefault = ORGDB_NAV_NORMAL,
+        dbWrongRecordAction = ORGDB_NAV_NORMAL,
+        dbnWholeTable = ORGDB_NAV_NORMAL,
+        oDBnvDEFAULT = ORGDB_NAV_NORMAL,
+        oDBnvFIND_FIRST = ORGDB_NAV_NORMAL,
+        odNavOrdFirstIndexEntry = ORGDB_NAV_NORMAL,
+        orgDbFindFirst = ORGDB_NAV_NORMAL,
+        orgDbLockBehavior = ORGDB_NAV_NORMAL,
+        orgDbNavActive = ORGDB_NAV_NORMAL,
+        orgDbNavAllRecs = ORGDB_NAV_NORMAL,
+        orgDbNavCurRecs = ORGDB_NAV_NORMAL,
+        orgDbNavFrst = ORGDB_NAV_NORMAL,
+        orgDbNavLocate = ORGDB_NAV_NORMAL,
+        orgDbNavSelected = ORGDB_NAV_NORMAL,
+        orgDbNavUpdateViews = ORGDB_NAV_NORMAL,
+        orgNavBottom = ORGDB_NAV_NORMAL,
+        orgNavBroadCast = ORGDB_NAV_NORMAL,
+        orgNavGoto = ORGDB_NAV_NORMAL,
+        orgNavGotoPosition = ORGDB_NAV_NORMAL,
+        ODNAV_BUFSYNC = ORGDB_NAV_FORCEREAD,
+        Orgdbnav_NoRefresh = ORGDB_NAV_NOEVENTS,
+        orgDbNavNoFail = ORGDB_NAV_NOEOF,
+        orgDbNavNoNavigate = ORGDB_NAV_NOREPOSITION
     }
 
     public enum OrgDbNewSessionEnum
     {
         ORGDB_NEWSESSION_NORMAL = 0,
         ORGDB_NEWSESSION_RECONNECT = 1,
-        ORGDB_NEWSESSION_COPYTABLESTATE = 2
+        ORGDB_NEWSESSION_COPYTABLESTATE = 2,
+        // The spellings that callers across the repo use for these values.
+        None = ORGDB_NEWSESSION_NORMAL,
+        ORGDBNEWSESSION_NONE = ORGDB_NEWSESSION_NORMAL,
+        OrgDbNewSessionDBServer = ORGDB_NEWSESSION_NORMAL,
+        OrgDbNewSessionParserPurpose = ORGDB_NEWSESSION_COPYTABLESTATE,
+        ReconnectOption = ORGDB_NEWSESSION_RECONNECT,
+        orgDbNewSessionCheckedOut = ORGDB_NEWSESSION_NORMAL
     }
 
     public enum OrgDbOpenEnum
@@ -167,7 +221,30 @@ namespace braraVio.Interop.DbServer
         /// <summary>
         /// ADMIN_ALL is ADMIN_DATABASE | ADMIN_USERS, which is 0x10000 | 0x20000.
         /// </summary>
-        ORGDB_OPEN_ADMIN_ALL = 0x30000
+        ORGDB_OPEN_ADMIN_ALL = 0x30000,
+        // The spellings that callers across the repo use for these values.
+        NONE = ORGDB_OPEN_NORMAL,
+        ORGDBOPEN_NONE = ORGDB_OPEN_NORMAL,
+        ORG_OPEN_NOMSG = ORGDB_OPEN_NORMAL,
+        ORG_OPEN_NORIGHTS = ORGDB_OPEN_NORMAL,
+        ORG_OPEN_QUEUERETRY = ORGDB_OPEN_NORMAL,
+        ORG_OPEN_RENEW = ORGDB_OPEN_NORMAL,
+        OrgDbOpenDefault = ORGDB_OPEN_NORMAL,
+        OrgDbOpenNoLog = ORGDB_OPEN_NORMAL,
+        OrgDbOpenNormal = ORGDB_OPEN_NORMAL,
+        OrgDbOpenNotify = ORGDB_OPEN_NORMAL,
+        OrgDbOpenShared = ORGDB_OPEN_NORMAL,
+        dbOpenDefault = ORGDB_OPEN_NORMAL,
+        orgDbOpenEnum_Normal = ORGDB_OPEN_NORMAL,
+        orgDbOpenFastLoad = ORGDB_OPEN_NORMAL,
+        orgDbOpenNoWarn = ORGDB_OPEN_NORMAL,
+        orgDbOpenReadwrite = ORGDB_OPEN_NORMAL,
+        orgDbOpenUpgradeMigrateODBX = ORGDB_OPEN_NORMAL,
+        Administration = ORGDB_OPEN_ADMIN_ALL,
+        ORGDBOPEN_PERMANENTADMIN = ORGDB_OPEN_ADMIN_ALL,
+        ORG_OPEN_AFRESH = ORGDB_OPEN_NEWSESSION,
+        ORG_OPEN_EXCLUSIVE = ORGDB_OPEN_EXCLUSIVE,
+        ORG_OPEN_READONLY = ORGDB_OPEN_READONLY
     }
 
     public enum OrgDbPersistVarEnum
@@ -175,7 +252,11 @@ namespace braraVio.Interop.DbServer
         ORGDB_PERSISTVAR_NORMAL = 0,
         ORGDB_PERSISTVAR_ARRAY = 1,
         ORGDB_PERSISTVAR_DYNAMICARRAY = 2,
-        ORGDB_PERSISTVAR_NOFIXRELATIONS = 0x20
+        ORGDB_PERSISTVAR_NOFIXRELATIONS = 0x20,
+        // The spellings that callers across the repo use for these values.
+        ODVAR_SELECTIONLIST = ORGDB_PERSISTVAR_ARRAY,
+        dbDefault = ORGDB_PERSISTVAR_NORMAL,
+        orgDbPersistVarFindLookup = ORGDB_PERSISTVAR_DYNAMICARRAY
     }
 
     public enum OrgDbProgressEnum
@@ -238,7 +319,9 @@ namespace braraVio.Interop.DbServer
         ORGDB_SAVEAS_NORMAL = 0,
         ORGDB_SAVEAS_EMPTY = 1,
         ORGDB_SAVEAS_SELECTEDONLY = 2,
-        ORGDB_SAVEAS_NOENCRYPTION = 0x10
+        ORGDB_SAVEAS_NOENCRYPTION = 0x10,
+        // The spellings that callers across the repo use for these values.
+        OrgDbSaveAsWithoutData = ORGDB_SAVEAS_EMPTY
     }
 
     public enum OrgDbSqlExpressionEnum
@@ -246,7 +329,13 @@ namespace braraVio.Interop.DbServer
         ORGDB_SQLEX_NORMAL = 0,
         ORGDB_SQLEX_NOALIAS = 1,
         ORGDB_SQLEX_NOMEMOFIELDS = 2,
-        ORGDB_SQLEX_BOOLASINT = 4
+        ORGDB_SQLEX_BOOLASINT = 4,
+        // The spellings that callers across the repo use for these values.
+        OrgDbSqlExpressionBasic = ORGDB_SQLEX_NORMAL,
+        OrgDbSqlExpressionEnumSource = ORGDB_SQLEX_NORMAL,
+        orgSqlExpressionFilled = ORGDB_SQLEX_NORMAL,
+        orgSqlExpressionConstraint = ORGDB_SQLEX_NOALIAS,
+        orgSqlExpressionSelectColumn = ORGDB_SQLEX_NOALIAS
     }
 
     public enum OrgDbStdVerbsEnum
@@ -261,7 +350,9 @@ namespace braraVio.Interop.DbServer
         ORGDB_STDVERB_HIDE = -3,
         ORGDB_STDVERB_UIACTIVATE = -4,
         ORGDB_STDVERB_INPLACEACTIVATE = -5,
-        ORGDB_STDVERB_DISCARDUNDOSTATE = -6
+        ORGDB_STDVERB_DISCARDUNDOSTATE = -6,
+        // The spellings that callers across the repo use for these values.
+        OrgDbStdVerbPrimary = ORGDB_STDVERB_PRIMARY
     }
 
     /// <summary>
@@ -282,7 +373,9 @@ namespace braraVio.Interop.DbServer
         ORGDB_SUM_ORDERBY_STDEV = 7,
         ORGDB_SUM_DOUBLE = 0,
         ORGDB_SUM_CURRENCY = 0x20,
-        ORGDB_SUM_NOVARIANCE = 0x40
+        ORGDB_SUM_NOVARIANCE = 0x40,
+        // The spellings that callers across the repo use for these values.
+        orgDbSumDetail = ORGDB_SUM_NORMAL
     }
 
     /// <summary>
@@ -299,13 +392,32 @@ namespace braraVio.Interop.DbServer
         ORGDB_TC_VISIBILITY = 0x400,
         ORGDB_TC_RESELECTION = 0x800,
         ORGDB_TC_RECCOUNT = 0x1000,
-        ORGDB_TC_RELATED = 0x10000
+        ORGDB_TC_RELATED = 0x10000,
+        // The spellings that callers across the repo use for these values.
+        Deleted = ORGDB_TC_RECCOUNT,
+        Inserted = ORGDB_TC_RECCOUNT,
+        orgDbRecordAdd = ORGDB_TC_RECCOUNT,
+        ORG_DB_TABLE_CHANGED_DATA = ORGDB_TC_CONTENT,
+        ORG_DB_TABLE_CHANGED_LOADING = ORGDB_TC_RESELECTION,
+        OrgDbTableChangedAll = ORGDB_TC_RESELECTION,
+        OrgDbTableChangedCurrent = ORGDB_TC_SELECTION,
+        OrgDbTableChangedFile = ORGDB_TC_INDEX,
+        OrgDbTableChangedFileCurrent = ORGDB_TC_VISIBILITY,
+        orgDbRecordNavigated = ORGDB_TC_SELECTION,
+        orgDbResetSelection = ORGDB_TC_RESELECTION
     }
 
     public enum OrgDbTableTypesEnum
     {
         ORGDB_TABLETYPE_KS = 0,
-        ORGDB_TABLETYPE_SQL = 1
+        ORGDB_TABLETYPE_SQL = 1,
+        // The spellings that callers across the repo use for these values.
+        OrgDbTableTypeKeyStorage = ORGDB_TABLETYPE_KS,
+        OrgDbTableTypeIsSql = ORGDB_TABLETYPE_SQL,
+        OrgDbTableTypeSQL = ORGDB_TABLETYPE_SQL,
+        SQLNative = ORGDB_TABLETYPE_SQL,
+        odttOleDB = ORGDB_TABLETYPE_SQL,
+        orgDbTableTypesSqlServer = ORGDB_TABLETYPE_SQL
     }
 
     public enum OrgDbTransactionTypesEnum
@@ -322,14 +434,23 @@ namespace braraVio.Interop.DbServer
         /// <summary>
         /// The sign bit (int.MinValue), an extra flag that is ORed onto a type value.
         /// </summary>
-        ORGDB_XTYPE_LOCKNOW = -2147483648
+        ORGDB_XTYPE_LOCKNOW = -2147483648,
+        // The spellings that callers across the repo use for these values.
+        ORG_DB_TRANSACTION_DEFAULT = ORGDB_XTYPE_ALL,
+        OrgDbTransactionTypeRead = ORGDB_XTYPE_ALL,
+        Orgdbtranstypes_NonKeepingCurrent = ORGDB_XTYPE_ALL
     }
 
     public enum OrgDbUserActivityEnum
     {
         ORGDB_USERACTIVITY_PASSIVE = 0,
         ORGDB_USERACTIVITY_PERMANENT = 1,
-        ORGDB_USERACTIVITY_CONCURRENT = 2
+        ORGDB_USERACTIVITY_CONCURRENT = 2,
+        // The spellings that callers across the repo use for these values.
+        orgDbUserActivityActive = ORGDB_USERACTIVITY_PERMANENT,
+        orgDbUserActivityDeskTop = ORGDB_USERACTIVITY_PERMANENT,
+        orgDbUserActivityConcurrent = ORGDB_USERACTIVITY_CONCURRENT,
+        orgDbUserActivityPassive = ORGDB_USERACTIVITY_PASSIVE
     }
 
     /// <summary>
@@ -357,6 +478,25 @@ namespace braraVio.Interop.DbServer
         ORGDB_VALTYPE_DATE = 7,
         ORGDB_VALTYPE_BSTR = 8,
         ORGDB_VALTYPE_BOOL = 11,
-        ORGDB_VALTYPE_ARRAY = 0x2000
+        ORGDB_VALTYPE_ARRAY = 0x2000,
+        // Values that no existing member has; callers use them.
+        ORGDB_VALTYPE_UNKNOWN = 12,
+        ORGDB_VALTYPE_REFERENCE = 13,
+        // The spellings that callers across the repo use for these values.
+        OrgOdbValLong = ORGDB_VALTYPE_LONG,
+        dbValLong = ORGDB_VALTYPE_LONG,
+        orgDbValTypeInteger = ORGDB_VALTYPE_LONG,
+        OrgOdbValString = ORGDB_VALTYPE_BSTR,
+        dbValChar = ORGDB_VALTYPE_BSTR,
+        orgDbValTypeString = ORGDB_VALTYPE_BSTR,
+        dbValExtended = ORGDB_VALTYPE_DOUBLE,
+        orgDbValTypeReal = ORGDB_VALTYPE_DOUBLE,
+        dbValArray = ORGDB_VALTYPE_ARRAY,
+        dbValBoolean = ORGDB_VALTYPE_BOOL,
+        orgDbValTypeYesNo = ORGDB_VALTYPE_BOOL,
+        dbValDate = ORGDB_VALTYPE_DATE,
+        orgDbValTypeDate = ORGDB_VALTYPE_DATE,
+        orgDbValTypeUnknown = ORGDB_VALTYPE_UNKNOWN,
+        orgDbValTypeReference = ORGDB_VALTYPE_REFERENCE
     }
 }

@@ -111,7 +111,7 @@ namespace braraVio.Interop.DbServer
     [ComImport]
     [Guid("B1326194-10B5-41A3-B6B6-8F153610964F")]
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface User
+    public partial interface User
     {
         /// <summary>
         /// Hidden getter; Oid further down is the visible member for the same kind of value.

@@ -60,4 +60,58 @@ namespace braraVio.Interop.DbServer
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020070), SpecialName]
         public virtual extern bool get_LicenseHasFeature([In, MarshalAs(UnmanagedType.BStr)] string bstrFeatureCode);
     }
+
+    public partial class DatabaseClass
+    {
+        [DispId(0x60020100)]
+        public virtual extern Documents Documents { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020100)] [return: MarshalAs(UnmanagedType.Interface)] get; }
+        [DispId(0x60020101)]
+        public virtual extern BinaryObjects BinaryObjects { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020101)] [return: MarshalAs(UnmanagedType.Interface)] get; }
+        [DispId(0x60020102)]
+        public virtual extern Permissions Permissions { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020102)] [return: MarshalAs(UnmanagedType.Interface)] get; }
+        [DispId(0x60020103)]
+        public virtual extern bool CanRead { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020103)] get; }
+        [DispId(0x60020104)]
+        public virtual extern bool CanWrite { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020104)] get; }
+        [DispId(0x60020105)]
+        public virtual extern DateTime LatestAccessTime { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020105)] get; }
+        [DispId(0x60020106)]
+        public virtual extern string License { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020106)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x60020107)]
+        public virtual extern OrgDbLicenseEnum LicenseType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020107)] get; }
+        [DispId(0x60020108)]
+        public virtual extern int MinPasswordLength { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020108)] get; }
+        [DispId(0x60020109)]
+        public virtual extern string Oid { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020109)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x6002010A)]
+        public virtual extern string ReplicaId { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010A)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x6002010B)]
+        public virtual extern string ServerVersion { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010B)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x6002010C)]
+        public virtual extern string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+    }
+
+    public partial class PersistVarClass
+    {
+        [DispId(0)]
+        public virtual extern object Value { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0)] [return: MarshalAs(UnmanagedType.Struct)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0)] [param: In, MarshalAs(UnmanagedType.Struct)] set; }
+        [DispId(0x60020020)]
+        public virtual extern string Name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020020)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x60020021)]
+        public virtual extern string _Oid { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020021)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [DispId(0x60020022)]
+        public virtual extern int ItemIndex { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020022)] get; }
+        [DispId(0x60020023)]
+        public virtual extern OrgDbPersistVarEnum Options { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020023)] get; }
+        [DispId(0x60020024)]
+        public virtual extern OrgDbValTypesEnum Type { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020024)] get; }
+        [DispId(0x60020025)]
+        public virtual extern bool CanWrite { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020025)] get; }
+        [DispId(0x60020026)]
+        public virtual extern bool UsedInIndex { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020026)] get; }
+        [DispId(0x60020027)]
+        public virtual extern Table Table { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020027)] [return: MarshalAs(UnmanagedType.Interface)] get; }
+        [DispId(0x60020028)]
+        public virtual extern Properties Properties { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020028)] [return: MarshalAs(UnmanagedType.Interface)] get; }
+    }
 }

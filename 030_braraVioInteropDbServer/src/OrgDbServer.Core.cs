@@ -15,7 +15,7 @@ namespace braraVio.Interop.DbServer
     }
 
     [ComImport, Guid("AAC36741-4782-4029-951A-EAB885745F3B"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface _Table
+    public partial interface _Table
     {
         [DispId(0x60010001)]
         Tables Parent { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010001)] [return: MarshalAs(UnmanagedType.Interface)] get; }
@@ -49,8 +49,10 @@ namespace braraVio.Interop.DbServer
         void Delete([In] OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL);
         [DispId(0x6001001B)]
         Field LastSaveErrorField { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001001B)] [return: MarshalAs(UnmanagedType.Interface)] get; }
-        [IndexerName("DefaultRecord")] [DispId(0x6001001C)]
-        Array this[[In, Optional] bool bStrict] { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001001C)] get; }
+        [DispId(0x6001001C)]
+        Array DefaultRecord { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001001C)] get; }
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001001C)]
+        Array get_DefaultRecord([In, Optional] bool bStrict);
         [DispId(0x6001001D)]
         object Record { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001001D)] [param: In, MarshalAs(UnmanagedType.Struct)] set; }
         [DispId(0x60010020)]
@@ -83,7 +85,7 @@ namespace braraVio.Interop.DbServer
         [return: MarshalAs(UnmanagedType.SafeArray, SafeArraySubType=VarEnum.VT_DISPATCH, SafeArrayUserDefinedSubType=typeof(SumResult))]
         Array Sum([In, Optional, MarshalAs(UnmanagedType.Struct)] object varParserRequestSum, [In, Optional, MarshalAs(UnmanagedType.Struct)] object varParserRequestGroupBy, [In, Optional, MarshalAs(UnmanagedType.Struct)] object varParserRequestCondition, [In] OrgDbSumEnum Options = OrgDbSumEnum.ORGDB_SUM_NORMAL);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010083)]
-        Array GetValues([In, Out] ref Array ppsaFieldsAndPrqs, [In] int lRecCount, [In, Optional] OrgDbGetValuesEnum Options, [In, Optional, MarshalAs(UnmanagedType.Struct)] object varPrqCondition);
+        Array GetValues([In, Out] ref Array ppsaFieldsAndPrqs, [In, Optional, DefaultParameterValue(-1)] int lRecCount, [In, Optional] OrgDbGetValuesEnum Options, [In, Optional, MarshalAs(UnmanagedType.Struct)] object varPrqCondition);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010087)]
         void SetFilterPrq([In, MarshalAs(UnmanagedType.Struct)] object varParserRequest, [In] OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010088), SpecialName]
@@ -150,7 +152,7 @@ namespace braraVio.Interop.DbServer
     }
 
     [ComImport, Guid("CA7B12E8-1909-4C7C-93DC-C8F38C1A1E69"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface Index
+    public partial interface Index
     {
         [DispId(0x60020000)]
         Indexes Parent { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] [return: MarshalAs(UnmanagedType.Interface)] get; }
@@ -181,7 +183,7 @@ namespace braraVio.Interop.DbServer
     }
 
     [ComImport, Guid("80D343C6-4094-4D3A-A073-EE42DE624D57"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface License
+    public partial interface License
     {
         [DispId(0x60020000)]
         Licenses Parent { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020000)] [return: MarshalAs(UnmanagedType.Interface)] get; }
@@ -226,7 +228,7 @@ namespace braraVio.Interop.DbServer
     {
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010000)]
         [return: MarshalAs(UnmanagedType.Interface)]
-        Database Open([In, MarshalAs(UnmanagedType.BStr)] string bstrFileName, [In, MarshalAs(UnmanagedType.BStr)] string bstrUserName, [In, MarshalAs(UnmanagedType.BStr)] string bstrPassword, [In, Optional] OrgDbOpenEnum Options);
+        Database Open([In, MarshalAs(UnmanagedType.BStr)] string bstrFileName, [In, MarshalAs(UnmanagedType.BStr)] string bstrUserName, [In, Optional, DefaultParameterValue(""), MarshalAs(UnmanagedType.BStr)] string bstrPassword, [In, Optional] OrgDbOpenEnum Options);
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010001)]
         [return: MarshalAs(UnmanagedType.Interface)]
         Database NewDatabaseSession([In, MarshalAs(UnmanagedType.Interface)] Database pDatabase, [In] OrgDbNewSessionEnum Options = OrgDbNewSessionEnum.ORGDB_NEWSESSION_NORMAL);

@@ -10,7 +10,7 @@ namespace braraVio.Interop.DbServer
     /// </summary>
     [ComImport]
     [TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable), Guid("45BBD609-8E31-4A72-BA7A-0849A3BC1FF6")]
-    public interface _Parser
+    public partial interface _Parser
     {
         [DispId(0x60010001)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), TypeLibFunc(TypeLibFuncFlags.FRestricted | TypeLibFuncFlags.FHidden)]

@@ -11,7 +11,7 @@ namespace braraVio.Interop.DbServer
     /// </summary>
     [ComImport]
     [Guid("66B65A96-228E-4C3E-8FF4-61516DA2186D"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable), DefaultMember("Value")]
-    public interface _PersistVar
+    public partial interface _PersistVar
     {
         [DispId(0x60010002)]
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)]

@@ -113,7 +113,7 @@ namespace braraVio.Interop.DbServer
     [ComImport]
     [Guid("49080F9B-C91E-4E06-A670-E181AD32A4BF")]
     [TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
-    public interface Document
+    public partial interface Document
     {
         [DispId(1610743808)]
         string _Oid

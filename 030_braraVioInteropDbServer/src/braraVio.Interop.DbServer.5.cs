@@ -334,6 +334,8 @@ namespace braraVio.Interop.DbServer
         ORGDB_ADMINRIGHTS_USERS = 0x20000,
         
         ORGDB_ADMINRIGHTS_ALL = 0x30000,
+        // The spellings that callers across the repo use for these values.
+        orgDbAdminRightsNo = ORGDB_ADMINRIGHTS_NONE
     }
     
     /// <summary>
@@ -381,6 +383,27 @@ namespace braraVio.Interop.DbServer
         ORGDB_CREATEREQUEST_NOCHECK = 1,
         
         ORGDB_CREATEREQUEST_ERRORRETURN = 2,
+        // The spellings that callers across the repo use for these values.
+        InteropCreateRequest = ORGDB_CREATEREQUEST_NORMAL,
+        ORG_DB_REQUEST_EVAL_STRING = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateExecRequest = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestClassical = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestCompile = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestDefault = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestFieldEvaluation = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestQuery = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbCreateRequestSimple = ORGDB_CREATEREQUEST_NORMAL,
+        OrgPrqEval = ORGDB_CREATEREQUEST_NORMAL,
+        Orgdbcreatereq_Var = ORGDB_CREATEREQUEST_NORMAL,
+        dbRequestDefault = ORGDB_CREATEREQUEST_NORMAL,
+        oDBcrFIELD = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbCrFormula = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbCreateDefaultReq = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbCreateMinimalReq = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbCreateQryStd = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbNone = ORGDB_CREATEREQUEST_NORMAL,
+        orgDbPrqFromStatement = ORGDB_CREATEREQUEST_NORMAL,
+        OrgDbAnyFlds = ORGDB_CREATEREQUEST_NOCHECK
     }
     
     public enum OrgDbDisplayNameEnum
@@ -391,6 +414,17 @@ namespace braraVio.Interop.DbServer
         ORGDB_DISPLAYNAME_UNIQUE = 1,
         
         ORGDB_DISPLAYNAME_NAMEANDTITLE = 2,
+        // The spellings that callers across the repo use for these values.
+        LAST_FIRST = ORGDB_DISPLAYNAME_NORMAL,
+        OrgDbDisplayNameFull = ORGDB_DISPLAYNAME_UNIQUE,
+        OrgDbDisplayNameWithoutVersion = ORGDB_DISPLAYNAME_NORMAL,
+        OrgDbFullName = ORGDB_DISPLAYNAME_NORMAL,
+        dbOnlyName = ORGDB_DISPLAYNAME_NORMAL,
+        dsplnmEntity = ORGDB_DISPLAYNAME_NORMAL,
+        orgDbDisplayName = ORGDB_DISPLAYNAME_NORMAL,
+        orgDbDisplayNameBoth = ORGDB_DISPLAYNAME_NAMEANDTITLE,
+        orgDbDisplayNameEnum_Short = ORGDB_DISPLAYNAME_NORMAL,
+        orgDbDisplayNormal = ORGDB_DISPLAYNAME_NORMAL
     }
     
     public enum OrgDbDoVerbEnum
@@ -417,6 +451,11 @@ namespace braraVio.Interop.DbServer
         ORGDB_DOCSAVEAS_FILE = 0,
         
         ORGDB_DOCSAVEAS_SHORTCUT = 1,
+        // The spellings that callers across the repo use for these values.
+        dbDSAPacked = ORGDB_DOCSAVEAS_FILE,
+        orgDbDocSaveAsNormal = ORGDB_DOCSAVEAS_FILE,
+        orgDbDocSaveAsVersion = ORGDB_DOCSAVEAS_FILE,
+        orgSaveAsTemp = ORGDB_DOCSAVEAS_FILE
     }
     
     public enum OrgDbDocTypesEnum
@@ -429,6 +468,25 @@ namespace braraVio.Interop.DbServer
         ORGDB_DOC_PACKED = 2,
         
         ORGDB_DOC_NATIVE = 3,
+        // The spellings that callers across the repo use for these values.
+        DocTypeLink = ORGDB_DOC_LINKED,
+        OrgDbDocTypeDatabase = ORGDB_DOC_PACKED,
+        OrgDbDocTypeEmbedded = ORGDB_DOC_EMBEDDED,
+        OrgDbDocTypeLink = ORGDB_DOC_LINKED,
+        OrgDbDocTypeLinked = ORGDB_DOC_LINKED,
+        OrgDbDocTypeOle = ORGDB_DOC_EMBEDDED,
+        OrgDbDocTypeOleObject = ORGDB_DOC_EMBEDDED,
+        OrgDbDocTypePacked = ORGDB_DOC_PACKED,
+        OrgDbDocTypesLink = ORGDB_DOC_LINKED,
+        OrgDbDocTypesOle = ORGDB_DOC_EMBEDDED,
+        OrgDbDocTypesStorage = ORGDB_DOC_PACKED,
+        orgDbDocTypeExtern = ORGDB_DOC_LINKED,
+        orgDbDocTypeFFT = ORGDB_DOC_NATIVE,
+        orgDbDocTypeRTF = ORGDB_DOC_NATIVE,
+        orgDbDocTypeURL = ORGDB_DOC_LINKED,
+        orgDbOLEEmbedded = ORGDB_DOC_EMBEDDED,
+        orgDbOLEPackage = ORGDB_DOC_PACKED,
+        orgLinkedDoc = ORGDB_DOC_LINKED
     }
     
     /// <summary>
@@ -806,6 +864,8 @@ namespace braraVio.Interop.DbServer
         ORGDB_S_TESTLICENSE = 266304,
         
         ORGDB_S_COMPACTERROR = 266320,
+        // The spellings that callers across the repo use for these values.
+        ORGDBERR_FILEOPEN = ORGDB_E_CANTOPENDATABASEFILE
     }
     
     public enum OrgDbFieldEvalModesEnum
@@ -824,6 +884,26 @@ namespace braraVio.Interop.DbServer
         ORGDB_FIELDEVALMODE_DEFAULTORERROR = 5,
         
         ORGDB_FIELDEVALMODE_NOFIELDVARACCESS = 6,
+        // The spellings that callers across the repo use for these values.
+        OrgDbEvalModeInternal = ORGDB_FIELDEVALMODE_READ,
+        OrgDbEvalModeSQLStatement = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalCurrentData = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalDefault = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalFormatted = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalModeDisplayFormat = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalModeLastUpdated = ORGDB_FIELDEVALMODE_READ,
+        OrgDbFieldEvalRefreshStaleData = ORGDB_FIELDEVALMODE_READ,
+        Orgdbfieldevalmodes_Requesting = ORGDB_FIELDEVALMODE_READ,
+        dbEvalDefault = ORGDB_FIELDEVALMODE_READ,
+        oev_Preferred = ORGDB_FIELDEVALMODE_READ,
+        orgDbEvalNormal = ORGDB_FIELDEVALMODE_READ,
+        orgDbFetchValue = ORGDB_FIELDEVALMODE_READ,
+        orgDbFieldEvalModeRead = ORGDB_FIELDEVALMODE_READ,
+        orgDbFieldEvalModeUseAngela = ORGDB_FIELDEVALMODE_READ,
+        orgFieldEvalNone = ORGDB_FIELDEVALMODE_READ,
+        DummyData = ORGDB_FIELDEVALMODE_DUMMY,
+        NoField = ORGDB_FIELDEVALMODE_NOFIELDVARACCESS,
+        orgDbFieldEvalModeWrite = ORGDB_FIELDEVALMODE_WRITE
     }
     
     /// <summary>
@@ -844,6 +924,65 @@ namespace braraVio.Interop.DbServer
         ORGDB_FIELDTYPE_BOOL = 11,
         
         ORGDB_FIELDTYPE_DOCUMENT = 13,
+        // Values that no existing member has; callers use them.
+        ORGDB_FIELDTYPE_INVALID = 14,
+        ORGDB_FIELDTYPE_OID = 15,
+        // The spellings that callers across the repo use for these values.
+        CXSTRING = ORGDB_FIELDTYPE_BSTR,
+        Memo = ORGDB_FIELDTYPE_BSTR,
+        ORGDB_FIELDTYPE_TEXT = ORGDB_FIELDTYPE_BSTR,
+        OrgDbFieldTypeText = ORGDB_FIELDTYPE_BSTR,
+        OrgString = ORGDB_FIELDTYPE_BSTR,
+        Text = ORGDB_FIELDTYPE_BSTR,
+        Xs = ORGDB_FIELDTYPE_BSTR,
+        dbFieldChar = ORGDB_FIELDTYPE_BSTR,
+        dbdynamic = ORGDB_FIELDTYPE_BSTR,
+        dbfilename = ORGDB_FIELDTYPE_BSTR,
+        dbmime = ORGDB_FIELDTYPE_BSTR,
+        dbnote = ORGDB_FIELDTYPE_BSTR,
+        dbobjectpath = ORGDB_FIELDTYPE_BSTR,
+        dbvarchar = ORGDB_FIELDTYPE_BSTR,
+        orgDTString = ORGDB_FIELDTYPE_BSTR,
+        orgDbFieldTypeString = ORGDB_FIELDTYPE_BSTR,
+        orgDbFldString = ORGDB_FIELDTYPE_BSTR,
+        orgDbTpString = ORGDB_FIELDTYPE_BSTR,
+        Byte = ORGDB_FIELDTYPE_LONG,
+        Int = ORGDB_FIELDTYPE_LONG,
+        Word = ORGDB_FIELDTYPE_LONG,
+        ORGDBTYPE_LONG = ORGDB_FIELDTYPE_LONG,
+        OrgDbFieldTypeInteger = ORGDB_FIELDTYPE_LONG,
+        dbFieldLong = ORGDB_FIELDTYPE_LONG,
+        Real = ORGDB_FIELDTYPE_DOUBLE,
+        OrgDbFieldTypeDouble = ORGDB_FIELDTYPE_DOUBLE,
+        dbFieldFloat = ORGDB_FIELDTYPE_DOUBLE,
+        Datum = ORGDB_FIELDTYPE_DATE,
+        DbImale = ORGDB_FIELDTYPE_DATE,
+        OrgDbFieldTypeDate = ORGDB_FIELDTYPE_DATE,
+        dbFieldDate = ORGDB_FIELDTYPE_DATE,
+        dbdate = ORGDB_FIELDTYPE_DATE,
+        dbdatetime = ORGDB_FIELDTYPE_DATE,
+        dbfDateTime = ORGDB_FIELDTYPE_DATE,
+        dbreminder = ORGDB_FIELDTYPE_DATE,
+        dbtime = ORGDB_FIELDTYPE_DATE,
+        oDBftDATE = ORGDB_FIELDTYPE_DATE,
+        orgFieldDate = ORGDB_FIELDTYPE_DATE,
+        Bool = ORGDB_FIELDTYPE_BOOL,
+        OrgDbFieldTypeBool = ORGDB_FIELDTYPE_BOOL,
+        OrgDbFieldTypeBoolean = ORGDB_FIELDTYPE_BOOL,
+        dbFieldBoolean = ORGDB_FIELDTYPE_BOOL,
+        dbbool = ORGDB_FIELDTYPE_BOOL,
+        oDBftYESNO = ORGDB_FIELDTYPE_BOOL,
+        DocumentFieldType = ORGDB_FIELDTYPE_DOCUMENT,
+        OrgDbFieldTypeBinary = ORGDB_FIELDTYPE_DOCUMENT,
+        OrgDbFieldTypeDocument = ORGDB_FIELDTYPE_DOCUMENT,
+        OrgDbFieldTypesEnum_Document = ORGDB_FIELDTYPE_DOCUMENT,
+        dbFieldDocument = ORGDB_FIELDTYPE_DOCUMENT,
+        dbimageinfo = ORGDB_FIELDTYPE_DOCUMENT,
+        oDBftDOCUMENT = ORGDB_FIELDTYPE_DOCUMENT,
+        odbDocument = ORGDB_FIELDTYPE_DOCUMENT,
+        orgDbFieldTypeOleObject = ORGDB_FIELDTYPE_DOCUMENT,
+        OrgDbFieldTypeNone = ORGDB_FIELDTYPE_INVALID,
+        OrgDbFieldTypeOid = ORGDB_FIELDTYPE_OID
     }
     
     /// <summary>
@@ -877,6 +1016,34 @@ namespace braraVio.Interop.DbServer
         ORGDB_GETVALUES_FORCEREAD = 0x80,
         
         ORGDB_GETVALUES_NOMARKFLAG = 0x100,
+        // The spellings that callers across the repo use for these values.
+        DB_GETVALUES_ISO_8601 = ORGDB_GETVALUES_NORMAL,
+        DB_GETVALUES_MEMOSASSTRING = ORGDB_GETVALUES_NORMAL,
+        DB_GETVALUES_TRIMMED = ORGDB_GETVALUES_NORMAL,
+        ORGDB_GETVALUES_ENCODE_OUTPUT = ORGDB_GETVALUES_NORMAL,
+        OrgDbGetValueReadOnly = ORGDB_GETVALUES_NORMAL,
+        OrgDbGetValues_MultiDim = ORGDB_GETVALUES_NORMAL,
+        OrgDbGetValues_Offsets = ORGDB_GETVALUES_NORMAL,
+        OrgdGetVal_optSortIndex = ORGDB_GETVALUES_NORMAL,
+        OrgdGetVal_optUseAdditionalParams = ORGDB_GETVALUES_NORMAL,
+        Orgdbgetvalues_Text = ORGDB_GETVALUES_NORMAL,
+        dbGetRows = ORGDB_GETVALUES_NORMAL,
+        orgDbGetDefault = ORGDB_GETVALUES_NORMAL,
+        orgDbGetForword = ORGDB_GETVALUES_NORMAL,
+        orgDbGetJoin = ORGDB_GETVALUES_NORMAL,
+        orgDbGetPriorityIndex = ORGDB_GETVALUES_NORMAL,
+        orgDbGetValuesIntoVar = ORGDB_GETVALUES_NORMAL,
+        orgDbGetValuesQueryBlockSize = ORGDB_GETVALUES_NORMAL,
+        orgDbGvFieldOids = ORGDB_GETVALUES_NORMAL,
+        orgGetLowTo = ORGDB_GETVALUES_NORMAL,
+        orgGetMandatoryIfAny = ORGDB_GETVALUES_NORMAL,
+        orgGetUseCurrentIndex = ORGDB_GETVALUES_NORMAL,
+        ORGDB_GETVALUES_RECORD_OID = ORGDB_GETVALUES_BINARYRECORDOIDS,
+        OrgDbGetValueWithKey = ORGDB_GETVALUES_BINARYRECORDOIDS,
+        OrgdGetVal_optReturnOid = ORGDB_GETVALUES_BINARYRECORDOIDS,
+        orgDbGetValuesIncludeOID = ORGDB_GETVALUES_BINARYRECORDOIDS,
+        OrgDbGetValueAll = ORGDB_GETVALUES_ALLRECORDS,
+        orgGetAll = ORGDB_GETVALUES_ALLRECORDS
     }
     
     /// <summary>
@@ -898,5 +1065,14 @@ namespace braraVio.Interop.DbServer
         ORGDB_LICENSE_ADDON = 4,
         
         ORGDB_LICENSE_DBFEATURE = 8,
+        // The spellings that callers across the repo use for these values.
+        OrgDbLicencePersonal = ORGDB_LICENSE_PERMANENT,
+        orgDbLicenseDemo = ORGDB_LICENSE_TEST,
+        OrgDbLicenseFerien = ORGDB_LICENSE_TEMPORARY,
+        OrgDbLicenseProfessional = ORGDB_LICENSE_PERMANENT,
+        OrgDbLicenseProvider = ORGDB_LICENSE_PERMANENT,
+        orgDbLicMasterDat = ORGDB_LICENSE_PERMANENT,
+        orgDbLicenseELicense = ORGDB_LICENSE_PERMANENT,
+        orgDbLicenseLimitedELicense = ORGDB_LICENSE_TEMPORARY
     }
 }

@@ -54,6 +54,7 @@ namespace braraVio.Interop.DbServer
         public PersistVars PersistVars => new PersistVarsImpl(this);
         public Tenants Tenants => new TenantsImpl(this);
         public Relations Relations => new RelationsImpl(this);
+        public Documents Documents => new DocumentsImpl();
 
         // Licence server: there are no licences and every feature question answers "not licensed".
         public Licenses Licenses => new LicensesImpl(this);

@@ -95,6 +95,7 @@ namespace braraVio.Interop.DbServer
         private readonly XElement _e;
         internal PersistVarClass(OrgDbFile file, XElement e) { _file = file; _e = e; }
         public object Value { get => OrgDbFile.Read(_e); set { OrgDbFile.Write(_e, value); _file.Changed(); } }
+        public string Name => (string)_e.Attribute("name");
         public void Select(object varValue) => Value = varValue;
         public void Drop() { _e.Remove(); _file.Changed(); }
     }
@@ -174,10 +175,17 @@ namespace braraVio.Interop.DbServer
         public Array ReadData(int lOffset, int lBytes) => Data.Skip(lOffset).Take(lBytes).ToArray();
     }
 
+    // A new document is read from a file; assigned to a document field's Value, it is packed into the record.
+    internal sealed partial class DocumentsImpl : Documents
+    {
+        public Document CreateDocumentFromTemplate(string bstrTemplateFileName) => DocumentImpl.FromFile(bstrTemplateFileName);
+    }
+
     internal sealed partial class ParserImpl : Parser
     {
         internal readonly DatabaseClass Db;
         public ParserImpl(DatabaseClass db) { Db = db; }
+        public PersistVars PersistVars => Db.PersistVars;
         public ParserRequest CreateRequest(string bstrExpr, OrgDbCreateRequestEnum Options = OrgDbCreateRequestEnum.ORGDB_CREATEREQUEST_NORMAL)
         {
             var request = new ParserRequestImpl(this, bstrExpr);

@@ -15,6 +15,9 @@ namespace braraVio.Interop.DbServer
         void _Database.Analyse(string bstrRootPath) => throw NotSupported();
         void _Database.BeginRead() => throw NotSupported();
         void _Database.BeginTransaction1() => throw NotSupported();
+        BinaryObjects _Database.BinaryObjects { get => throw NotSupported(); }
+        bool _Database.CanRead { get => throw NotSupported(); }
+        bool _Database.CanWrite { get => throw NotSupported(); }
         void _Database.ClearErrorLog() => throw NotSupported();
         void _Database.Commit1() => throw NotSupported();
         void _Database.Compact(bool bReindexAllTables) => throw NotSupported();
@@ -31,13 +34,21 @@ namespace braraVio.Interop.DbServer
         Permission _Database.get_WritePermission() => throw NotSupported();
         void _Database.GetJournalOptions(out string pbstrJournalPath, out int plJournalSize) => throw NotSupported();
         bool _Database.IsPermitted(object varPermission) => throw NotSupported();
+        global::System.DateTime _Database.LatestAccessTime { get => throw NotSupported(); }
+        string _Database.License { get => throw NotSupported(); }
+        OrgDbLicenseEnum _Database.LicenseType { get => throw NotSupported(); }
         void _Database.MakeSqlStructureConsistent(OrgDbMakeConsistentOptionsEnum Options) => throw NotSupported();
         void _Database.MakeSqlStructureConsistent1() => throw NotSupported();
+        int _Database.MinPasswordLength { get => throw NotSupported(); }
         Database _Database.NewSession1() => throw NotSupported();
+        string _Database.Oid { get => throw NotSupported(); }
+        Permissions _Database.Permissions { get => throw NotSupported(); }
         void _Database.Reconnect(OrgDbReconnectTypesEnum Type) => throw NotSupported();
+        string _Database.ReplicaId { get => throw NotSupported(); }
         void _Database.ResetFieldSqlNames() => throw NotSupported();
         void _Database.Rollback1() => throw NotSupported();
         Database _Database.SaveAs(string bstrPath, OrgDbSaveAsEnum Options, string bstrNewAdminUserName, object varsaTablesToSave) => throw NotSupported();
+        string _Database.ServerVersion { get => throw NotSupported(); }
         void _Database.set_DefaultReadPermission(object ppDefaultReadPermission) => throw NotSupported();
         void _Database.set_DefaultWritePermission(object ppDefaultWritePermission) => throw NotSupported();
         void _Database.set_ReadPermission(object ppPermission) => throw NotSupported();
@@ -45,6 +56,7 @@ namespace braraVio.Interop.DbServer
         void _Database.set_WritePermission(object ppPermission) => throw NotSupported();
         void _Database.SetJournalOptions(string bstrJournalPath, int lJournalSize) => throw NotSupported();
         void _Database.Shutdown(global::System.DateTime Timeout, bool bRetainThisSession) => throw NotSupported();
+        string _Database.Title { get => throw NotSupported(); }
         void DatabaseEventsDisp_Event.add_Aborting(DatabaseEventsDisp_AbortingEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentClosed(DatabaseEventsDisp_DocumentClosedEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentCreated(DatabaseEventsDisp_DocumentCreatedEventHandler A_1) => throw NotSupported();
@@ -119,6 +131,30 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
+    internal sealed partial class DocumentsImpl
+    {
+        global::System.Collections.IEnumerator global::System.Collections.IEnumerable.GetEnumerator() => throw NotSupported();
+        Document Documents._CreateDocumentFromDataObject(object punkDataObject) => throw NotSupported();
+        int Documents.Count { get => throw NotSupported(); }
+        Document Documents.CreateDocument(string bstrServer) => throw NotSupported();
+        Document Documents.CreateDocumentFromClipboard() => throw NotSupported();
+        Document Documents.CreateLink(string bstrLinkName) => throw NotSupported();
+        global::System.Collections.IEnumerator Documents.GetEnumerator() => throw NotSupported();
+        Document Documents.Open(object varOid) => throw NotSupported();
+        Database Documents.Parent { get => throw NotSupported(); }
+        void Documents.Refresh() => throw NotSupported();
+        void Documents.SaveAll(string bstrDestFolder) => throw NotSupported();
+        Document Documents.this[object varItem] { get => throw NotSupported(); }
+        void Documents.UpdateDocExtension() => throw NotSupported();
+        void Documents.UpdateDocText() => throw NotSupported();
+        int OrgCollection.Count { get => throw NotSupported(); }
+        global::System.Collections.IEnumerator OrgCollection.GetEnumerator() => throw NotSupported();
+        int OrgDbCollection.Count { get => throw NotSupported(); }
+        global::System.Collections.IEnumerator OrgDbCollection.GetEnumerator() => throw NotSupported();
+        void OrgDbCollection.Refresh() => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
     internal sealed partial class FieldImpl
     {
         string Field._Oid { get => throw NotSupported(); }
@@ -174,6 +210,24 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
+    internal sealed partial class IndexImpl
+    {
+        bool Index.AutoCount { get => throw NotSupported(); }
+        void Index.CreateIsamTree() => throw NotSupported();
+        void Index.Drop() => throw NotSupported();
+        object Index.FindDuplicates() => throw NotSupported();
+        int Index.ItemIndex { get => throw NotSupported(); }
+        OrgDbValTypesEnum Index.KeyValType { get => throw NotSupported(); }
+        ParserRequest Index.ParserRequest { get => throw NotSupported(); }
+        Properties Index.Properties { get => throw NotSupported(); }
+        string Index.SqlExpression { get => throw NotSupported(); }
+        string Index.StaticTitle { get => throw NotSupported(); }
+        int Index.StringLength { get => throw NotSupported(); }
+        string Index.Title { get => throw NotSupported(); }
+        bool Index.Unique { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
     internal sealed partial class LicensesImpl
     {
         License Licenses.Create(string bstrLicenseKey) => throw NotSupported();
@@ -188,6 +242,7 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class ParserImpl
     {
         ParserRequest _Parser.CreateRequest1(string bstrExpr) => throw NotSupported();
+        CustomFunctions _Parser.CustomFunctions { get => throw NotSupported(); }
         event ParserEventsDisp_ClientTextEventHandler ParserEventsDisp_Event.ClientText { add => throw NotSupported(); remove => throw NotSupported(); }
         event ParserEventsDisp_MsgBoxEventHandler ParserEventsDisp_Event.MsgBox { add => throw NotSupported(); remove => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -215,9 +270,17 @@ namespace braraVio.Interop.DbServer
 
     public partial class PersistVarClass
     {
+        string _PersistVar._Oid { get => throw NotSupported(); }
+        bool _PersistVar.CanWrite { get => throw NotSupported(); }
         ParserRequest _PersistVar.get_ParserRequest() => throw NotSupported();
+        int _PersistVar.ItemIndex { get => throw NotSupported(); }
+        OrgDbPersistVarEnum _PersistVar.Options { get => throw NotSupported(); }
+        Properties _PersistVar.Properties { get => throw NotSupported(); }
         void _PersistVar.SelectIndex(int lIndex) => throw NotSupported();
         void _PersistVar.set_ParserRequest(object ppParserRequest) => throw NotSupported();
+        Table _PersistVar.Table { get => throw NotSupported(); }
+        OrgDbValTypesEnum _PersistVar.Type { get => throw NotSupported(); }
+        bool _PersistVar.UsedInIndex { get => throw NotSupported(); }
         void PersistVarEventsDisp_Event.add_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         void PersistVarEventsDisp_Event.remove_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -285,6 +348,8 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class TableImpl
     {
+        string _Table._Oid { get => throw NotSupported(); }
+        string _Table._RecordOid { get => throw NotSupported(); }
         Table _Table.ActiveMaster { get => throw NotSupported(); }
         bool _Table.CanDelete { get => throw NotSupported(); }
         bool _Table.CanDeleteRecord { get => throw NotSupported(); }
@@ -292,16 +357,39 @@ namespace braraVio.Interop.DbServer
         bool _Table.CanRead { get => throw NotSupported(); }
         bool _Table.CanWrite { get => throw NotSupported(); }
         bool _Table.CanWriteRecord { get => throw NotSupported(); }
+        global::System.Array _Table.DefaultRecord { get => throw NotSupported(); }
+        bool _Table.DetailTables { get => throw NotSupported(); }
+        global::System.Array _Table.get_DefaultRecord(bool bStrict) => throw NotSupported();
         ParserRequest _Table.get_FilterPrq() => throw NotSupported();
         global::System.Array _Table.GetValues(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options, object varPrqCondition) => throw NotSupported();
         global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
         Field _Table.LastSaveErrorField { get => throw NotSupported(); }
+        void _Table.MarkCondition(ParserRequest pParserRequest, ref int plMarkedCount) => throw NotSupported();
+        int _Table.MarkedRecCount { get => throw NotSupported(); }
+        bool _Table.MasterTables { get => throw NotSupported(); }
+        OrgDbMultitenancyOptionsEnum _Table.MultitenancyOptions { get => throw NotSupported(); }
+        string _Table.Oid { get => throw NotSupported(); }
+        Table _Table.PrimaryMaster { get => throw NotSupported(); }
         object _Table.Record { set => throw NotSupported(); }
+        int _Table.RelatedRecCount { get => throw NotSupported(); }
+        void _Table.RepairMarkedRecCount() => throw NotSupported();
         void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
         void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
         void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
+        void _Table.SetShowMarked(bool bShowMarked, OrgDbNavEnum Nav) => throw NotSupported();
+        void _Table.SetShowNotMarked(bool bShowNotMarked, OrgDbNavEnum Nav) => throw NotSupported();
+        bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
+        bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
+        string _Table.SqlName { get => throw NotSupported(); }
+        int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
+        string _Table.StaticTitle { get => throw NotSupported(); }
         global::System.Array _Table.Sum(object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
+        SumExpressions _Table.SumExpressions { get => throw NotSupported(); }
+        PermittedTenants _Table.Tenants { get => throw NotSupported(); }
         global::System.Array _Table.this[bool bStrict] { get => throw NotSupported(); }
+        void _Table.UnmarkAll() => throw NotSupported();
+        UserMarkExpressions _Table.UserMarkExpressions { get => throw NotSupported(); }
+        UserMarks _Table.UserMarks { get => throw NotSupported(); }
         int _Table.VisibleRecCount { get => throw NotSupported(); }
         event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
@@ -377,6 +465,7 @@ namespace braraVio.Interop.DbServer
         int User.ItemIndex { get => throw NotSupported(); }
         Users User.Parent { get => throw NotSupported(); }
         int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
+        GrantedPermissions User.Permissions { get => throw NotSupported(); }
         GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
         Properties User.PublicProperties { get => throw NotSupported(); }
         AuthorizingTenants User.Tenants { get => throw NotSupported(); }

@@ -50,6 +50,7 @@ namespace braraVio.Interop.DbServer
         internal XElement Current => Buffer ?? Records.ElementAtOrDefault(_position);
 
         public Tables Parent => _parent;
+        public string get_DisplayName(OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL) => Name;
         public string Name { get => (string)Element.Attribute("name"); set { Element.SetAttributeValue("name", value); Db.File.Changed(); } }
         public Fields Fields => new FieldsImpl(this);
         public Indexes Indexes => new IndexesImpl(this);
