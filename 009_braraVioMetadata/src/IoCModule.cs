@@ -49,6 +49,8 @@ namespace braraVio.Metadata
 
             //Компоненты приложения
             builder.RegisterType<BraraVioCache>().AsSelf().As<IBraraVioCache>().InstancePerLifetimeScope();
+            builder.RegisterType<CacheDescriptor>().As<ICacheDescriptor>();
+            builder.RegisterType<MetadataFacade>().As<IMetadataFacade>();
             builder.RegisterType<AccessVector>().AsSelf().As<IAccessVector>();
 
             builder.RegisterType<BinaryObject>().AsSelf().As<IBinaryObject>();

@@ -3,9 +3,11 @@ using Autofac.Core;
 using log4net;
 using braraVio.Common;
 using braraVio.Common.Contracts.Configuration;
+using braraVio.Common.Cache;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
 using braraVio.Data;
+using braraVio.Data.Common;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Common.Extensions;
 using braraVio.Data.Contracts;
@@ -43,6 +45,7 @@ using TB.ComponentModel;
 namespace braraVio.Metadata
 {
 	using Data = braraVio.Metadata.Entity;
+	using Tenant = braraVio.Metadata.Entity.Tenant;
 
 	public sealed class MetadataContext : SharedMetadataContext, ILegacyMetadataContext
 	{
@@ -50,6 +53,7 @@ namespace braraVio.Metadata
 		public MetadataContext(string connectionString)
 			: base(connectionString)
 		{
+			ScopeChanged += OnScopeChanged;
 		}
 
 		/// <summary>
@@ -163,7 +167,7 @@ namespace braraVio.Metadata
 
 		internal IOrgDataContext DataContext => new Data.DataContext(this);
 
-		public ISecurityContext SecurityInstance => _securityInstance;
+		public ISecurityContext SecurityInstance => _securityInstance ?? (_securityInstance = base.SecurityInstance as ISecurityContext);
 
 		protected ILog Logger =>_logger;
 
@@ -553,7 +557,7 @@ namespace braraVio.Metadata
 			{
 				using (var context = new Data.DataContext(this))
 				{
-					return context.GetAccessVectorsForUser(permissionObjectId, recursive, false);
+					return context.GetAccessVectorsForPermission(permissionObjectId, recursive);
 				}
 			}
 			catch (Exception e)
@@ -683,6 +687,22 @@ namespace braraVio.Metadata
 		}
 
 		/// <summary>
+		/// Gets the persisted variable with the given id, or null when there is none.
+		/// </summary>
+		public IPersistedVariable GetPersistedVariable(Guid objectId) =>
+			PersistedVariables.Contains(objectId) ? PersistedVariables[objectId] : null;
+
+		/// <summary>
+		/// Gets the persisted variable with the given name, or null when there is none.
+		/// </summary>
+		public IPersistedVariable GetPersistedVariable(string name) =>
+			PersistedVariables.Contains(name) ? PersistedVariables.FirstOrDefault(p => p.Name == name) : null;
+
+		public Task<IPersistedVariable> GetPersistedVariableAsync(Guid objectId) => Task.Run(() => GetPersistedVariable(objectId));
+
+		public Task<IPersistedVariable> GetPersistedVariableAsync(string name) => Task.Run(() => GetPersistedVariable(name));
+
+		/// <summary>
 		/// Returns the entities properties without a reverse lookup on inaccessible properties 
 		/// </summary>
 		/// <param name="referenceObjectId">The entity to get properties for</param>
@@ -748,7 +768,7 @@ namespace braraVio.Metadata
 			if (!(entity is IPermission2) && !(entity is IUser))
 				throw new NotSupportedException(string.Format(
 					Resources.Error_PropertyNotSupportedByType,
-					nameof(IUser.Tenants),
+					nameof(IDataUser.Tenants),
 					typeof(TEntity).Name));
 
 			// Results are cached per entity ObjectId; ClearAccess drops the cache only by trustee

@@ -18,6 +18,7 @@ using System.Net;
 using System.Collections.Generic;
 using System.Threading;
 using System.Threading.Tasks;
+using System.Xml.Linq;
 
 namespace braraVio.Metadata.Shared
 {
@@ -86,8 +87,8 @@ namespace braraVio.Metadata.Shared
                 if (!_cacheExpiration.HasValue)
                 {
                     var value = ReadonlyFacade.GetPropertyValue(InstanceId, "Database.Settings.CacheExpiration");
-                    // Missing settings default to 5000. The cached value is never refreshed from
-                    // the database afterwards, only replaced by the setter.
+                    // Missing settings default to 5000. The cached value is read again only after
+                    // ClearCaches, or replaced by the setter.
                     _cacheExpiration = value?.To<int>() ?? 5000;
                 }
 
@@ -132,7 +133,7 @@ namespace braraVio.Metadata.Shared
                     var value = ReadonlyFacade.GetPropertyValue(InstanceId,
                         "Database.Settings.PolicyRestrictionLevel");
                     // Defaults to Off when absent. There is no setter, so the value stays cached
-                    // for the life of the context.
+                    // until ClearCaches.
                     _defaultPolicyRestriction = value?.To<PolicyRestrictionLevel>() ?? PolicyRestrictionLevel.Off;
                 }
 
@@ -218,6 +219,26 @@ namespace braraVio.Metadata.Shared
         #endregion ctor
 
         #region methods
+
+        /// <summary>
+        /// Drops the cached settings, so the next read takes them from the database again.
+        /// </summary>
+        public virtual void ClearCaches()
+        {
+            _cacheExpiration = null;
+            _concurrencyRetries = null;
+            _defaultPolicyRestriction = null;
+        }
+
+        /// <summary>
+        /// Gives this context as its configuration element (<c>&lt;metadataContext provider= connectionString=/&gt;</c>).
+        /// </summary>
+        public virtual XElement CreateContextElement()
+        {
+            return new XElement("metadataContext",
+                new XAttribute("provider", Provider),
+                new XAttribute("connectionString", ConnectionString ?? string.Empty));
+        }
 
         /// <summary>
         /// Returns this context on success. A second login by the user already logged in throws

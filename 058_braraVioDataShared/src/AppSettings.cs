@@ -140,10 +140,7 @@ namespace braraVio.Data.Shared {
                         return;
                     }
                     foreach (var setting in settings) {
-                        // The name is compared with setting.NameSpace, not setting.Name, so this
-                        // check rarely finds a match and entries are normally added even when
-                        // already present.
-                        if (Instance.Settings.FirstOrDefault(p => p.NameSpace.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase) && p.Name.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase)) == null) { Instance.Settings.Add(setting); }
+                        if (Instance.Settings.FirstOrDefault(p => p.NameSpace.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase) && p.Name.Equals(setting.Name, StringComparison.InvariantCultureIgnoreCase)) == null) { Instance.Settings.Add(setting); }
                     }
                 }
             }
@@ -175,7 +172,7 @@ namespace braraVio.Data.Shared {
                         return;
                     }
                     foreach (var setting in settings) {
-                        if (Instance.Settings.FirstOrDefault(p => p.NameSpace.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase) && p.Name.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase)) == null) { Instance.Settings.Add(setting); }
+                        if (Instance.Settings.FirstOrDefault(p => p.NameSpace.Equals(setting.NameSpace, StringComparison.InvariantCultureIgnoreCase) && p.Name.Equals(setting.Name, StringComparison.InvariantCultureIgnoreCase)) == null) { Instance.Settings.Add(setting); }
                     }
                 }
             }

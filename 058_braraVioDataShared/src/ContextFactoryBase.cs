@@ -39,7 +39,7 @@ namespace braraVio.Data.Shared {
             using (var configReader = new StreamReader(new FileStream(odbxFilepath, FileMode.Open, FileAccess.Read, FileShare.Read))) { configString = configReader.ReadToEnd(); }
             // Content not starting with an XML declaration is treated as encrypted and decrypted;
             // the result must then start with one, or loading fails.
-            if (!configString.StartsWith("<?xml")) { configString = Enigma.Decrypt(configString, null); }
+            if (!configString.StartsWith("<?xml")) { configString = Enigma.Decrypt(configString, (string)null); }
             if (!configString.StartsWith("<?xml")) { throw new ConfigurationErrorsException(Resources.Fatal_InvalidConfiguration); }
             return XDocument.Parse(configString);
         }

@@ -9,6 +9,17 @@ namespace braraVio.Data.Shared
         private string _threeLetterIsoLanguageName;
         private string _twoLetterIsoLanguageName;
 
+        /// <summary>
+        /// The default language of the CRM data: German, the fallback culture ("deu") of the translations.
+        /// </summary>
+        public static Language Default { get; } = new Language
+        {
+            Lcid = 1031,
+            NativeName = "Deutsch",
+            ThreeLetterIsoLanguageName = "deu",
+            TwoLetterIsoLanguageName = "de"
+        };
+
         #region ILanguage Members
 
         public int Lcid

@@ -1,5 +1,6 @@
 using System;
 using braraVio.Data.Contracts;
+using braraVio.Data.Contracts.ComponentModel;
 
 namespace braraVio.Data.Shared
 {
@@ -55,6 +56,18 @@ namespace braraVio.Data.Shared
         {
             get { return _ownerObjectId; }
             set { SetPropertyValue(ref _ownerObjectId, value); }
+        }
+
+        /// <summary>
+        /// True when every right named in <paramref name="access"/> is set to true here.
+        /// </summary>
+        public bool CheckAccess(AccessMode access)
+        {
+            return ((access & AccessMode.Create) != AccessMode.Create || IsCanCreate == true) &&
+                   ((access & AccessMode.Delete) != AccessMode.Delete || IsCanDelete == true) &&
+                   ((access & AccessMode.Execute) != AccessMode.Execute || IsCanExecute == true) &&
+                   ((access & AccessMode.Read) != AccessMode.Read || IsCanRead == true) &&
+                   ((access & AccessMode.Update) != AccessMode.Update || IsCanUpdate == true);
         }
 
         #endregion

@@ -5,6 +5,7 @@ using System.Collections.Specialized;
 using Autofac;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Contracts;
+using braraVio.Data.Contracts.Entity;
 using braraVio.Metadata.Public;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Contracts.Configuration;

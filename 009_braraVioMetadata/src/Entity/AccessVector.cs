@@ -11,7 +11,6 @@ namespace braraVio.Metadata.Entity
 	using braraVio.Common.Diagnostics;
 	using Data.Common.Entity;
 	using Data.Contracts;
-	using Data.Contracts.AccessManagement;
 	using Data.Contracts.ComponentModel;
 	using Data.Contracts.Diagnostics;
 	using Data.Contracts.Entity;

@@ -20,7 +20,6 @@ using braraVio.Data.Contracts.ComponentModel;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Metadata.Contracts;
 using braraVio.Data.Contracts.Entity;
-using braraVio.Data.Contracts.Utils;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Messages;
 using braraVio.Security.Contracts;

@@ -235,6 +235,11 @@ namespace braraVio.Metadata.Entity
 
         /// <summary>Get the ValueType for this FieldDescriptor</summary>
         [NotMapped]
+        /// <summary>
+        /// True for a document field or one of document type.
+        /// </summary>
+        public bool IsStructuredData => IsDocument || ValueType == PropertyType.Document;
+
         public PropertyType ValueType
         {
             // The enum is persisted as a short in the ValueType column through ValueTypeField.
@@ -486,7 +491,7 @@ namespace braraVio.Metadata.Entity
 
                 // Associated data is saved through SaveAssociatedAsync. No transaction is opened
                 // here.
-                await SaveAsync(context, command, SaveAssociatedAsync, inTransaction: false);
+                await SaveAsync(context, command, SaveAssociatedAsync, mustCommit: false);
             }
         }
 

@@ -311,9 +311,9 @@ namespace braraVio.Metadata.Entity
                 .Where(p => p.TableObjectId == Owner.ObjectId)
                 .Include(i => i.LookupValuesInstance)
                 .ToList()
-                .Union(CurrentElements.OfType<FieldDescriptor>()
+                .Union<FieldDescriptor>(CurrentElements.OfType<FieldDescriptor>()
                     .Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
-                .Except(DeletedElements.OfType<FieldDescriptor>(), new ObjectIdEqualityComparer())
+                .Except<FieldDescriptor>(DeletedElements.OfType<FieldDescriptor>(), new ObjectIdEqualityComparer())
                 .GetEnumerator();
         }
 

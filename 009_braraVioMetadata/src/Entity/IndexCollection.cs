@@ -332,11 +332,11 @@ namespace braraVio.Metadata.Entity
                 return (from p in context.IndexDescriptors.ToList()
                     where p.TableObjectId == Owner.ObjectId
                     select p)
-                    .Union(from p in CurrentElements
+                    .Union<IndexDescriptor>(from p in CurrentElements
                         where p.UniqueId == 0
                         select p,
                             new ObjectIdEqualityComparer())
-                    .Except(DeletedElements,
+                    .Except<IndexDescriptor>(DeletedElements,
                         new ObjectIdEqualityComparer())
                     .GetEnumerator();
             }

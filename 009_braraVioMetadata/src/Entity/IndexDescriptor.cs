@@ -13,7 +13,6 @@ using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Messages;
 using braraVio.Data.Shared;
 using braraVio.Metadata.Contracts;
-using braraVio.Shared;
 using TB.ComponentModel;
 
 namespace braraVio.Metadata.Entity

@@ -13,7 +13,6 @@ using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Messages;
 using braraVio.Metadata.Contracts;
-using braraVio.Shared;
 
 namespace braraVio.Metadata.Entity
 {
@@ -117,7 +116,7 @@ namespace braraVio.Metadata.Entity
             using (var context = CreateSafeDataContext<DataContext>())
             {
                 var found = context.IndexDescriptors.FirstOrDefault(p => p.TableObjectId == Owner.ObjectId &&
-                                                                         p.Name == name)?.LoadTranslations(context);
+                                                                         p.Name == name)?.LoadTranslations<IndexDescriptor>(context);
 
                 // An index deleted locally but not yet saved still exists in the database; it must
                 // not come back as found.

@@ -16,8 +16,6 @@ using braraVio.Data.Contracts.Collections;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Messages;
 using braraVio.Metadata.Contracts;
-using braraVio.Metadata.Public.Entity;
-using braraVio.Metadata.Public.Entity.Common;
 
 namespace braraVio.Metadata.Entity
 {

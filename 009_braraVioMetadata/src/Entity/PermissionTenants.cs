@@ -12,11 +12,9 @@ using braraVio.Common.Diagnostics;
 using braraVio.Data.Common.Collections;
 using braraVio.Data.Common.ComponentModel;
 using braraVio.Data.Common.Entity;
-using braraVio.Data.Common.Linq;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Metadata.Public.Model;
-using braraVio.Metadata.Shared.Entity;
 using Resources = braraVio.Data.Messages.Resources;
 
 #endregion
@@ -265,6 +263,8 @@ namespace braraVio.Metadata.Entity
       return sprocess;
     }
 
+    ITenant braraVio.Data.Contracts.Collections.IDataCollection<ITenant>.Find(Guid objectId) => Contains(objectId) ? this[objectId] : null;
+
     public IEnumerator<ITenant> GetEnumerator()
     {
       // get the latest data from the database
@@ -272,8 +272,8 @@ namespace braraVio.Metadata.Entity
       return
         context.TenantPermissions
           .Where(p => p.PermissionObjectId == Owner.ObjectId).Include(i => i.TenantEntity).ToList()
-          .Union(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
-          .Except(DeletedElements, new ObjectIdEqualityComparer())
+          .Union<TenantPermission>(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
+          .Except<TenantPermission>(DeletedElements, new ObjectIdEqualityComparer())
           .Select(s => s.TenantEntity).GetEnumerator();
     }
 

@@ -15,7 +15,6 @@ using System.Threading.Tasks;
 using Autofac;
 using log4net;
 using TB.ComponentModel;
-using braraVio.Common.Contracts.LifecycleServices;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
 using braraVio.Metadata.Extensions;
@@ -29,7 +28,6 @@ using braraVio.Data.Common.Extensions;
 using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Contracts.ComponentModel;
 using braraVio.Security.Contracts;
-using braraVio.Security.Contracts.Data;
 using braraVio.Data.Contracts.Entity;
 
 namespace braraVio.Metadata.Entity

@@ -140,8 +140,8 @@ namespace braraVio.Metadata.Entity
             // deletions are removed, all compared by ObjectId; locally added items follow the
             // stored ones.
             var variables = context.PersistedVariables.OrderBy(o => o.Name).ToList()
-                .Union(CurrentElements.OfType<PersistedVariable>(), new ObjectIdEqualityComparer())
-                .Except(DeletedElements.OfType<PersistedVariable>(), new ObjectIdEqualityComparer());
+                .Union<PersistedVariable>(CurrentElements.OfType<PersistedVariable>(), new ObjectIdEqualityComparer())
+                .Except<PersistedVariable>(DeletedElements.OfType<PersistedVariable>(), new ObjectIdEqualityComparer());
             return variables.GetEnumerator();
         }
 

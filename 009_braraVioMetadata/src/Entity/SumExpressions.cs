@@ -256,10 +256,10 @@ namespace braraVio.Metadata.Entity {
         // unsaved element with the same ObjectId as a stored row is dropped in favour of the
         // stored one.
         var list = context.SumExpressions.Where(p => p.TableObjectId == TableObjectId).ToList()
-                                     .Union(CurrentElements.OfType<SumExpression>().Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer());
+                                     .Union<SumExpression>(CurrentElements.OfType<SumExpression>().Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer());
         // Pending deletions are matched by ObjectId rather than by reference, so a fresh copy of a
         // deleted entity is also hidden.
-        var array = list.Except(DeletedElements.OfType<SumExpression>(), new ObjectIdEqualityComparer());
+        var array = list.Except<SumExpression>(DeletedElements.OfType<SumExpression>(), new ObjectIdEqualityComparer());
 
         return array.GetEnumerator();
       }

@@ -7,12 +7,9 @@ namespace braraVio.Metadata.Entity
 	using braraVio.Common.Contracts.Json;
 	using braraVio.Common.Diagnostics;
 	using braraVio.Common.Extensions;
-	using braraVio.Common.Validation;
 	using braraVio.Data.Common.Entity;
 	using braraVio.Data.Contracts;
 	using braraVio.Data.Contracts.Entity;
-	using braraVio.Data.Contracts.Unity;
-	using braraVio.Data.Linq;
 	using braraVio.Metadata.Public.Model;
 	using System;
 	using System.Collections;

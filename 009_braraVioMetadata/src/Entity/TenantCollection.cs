@@ -240,6 +240,18 @@ namespace braraVio.Metadata.Entity
             // Scope.
             return ComponentFactory.GetService<IMetadataContext>().Scope.Resolve<TContext>();
         }
+        /// <inheritdoc cref="ICollection{T}.CopyTo(T[], int)" />
+        public void CopyTo(ITenant[] array, int arrayIndex)
+        {
+            Guard.ArgumentNotNull(array, nameof(array));
+            using (var items = GetEnumerator())
+                while (items.MoveNext())
+                    array[arrayIndex++] = items.Current;
+        }
+
+        /// <inheritdoc cref="braraVio.Data.Contracts.Collections.IDataCollection{T}.Find(Guid)" />
+        ITenant braraVio.Data.Contracts.Collections.IDataCollection<ITenant>.Find(Guid objectId) => Contains(objectId) ? this[objectId] : null;
+
         /// <inheritdoc cref="IEnumerable{T}.GetEnumerator()" />
         public System.Collections.Generic.IEnumerator<ITenant> GetEnumerator()
         {

@@ -14,14 +14,12 @@ using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Messages;
 using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Public;
-using braraVio.Metadata.Public.Extensions;
 using braraVio.Metadata.Public.Model;
 using braraVio.Security.Contracts;
 using log4net;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
-using braraVio.Metadata.Public.Enums;
 
 namespace braraVio.Metadata.Entity
 {
@@ -216,6 +214,14 @@ namespace braraVio.Metadata.Entity
             return ComponentFactory.GetService<ISecurityContext>().Permissions.FindByName(name);
         }
 
+        public void CopyTo(IPermission[] array, int arrayIndex)
+        {
+            Guard.ArgumentNotNull(array, nameof(array));
+            using (var items = GetEnumerator())
+                while (items.MoveNext())
+                    array[arrayIndex++] = items.Current;
+        }
+
         public IEnumerator<IPermission> GetEnumerator()
         {
             using (var ctx = CreateDataContext<DataContext>())
@@ -228,8 +234,8 @@ namespace braraVio.Metadata.Entity
                 // Stored and unsaved links are merged by object identity and removed ones are
                 // taken out, then each link is mapped to its permission through OwnerObjectId. A
                 // link whose permission is not in the security context yields nothing.
-                return assoc.Union(inmem, new ObjectIdEqualityComparer())
-                    .Except(DeletedElements, new ObjectIdEqualityComparer())
+                return assoc.Union<AccessVector>(inmem, new ObjectIdEqualityComparer())
+                    .Except<AccessVector>(DeletedElements, new ObjectIdEqualityComparer())
                     .Join(
                         ComponentFactory.GetService<ISecurityContext>().Permissions,
                         o => o.OwnerObjectId,

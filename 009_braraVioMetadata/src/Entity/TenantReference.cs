@@ -10,7 +10,7 @@ using braraVio.Data.Messages;
 using braraVio.Data.Shared;
 using braraVio.Metadata.Public;
 using braraVio.Metadata.Public.Model;
-using braraVio.Metadata.Shared.Model;
+using braraVio.Metadata.Contracts;
 
 namespace braraVio.Metadata.Entity {
   [Table("TenantObjectMap")]

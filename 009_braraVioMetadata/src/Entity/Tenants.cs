@@ -230,7 +230,7 @@ namespace braraVio.Metadata.Entity
                 // Database rows come first; only cached tenants with UniqueId 0, never saved, are
                 // added, matched by ObjectId, and pending deletions are removed. The list is
                 // materialised before the context is disposed.
-                return ctx.Tenants.ToList().Union(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer()).Except(DeletedElements, new ObjectIdEqualityComparer()).GetEnumerator();
+                return ctx.Tenants.ToList().Union<Tenant>(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer()).Except<Tenant>(DeletedElements, new ObjectIdEqualityComparer()).GetEnumerator();
             }
         }
 

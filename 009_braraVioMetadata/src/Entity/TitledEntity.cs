@@ -7,7 +7,6 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.Threading.Tasks;
 using braraVio.Common.ComponentModel;
-using braraVio.Common.Contracts.Diagnostics;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;

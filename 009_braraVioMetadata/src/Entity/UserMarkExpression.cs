@@ -11,13 +11,11 @@ using braraVio.Metadata.Contracts;
 using braraVio.Common.Contracts;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Contracts.Json;
-using braraVio.Metadata.Public.Converter;
 using Newtonsoft.Json;
 using braraVio.Metadata.Properties;
 using log4net;
 using Autofac;
 using braraVio.Data.Contracts;
-using braraVio.Metadata.Model;
 using System.Data.SqlClient;
 using TB.ComponentModel;
 
@@ -203,7 +201,7 @@ namespace braraVio.Metadata.Entity
                     command.Parameters.Add(new SqlParameter("@comment", Comment));
                     // Output parameter receiving the unique number assigned by the stored
                     // procedure.
-                    var uniqueIdParam = command.Parameters.Add(new SqlParameter("@uniqueId", SqlDbType.Int));
+                    var uniqueIdParam = command.Parameters[command.Parameters.Add(new SqlParameter("@uniqueId", SqlDbType.Int))];
                     uniqueIdParam.Direction = ParameterDirection.Output;
                     await base.SaveAsync(dataContext, command, SaveAssociatedAsync, false);
                     // Read only after the command has run, because output parameter values are

@@ -142,7 +142,7 @@ namespace braraVio.Metadata.Entity
 			// Union on ObjectId merges stored rows with unsaved local additions, and Except drops
 			// pending deletions. Stored rows come first, so a loaded instance that has been
 			// modified is shadowed by its database copy.
-			return context.UserMarkExpressions.Where(p => p.TableObjectId == TableObjectId).ToList().Union(CurrentElements.OfType<UserMarkExpression>().Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer()).Except(DeletedElements.OfType<UserMarkExpression>(), new ObjectIdEqualityComparer()).GetEnumerator();
+			return context.UserMarkExpressions.Where(p => p.TableObjectId == TableObjectId).ToList().Union<UserMarkExpression>(CurrentElements.OfType<UserMarkExpression>().Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer()).Except<UserMarkExpression>(DeletedElements.OfType<UserMarkExpression>(), new ObjectIdEqualityComparer()).GetEnumerator();
 		}
 
 		public int GetItemPosition(IUserMarkExpression item)
@@ -200,7 +200,7 @@ namespace braraVio.Metadata.Entity
 			using var context = CreateSafeDataContext<DataContext>();
 			// Only rows that are neither loaded nor pending deletion are added, which keeps
 			// CurrentElements free of duplicates.
-			var list = context.UserMarkExpressions.Where(p => p.TableObjectId == TableObjectId).ToList().Except(CurrentElements, new ObjectIdEqualityComparer()).Except(DeletedElements, new ObjectIdEqualityComparer());
+			var list = context.UserMarkExpressions.Where(p => p.TableObjectId == TableObjectId).ToList().Except<UserMarkExpression>(CurrentElements, new ObjectIdEqualityComparer()).Except<UserMarkExpression>(DeletedElements, new ObjectIdEqualityComparer());
 			CurrentElements.AddRange(list);
 		}
 
@@ -236,7 +236,7 @@ namespace braraVio.Metadata.Entity
 				DeletedElements.Clear();
 				// IsModified is reset through reflection on the runtime type, so a setter declared
 				// on a derived type is honoured.
-				var property = GetType().GetProperty(nameof(IsModified));
+				var property = GetType().GetProperty("IsModified");
 				property?.SetValue(this, false);
 			}
 			catch (Exception ex)

@@ -16,7 +16,6 @@ namespace braraVio.Metadata.Entity
 	using braraVio.Common.Diagnostics;
 	using braraVio.Data.Common.Collections;
 	using braraVio.Data.Contracts;
-	using braraVio.Data.Contracts.AccessManagement;
 	using braraVio.Metadata.Contracts;
 	using Data.Contracts.Collections;
 	using Messages = braraVio.Data.Messages.Resources;
@@ -305,7 +304,7 @@ namespace braraVio.Metadata.Entity
 			// The container builds the mark from the name and this table's ObjectId, passed as
 			// typed parameters, so the string and Guid constructor arguments must stay
 			// unambiguous.
-			metadataEntry = Scope.Resolve<IUserMark>(new TypedParameter(typeof(string), name),
+			metadataEntry = (UserMark)Scope.Resolve<IUserMark>(new TypedParameter(typeof(string), name),
 			                                         new TypedParameter(typeof(Guid), this.TableObjectId)); 
 			
 			// The collection stores concrete UserMark instances, so a resolved type of any other
@@ -361,8 +360,8 @@ namespace braraVio.Metadata.Entity
 				return context.UserMarks.Where(p => p.TableObjectId == TableObjectId )
 				              .Include(i=>i.Entries)
 				              .ToList()
-				              .Union(CurrentElements.OfType<UserMark>().Where(p => p.UniqueId == 0),new ObjectIdEqualityComparer())
-				              .Except(DeletedElements.OfType<UserMark>(),new ObjectIdEqualityComparer()).GetEnumerator();
+				              .Union<UserMark>(CurrentElements.OfType<UserMark>().Where(p => p.UniqueId == 0),new ObjectIdEqualityComparer())
+				              .Except<UserMark>(DeletedElements.OfType<UserMark>(),new ObjectIdEqualityComparer()).GetEnumerator();
 			}
 		}
 		#endregion

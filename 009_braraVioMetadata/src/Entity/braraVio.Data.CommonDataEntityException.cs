@@ -25,8 +25,7 @@ using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Extensions;
 using braraVio.Data.Settings;
 using braraVio.Data.Shared;
-using braraVio.Metadata.Common.Entity;
-using braraVio.Data.Shared.Extensions;
+using DataProperty = braraVio.Data.Common.Entity.DataProperty;
 
 namespace braraVio.Metadata.Entity
 {

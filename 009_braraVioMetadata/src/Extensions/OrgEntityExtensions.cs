@@ -12,7 +12,6 @@ namespace braraVio.Metadata.Extensions
     using braraVio.Metadata.Contracts;
     using braraVio.Metadata.Entity;
 
-    using UniversalTypeConverter;
 
     public static class OrgEntityExtensions
     {

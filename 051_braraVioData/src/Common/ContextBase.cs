@@ -301,6 +301,26 @@ namespace braraVio.Data.Common
       _isDisposed = true;
     }
 
+    /// <summary>
+    /// Implements IAsyncDisposable: releases the scope as <see cref="Dispose()"/> does.
+    /// </summary>
+    public virtual async ValueTask DisposeAsync()
+    {
+      if (_isDisposed)
+      {
+        return;
+      }
+
+      if (_scope != null)
+      {
+        await _scope.DisposeAsync();
+        _scope = null;
+      }
+
+      _isDisposed = true;
+      GC.SuppressFinalize(this);
+    }
+
     #endregion IDisposable
   }
 }

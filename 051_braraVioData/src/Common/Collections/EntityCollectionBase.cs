@@ -433,8 +433,8 @@ namespace braraVio.Data.Common.Collections
                 // match by ObjectId, so a new element sharing an ObjectId with a stored row
                 // appears once, and removed elements are dropped even when they are separate
                 // instances.
-                var items = context.Set<T>().ToList().Union(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
-                    .Except(DeletedElements, new ObjectIdEqualityComparer()).GetEnumerator();
+                var items = context.Set<T>().ToList().Union<T>(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
+                    .Except<T>(DeletedElements, new ObjectIdEqualityComparer()).GetEnumerator();
                 return items;
             }
         }
@@ -472,7 +472,7 @@ namespace braraVio.Data.Common.Collections
                 {
                     // A normal refresh adds only stored rows that are neither already loaded nor
                     // pending deletion, matched by ObjectId, so local edits and removals are kept.
-                    var stillActiveObjects = context.Set(typeof(T)).Cast<T>().ToList().Except(CurrentElements, new ObjectIdEqualityComparer()).Except(DeletedElements, new ObjectIdEqualityComparer());
+                    var stillActiveObjects = context.Set(typeof(T)).Cast<T>().ToList().Except<T>(CurrentElements, new ObjectIdEqualityComparer()).Except<T>(DeletedElements, new ObjectIdEqualityComparer());
                     CurrentElements.AddRange(stillActiveObjects);
                 }
 
@@ -781,6 +781,13 @@ namespace braraVio.Data.Common.Collections
                 Interlocked.Exchange(ref collection._isReadOnly, value ? 1 : 0);
             }
         }
+
+        /// <summary>   Creates a data context of this collection's context type. </summary>
+        protected TContext CreateSafeDataContext() => CreateSafeDataContext<TContext>();
+
+        /// <summary>   Sets the read only flag of this collection. </summary>
+        /// <param name="value">        True to value. </param>
+        protected void SetReadOnly(bool value) => SetReadOnly(this, value);
 
         #region IEnumerable Members
 

@@ -28,6 +28,11 @@ namespace braraVio.Data.Common.Collections
         public bool NeedsRefresh => Count != CurrentElements.Count(p => p.UniqueId != 0);
 
         /// <summary>
+        /// Gets the element at the given ordering position, or null when none holds it.
+        /// </summary>
+        public virtual T this[int position] => CurrentElements.FirstOrDefault(p => p.Position == position);
+
+        /// <summary>
         /// Refresh the <see cref="P:CurrentElements" />.
         /// </summary>
         protected virtual void RefreshCurrentElements()

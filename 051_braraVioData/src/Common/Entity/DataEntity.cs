@@ -143,8 +143,11 @@ namespace braraVio.Data.Common.Entity
 
         public abstract void Save<TContext>(TContext context) where TContext : DbContext;
 
-        public abstract Task SaveAsync<TContext>(TContext context)
-            where TContext : DbContext;
+        /// <summary>
+        /// Stages this entity on the context; entities without a stored procedure of their own stage it as <see cref="Save{TContext}(TContext)"/> does.
+        /// </summary>
+        public virtual Task SaveAsync<TContext>(TContext context)
+            where TContext : DbContext => Task.Run(() => Save(context));
 
         [NotMapped] public virtual bool IsValid => true;
 

@@ -17,7 +17,6 @@ using System.Threading.Tasks;
 using braraVio.Common.Collections;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
-using braraVio.Data.Common.Diagnostics;
 using braraVio.Data.Common.ComponentModel;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;

@@ -3,7 +3,6 @@ using log4net.Core;
 using braraVio.Common;
 using braraVio.Common.Cache;
 using braraVio.Common.ComponentModel;
-using braraVio.Common.Contracts.ComponentModel;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Common.Extensions;
 using braraVio.Data.Contracts.Entity;

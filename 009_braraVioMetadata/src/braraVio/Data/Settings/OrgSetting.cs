@@ -151,6 +151,24 @@ namespace braraVio.Data.Settings
 		}
 
 		/// <summary>
+		/// Stages this setting on the context: added when it was never stored, else its values copied onto the stored row.
+		/// </summary>
+		public override void Save<TContext>(TContext context)
+		{
+			if (UniqueId == 0)
+			{
+				context.Entry(this).State = System.Data.Entity.EntityState.Added;
+			}
+			else if (IsModified)
+			{
+				var entity = context.Set<OrgSetting>().Find(ObjectId) ?? throw new braraVio.Data.Contracts.Diagnostics.EntityNotFoundException(ObjectId);
+				context.Entry(entity).CurrentValues.SetValues(this);
+				context.Entry(entity).State = System.Data.Entity.EntityState.Modified;
+			}
+			IsModified = false;
+		}
+
+		/// <summary>
 		/// Every public constructor chains here, so CreatedOn is always set in UTC at construction
 		/// time.
 		/// </summary>
