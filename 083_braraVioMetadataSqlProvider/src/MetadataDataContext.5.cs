@@ -11,19 +11,14 @@ using Microsoft.Extensions.Logging;
 
 using log4net;
 
-using EntityFramework.UnitOfWork.Sample.StubFramework;
 
-using braraVio.Common.Service.Logging;
 
-using braraVio.Data.Schema;
 using braraVio.Data.Shared;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.SqlProvider;
 
 using braraVio.Metadata.Shared;
 using braraVio.Metadata.Contracts;
-using braraVio.Metadata.SqlProvider.Infrastructure;
-using braraVio.Metadata.SqlProvider.Migrations;
 
 namespace braraVio.Metadata.SqlProvider
 {

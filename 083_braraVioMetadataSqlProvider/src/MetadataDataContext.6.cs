@@ -10,21 +10,19 @@ using Microsoft.Data.SqlClient;
 using System.Data;
 using System.Collections.Concurrent;
 using Microsoft.Extensions.Options;
-using Microsoft.Extensions.Configuration;
 
-using BraraVio.Common.Contracts;
+using braraVio.Common.Contracts;
 
-using BraraVio.Data.Contracts;
-using BraraVio.Data.Contracts.Entity;
-using BraraVio.Data.Shared;
-using BraraVio.Data.Shared.SqlProvider;
-using BraraVio.Data.SqlProvider;
+using braraVio.Data.Contracts;
+using braraVio.Data.Contracts.Entity;
+using braraVio.Data.Shared;
+using braraVio.Data.SqlProvider;
 
-using BraraVio.Metadata.Contracts;
-using BraraVio.Metadata.Shared;
-using BraraVio.Security.Contracts;
+using braraVio.Metadata.Contracts;
+using braraVio.Metadata.Shared;
+using braraVio.Security.Contracts;
 
-namespace BraraVio.Metadata.SqlProvider
+namespace braraVio.Metadata.SqlProvider
 {
     public partial class MetadataDataContext : SharedDataContext
     {

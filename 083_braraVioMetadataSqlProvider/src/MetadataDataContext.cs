@@ -6,15 +6,13 @@ using System.Linq.Expressions;
 using System.Threading.Tasks;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Contracts;
+using braraVio.Data.Shared;
 using braraVio.Data.SqlProvider;
 using braraVio.Metadata.Contracts;
-using braraVio.Metadata.Contracts.CQRS;
-using braraVio.Metadata.Contracts.Keyless;
 using braraVio.Metadata.Shared;
 using braraVio.Metadata.SqlProvider.Behaviors;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.SqlProvider.Extensions;
-using braraVio.Metadata.Contracts.Entity;
 
 namespace braraVio.Metadata.SqlProvider
 {
@@ -103,7 +101,7 @@ namespace braraVio.Metadata.SqlProvider
 				// Relation descriptors have no dedicated behaviour, so the table name is given to
 				// the generic drop. That name has to stay in line with the mapping of
 				// RelationDescriptors.
-				await DataEntityBaseBehaviors.DropAsync(relationDescriptor, "[org].[RelationDescriptors]", this);
+				await DataEntityBaseBehaviors.DropAsync(relationDescriptor, "RelationDescriptors", this);
 			}
 		}
 

@@ -22,7 +22,7 @@ namespace braraVio.Licensing.Shared
 	/// <summary>
 	/// This class holds all generic informations about the License.
 	/// </summary>
-	public class LicenseBase : BaseWithProperties, ILicense
+	public class LicenseBase : BaseWithProperties, IServerLicense
 	{
 		/// <summary>
 		/// Initializes a new instance of the <see cref="LicenseBase"/> class.
@@ -293,7 +293,7 @@ namespace braraVio.Licensing.Shared
 					throw new NotSupportedException();
 				}
 
-				return ComponentFactory.GetService<ILicensingContext>().GetUsersForLicense(ObjectId, LicenseModel.Concurrent);
+				return ((ILicensingContextBase)ComponentFactory.GetService<ILicensingContext>()).GetUsersForLicense(ObjectId, LicenseModel.Concurrent);
 			}
 		}
 
@@ -311,7 +311,7 @@ namespace braraVio.Licensing.Shared
 					throw new NotSupportedException();
 				}
 
-				return ComponentFactory.GetService<ILicensingContext>().GetUsersForLicense(ObjectId, LicenseModel.Permanent);
+				return ((ILicensingContextBase)ComponentFactory.GetService<ILicensingContext>()).GetUsersForLicense(ObjectId, LicenseModel.Permanent);
 			}
 		}
 

@@ -22,7 +22,7 @@ namespace braraVio.Licensing.Shared
 	/// Licensing context over a data facade and an Autofac lifetime scope. Facades and the scope
 	/// are created lazily on first use, and the scope is disposed with the context.
 	/// </summary>
-	public class LicensingContextBase : ILicensingContext
+	public class LicensingContextBase : ILicensingContextBase
 	{
 		#region Constants
 
@@ -367,7 +367,7 @@ namespace braraVio.Licensing.Shared
 		{
 			IDataProperty property = await LicensingDataFacade.GetPropertyByNameAsync( InstanceIdTag );
 			// A missing property yields Guid.Empty, which callers treat as "not yet known".
-			return property is null ? Guid.Empty : property.Value.To<Guid>();
+			return property is null ? Guid.Empty : property.Value.ConvertTo<Guid>();
 		}
 
 		#endregion

@@ -121,6 +121,8 @@ namespace braraVio.Licensing.Shared
 
 			if ( assignToFactory )
 				ComponentFactory.AssignService( licensingContext );
+			if ( assignToFactory )
+				ComponentFactory.AssignService<ILicensingContext>( licensingContext );
 
 			return licensingContext;
 		}

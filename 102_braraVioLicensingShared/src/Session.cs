@@ -1,7 +1,6 @@
 using log4net;
 using braraVio.Common;
 using braraVio.Common.Diagnostics;
-using braraVio.Common.Expression;
 using braraVio.Common.Extensions;
 using braraVio.Data.Contracts.ComponentModel;
 using braraVio.Data.Shared;

@@ -252,11 +252,11 @@ namespace braraVio.Desktop.Design.Data
                             while (reader.Read())
                             {
                                 // The Discriminator holds the concrete element class name. The
-                                // type is looked up in the braraVio.Design.Data.Model namespace,
+                                // type is looked up in the braraVio.Desktop.Design.Data.Model namespace,
                                 // so each discriminator value must match a class name there that
                                 // the scope can resolve.
                                 string discriminator = reader.GetString(reader.GetOrdinal("Discriminator"));
-                                Type elementType = Type.GetType($"braraVio.Design.Data.Model.{discriminator}");
+                                Type elementType = Type.GetType($"braraVio.Desktop.Design.Data.Model.{discriminator}");
                                 LayoutElement element = Scope.Resolve(elementType) as LayoutElement;
                                 reader.SetValuesOn(element, properties);
                                 elements.Add(element);

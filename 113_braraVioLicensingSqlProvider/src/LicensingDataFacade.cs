@@ -433,9 +433,7 @@ namespace braraVio.Licensing.SqlProvider
         public IEnumerable<Guid> GetUsersForLicense(Guid licenseObjectId, LicenseModel licenseModel)
         {
             using LicensingDataContext context = Scope.Resolve<LicensingDataContext>(new TypedParameter(typeof(string), ConnectionString));
-            // Unlike the async overload, licenseModel is ignored here, so users of every model are
-            // returned.
-            return context.LicenseUsers.AsNoTracking().Where(p => p.LicenseObjectId == licenseObjectId).Select(s => s.UserObjectId).ToList();
+            return context.LicenseUsers.AsNoTracking().Where(p => p.LicenseObjectId == licenseObjectId && p.LicenseModel == licenseModel).Select(s => s.UserObjectId).ToList();
         }
 
         /// <summary>
@@ -547,7 +545,7 @@ namespace braraVio.Licensing.SqlProvider
                 // The download time is stamped before the checksum is computed, so the checksum is
                 // computed over the new timestamp; reversing these steps would make the next
                 // CheckLicenseAsync report InvalidChecksum.
-                license.LastDownload = DateTime.UtcNow;
+                ((IServerLicense)license).LastDownload = DateTime.UtcNow;
 
                 ((IServerLicense)license).Checksum = LicenseBehaviors.Encode(license);
 

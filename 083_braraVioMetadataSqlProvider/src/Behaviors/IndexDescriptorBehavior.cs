@@ -10,7 +10,6 @@ using braraVio.Data.Shared;
 using braraVio.Data.SqlProvider;
 using braraVio.Data.SqlProvider.Extensions;
 using braraVio.Common.Diagnostics;
-using braraVio.Metadata.SqlProvider.Extensions;
 using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Shared.Behaviors;
 using braraVio.Metadata.Shared;

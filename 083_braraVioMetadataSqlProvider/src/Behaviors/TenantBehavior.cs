@@ -8,7 +8,6 @@ using Microsoft.EntityFrameworkCore.Storage;
 
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Contracts.Entity;
-using braraVio.Data.Shared.Behaviors;
 using braraVio.Data.SqlProvider.Extensions;
 using braraVio.Metadata.Shared;
 

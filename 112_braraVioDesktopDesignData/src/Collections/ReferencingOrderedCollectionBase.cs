@@ -28,7 +28,7 @@ public abstract class
     ReferencingOrderedCollectionBase<T, TInterface, TReference, TContext>
     : IOrderedDataCollection<T>
     where T : DataEntity, TInterface
-    where TInterface : IDataEntityBase, IOrderedItem<TReference>
+    where TInterface : class, IDataEntityBase, IOrderedItem<TReference>
     where TReference : IDataEntityBase
     where TContext : DbContext
 {

@@ -11,8 +11,6 @@ using braraVio.Data.Contracts;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Desktop.Design.Contracts.ComponentModel;
-using braraVio.Desktop.Design.Contracts.DataBinding;
-using braraVio.Desktop.Design.Contracts.Validation;
 
 namespace braraVio.Desktop.Design.Data.Model
 {

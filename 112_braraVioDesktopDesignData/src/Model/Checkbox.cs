@@ -13,10 +13,7 @@ using braraVio.Data.Contracts;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Desktop.Design.Contracts.ComponentModel;
-using braraVio.Desktop.Design.Contracts.DataBinding;
-using braraVio.Desktop.Design.Contracts.Validation;
 using braraVio.Metadata.Entity;
-using braraVio.Metadata.Metadata.Enums;
 
 namespace braraVio.Desktop.Design.Data.Model
 {

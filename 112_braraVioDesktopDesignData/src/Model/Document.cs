@@ -7,7 +7,6 @@ using log4net;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts.ComponentModel;
-using braraVio.Data.Contracts.Entity;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Metadata.Entity;
 

@@ -11,10 +11,10 @@ using log4net;
 using Newtonsoft.Json;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Diagnostics;
-using braraVio.Common.Json;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;
 using braraVio.Desktop.Design.Contracts;
+using braraVio.Common.Contracts.Json;
 
 namespace braraVio.Desktop.Design.Data.Model
 {

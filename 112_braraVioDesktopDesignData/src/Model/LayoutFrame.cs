@@ -15,6 +15,7 @@ using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Shared;
+using DataProperty = braraVio.Data.Common.Entity.DataProperty;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Entity;

@@ -41,7 +41,7 @@ namespace braraVio.Desktop.Design.Data.Model
             {
                 // Goes through SetPropertyValue rather than assigning the field, so the change is
                 // raised for the UseShortcutKey property.
-                this.SetPropertyValue(ref this._useShortcutKey, value, () => this.UseShortcutKey);
+                this.SetPropertyValue(ref this._useShortcutKey, value, nameof(UseShortcutKey));
             }
         }
 

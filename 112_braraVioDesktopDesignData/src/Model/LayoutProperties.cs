@@ -7,7 +7,6 @@ using braraVio.Data.Common.Extensions;
 using braraVio.Data.Contracts.Collections;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;
-using braraVio.Data.Shared;
 using braraVio.Design.Contracts;
 using System;
 using System.Collections;

@@ -9,10 +9,8 @@ using System.Runtime.CompilerServices;
 using log4net;
 using braraVio.Common.Diagnostics;
 using braraVio.Data.Contracts.Entity;
-using braraVio.Data.Contracts.Events;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Desktop.Design.Contracts.ComponentModel;
-using braraVio.Desktop.Design.Contracts.Data;
 
 namespace braraVio.Desktop.Design.Data.Model
 {

@@ -15,21 +15,15 @@ using braraVio.Common.ComponentModel;
 using braraVio.Common.Contracts;
 using braraVio.Common.Data;
 using braraVio.Common.Diagnostics;
-using braraVio.Common.IO.Json;
-using braraVio.Common.Security;
-using braraVio.Data.Common.Diagnostics;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;
-using braraVio.Data.Contracts.Json;
 using braraVio.Data.Shared;
-using braraVio.Data.Translations;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Desktop.Design.Contracts.ComponentModel;
 using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Entity;
-using UniversalTypeConverter;
 
 namespace braraVio.Desktop.Design.Data.Model
 {

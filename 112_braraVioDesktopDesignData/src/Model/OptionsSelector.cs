@@ -17,8 +17,6 @@ namespace braraVio.Desktop.Design.Data.Model
    using braraVio.Common.Contracts;
    using braraVio.Common.Contracts.Json;
    using braraVio.Common.Diagnostics;
-   using braraVio.Common.Contracts.Event;
-   using braraVio.Common.Contracts.ModelEvents;
   using braraVio.Common.ComponentModel;
    using braraVio.Common.Data;
    using braraVio.Data.Common;
@@ -28,8 +26,6 @@ namespace braraVio.Desktop.Design.Data.Model
 
    using braraVio.Design.Contracts;
    using braraVio.Design.Contracts.ComponentModel;
-   using braraVio.Design.Contracts.ModelEvents;
-   using braraVio.Design.Contracts.Model;
 
    using braraVio.Desktop.Design.Contracts;
    using braraVio.Desktop.Design.Contracts.ComponentModel;
@@ -39,7 +35,6 @@ namespace braraVio.Desktop.Design.Data.Model
    using braraVio.Metadata.Contracts;
 
    using braraVio.Security.Contracts;
-   using braraVio.Security.Principal;
 
    /// <summary>
    ///    An options field like a dropdown box, available in the Windows Desktop Design Environment
@@ -95,10 +90,10 @@ namespace braraVio.Desktop.Design.Data.Model
          {
             // Setting the navigation entity does not touch LookupValuesObjectId here. The foreign
             // key is linked to it through the ForeignKey attribute, and its setter is internal.
-            SetPropertyValue(ref _lookupValuesElement, value, () => LookupValuesElement);
+            SetPropertyValue(ref _lookupValuesElement, value, nameof(LookupValuesElement));
             // LookupValues is a view over this property, so bindings on the interface property are
             // told of the change as well.
-            OnPropertyChanged(() => LookupValues);
+            OnPropertyChanged(nameof(LookupValues));
          }
       }
 
@@ -114,7 +109,7 @@ namespace braraVio.Desktop.Design.Data.Model
          }
          internal set
          {
-            SetPropertyValue(ref _lookupValuesObjectId, value, () => LookupValuesObjectId);
+            SetPropertyValue(ref _lookupValuesObjectId, value, nameof(LookupValuesObjectId));
          }
       }
 
@@ -149,7 +144,7 @@ namespace braraVio.Desktop.Design.Data.Model
          }
          set
          {
-            SetPropertyValue(ref _stringLengthValue, value, () => StringLengthValue);
+            SetPropertyValue(ref _stringLengthValue, value, nameof(StringLengthValue));
          }
       }
 
@@ -165,7 +160,7 @@ namespace braraVio.Desktop.Design.Data.Model
          }
          set
          {
-            SetPropertyValue(ref _useShortcutKey, value, () => UseShortcutKey);
+            SetPropertyValue(ref _useShortcutKey, value, nameof(UseShortcutKey));
          }
       }
 

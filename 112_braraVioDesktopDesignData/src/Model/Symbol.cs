@@ -357,9 +357,9 @@ namespace braraVio.Desktop.Design.Data.Model
          get { return _stretchOptionValue; }
          set
          {
-            SetPropertyValue(ref _stretchOptionValue, value, () => this.StretchOptionValue);
+            SetPropertyValue(ref _stretchOptionValue, value, nameof(StretchOptionValue));
             // StretchOption is derived from this value, so its listeners are notified too.
-            OnPropertyChanged(()=>StretchOption);
+            OnPropertyChanged(nameof(StretchOption));
          }
       }
 
@@ -375,9 +375,9 @@ namespace braraVio.Desktop.Design.Data.Model
          }
          set
          {
-            SetPropertyValue(ref _imageElement, value, () => this.ImageElement);
+            SetPropertyValue(ref _imageElement, value, nameof(ImageElement));
             // Image is just another view of this field, so change notification is raised for both.
-            OnPropertyChanged(() => Image);
+            OnPropertyChanged(nameof(Image));
          }
       }
 
@@ -400,10 +400,10 @@ namespace braraVio.Desktop.Design.Data.Model
          get { return _imageObjectId; }
          set
          {
-            SetPropertyValue(ref _imageObjectId, value, () => this.ImageObjectId);
+            SetPropertyValue(ref _imageObjectId, value, nameof(ImageObjectId));
             // Changing the foreign key notifies listeners of Image, because the referenced image
             // may differ now.
-            OnPropertyChanged(() => Image);
+            OnPropertyChanged(nameof(Image));
          }
       }
 

@@ -13,8 +13,6 @@ using Newtonsoft.Json;
 using braraVio.Common;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Diagnostics;
-using braraVio.Common.Json;
-using braraVio.Common.Serialization.Converter;
 using braraVio.Data.Common;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;
@@ -213,7 +211,7 @@ namespace braraVio.Desktop.Design.Data.Model
 
         public void Add(IDataEntityBase entity)
         {
-            Add((ISymbol)ArgumentIsOfType<Symbol>(entity));
+            Add((ISymbol)entity.ArgumentIsOfType<Symbol>());
         }
 
         /// <summary>
@@ -223,7 +221,7 @@ namespace braraVio.Desktop.Design.Data.Model
         /// <returns>True if item is a member of this collection.</returns>
         public bool Contains(ISymbol item)
         {
-            return Contains(ArgumentNotNull(item, nameof(item)).ObjectId);
+            return Contains(item.ArgumentNotNull(nameof(item)).ObjectId);
         }
 
         /// <summary>
@@ -232,9 +230,9 @@ namespace braraVio.Desktop.Design.Data.Model
         /// </summary>
         public void CopyTo(ISymbol[] array, int arrayIndex)
         {
-            array = ArgumentNotNull(array, nameof(array));
-            ArgumentIsInRange(arrayIndex, 0, array.Length - GroupMap.Count + 1);
-            ArgumentIsInRange(GroupMap.Count, 0, array.Length);
+            array = array.ArgumentNotNull(nameof(array));
+            arrayIndex.ArgumentIsInRange(0, array.Length - GroupMap.Count + 1);
+            GroupMap.Count.ArgumentIsInRange(0, array.Length);
 
             // Refreshes from the store before copying unless the backstore is ignored.
             if (!_ignoreBackstore)
@@ -327,7 +325,7 @@ namespace braraVio.Desktop.Design.Data.Model
         /// <returns>Position in the set</returns>
         public int GetItemPosition(ISymbol item)
         {
-            item = ArgumentNotNull(item, nameof(item));
+            item = item.ArgumentNotNull(nameof(item));
             return GetItemPosition(item.ObjectId);
         }
 
@@ -351,7 +349,7 @@ namespace braraVio.Desktop.Design.Data.Model
         /// <param name="targetPosition">The new position of the group element</param>        
         public int MoveItem(ISymbol item, int targetPosition, bool inserting = false)
         {
-            return MoveItem(ArgumentNotNull(item, nameof(item)).ObjectId, targetPosition);
+            return MoveItem(item.ArgumentNotNull(nameof(item)).ObjectId, targetPosition);
         }
 
         /// <summary>
@@ -402,7 +400,7 @@ namespace braraVio.Desktop.Design.Data.Model
         /// <returns>True if the member removed</returns>
         public bool Remove(ISymbol item)
         {            
-            return Remove(ArgumentNotNull(item, nameof(item)).ObjectId);
+            return Remove(item.ArgumentNotNull(nameof(item)).ObjectId);
         }
 
         /// <summary>
@@ -412,8 +410,8 @@ namespace braraVio.Desktop.Design.Data.Model
         /// <returns>True if the member removed</returns>
         public bool Remove(IDataEntityBase entity)
         {
-            ArgumentNotNull(entity, nameof(entity));
-            return Remove(ArgumentIsOfType<ISymbol>(entity));
+            entity.ArgumentNotNull(nameof(entity));
+            return Remove(entity.ArgumentIsOfType<ISymbol>());
         }
 
         /// <summary>

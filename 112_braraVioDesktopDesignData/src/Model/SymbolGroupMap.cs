@@ -13,7 +13,6 @@ using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Desktop.Design.Contracts.ComponentModel;
-using braraVio.Desktop.Design.Contracts.Data;
 
 namespace braraVio.Desktop.Design.Data.Model
 {
@@ -112,7 +111,7 @@ namespace braraVio.Desktop.Design.Data.Model
         }
 
         [ForeignKey("SymbolObjectId")]
-        public virtual Symbol SymbolElement => _symbol;
+        public virtual Symbol SymbolElement { get => _symbol; set { _symbol = value; SymbolObjectId = value?.ObjectId ?? Guid.Empty; } }
 
         [Column("SymbolObjectId")]
         public Guid SymbolObjectId
@@ -134,6 +133,13 @@ namespace braraVio.Desktop.Design.Data.Model
         {
             return Scope.Resolve<TContext>();
         }
+
+        /// <summary>
+        /// The group saves its maps (<see cref="SymbolGroup.Save{TContext}"/>); a map on its own is added
+        /// to the context when new and marked modified otherwise, the same way.
+        /// </summary>
+        public override void Save<TContext>(TContext context) =>
+            context.Entry(this).State = UniqueId == 0 ? System.Data.Entity.EntityState.Added : System.Data.Entity.EntityState.Modified;
 
         /// <summary>
         /// Display the context of this element in a human-readable format

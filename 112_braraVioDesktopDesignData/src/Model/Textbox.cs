@@ -9,7 +9,6 @@ using Autofac;
 using log4net;
 
 using braraVio.Common.Diagnostics;
-using braraVio.Data.Common.Expressions;
 using braraVio.Data.Contracts;
 using braraVio.Desktop.Design.Contracts;
 using braraVio.Desktop.Design.Contracts.ComponentModel;

@@ -11,7 +11,6 @@ using System.Threading.Tasks;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Data;
 using braraVio.Common.Diagnostics;
-using braraVio.Data.Common.Diagnostics;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;

@@ -7,7 +7,6 @@ using Autofac;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Data;
 using braraVio.Common.Diagnostics;
-using braraVio.Common.ComponentModel.Template;
 using braraVio.Data.Common.Entity;
 using braraVio.Data.Contracts.Collections;
 using braraVio.Desktop.Design.Contracts;

@@ -39,7 +39,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
         {
             // Deletes the row for this licence from the licences table through the shared
             // DropAsync helper, which takes the table name as its first argument.
-            await license.DropAsync("[org].[Licenses]", context).ConfigureAwait(true);
+            await license.DropAsync("Licenses", context).ConfigureAwait(true);
         }
 
         /// <summary>
@@ -123,7 +123,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
                     object uniqueId = command.Parameters["@uniqueId"].Value;
                     // A null output value is stored as -1; any other value is converted to int
                     // with the converter's default culture.
-                    license.UniqueId = uniqueId == null ? -1 : uniqueId.To<int>((CultureInfo)null);
+                    license.UniqueId = uniqueId == null ? -1 : uniqueId.ConvertTo<int>((CultureInfo)null);
 
                     // With a property group, it is saved in the same transaction; without one, any
                     // existing group under the licence key is deleted, so stale properties do not
@@ -134,7 +134,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
                     }
                     else
                     {
-                        await new PropertyGroup(license.LicenseKey, false).DropAsync("[org].[PropertyGroups]", context).ConfigureAwait(true);
+                        await new PropertyGroup(license.LicenseKey, false).DropAsync("PropertyGroups", context).ConfigureAwait(true);
                     }
 
                     // Commit only a transaction this method began; a caller-owned transaction

@@ -49,7 +49,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
                     // The row is matched on all three keys, so only the assignment of this user,
                     // security instance and licence is removed; no match deletes nothing and
                     // raises no error.
-                    command.CommandText = "DELETE FROM [org].[LicensUsers] WHERE [UserObjectId] = @p0 AND [SecurityInstanceId] = @p1 AND [LicenseObjectId] = @p2";
+                    command.CommandText = "DELETE FROM [org].[LicenseUsers] WHERE [UserObjectId] = @p0 AND [SecurityInstanceId] = @p1 AND [LicenseObjectId] = @p2";
 
                     command.Parameters.Add(command.CreateParameter("@p0", licenseUser.UserObjectId));
                     command.Parameters.Add(command.CreateParameter("@p1", licenseUser.SecurityInstanceId));
@@ -151,7 +151,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
 
                     object uniqueId = command.Parameters["@uniqueId"].Value;
                     // A null output becomes -1; otherwise the value is converted to int.
-                    licenseUser.UniqueId = uniqueId == null ? -1 : uniqueId.To<int>((CultureInfo)null);
+                    licenseUser.UniqueId = uniqueId == null ? -1 : uniqueId.ConvertTo<int>((CultureInfo)null);
 
                     if (closeOnExit && context.Database.CurrentTransaction != null)
                     {

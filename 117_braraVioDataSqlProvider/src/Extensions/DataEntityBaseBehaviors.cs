@@ -27,9 +27,9 @@ namespace braraVio.Data.SqlProvider.Extensions
                 using (var command = context.Database.GetDbConnection().CreateCommand())
                 {
                     command.CommandType = CommandType.Text;
-                    // The table name is bracket-quoted with any closing bracket doubled, so a name
-                    // like "a]b" becomes [a]]b] and cannot end the identifier early.
-                    command.CommandText = $"DELETE FROM [org].[{entity?.Replace("]", "]]")}] WHERE [ObjectId] = @objectId";
+                    // A bare table name is bracket-quoted in the org schema with any closing bracket
+                    // doubled ("a]b" becomes [org].[a]]b]); a name already given as "[org].[...]" is used as is.
+                    command.CommandText = $"DELETE FROM {(entity?.StartsWith("[") == true ? entity : $"[org].[{entity?.Replace("]", "]]")}]")} WHERE [ObjectId] = @objectId";
 
                     command.Parameters.Add(command.CreateParameter("@objectId", entry.ObjectId));
 

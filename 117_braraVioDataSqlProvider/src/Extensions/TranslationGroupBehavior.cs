@@ -25,13 +25,13 @@ public static class TranslationGroupBehavior
     }
     public static async Task SaveAsync(this ITranslationGroup group, SharedDataContext context)
     {
-        await SaveAsync(ArgumentIsOfType<TranslationGroup>(group), context);
+        await SaveAsync(group.ArgumentIsOfType<TranslationGroup>(), context);
     }
     public static async Task SaveAsync(this TranslationGroup group,
         SharedDataContext context)
     {
-        ArgumentNotNull(group, nameof(group));
-        ArgumentNotNull(context, nameof(context));
+        group.ArgumentNotNull(nameof(group));
+        context.ArgumentNotNull(nameof(context));
         var closeOnExit = context.Database.GetDbConnection().State != ConnectionState.Open;
         try
         {

@@ -23,7 +23,7 @@ public static class ValidatorBehavior
 {
     public static async Task DropAsync(this IDataValidator descriptor, SharedDataContext context)
     {
-        await DropAsync(ArgumentIsOfType<DataValidator>(descriptor), context);
+        await DropAsync(descriptor.ArgumentIsOfType<DataValidator>(), context);
     }
     public static async Task DropAsync(this DataValidator descriptor,
         SharedDataContext context)
@@ -66,7 +66,7 @@ public static class ValidatorBehavior
             {
                 await context.Database.CurrentTransaction.RollbackAsync();
             }
-            Logger(typeof(ValidatorBehavior)).Error(exception, $"FAILED dropping {descriptor.GetType().Name}: {descriptor.ObjectId}|{descriptor.Name}");
+            typeof(ValidatorBehavior).Logger().Error(exception, $"FAILED dropping {descriptor.GetType().Name}: {descriptor.ObjectId}|{descriptor.Name}");
             throw;
         }
         finally
@@ -79,7 +79,7 @@ public static class ValidatorBehavior
     }
     public static async Task SaveAsync(this IDataValidator validator, SharedDataContext context)
     {
-        await SaveAsync(ArgumentIsOfType<DataValidator>(validator), ArgumentIsOfType<SharedDataContext>(context));
+        await SaveAsync(validator.ArgumentIsOfType<DataValidator>(), context.ArgumentIsOfType<SharedDataContext>());
     }
     /// <summary>
     /// Unlike DropAsync, this never opens the connection or starts a transaction, so the caller
@@ -118,7 +118,7 @@ public static class ValidatorBehavior
                 // A DBNull output is not null, so it still reaches the conversion below.
                 if (parameter.Value != null)
                 {
-                    validator.UniqueId = To<int>(parameter.Value);
+                    validator.UniqueId = parameter.Value.To<int>();
                 }
             }
             // Resets IsModified by reflection, so validator types without that property are
@@ -134,7 +134,7 @@ public static class ValidatorBehavior
             {
                 await context.Database.CurrentTransaction.RollbackAsync();
             }
-            Logger(typeof(DataValidator)).Error(exception, $"FAILED saving the Validator '{validator.ObjectId.ToStringWithoutBraces().ToUpperInvariant()}'");
+            typeof(DataValidator).Logger().Error(exception, $"FAILED saving the Validator '{validator.ObjectId.ToStringWithoutBraces().ToUpperInvariant()}'");
             throw;
         }
     }

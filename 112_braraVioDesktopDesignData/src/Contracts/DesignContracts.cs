@@ -1,0 +1,121 @@
+using System;
+using System.Data.Entity;
+using braraVio.Data.Contracts.Collections;
+using braraVio.Data.Contracts.Entity;
+using braraVio.Design.Contracts.ComponentModel;
+
+namespace braraVio.Desktop.Design.Contracts
+{
+	public interface IDesignDataContext
+	{
+		Database Database { get; }
+		IUser CurrentUser { get; }
+	}
+
+	public interface IDesignDataProvider
+	{
+	}
+
+	public interface ILayoutElement : IDataEntityBase
+	{
+		int Position { get; set; }
+	}
+
+	public interface IVersionedLayout
+	{
+		int LayoutVersion { get; }
+	}
+
+	public interface IActionButton
+	{
+	}
+
+	public interface IActiveXElement
+	{
+	}
+
+	public interface IBorder
+	{
+	}
+
+	public interface ICheckBox
+	{
+	}
+
+	public interface IDateTimeSelector
+	{
+	}
+
+	public interface ILayoutColumn : IDataEntityBase
+	{
+		int Position { get; set; }
+	}
+
+	public interface ILayoutDocument
+	{
+	}
+
+	public interface ILayoutFont
+	{
+	}
+
+	public interface ITabControl
+	{
+	}
+
+	public interface ITabItem : ILayoutContainer
+	{
+	}
+
+	public interface ILayoutLabel
+	{
+	}
+
+	public interface ILayoutContainer : ILayoutElement, IOrderedDataCollection<ILayoutElement>
+	{
+	}
+
+	public interface ILookupList
+	{
+	}
+
+	public interface IOptionsSelector
+	{
+	}
+
+	public interface ISymbol : IDataEntityBase
+	{
+	}
+
+	public interface ISymbolGroup : IDataEntityBase, IDataCollection<ISymbol>
+	{
+	}
+
+	public interface IInputField
+	{
+	}
+
+	public interface IWorkspaceColumn : IDataEntityBase, IOrderedItem<IWorkspace>
+	{
+	}
+
+	public interface IWorkspaceGroup
+	{
+	}
+
+	public interface IWorkspaceColumnCollection : IOrderedDataCollection<IWorkspaceColumn>
+	{
+	}
+
+	public interface IDataboundElement
+	{
+	}
+
+	public interface IDocument
+	{
+	}
+
+	public interface IPositionAware
+	{
+	}
+}
