@@ -158,7 +158,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
             try
             {
-                await using DbCommand command = Database.GetDbConnection().CreateCommand();
+                using DbCommand command = Database.GetDbConnection().CreateCommand();
 
                 command.CommandType = CommandType.Text;
                 // Deletes only the map rows under this owner whose sub-permission ids appear in
@@ -334,7 +334,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
             try
             {
-                await using DbCommand command = Database.GetDbConnection().CreateCommand();
+                using DbCommand command = Database.GetDbConnection().CreateCommand();
 
                 command.CommandType = CommandType.StoredProcedure;
                 command.CommandText = "[org].[spGetUserPermissionsByObjectId]";
@@ -351,7 +351,7 @@ namespace braraVio.Security.Shared.SqlProvider
                     command.Transaction = Database.CurrentTransaction.GetDbTransaction();
                 }
 
-                await using var reader = await command.ExecuteReaderAsync();
+                using var reader = await command.ExecuteReaderAsync();
 
                 if (!reader.HasRows)
                 {
@@ -532,7 +532,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
             try
             {
-                await using DbCommand command = Database.GetDbConnection().CreateCommand();
+                using DbCommand command = Database.GetDbConnection().CreateCommand();
 
                 command.CommandType = CommandType.StoredProcedure;
                 command.CommandText = spGetPermissionsForUser;
@@ -547,7 +547,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
                 command.Transaction = Database.CurrentTransaction?.GetDbTransaction();
 
-                await using var reader = await command.ExecuteReaderAsync();
+                using var reader = await command.ExecuteReaderAsync();
                 var results = new List<IPermission>();
 
                 if (reader.HasRows)
@@ -640,7 +640,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
             try
             {
-                await using DbCommand command = Database.GetDbConnection().CreateCommand();
+                using DbCommand command = Database.GetDbConnection().CreateCommand();
 
                 command.CommandType = CommandType.Text;
                 command.CommandText =
@@ -654,7 +654,7 @@ namespace braraVio.Security.Shared.SqlProvider
                     await Database.OpenConnectionAsync();
                 }
 
-                await using var reader = await command.ExecuteReaderAsync();
+                using var reader = await command.ExecuteReaderAsync();
 
                 var permissions = new List<Guid>();
 

@@ -14,7 +14,7 @@ using braraVio.Data.Contracts.Diagnostics;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Shared;
 using braraVio.Security.Contracts;
-using braraVio.Security.Contracts.Protocol;
+using IPermission = braraVio.Data.Contracts.IPermission;
 using braraVio.Security.Data;
 using braraVio.Security.Shared.SqlProvider.Behaviors;
 
@@ -218,13 +218,13 @@ namespace braraVio.Security.Shared.SqlProvider
             var userPermission = new UserPermission(userObjectId, permissionObjectId);
             if (CurrentContext != null)
             {
-                PermissionBehavior.SaveAsync(userPermission, CurrentContext).RunSynchronously();
+                PermissionBehavior.SaveAsync(userPermission, CurrentContext).GetAwaiter().GetResult();
             }
             else
             {
                 using (var context = CreateDataContext())
                 {
-                    PermissionBehavior.SaveAsync(userPermission, context).RunSynchronously();
+                    PermissionBehavior.SaveAsync(userPermission, context).GetAwaiter().GetResult();
                 }
             }
         }

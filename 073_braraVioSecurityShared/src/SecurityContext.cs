@@ -369,9 +369,8 @@ namespace braraVio.Security.Shared
         /// <param name="suspendValidation">if set to <c>true</c>, suspends validation.</param>
         public void ChangePassword(IUser user, SecureString oldPassword, SecureString newPassword, bool suspendValidation = false)
         {
-            // This runs the facade's task synchronously with RunSynchronously on the task it
-            // returns.
-            SecurityDataFacade.ChangePasswordAsync(user, oldPassword, newPassword, suspendValidation).RunSynchronously();
+            // This waits for the facade's task synchronously.
+            SecurityDataFacade.ChangePasswordAsync(user, oldPassword, newPassword, suspendValidation).GetAwaiter().GetResult();
         }
 
         /// <summary>
@@ -1156,7 +1155,7 @@ namespace braraVio.Security.Shared
         {
             // Registers only when the permission cache is missing, so several contexts sharing one
             // cache do not register it twice.
-            if (!LocalCache.IsRegistered(typeof(IPermissions)))
+            if (!LocalCache.IsRegistered(typeof(IPermission2)))
             {
                 RegisterPermissionsWithCache();
             }

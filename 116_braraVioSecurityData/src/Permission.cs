@@ -170,7 +170,7 @@ namespace braraVio.Security.Data
         {
             // A missing facade gives null, which falls through to a fresh empty group keyed by
             // ObjectId.
-            var propertyGroup = SecurityFacade?.GetPropertyGroup(ObjectId, throwIfNotFound: true);
+            var propertyGroup = SecurityFacade?.GetPropertyGroup(ObjectId, true);
             if (propertyGroup == null)
             {
                 propertyGroup = new PropertyGroup(ObjectId, GroupName, false);

@@ -44,7 +44,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
 
                     // An open caller connection with no transaction gives a null command
                     // transaction here, so the call then runs without one.
-                    command.Transaction = DbContextTransactionExtensions.GetDbTransaction(context.Database.CurrentTransaction);
+                    command.Transaction = context.Database.CurrentTransaction == null ? null : DbContextTransactionExtensions.GetDbTransaction(context.Database.CurrentTransaction);
 
                     await command.ExecuteNonQueryAsync();
                     if (closeOnExit)
