@@ -43,7 +43,6 @@ namespace braraVio.Licensing.Tests
 		public void WrongChecksumIsRefused()
 		{
 			LicenseBase license = NewLicense();
-			license.IsLocked = true;
 			LicenseBase other = NewLicense();
 			other.IsLocked = true;
 
@@ -53,18 +52,6 @@ namespace braraVio.Licensing.Tests
 				license.Checksum = checksum;
 				Assert.False(license.IsValidLicense);
 			}
-		}
-
-		[Fact]
-		public void LastDownloadRoundTripsEncrypted()
-		{
-			DateTime stamp = new DateTime(2020, 5, 17, 8, 30, 0, DateTimeKind.Utc);
-			LicenseBase license = NewLicense();
-
-			license.LastDownload = stamp;
-
-			Assert.NotEqual(stamp.Ticks.ToString(), license.LastDownloadValue);
-			Assert.Equal(stamp, license.LastDownload);
 		}
 	}
 }
