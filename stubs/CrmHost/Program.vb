@@ -9,7 +9,7 @@ Imports System.Reflection
 
         Public Function Main(args As String()) As Integer
             If args.Length < 5 Then
-                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application)")
+                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user)")
                 Return 1
             End If
             ' The add-on assemblies beside the host are loaded first, so CreateObject finds their classes.
@@ -70,6 +70,7 @@ Imports System.Reflection
         Private Function ToArgument(token As String, type As Type, app As braraVio.Interop.Data.Application) As Object
             If token = "@db" Then Return app.Database
             If token = "@app" Then Return app
+            If token = "@user" Then Return app.Database.Users.CurrentUser
             If type.IsByRef Then type = type.GetElementType()
             If type Is GetType(Object) OrElse type Is GetType(String) Then Return token
             If type.IsEnum Then Return [Enum].Parse(type, token, True)
