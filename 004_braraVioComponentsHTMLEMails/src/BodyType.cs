@@ -14,6 +14,9 @@ namespace braraVio.Components.HTMLEMails
 		/// <summary>
 		/// Plain text format
 		/// </summary>
-		TXT
+		TXT,
+
+		// The spelling that 039's MailInspectorDialog uses for plain text.
+		PlainText = TXT
 	}
 }

@@ -278,7 +278,7 @@ namespace braraVio.Components.HTMLEMails
                               Directory.CreateDirectory(info.DirectoryName);
                         }
 
-                        targetTable.Fields[field].Parent.Parent.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
+                        targetTable.Fields[field].Value = targetTable.Fields[field].Parent.Parent.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
 
                         targetTable.Write(OrgDbNavEnum.OrgDbNullNavigation);
 
@@ -336,7 +336,7 @@ namespace braraVio.Components.HTMLEMails
                         // exception is thrown.
                         if (Directory.Exists(intoDir))
                         {
-                              targetTable.Fields[field].Parent.Parent.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
+                              targetTable.Fields[field].Value = targetTable.Fields[field].Parent.Parent.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
                               targetTable.Write(OrgDbNavEnum.OrgDbNullNavigation);
                         }
                         else

@@ -34,7 +34,7 @@ namespace braraVio.Components.HTMLEMails
         /// use HTML for a mailbody in html format,
         /// use WORD if you want to send the html from a .htm-file
         /// </remarks>
-        public GlobalConst.SendTypes SendType { get; set; }
+        public Setting.GlobalConst.SendTypes SendType { get; set; }
         /// <summary>
         /// Gets a description of a send type
         /// </summary>
@@ -46,13 +46,13 @@ namespace braraVio.Components.HTMLEMails
                 // Send types not listed here give an empty description.
                 switch (SendType)
                 {
-                    case GlobalConst.SendTypes.HTML:
+                    case Setting.GlobalConst.SendTypes.HTML:
                         result = "01 HTML";
                         break;
-                    case GlobalConst.SendTypes.TXT:
+                    case Setting.GlobalConst.SendTypes.TXT:
                         result = "03 Text";
                         break;
-                    case GlobalConst.SendTypes.WORD:
+                    case Setting.GlobalConst.SendTypes.WORD:
                         result = "04 Word-Html";
                         break;
                 }
@@ -153,7 +153,7 @@ namespace braraVio.Components.HTMLEMails
         public Mail(string sender, string recipient, string subject, string bodyText)
         {
             BodyType = BodyType.TXT;
-            SendType = GlobalConst.SendTypes.TXT;
+            SendType = Setting.GlobalConst.SendTypes.TXT;
             Sender = sender;
             Recipients = new List<string>() { recipient}; 
             CCs = new List<string>(){};
@@ -181,7 +181,7 @@ namespace braraVio.Components.HTMLEMails
         public Mail(string sender, string recipient, string subject, string bodyFilePath, BodyType bodyType = BodyType.HTML)
         {
             BodyType = bodyType;
-            SendType = GlobalConst.SendTypes.WORD;
+            SendType = Setting.GlobalConst.SendTypes.WORD;
             Sender = sender;
             Recipients = new List<string>() { recipient};
             CCs = new List<string>(){};
@@ -201,7 +201,7 @@ namespace braraVio.Components.HTMLEMails
         public Mail(string sender, string recipient, string subject, string bodyHtmlText, string plainAlternativeText = "")
         {
             BodyType = BodyType.HTML;
-            SendType = GlobalConst.SendTypes.HTML;
+            SendType = Setting.GlobalConst.SendTypes.HTML;
             Sender = sender;
             Recipients = new List<string>() { recipient};
             CCs = new List<string>(){};

@@ -220,7 +220,7 @@ namespace braraVio.Components.HTMLEMails
                     _logger.WarnFormat("Picture {0} not found", pic);
                     // A missing image interrupts the user with a dialog but does not stop the
                     // build; the src is left unchanged.
-                    MessageBox.Show(string.Format("Das Bild {0} konnte nicht gefunden werden.", pic), GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                    MessageBox.Show(string.Format("Das Bild {0} konnte nicht gefunden werden.", pic), Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                 }
             }
 
@@ -311,7 +311,7 @@ namespace braraVio.Components.HTMLEMails
                                         {
                                             //document field is empty
                                             _logger.WarnFormat("Doc ID{0} - {1} not found", expression, pk);
-                                            MessageBox.Show("Das Dokument im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "mit der Datansatz ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "ist nicht vorhanden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                            MessageBox.Show("Das Dokument im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "mit der Datansatz ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "ist nicht vorhanden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                             // Skips this attachment only; the remaining items are
                                             // still processed.
                                             continue;
@@ -320,7 +320,7 @@ namespace braraVio.Components.HTMLEMails
                                         if (dok.IsUrl || dok.IsOpenInOtherSession)
                                         {
                                             _logger.WarnFormat("Doc ID{0} - {1} open in another session", expression, pk);
-                                            MessageBox.Show("Das Dokument  mit der ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "beinhaltet eine URL oder ist bereits in einer anderen Sitzung geöffnet." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                            MessageBox.Show("Das Dokument  mit der ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "beinhaltet eine URL oder ist bereits in einer anderen Sitzung geöffnet." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                             continue;
                                         }
 
@@ -337,16 +337,16 @@ namespace braraVio.Components.HTMLEMails
                                                 if (parserOdb.Parser.CheckExpression(customNamePrqString, out var _) >= 0)
                                                 {
                                                     var customName = parserOdb.Parser.CreateRequest(customNamePrqString, OrgDbCreateRequestEnum.OrgDbCreateRequestFieldEvaluation).Evaluate();
-                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), customName + dok.DefaultExtension);
+                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), customName + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                                 }
                                                 else
                                                 {
-                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), expression.Replace(">", string.Empty) + dok.DefaultExtension);
+                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), expression.Replace(">", string.Empty) + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                                 }
                                             }
                                             else
                                             {
-                                                tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), expression.Replace(">", string.Empty) + dok.DefaultExtension);
+                                                tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), expression.Replace(">", string.Empty) + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                             }
 
                                             // With createdTempFiles false only the path is worked
@@ -375,7 +375,7 @@ namespace braraVio.Components.HTMLEMails
                                 {
                                     //document field is empty
                                     _logger.WarnFormat("Doc ID{0} - {1} not found", expression, pk);
-                                    MessageBox.Show("Das Dokument mit der ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "konnte nicht gefunden werden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                    MessageBox.Show("Das Dokument mit der ID:" + Environment.NewLine + "\"" + pk + "\"" + Environment.NewLine + "im Dokumentenfeld:" + Environment.NewLine + "\"" + expression + "\"" + Environment.NewLine + "konnte nicht gefunden werden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                     continue;
                                 }
                             }
@@ -397,14 +397,14 @@ namespace braraVio.Components.HTMLEMails
                             {
                                 //document field is empty
                                 _logger.WarnFormat("Doc ID{0} not found", docpath);
-                                MessageBox.Show("Das Dokument im Dokumentenfeld: " + Environment.NewLine + "\"" + docpath + "\"" + Environment.NewLine + "des aktiven Datensatzes ist nicht vorhanden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                MessageBox.Show("Das Dokument im Dokumentenfeld: " + Environment.NewLine + "\"" + docpath + "\"" + Environment.NewLine + "des aktiven Datensatzes ist nicht vorhanden." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 continue;
                             }
 
                             if (dok.IsUrl || dok.IsOpenInOtherSession)
                             {
                                 _logger.WarnFormat("Doc ID{0} open in another session", docpath);
-                                MessageBox.Show("Das Dokument im Dokumentenfeld: " + Environment.NewLine + "\"" + docpath + "\"" + Environment.NewLine + "beinhaltet eine URL oder ist bereits in einer anderen Sitzung geöffnet." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                                MessageBox.Show("Das Dokument im Dokumentenfeld: " + Environment.NewLine + "\"" + docpath + "\"" + Environment.NewLine + "beinhaltet eine URL oder ist bereits in einer anderen Sitzung geöffnet." + Environment.NewLine + "Die Bearbeitung dieses Feldes wird übersprungen.", Setting.GlobalConst.TitlePrefix, MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
                                 continue;
                             }
 
@@ -422,16 +422,16 @@ namespace braraVio.Components.HTMLEMails
                                         // Here only the file name without extension is kept before
                                         // the document's default extension is appended.
                                         var customName = System.IO.Path.GetFileNameWithoutExtension(parserOdb.Parser.CreateRequest(customNamePrqString, OrgDbCreateRequestEnum.OrgDbCreateRequestFieldEvaluation).Evaluate().ToString());
-                                        tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), customName + dok.DefaultExtension);
+                                        tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), customName + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                     }
                                     else
                                     {
-                                        tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), docpath.Replace(">", string.Empty) + dok.DefaultExtension);
+                                        tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), docpath.Replace(">", string.Empty) + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                     }
                                 }
                                 else
                                 {
-                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), docpath.Replace(">", string.Empty) + dok.DefaultExtension);
+                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), docpath.Replace(">", string.Empty) + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                 }
 
                                 if (createdTempFiles)

@@ -416,7 +416,7 @@ namespace braraVio.Components.HTMLEMails
             {
                 SetErrorProperties(ex);
                 _logger.Error(ex);
-                MessageBox.Show(ex.Message, GlobalConst.TitlePrefix, MessageBoxButton.OK, MessageBoxImage.Warning);
+                MessageBox.Show(ex.Message, Setting.GlobalConst.TitlePrefix, MessageBoxButton.OK, MessageBoxImage.Warning);
             }
         }
 
@@ -503,7 +503,7 @@ namespace braraVio.Components.HTMLEMails
 
                 switch (mail.SendType)
                 {
-                    case GlobalConst.SendTypes.HTML:
+                    case Setting.GlobalConst.SendTypes.HTML:
                         //PROBLEM may be: if HTML is send without the plain text, then strange results appear
                         //POSSIBLE SOLUTION: if there is no plain text, then build it from the HTML...
                         //                   this way, the Limilabs component creates a nice text
@@ -531,11 +531,11 @@ namespace braraVio.Components.HTMLEMails
                         _mailBuilder.LoadHtml(mail.BodyHtmlText);
                         break;
 
-                    case GlobalConst.SendTypes.TEXT:
+                    case Setting.GlobalConst.SendTypes.TEXT:
                         _mailBuilder.Text = mail.BodyText + Environment.NewLine;
                         break;
 
-                    case GlobalConst.SendTypes.WORD_HTML:
+                    case Setting.GlobalConst.SendTypes.WORD_HTML:
                         if (File.Exists(mail.BodyFilePath))
                         {
                             string fileExt = Path.GetExtension(mail.BodyFilePath).ToLower();
@@ -607,9 +607,9 @@ namespace braraVio.Components.HTMLEMails
                 object cpnAddressKey = _odb.Parser.CreateRequest("Adressen->ID", OrgDbCreateRequestEnum.InteropCreateRequest).Evaluate();
                 object cpnContactKey = _odb.Parser.CreateRequest("Ansprechpartner->ID", OrgDbCreateRequestEnum.InteropCreateRequest).Evaluate();
 
-                if (_odb.Tables.IsItem(GlobalConst.SendEntryTableName))
+                if (_odb.Tables.IsItem(Setting.GlobalConst.SendEntryTableName))
                 {
-                    Table table = _odb.Tables[GlobalConst.SendEntryTableName];
+                    Table table = _odb.Tables[Setting.GlobalConst.SendEntryTableName];
                     // Starting from the default record clears values left from the previous
                     // insert.
                     table.Record = table.DefaultRecord;

@@ -176,7 +176,7 @@ namespace braraVio.Shared.Windows
         /// changes, so the default itself never calls SetButtonAppearance.
         /// </summary>
         public static readonly DependencyProperty ShowButtonsAsTextProperty =
-            DependencyProperty.Register("ShowButtonsAsText", typeof(bool), typeof(MessageBoxWindow), new PropertyMetadata(AppSettings.Instance.GetValue("MessageWindowButtonStyle", false, namespaceName:typeof(System.Windows.Application).Namespace), delegate (DependencyObject sender, DependencyPropertyChangedEventArgs args)
+            DependencyProperty.Register("ShowButtonsAsText", typeof(bool), typeof(MessageBoxWindow), new PropertyMetadata(AppSettings.Instance.GetValue("MessageWindowButtonStyle", false, nspace:typeof(System.Windows.Application).Namespace), delegate (DependencyObject sender, DependencyPropertyChangedEventArgs args)
             {
                 if (!(sender is MessageBoxWindow viewModel) || !(args.NewValue is bool value))
                     return;
@@ -184,10 +184,10 @@ namespace braraVio.Shared.Windows
                 // shrinks them to zero padding and width.
                 if (value)
                 {
-                    viewModel.SetButtonAppearance(viewModel.CancelButton, Resources.Button_Cancel);
-                    viewModel.SetButtonAppearance(viewModel.NoButton, Resources.Button_No);
-                    viewModel.SetButtonAppearance(viewModel.OkButton, Resources.Button_OK);
-                    viewModel.SetButtonAppearance(viewModel.YesButton, Resources.Button_Yes);
+                    viewModel.SetButtonAppearance(viewModel.CancelButton, Properties.Resources.Button_Cancel);
+                    viewModel.SetButtonAppearance(viewModel.NoButton, Properties.Resources.Button_No);
+                    viewModel.SetButtonAppearance(viewModel.OkButton, Properties.Resources.Button_OK);
+                    viewModel.SetButtonAppearance(viewModel.YesButton, Properties.Resources.Button_Yes);
                 }
                 else
                 {
@@ -220,7 +220,7 @@ namespace braraVio.Shared.Windows
         #region SuppressMessageText ...
         public static readonly DependencyProperty SuppressMessageTextProperty =
             DependencyProperty.Register("SuppressMessageText", typeof(string), typeof(MessageBoxWindow),
-                new PropertyMetadata(Resources.Text_DontShowAgain));
+                new PropertyMetadata(Properties.Resources.Text_DontShowAgain));
 
         public string SuppressMessageText
         {

@@ -147,11 +147,11 @@ namespace braraVio.Shared.Windows
       {
         CheckFileExists = false,
         FileName = ConfigurationFile,
-        Filter = Resources.Text_OdbxFilepathFilter,
+        Filter = Properties.Resources.Text_OdbxFilepathFilter,
         InitialDirectory = Path.GetDirectoryName(ConfigurationFile) ?? SystemConstants.OdbxDefaultFolder,
         Multiselect = false,
         ReadOnlyChecked = true,
-        Title = Resources.Caption_SaveConfigFile
+        Title = Properties.Resources.Caption_SaveConfigFile
       };
 
       // A cancelled or dismissed picker returns null or false, and the current path is kept.

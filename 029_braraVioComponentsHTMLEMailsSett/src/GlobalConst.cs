@@ -94,7 +94,14 @@ namespace braraVio.Components.HTMLEMails.Setting
             /// <summary>
             /// HTML message created using the winword.
             /// </summary>
-            SendType_WordHtml
+            SendType_WordHtml,
+
+            // The spellings that 004's Mail and Mailer use for these values.
+            HTML = SendType_Html,
+            TXT = SendType_Text,
+            TEXT = SendType_Text,
+            WORD = SendType_WordHtml,
+            WORD_HTML = SendType_WordHtml
         }
 
         /// <summary>

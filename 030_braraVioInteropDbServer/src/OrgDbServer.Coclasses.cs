@@ -80,7 +80,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x60020107)]
         public virtual extern OrgDbLicenseEnum LicenseType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020107)] get; }
         [DispId(0x60020108)]
-        public virtual extern int MinPasswordLength { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020108)] get; }
+        public virtual extern int MinPasswordLength { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020108)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020108)] set; }
         [DispId(0x60020109)]
         public virtual extern string Oid { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020109)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6002010A)]
@@ -88,7 +88,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x6002010B)]
         public virtual extern string ServerVersion { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010B)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6002010C)]
-        public virtual extern string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        public virtual extern string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
     }
 
     public partial class PersistVarClass

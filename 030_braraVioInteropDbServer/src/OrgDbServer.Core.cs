@@ -190,13 +190,28 @@ namespace braraVio.Interop.DbServer
         [DispId(0x60020001)]
         string Name { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020001)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x60020002)]
-        OrgDbLicenseEnum Type { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; }
+        OrgDbLicenseType Type { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020002)] get; }
         [DispId(0x60020003)]
         DateTime ValidUntil { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020003)] get; }
         [DispId(0x60020004)]
-        object FeatureCodes { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020004)] [return: MarshalAs(UnmanagedType.Struct)] get; }
+        string FeatureCodes { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020004)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [IndexerName("UsersCount")] [DispId(0x60020005)]
         int this[[In] OrgDbUserActivityEnum Activity = OrgDbUserActivityEnum.ORGDB_USERACTIVITY_PERMANENT] { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020005)] get; }
+    }
+
+    /// <summary>
+    /// What a single licence of the database licenses (License.Type; 065's licence export reads it
+    /// as flags): the server, a client, a temporary licence, a function (feature) or a site.
+    /// </summary>
+    [Flags]
+    public enum OrgDbLicenseType
+    {
+        orgDbLtNotDefined = 0,
+        orgDbLtServer = 1,
+        orgDbLtClient = 2,
+        orgDbLtTemp = 4,
+        orgDbLtFunction = 8,
+        orgDbLtSite = 0x10
     }
 
     [ComImport, Guid("2401FB7C-4F51-4BA7-8906-F38E1F473813"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]

@@ -28,7 +28,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x60010107)]
         OrgDbLicenseEnum LicenseType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010107)] get; }
         [DispId(0x60010108)]
-        int MinPasswordLength { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010108)] get; }
+        int MinPasswordLength { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010108)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010108)] set; }
         [DispId(0x60010109)]
         string Oid { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010109)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6001010A)]
@@ -36,7 +36,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x6001010B)]
         string ServerVersion { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010B)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6001010C)]
-        string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010C)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010C)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010C)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
     }
 
     public partial interface _Table
@@ -92,6 +92,46 @@ namespace braraVio.Interop.DbServer
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010117), SpecialName]
         [return: MarshalAs(UnmanagedType.BStr)]
         string get_DisplayName([In] OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL);
+        // The table's place in the database's Tables collection (034 reads it beside RecordOid).
+        [DispId(0x60010118)]
+        int ItemIndex { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010118)] get; }
+        // The current user's mark on the current record (039's serial mail resets it).
+        [DispId(0x60010119)]
+        bool Marked { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010119)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010119)] [param: In] set; }
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011A)]
+        void ToggleMark();
+        // The table's title, filter, delete condition and record access lists as parser requests,
+        // and the permissions that guard it (065's metadata export reads them).
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011B), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_TitlePrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011C), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_DeletePermissionPrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011D), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_ReadPermissionListPrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011E), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_ReadUserListPrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001011F), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_WritePermissionListPrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010120), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_WriteUserListPrq();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010121), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        Permission get_ReadPermission();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010122), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        Permission get_WritePermission();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010123), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        Permission get_DeletePermission();
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010124), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        Permission get_InsertPermission();
     }
 
     public partial interface Index
@@ -123,6 +163,12 @@ namespace braraVio.Interop.DbServer
         void CreateIsamTree();
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001C)]
         void Drop();
+        // The index's object id (16 bytes as a BSTR, like the other _Oid members) and its title request.
+        [DispId(0x6002001D)]
+        string _Oid { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001D)] [return: MarshalAs(UnmanagedType.BStr)] get; }
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001E), SpecialName]
+        [return: MarshalAs(UnmanagedType.Interface)]
+        ParserRequest get_TitlePrq();
     }
 
     public partial interface _PersistVar

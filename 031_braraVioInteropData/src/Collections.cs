@@ -212,10 +212,30 @@ namespace mscomctl
     [ComImport, Guid("BB7D7D57-1591-46FA-B269-D9680EF0ACE5"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
     public interface IImageList
     {
+        [DispId(1)]
+        ListImages ListImages { [return: MarshalAs(UnmanagedType.Interface)] get; }
     }
 
     [ComImport, Guid("791CAFC2-4161-4C01-9FF8-97AD890390ED"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
     public interface ListImages
+    {
+        [DispId(1)]
+        int Count { get; }
+        [DispId(0)]
+        ListImage this[[In, MarshalAs(UnmanagedType.Struct)] object Index] { [return: MarshalAs(UnmanagedType.Interface)] get; }
+    }
+
+    // One picture of an image list (055 reads its key).
+    [ComImport, Guid("2C247F23-8591-11D1-B16A-00C0F0283628"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
+    public interface ListImage
+    {
+        [DispId(2)]
+        string Key { [return: MarshalAs(UnmanagedType.BStr)] get; }
+    }
+
+    // The image list control's coclass interface, as 055 casts the client's image lists to it.
+    [ComImport, Guid("2C247F23-8591-11D1-B16A-00C0F0283629")]
+    public interface ImageList : IImageList
     {
     }
 }

@@ -67,6 +67,16 @@ namespace braraVio.Interop.Data
         orgDataControlTypeCombobox = ORGDATA_CONTROL_LOOKUPLIST,
         orgDataControlTypeCurrency = ORGDATA_CONTROL_EURO,
         orgDataControlTypeForm = ORGDATA_CONTROL_DOCUMENT,
+        // A value that no existing member has; 103 uses it (a rich text box, exported as a text box).
+        OrgDataControlTypesEnumOrgRichTextbox = 20,
+        orgDataControlTypeImage = ORGDATA_CONTROL_ACTIVEX,
+        // Values that no existing member has; 055 uses them (a number box, a macro function button,
+        // a button bar of an image list, an address block and a progress bar).
+        orgDataControlTypeNumber = 21,
+        orgDataControlTypeFunction = 22,
+        orgDataControlTypeImageList = 23,
+        orgDataControlTypeAdress = 24,
+        orgDataControlTypeProgress = 25,
     }
 
     /// <summary>
@@ -217,6 +227,11 @@ namespace braraVio.Interop.Data
         ORGDATA_STRETCH_FIT = 2,
         ORGDATA_STRETCH_SHRINK = 3,
         ORGDATA_STRETCH_FULLSIZE = 4,
+        // Values that no existing member has; 103 maps them to the design model's stretch modes.
+        orgDataStretchModeRepeat = 5,
+        orgDataStretchModeWordWrap = 6,
+        orgDataStretchModeResetFixed = 7,
+        orgDataStretchModeResetToOriginalSize = 8,
     }
 
     public enum OrgDataTableLayoutOptionsEnum : int
@@ -231,6 +246,8 @@ namespace braraVio.Interop.Data
         ORGDATA_WSFTYPE_EMPTY = 0,
         ORGDATA_WSFTYPE_TABLELAYOUT = 1,
         ORGDATA_WSFTYPE_COLUMNS = 2,
+        // A value that no existing member has; 035 uses it (the frame of the master table).
+        ORGDATA_WSFTYPE_MASTER = 3,
         orgDataWorkspaceFrameTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
         orgDataWsFrameTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
         OrgDataWorkspaceFrameTypeContent = ORGDATA_WSFTYPE_TABLELAYOUT,
@@ -241,6 +258,13 @@ namespace braraVio.Interop.Data
         orgDataWorkspaceFrameTypeTable = ORGDATA_WSFTYPE_TABLELAYOUT,
         orgDataWorkspaceFrameTypeTableLayout = ORGDATA_WSFTYPE_TABLELAYOUT,
         orgDataWorkspaceFrameTypeColumns = ORGDATA_WSFTYPE_COLUMNS,
+        orgDataWorkspaceFrameTypeMaster = ORGDATA_WSFTYPE_MASTER,
+        // A value that no existing member has; 103 uses it beside orgDataWorkspaceFrameGroup (a frame
+        // of tabs whose columns are nested).
+        orgDataWorkspaceFrameTabGroup = 4,
+        orgDataWorkspaceFrameTypeStaticColumns = ORGDATA_WSFTYPE_COLUMNS,
+        // A value that no existing member has; 055 tests for it (a frame of a type it does not know).
+        orgDataWorkspaceFrameTypeUnknown = -1,
     }
 
     /// <summary>

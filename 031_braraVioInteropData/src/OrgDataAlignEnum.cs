@@ -26,6 +26,8 @@ namespace braraVio.Interop.Data
         orgDataAlignCenter = ORGDATA_ALIGN_HORZ_CENTER,
         orgDataAlignRight = ORGDATA_ALIGN_HORZ_RIGHT,
         orgDataAlignVCenter = ORGDATA_ALIGN_VERT_CENTER,
+        // A value that no existing member has; 055 tests for it (an alignment it does not know).
+        orgDataAlignUnknown = -1,
 
     }
 

@@ -998,5 +998,11 @@ namespace braraVio.Interop.Data
 
         [TypeLibVar(TypeLibVarFlags.FHidden)]
         CMD_CFE_EXTRA_EVALEXPRESSION = 0x4ee9,
+
+        // Commands that the task manager's COM class (084) handles and that no value above means:
+        // new members, outside the client's blocks.
+        ShowApp = 0x7530,
+        CreateAppointment = 0x7531,
+        EditAppointment = 0x7532,
     }
 }

@@ -11,7 +11,6 @@ using System.Windows.Threading;
 using log4net;
 using braraVio.Interop.Data;
 using braraVio.Interop.DbServer;
-using braraVio.Preview.Common.License;
 using braraVio.Preview.Common.Logging;
 using braraVio.Preview.ExternalDocuments;
 using braraVio.Preview.Properties;

@@ -1,5 +1,4 @@
 using System.Windows;
-using Interop = braraVio.Interop.DbServer;
 using System.Runtime.InteropServices;
 using log4net;
 using log4net.Config;
@@ -10,6 +9,8 @@ using braraVio.Components.HTMLEMails.Setting;
 
 namespace braraVio.Components.HTMLEMails.GUI
 {
+    using Interop = braraVio.Interop.DbServer;
+
     /// <summary>
     /// GUI entry point for communication between the host application and HTMLEMails_GUI.dll 
     /// </summary>

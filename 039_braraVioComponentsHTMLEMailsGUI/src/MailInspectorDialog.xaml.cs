@@ -18,6 +18,7 @@ using braraVio.TextModule.ViewModel;
 
 namespace braraVio.Components.HTMLEMails.GUI
 {
+    using GlobalConst = braraVio.Components.HTMLEMails.Setting.GlobalConst;
     /// <summary>
     /// Interaktionslogik für MailInspectorDialog.xaml
     /// </summary>

@@ -22,6 +22,8 @@ using System.Xml;
 
 namespace braraVio.Components.HTMLEMails.GUI
 {
+    using GlobalConst = braraVio.Components.HTMLEMails.Setting.GlobalConst;
+    using Table = braraVio.Interop.DbServer.Table;
     /// <summary>
     /// Interaction logic for SerialMailDialog.xaml
     /// </summary>

@@ -15,6 +15,7 @@ using braraVio.Interop.DbServer;
 
 namespace braraVio.Components.HTMLEMails.GUI
 {
+	using GlobalConst = braraVio.Components.HTMLEMails.Setting.GlobalConst;
 	/// <summary>
 	/// UserSettingDialog.xaml に対する相互作用ロジック
 	/// </summary>
@@ -316,7 +317,7 @@ namespace braraVio.Components.HTMLEMails.GUI
 		private void SendTestMailCommand_Executed(object sender, ExecutedRoutedEventArgs e)
 		{
 
-			var mailer = new Mail.Mailer();
+			var mailer = new Mailer();
 			try
 			{
 				Mouse.OverrideCursor = Cursors.Wait;

@@ -2,13 +2,15 @@ using System.Collections.Generic;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using Interop = braraVio.Interop.DbServer;
 using log4net;
 using System.Reflection;
 using braraVio.Components.HTMLEMails.Setting;
 
 namespace braraVio.Components.HTMLEMails.GUI
 {
+    using GlobalConst = braraVio.Components.HTMLEMails.Setting.GlobalConst;
+    using Interop = braraVio.Interop.DbServer;
+
     /// <summary>
     /// Interaktionslogik für UsersAccountsDialog.xaml
     /// </summary>

@@ -76,7 +76,7 @@ namespace braraVio.Components.HTMLEMails.Templater
                 _odb = odb;
 
                 // FeatureCode prüfen
-                if (!_odb.LicenseHasFeature["OSFM"])
+                if (!_odb.get_LicenseHasFeature("OSFM"))
                 {
                     MessageWindow.ShowWarningWindow("Featurecode OSFM fehlt.", "Für diese Funktion benötigen Sie den Feauturecode OSFM. Bitte wenden Sie sich an unseren Vertrieb." + Environment.NewLine + "Bitte kontaktieren Sie dazu unseren Vertrieb unter: vertrieb@vendor.example.");
                     return;

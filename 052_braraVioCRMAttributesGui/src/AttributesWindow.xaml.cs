@@ -982,7 +982,7 @@ namespace braraVio.CRM.Attributes.Gui
                     // A date value is stored as short-date text with id "0" and takes its oid from
                     // the attribute.
                     newAttValue = new AttributeValue(
-                        value: dpAttributeValue.SelectedDate.Value.ToShortDateString(),
+                        name: dpAttributeValue.SelectedDate.Value.ToShortDateString(),
                         id: "0",
                         memo: string.Empty,
                         validFrom: null,

@@ -15,6 +15,7 @@ namespace braraVio.PortalConnector.Contracts
         [EnumMember]
         CustomerId = 0x0002,
         [EnumMember]
-        IsConnectOnStart = 0x0004
+        IsConnectOnStart = 0x0004,
+        AuthenticationToken = AuthToken
     }
 }

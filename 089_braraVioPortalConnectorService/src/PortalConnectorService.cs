@@ -483,7 +483,7 @@ namespace braraVio.PortalConnector.Service
 
                 do
                 {
-                    ProcessHelper.Execute("SqlLocalDB", "start MSSQLLocalDB -s", ref result, 1000);
+                    ProcessHelper.Execute("SqlLocalDB", "start MSSQLLocalDB -s", out result, 1000);
                     attempts--;
                     if (attempts == 5)
                     {
@@ -934,6 +934,9 @@ namespace braraVio.PortalConnector.Service
 
             // remote data provider instance.
             builder.RegisterType<RemoteDataProvider>().As<IRemoteDataProvider>();
+
+            // org data provider of a local OrgDb instance (resolved with "container" and "odbPath").
+            builder.RegisterType<OrgDataFacade.Model.OrgDataProvider>().As<OrgDataFacade.Public.IOrgDataProvider>();
 
             // remote data provider proxy.
             builder.RegisterType<RemoteDataProviderAdapter>();

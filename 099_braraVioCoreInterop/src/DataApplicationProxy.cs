@@ -107,7 +107,7 @@ namespace braraVio.Core.Interop
                     throw new InvalidOperationException("This instance is not connected to a Database");
                 }
 
-                return _instance.ActiveTableLayout();
+                return _instance.ActiveTableLayout;
             }
         }
 
@@ -141,7 +141,7 @@ namespace braraVio.Core.Interop
 
                 // A null Workspaces collection gives null here, and ActiveWorkspaceObjectId turns
                 // that into Guid.Empty.
-                return _instance.Workspaces?.ActiveWorkspace();
+                return _instance.Workspaces?.ActiveWorkspace;
             }
         }
 

@@ -318,7 +318,7 @@ namespace braraVio.Core.Interop
                 _parser.Dispose();
 
                 // release COM object reference
-                Marshal.ReleaseComObject(_parser);
+                _parser.ReleaseIfComObject();
                 // The parser is released before the database is closed, because it was obtained
                 // from that database.
                 _parser = null;

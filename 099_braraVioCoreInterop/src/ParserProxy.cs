@@ -27,7 +27,7 @@ namespace braraVio.Core.Interop
     /// </summary>
     /// <param name="parser">The legacy <see cref="Parser"/> object being wrapped.</param>
     /// <exception cref="ArgumentNullException"><paramref name="parser"/> is <b>null</b>.</exception>
-    public ParserProxy(Parser parser, ILifetimeScope scope)
+    public ParserProxy(braraVio.Interop.DbServer.Parser parser, ILifetimeScope scope)
     {
       // Only the parser is checked here; a null scope is accepted and replaced later by a child
       // scope of the current container the first time Scope is read.
@@ -55,7 +55,7 @@ namespace braraVio.Core.Interop
     {
       try
       {
-        var request = _parser.CreateRequest(expression, options);
+        var request = _parser.CreateRequest(expression, (OrgDbCreateRequestEnum)options);
         // The raw COM request is passed as the first constructor argument, so the resolved
         // IParserRequest wraps this request rather than a fresh one.
         return Scope.Resolve<IParserRequest>(new PositionalParameter(0, request));
@@ -158,7 +158,7 @@ namespace braraVio.Core.Interop
     private ILifetimeScope Scope => _scope ?? (_scope = ComponentFactory.CurrentScope.BeginLifetimeScope());
 
     private bool _isDisposed;
-    private Parser _parser;
+    private braraVio.Interop.DbServer.Parser _parser;
     private ILifetimeScope _scope;
   }
 }

@@ -49,7 +49,7 @@ namespace braraVio.Core.Interop
       // This also fires after Dispose, because disposing clears the request.
       if (_request == null) throw new InvalidOperationException("No valid ParserRequest object");
 
-      return _request.Evaluate(mode);
+      return _request.Evaluate((OrgDbFieldEvalModesEnum)mode);
     }
 
     /// <inheritdoc />

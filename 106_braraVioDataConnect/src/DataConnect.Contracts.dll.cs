@@ -296,5 +296,22 @@ namespace braraVio.DataConnect.Model
         QuotaExceeded = (4),
         [EnumMember()]
         Timeout = (5),
+        /// <summary>
+        /// The request could not be made now (the connection is lost); it is to be sent again.
+        /// </summary>
+        [EnumMember()]
+        Retry = (6),
+        /// <summary>
+        /// The connector's and the portal's contract versions do not fit together.
+        /// </summary>
+        [EnumMember()]
+        INCOMPATIBLE_VERSIONS = (7),
+        eSuccessful = Success,
+        OK = Success,
+        eFailed = Failed,
+        InternalError = Failed,
+        NoService = Failed,
+        TOKEN_DENIED = Denied,
+        RESEND = Retry,
     }
 }

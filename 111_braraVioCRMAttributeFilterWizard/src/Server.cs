@@ -87,7 +87,7 @@ namespace braraVio.CRM.AttributeFilterWizard
 			DbServer.Server.OrgDB = Database;
 			// The tenant number is a single bit, 2 to the power of the active tenant's SqlCookie;
 			// a cookie of 3 gives 8.
-			DbServer.Server.TenantNumber = (int)Math.Pow(2, Database.Tables.ActiveTenant.SqlCookie);
+			DbServer.Server.TenantNumber = (int)Math.Pow(2, Database.Tables.get_ActiveTenant().SqlCookie);
 			// A demo licence counts as licensed even without the OSAFW feature.
 			DbServer.Server.HasLicense = Database.get_LicenseHasFeature("OSAFW") || Database.LicenseType == OrgDbLicenseEnum.orgDbLicenseDemo;
 			DbServer.Server.IsSqlDb = Database.TableType.HasFlag(OrgDbTableTypesEnum.orgDbTableTypesSqlServer);

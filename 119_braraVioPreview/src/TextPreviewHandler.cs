@@ -84,4 +84,7 @@ public class TextPreviewHandler : PreviewHandler
         ResumeLayout(false);
         PerformLayout();
     }
+
+    private System.ComponentModel.IContainer components = null;
+    private System.Windows.Forms.TextBox PreviewTextBox;
 }

@@ -369,7 +369,7 @@ namespace braraVio.CRM.AttributeFilterWizard.DbServer
 
                         if (orgTable.PrimaryMaster != null && orgTable.Indexes.IsItem("ID"))
                         {
-                            orgTable.Indexes.ActiveIndex = "ID";
+                            orgTable.Indexes.SetActiveIndex("ID");
                         }
 
                         active = true;

@@ -34,6 +34,7 @@ namespace braraVio.Interop.Data
         {
             if (Database == null) throw new InvalidOperationException("No database is open.");
             ActiveTable = pTable;
+            NotifyActiveTableLayoutChanged();
         }
 
         public void ExecuteCommand(OrgDataCommandEnum CommandId)

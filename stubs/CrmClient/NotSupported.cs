@@ -1,5 +1,5 @@
 // Stand-in: the members of the CRM client's interfaces that no caller of the stand-in uses (the
-// client's layouts, workspaces, fonts, image lists, macros and the other events). The stand-in draws
+// client's macros and the other events). The stand-in draws
 // no client window, so they are not part of it and throw NotSupportedException.
 namespace braraVio.Interop.Data
 {
@@ -7,13 +7,6 @@ namespace braraVio.Interop.Data
 
     public partial class ApplicationClass
     {
-        TableLayout _Application.ActiveTableLayout => throw NotSupported();
-        TableLayouts _Application.TableLayouts => throw NotSupported();
-        Workspaces _Application.Workspaces => throw NotSupported();
-        WorkspaceGroups _Application.WorkspaceGroups => throw NotSupported();
-        Fonts _Application.Fonts => throw NotSupported();
-        DefaultFonts _Application.DefaultFonts => throw NotSupported();
-        ImageLists _Application.ImageLists => throw NotSupported();
         Macros _Application.Macros => throw NotSupported();
         void ApplicationEventsDisp_Event.add_Timer(ApplicationEventsDisp_TimerEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_Timer(ApplicationEventsDisp_TimerEventHandler A_1) => throw NotSupported();
@@ -29,12 +22,32 @@ namespace braraVio.Interop.Data
         void ApplicationEventsDisp_Event.remove_ActiveWorkspaceGroupChanged(ApplicationEventsDisp_ActiveWorkspaceGroupChangedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_ActiveWorkspaceChanged(ApplicationEventsDisp_ActiveWorkspaceChangedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_ActiveWorkspaceChanged(ApplicationEventsDisp_ActiveWorkspaceChangedEventHandler A_1) => throw NotSupported();
-        void ApplicationEventsDisp_Event.add_ActiveTableLayoutChanged(ApplicationEventsDisp_ActiveTableLayoutChangedEventHandler A_1) => throw NotSupported();
-        void ApplicationEventsDisp_Event.remove_ActiveTableLayoutChanged(ApplicationEventsDisp_ActiveTableLayoutChangedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_MessageConfirmed(ApplicationEventsDisp_MessageConfirmedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_MessageConfirmed(ApplicationEventsDisp_MessageConfirmedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_CommandAvailableEx(ApplicationEventsDisp_CommandAvailableExEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_CommandAvailableEx(ApplicationEventsDisp_CommandAvailableExEventHandler A_1) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the CRM client stand-in.");
+    }
+
+    internal sealed partial class TableLayoutImpl
+    {
+        void TableLayout.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
+        FormControls TableLayout.FormControls => throw NotSupported();
+        ListColumns TableLayout.ListColumns => throw NotSupported();
+        Properties TableLayout.Properties => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the CRM client stand-in.");
+    }
+
+    internal sealed partial class WorkspaceImpl
+    {
+        void Workspace.Drop() => throw NotSupported();
+        void Workspace.SetIcon(string bstrFileName, int lIndex) => throw NotSupported();
+        void Workspace.set_Permission(object ppPermission) => throw NotSupported();
+        object Workspace.Icon => throw NotSupported();
+        void Workspace.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
+        string Workspace.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        void Workspace.set_ViewStatePrq(object ppPrq) => throw NotSupported();
+        OrgDataGraphicsFormatEnum Workspace.GraphicsFormat => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the CRM client stand-in.");
     }
 }

@@ -39,7 +39,8 @@ namespace braraVio.Interop.DbServer
 
         public string FileName => Db.Path;
         public OrgDbOpenEnum OpenOptions { get; private set; }
-        public OrgDbTableTypesEnum TableType => OrgDbTableTypesEnum.ORGDB_TABLETYPE_KS;
+        // A file with tableType="SQL" on its root stands for a database whose tables are in SQL Server.
+        public OrgDbTableTypesEnum TableType => (string)Db.Root.Attribute("tableType") == "SQL" ? OrgDbTableTypesEnum.ORGDB_TABLETYPE_SQL : OrgDbTableTypesEnum.ORGDB_TABLETYPE_KS;
         public string ConnectionString
         {
             get => (string)Db.Root.Attribute("connectionString") ?? "";

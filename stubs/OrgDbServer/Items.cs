@@ -216,6 +216,7 @@ namespace braraVio.Interop.DbServer
             if (int.TryParse(e, NumberStyles.Integer, CultureInfo.InvariantCulture, out var i)) return i;
             if (double.TryParse(e, NumberStyles.Float, CultureInfo.InvariantCulture, out var d)) return d;
             if (bool.TryParse(e, out var b)) return b;
+            e = e.Replace("->", ".");   // the server's own spelling of a field reference: Table->Field
             var dot = e.IndexOf('.');
             var tables = _parser.Db.Tables;
             if (dot > 0 && tables.IsItem(e.Substring(0, dot)))
@@ -223,6 +224,14 @@ namespace braraVio.Interop.DbServer
                 var fields = tables[e.Substring(0, dot)].Fields;
                 if (fields.IsItem(e.Substring(dot + 1))) return fields[e.Substring(dot + 1)].Value;
             }
+            // A bare field name of the request's table, or a function that the file defines:
+            // <functions><function name="TelefonPerson">Ansprechpartner.Telefon</function></functions>.
+            if (Table != null && Table.Fields.IsItem(e)) return Table.Fields[e].Value;
+            var functions = _parser.Db.File.Root.Element("functions");
+            var function = functions == null || !e.EndsWith("()") ? null : OrgDbFile.Named(functions, "function", e.Substring(0, e.Length - 2));
+            if (function != null) return new ParserRequestImpl(_parser, function.Value) { Table = Table }.Resolve();
+            if (OrgDbExpression.TryEvaluate(this, e, out var evaluated)) return evaluated;   // operators and functions (Expressions.cs)
+            if (TryResolveMore(e, out var more)) return more;   // ActiveTenant(), a=b (HtmlEMails.cs)
             throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no '" + e + "'");
         }
     }

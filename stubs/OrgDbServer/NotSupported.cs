@@ -16,8 +16,6 @@ namespace braraVio.Interop.DbServer
         void _Database.BeginRead() => throw NotSupported();
         void _Database.BeginTransaction1() => throw NotSupported();
         BinaryObjects _Database.BinaryObjects { get => throw NotSupported(); }
-        bool _Database.CanRead { get => throw NotSupported(); }
-        bool _Database.CanWrite { get => throw NotSupported(); }
         void _Database.ClearErrorLog() => throw NotSupported();
         void _Database.Commit1() => throw NotSupported();
         void _Database.Compact(bool bReindexAllTables) => throw NotSupported();
@@ -36,10 +34,9 @@ namespace braraVio.Interop.DbServer
         bool _Database.IsPermitted(object varPermission) => throw NotSupported();
         global::System.DateTime _Database.LatestAccessTime { get => throw NotSupported(); }
         string _Database.License { get => throw NotSupported(); }
-        OrgDbLicenseEnum _Database.LicenseType { get => throw NotSupported(); }
         void _Database.MakeSqlStructureConsistent(OrgDbMakeConsistentOptionsEnum Options) => throw NotSupported();
         void _Database.MakeSqlStructureConsistent1() => throw NotSupported();
-        int _Database.MinPasswordLength { get => throw NotSupported(); }
+        int _Database.MinPasswordLength { get => throw NotSupported(); set => throw NotSupported(); }
         Database _Database.NewSession1() => throw NotSupported();
         string _Database.Oid { get => throw NotSupported(); }
         Permissions _Database.Permissions { get => throw NotSupported(); }
@@ -56,7 +53,7 @@ namespace braraVio.Interop.DbServer
         void _Database.set_WritePermission(object ppPermission) => throw NotSupported();
         void _Database.SetJournalOptions(string bstrJournalPath, int lJournalSize) => throw NotSupported();
         void _Database.Shutdown(global::System.DateTime Timeout, bool bRetainThisSession) => throw NotSupported();
-        string _Database.Title { get => throw NotSupported(); }
+        string _Database.Title { get => throw NotSupported(); set => throw NotSupported(); }
         void DatabaseEventsDisp_Event.add_Aborting(DatabaseEventsDisp_AbortingEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentClosed(DatabaseEventsDisp_DocumentClosedEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentCreated(DatabaseEventsDisp_DocumentCreatedEventHandler A_1) => throw NotSupported();
@@ -87,27 +84,19 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class DocumentImpl
     {
         void Document._GetInfo(out OrgDbDocTypesEnum pType, out string pbstrUserClassId, out string pbstrLinkName, out string pbstrPackageName, out bool pbIsUrl) => throw NotSupported();
-        string Document._Oid { get => throw NotSupported(); }
         object Document._OleObject { get => throw NotSupported(); }
         string Document._RecordOid { get => throw NotSupported(); }
         string Document._UserClassId { get => throw NotSupported(); }
-        bool Document.CanRead { get => throw NotSupported(); }
-        bool Document.CanWrite { get => throw NotSupported(); }
         Document Document.Clone() => throw NotSupported();
         void Document.Close1() => throw NotSupported();
-        global::System.DateTime Document.CreationTime { get => throw NotSupported(); }
         bool Document.Dirty { get => throw NotSupported(); }
         void Document.DoVerb1(OrgDbStdVerbsEnum VerbId) => throw NotSupported();
         void Document.DoVerb2(OrgDbStdVerbsEnum VerbId, OrgDbDoVerbEnum Options) => throw NotSupported();
-        Field Document.Field { get => throw NotSupported(); }
         User Document.get_Owner() => throw NotSupported();
         Permission Document.get_ReadPermission() => throw NotSupported();
         Permission Document.get_WritePermission() => throw NotSupported();
         string Document.HostAppName { set => throw NotSupported(); }
         bool Document.IsOpenInOtherSession { get => throw NotSupported(); }
-        bool Document.IsUrl { get => throw NotSupported(); }
-        string Document.LinkName { get => throw NotSupported(); }
-        global::System.DateTime Document.ModificationTime { get => throw NotSupported(); }
         object Document.OleObject { get => throw NotSupported(); }
         string Document.PackedFileName { get => throw NotSupported(); }
         Documents Document.Parent { get => throw NotSupported(); }
@@ -120,12 +109,8 @@ namespace braraVio.Interop.DbServer
         void Document.set_Owner(object ppOwner) => throw NotSupported();
         void Document.set_ReadPermission(object ppPermission) => throw NotSupported();
         void Document.set_WritePermission(object ppPermission) => throw NotSupported();
-        int Document.Size { get => throw NotSupported(); }
         string Document.Text { get => throw NotSupported(); }
-        string Document.this[OrgDbDocSaveAsEnum Options] { get => throw NotSupported(); }
-        OrgDbDocTypesEnum Document.Type { get => throw NotSupported(); }
         string Document.UserClassId { get => throw NotSupported(); }
-        string Document.UserType { get => throw NotSupported(); }
         Verbs Document.Verbs { get => throw NotSupported(); }
         bool Document.Visible { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -138,7 +123,6 @@ namespace braraVio.Interop.DbServer
         int Documents.Count { get => throw NotSupported(); }
         Document Documents.CreateDocument(string bstrServer) => throw NotSupported();
         Document Documents.CreateDocumentFromClipboard() => throw NotSupported();
-        Document Documents.CreateLink(string bstrLinkName) => throw NotSupported();
         global::System.Collections.IEnumerator Documents.GetEnumerator() => throw NotSupported();
         Document Documents.Open(object varOid) => throw NotSupported();
         Database Documents.Parent { get => throw NotSupported(); }
@@ -157,26 +141,14 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class FieldImpl
     {
-        string Field._Oid { get => throw NotSupported(); }
-        bool Field.CanRead { get => throw NotSupported(); }
-        bool Field.CanWrite { get => throw NotSupported(); }
         string Field.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         ParserRequest Field.DefaultValuePrq1 { set => throw NotSupported(); }
         void Field.Drop() => throw NotSupported();
-        ParserRequest Field.get_DefaultValuePrq() => throw NotSupported();
-        PersistVar Field.get_LookupValues() => throw NotSupported();
         Permission Field.get_ReadPermission() => throw NotSupported();
-        ParserRequest Field.get_SaveCheckErrorMessagePrq() => throw NotSupported();
-        ParserRequest Field.get_SaveCheckPrq() => throw NotSupported();
-        ParserRequest Field.get_SaveValuePrq() => throw NotSupported();
-        object Field.get_SpecialValue(OrgDbFieldEvalModesEnum Mode) => throw NotSupported();
         Document Field.get_SpecialValueAsDocument(OrgDbFieldEvalModesEnum Mode) => throw NotSupported();
         Permission Field.get_WritePermission() => throw NotSupported();
-        int Field.ItemIndex { get => throw NotSupported(); }
         object Field.LookupValueList { get => throw NotSupported(); }
         void Field.Modify(string bstrName, OrgDbFieldTypesEnum Type, int lStringLength) => throw NotSupported();
-        bool Field.NoInput { get => throw NotSupported(); set => throw NotSupported(); }
-        bool Field.NoUpdate { get => throw NotSupported(); set => throw NotSupported(); }
         ParserRequest Field.SaveCheckErrorMessagePrq1 { set => throw NotSupported(); }
         ParserRequest Field.SaveCheckPrq1 { set => throw NotSupported(); }
         ParserRequest Field.SaveValuePrq1 { set => throw NotSupported(); }
@@ -190,8 +162,6 @@ namespace braraVio.Interop.DbServer
         void Field.set_SaveValuePrq(object ppParserRequest) => throw NotSupported();
         void Field.set_WritePermission(object ppPermission) => throw NotSupported();
         string Field.SqlExpression { get => throw NotSupported(); }
-        string Field.SqlName { get => throw NotSupported(); }
-        int Field.StringLength { get => throw NotSupported(); }
         object Field.this[bool bStrict] { get => throw NotSupported(); }
         Document Field.ValueAsDocument { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -218,12 +188,10 @@ namespace braraVio.Interop.DbServer
         object Index.FindDuplicates() => throw NotSupported();
         int Index.ItemIndex { get => throw NotSupported(); }
         OrgDbValTypesEnum Index.KeyValType { get => throw NotSupported(); }
-        ParserRequest Index.ParserRequest { get => throw NotSupported(); }
         Properties Index.Properties { get => throw NotSupported(); }
         string Index.SqlExpression { get => throw NotSupported(); }
         string Index.StaticTitle { get => throw NotSupported(); }
         int Index.StringLength { get => throw NotSupported(); }
-        string Index.Title { get => throw NotSupported(); }
         bool Index.Unique { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
@@ -270,17 +238,11 @@ namespace braraVio.Interop.DbServer
 
     public partial class PersistVarClass
     {
-        string _PersistVar._Oid { get => throw NotSupported(); }
-        bool _PersistVar.CanWrite { get => throw NotSupported(); }
         ParserRequest _PersistVar.get_ParserRequest() => throw NotSupported();
-        int _PersistVar.ItemIndex { get => throw NotSupported(); }
-        OrgDbPersistVarEnum _PersistVar.Options { get => throw NotSupported(); }
         Properties _PersistVar.Properties { get => throw NotSupported(); }
         void _PersistVar.SelectIndex(int lIndex) => throw NotSupported();
         void _PersistVar.set_ParserRequest(object ppParserRequest) => throw NotSupported();
         Table _PersistVar.Table { get => throw NotSupported(); }
-        OrgDbValTypesEnum _PersistVar.Type { get => throw NotSupported(); }
-        bool _PersistVar.UsedInIndex { get => throw NotSupported(); }
         void PersistVarEventsDisp_Event.add_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         void PersistVarEventsDisp_Event.remove_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -300,7 +262,6 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class PropertiesImpl
     {
-        void OrgDbCollection.Refresh() => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -317,7 +278,6 @@ namespace braraVio.Interop.DbServer
         void OrgDbCollection.Refresh() => throw NotSupported();
         Table RelatedRelations.Parent { get => throw NotSupported(); }
         void RelatedRelations.Refresh() => throw NotSupported();
-        Relation RelatedRelations.this[object varItem] { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -325,10 +285,8 @@ namespace braraVio.Interop.DbServer
     {
         string Relation._Oid { get => throw NotSupported(); }
         string Relation.Comment { get => throw NotSupported(); set => throw NotSupported(); }
-        Index Relation.DetailIndex { get => throw NotSupported(); }
         void Relation.Drop() => throw NotSupported();
         int Relation.ItemIndex { get => throw NotSupported(); }
-        Index Relation.MasterIndex { get => throw NotSupported(); }
         Relations Relation.Parent { get => throw NotSupported(); }
         bool Relation.Primary { get => throw NotSupported(); set => throw NotSupported(); }
         Properties Relation.Properties { get => throw NotSupported(); }
@@ -348,45 +306,21 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class TableImpl
     {
-        string _Table._Oid { get => throw NotSupported(); }
         string _Table._RecordOid { get => throw NotSupported(); }
-        Table _Table.ActiveMaster { get => throw NotSupported(); }
         bool _Table.CanDelete { get => throw NotSupported(); }
-        bool _Table.CanDeleteRecord { get => throw NotSupported(); }
-        bool _Table.CanInsert { get => throw NotSupported(); }
-        bool _Table.CanRead { get => throw NotSupported(); }
-        bool _Table.CanWrite { get => throw NotSupported(); }
-        bool _Table.CanWriteRecord { get => throw NotSupported(); }
-        global::System.Array _Table.DefaultRecord { get => throw NotSupported(); }
-        bool _Table.DetailTables { get => throw NotSupported(); }
-        global::System.Array _Table.get_DefaultRecord(bool bStrict) => throw NotSupported();
-        ParserRequest _Table.get_FilterPrq() => throw NotSupported();
-        global::System.Array _Table.GetValues(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options, object varPrqCondition) => throw NotSupported();
         global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
-        Field _Table.LastSaveErrorField { get => throw NotSupported(); }
         void _Table.MarkCondition(ParserRequest pParserRequest, ref int plMarkedCount) => throw NotSupported();
-        int _Table.MarkedRecCount { get => throw NotSupported(); }
-        bool _Table.MasterTables { get => throw NotSupported(); }
-        OrgDbMultitenancyOptionsEnum _Table.MultitenancyOptions { get => throw NotSupported(); }
-        string _Table.Oid { get => throw NotSupported(); }
-        Table _Table.PrimaryMaster { get => throw NotSupported(); }
-        object _Table.Record { set => throw NotSupported(); }
         int _Table.RelatedRecCount { get => throw NotSupported(); }
         void _Table.RepairMarkedRecCount() => throw NotSupported();
         void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
         void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
         void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
-        void _Table.SetShowMarked(bool bShowMarked, OrgDbNavEnum Nav) => throw NotSupported();
-        void _Table.SetShowNotMarked(bool bShowNotMarked, OrgDbNavEnum Nav) => throw NotSupported();
         bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
         bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
-        string _Table.SqlName { get => throw NotSupported(); }
         int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
-        string _Table.StaticTitle { get => throw NotSupported(); }
         global::System.Array _Table.Sum(object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
         SumExpressions _Table.SumExpressions { get => throw NotSupported(); }
         PermittedTenants _Table.Tenants { get => throw NotSupported(); }
-        global::System.Array _Table.this[bool bStrict] { get => throw NotSupported(); }
         void _Table.UnmarkAll() => throw NotSupported();
         UserMarkExpressions _Table.UserMarkExpressions { get => throw NotSupported(); }
         UserMarks _Table.UserMarks { get => throw NotSupported(); }
@@ -394,7 +328,6 @@ namespace braraVio.Interop.DbServer
         event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeWriteEventHandler TableEventsDisp_Event.BeforeWrite { add => throw NotSupported(); remove => throw NotSupported(); }
-        event TableEventsDisp_ChangedEventHandler TableEventsDisp_Event.Changed { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_LookupValueListChangedEventHandler TableEventsDisp_Event.LookupValueListChanged { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_ModifyingFieldsEventHandler TableEventsDisp_Event.ModifyingFields { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_ReindexingEventHandler TableEventsDisp_Event.Reindexing { add => throw NotSupported(); remove => throw NotSupported(); }
@@ -408,12 +341,9 @@ namespace braraVio.Interop.DbServer
         Table Tables.Connect(string bstrName, string bstrCommand, int lOptions) => throw NotSupported();
         Table Tables.Create(string bstrName) => throw NotSupported();
         void Tables.FireChangedEvents() => throw NotSupported();
-        Tenant Tables.get_ActiveTenant() => throw NotSupported();
         Table Tables.ImportDbf(string bstrDbfFileName, string bstrTableName) => throw NotSupported();
         int Tables.IndexOfItem(object varItem) => throw NotSupported();
         void Tables.Refresh() => throw NotSupported();
-        void Tables.set_ActiveTenant(object ppTenant) => throw NotSupported();
-        bool Tables.ShowRecordsForAllTenants { get => throw NotSupported(); set => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -428,7 +358,6 @@ namespace braraVio.Interop.DbServer
         Properties Tenant.Properties { get => throw NotSupported(); }
         void Tenant.set_Permission(object ppPermission) => throw NotSupported();
         void Tenant.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
-        int Tenant.SqlCookie { get => throw NotSupported(); }
         string Tenant.StaticTitle { get => throw NotSupported(); set => throw NotSupported(); }
         string Tenant.this[OrgDbDisplayNameEnum Options] { get => throw NotSupported(); }
         AuthorizedUsers Tenant.Users { get => throw NotSupported(); }
@@ -457,18 +386,14 @@ namespace braraVio.Interop.DbServer
         string User.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         string User.DisplayName1 { get => throw NotSupported(); }
         void User.Drop() => throw NotSupported();
-        string User.FullName { get => throw NotSupported(); set => throw NotSupported(); }
         bool User.get_IsPermitted(object varPermission) => throw NotSupported();
         ActiveLicenses User.get_Licenses(OrgDbUserActivityEnum Activity) => throw NotSupported();
-        GrantedPermissions User.get_Permissions(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
         bool User.IsCurrentUser { get => throw NotSupported(); }
         int User.ItemIndex { get => throw NotSupported(); }
         Users User.Parent { get => throw NotSupported(); }
         int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
         GrantedPermissions User.Permissions { get => throw NotSupported(); }
         GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
-        Properties User.PublicProperties { get => throw NotSupported(); }
-        AuthorizingTenants User.Tenants { get => throw NotSupported(); }
         PermittedTenants User.Tenants1 { get => throw NotSupported(); }
         OrgDbUserActivityEnum User.this[object varLicense] { get => throw NotSupported(); set => throw NotSupported(); }
         string User.WindowsName { get => throw NotSupported(); set => throw NotSupported(); }

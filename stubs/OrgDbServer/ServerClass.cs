@@ -13,7 +13,9 @@ namespace braraVio.Interop.DbServer
 
         public Database NewDatabaseSession(Database pDatabase, OrgDbNewSessionEnum Options = OrgDbNewSessionEnum.ORGDB_NEWSESSION_NORMAL) => pDatabase.NewSession(Options);
 
-        public string Version => "OrgDb stand-in";
+        // The version in the server's own form (major.minor.build), as the callers read it: a
+        // current server, for which no licence feature of the old 4.0 servers is asked.
+        public string Version => "5.2.0";
     }
 
     public partial class VersionIndependentServerClass : VersionIndependentServer

@@ -1,6 +1,6 @@
 // Stand-in for the OrgDb tables, table, fields, field, indexes and index objects: a table of the
 // XML database file with its records, a cursor that follows the active index, and an edit buffer
-// that Insert opens and Write stores.
+// that Insert stores as a new record and Write stores in the current one.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -16,10 +16,10 @@ namespace braraVio.Interop.DbServer
         public TablesImpl(DatabaseClass db) { _db = db; }
         private IEnumerable<XElement> Items => _db.File.Section("tables").Elements("table");
         public int Count => Items.Count();
-        public IEnumerator GetEnumerator() => Items.Select(t => (Table)new TableImpl(_db, this, t)).ToList().GetEnumerator();
+        public IEnumerator GetEnumerator() => Items.Select(t => (Table)_db.TableOf(this, t)).ToList().GetEnumerator();
         public Database Parent => _db;
         public bool IsItem(object varItem) => OrgDbFile.Named(_db.File.Section("tables"), "table", varItem) != null;
-        public Table this[object varItem] => new TableImpl(_db, this, OrgDbFile.Named(_db.File.Section("tables"), "table", varItem)
+        public Table this[object varItem] => _db.TableOf(this, OrgDbFile.Named(_db.File.Section("tables"), "table", varItem)
             ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "Unknown table: " + varItem));
     }
 
@@ -27,19 +27,19 @@ namespace braraVio.Interop.DbServer
     {
         internal readonly DatabaseClass Db;
         private readonly TablesImpl _parent;
-        internal readonly XElement Element;
+        private XElement _element;   // Element (Records.cs) finds it again after a rollback
         private int _position;
         internal XElement Buffer;   // record being edited, not yet written
         private bool _bufferIsNew;
         internal string ActiveIndexName;
 
-        public TableImpl(DatabaseClass db, TablesImpl parent, XElement element) { Db = db; _parent = parent; Element = element; }
+        public TableImpl(DatabaseClass db, TablesImpl parent, XElement element) { Db = db; _parent = parent; _element = element; }
 
         internal List<XElement> Records
         {
             get
             {
-                var records = Element.Elements("record").ToList();
+                var records = Element.Elements("record").Where(IsVisible).ToList();
                 var key = IndexField(ActiveIndexName);
                 return key == null ? records : records.OrderBy(r => Convert.ToString(ValueOf(r, key), CultureInfo.InvariantCulture), StringComparer.OrdinalIgnoreCase).ToList();
             }
@@ -60,9 +60,9 @@ namespace braraVio.Interop.DbServer
         public bool Eof => Buffer == null && _position >= Records.Count;
         public string RecordOid { get => Eof ? "" : (string)Current.Attribute("oid"); set => FindOid(value); }
 
-        public void GoTop(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = 0; }
-        public void GoBottom(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = Math.Max(0, Records.Count - 1); }
-        public void Skip(int lRecs = 1, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = Math.Max(0, Math.Min(Records.Count, _position + lRecs)); }
+        public void GoTop(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = 0; NotifySelection(); }
+        public void GoBottom(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = Math.Max(0, Records.Count - 1); NotifySelection(); }
+        public void Skip(int lRecs = 1, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { Buffer = null; _position = Math.Max(0, Math.Min(Records.Count, _position + lRecs)); NotifySelection(); }
 
         // Find looks the key up in the active index, FindOid by record oid; both stay put when nothing matches.
         public bool Find(object varKey, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL)
@@ -71,22 +71,20 @@ namespace braraVio.Interop.DbServer
             return MoveTo(r => string.Equals(Convert.ToString(ValueOf(r, key), CultureInfo.InvariantCulture), Convert.ToString(varKey, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
         }
 
-        public bool FindOid(string bstrOid, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) => MoveTo(r => (string)r.Attribute("oid") == bstrOid);
+        public bool FindOid(string bstrOid, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) => MoveTo(r => SameOid((string)r.Attribute("oid"), bstrOid));
 
         private bool MoveTo(Func<XElement, bool> match)
         {
             var index = Records.FindIndex(r => match(r));
+            if (index < 0 && FixRelations(match)) index = Records.FindIndex(r => match(r));
             if (index < 0) return false;
             Buffer = null;
             _position = index;
+            NotifySelection();
             return true;
         }
 
-        public void Insert(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL)
-        {
-            Buffer = new XElement("record", new XAttribute("oid", Guid.NewGuid().ToString("N")));
-            _bufferIsNew = true;
-        }
+        public void Insert(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) => InsertBuffer();
 
         internal XElement Edit()
         {
@@ -150,7 +148,7 @@ namespace braraVio.Interop.DbServer
         // The value of this field in the current record; setting it opens the edit buffer that Write stores.
         public object Value
         {
-            get => TableImpl.ValueOf(_parent.Table.Current, Name);
+            get => CellValue(_parent.Table.Current);
             set
             {
                 var record = _parent.Table.Edit();
@@ -167,7 +165,7 @@ namespace braraVio.Interop.DbServer
             get
             {
                 var cell = _parent.Table.Current?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
-                return cell == null || (string)cell.Attribute("type") != "document" ? null : new DocumentImpl((string)cell.Attribute("name"), Convert.FromBase64String(cell.Value));
+                return cell == null || (string)cell.Attribute("type") != "document" ? null : new DocumentImpl((string)cell.Attribute("name"), Convert.FromBase64String(cell.Value)) { Oid = (string)cell.Attribute("oid"), Owner = this, Cell = cell };
             }
         }
     }
@@ -183,8 +181,17 @@ namespace braraVio.Interop.DbServer
         public bool IsItem(object varItem) => OrgDbFile.Named(_table.Element, "index", varItem) != null;
         public Index this[object varItem] => new IndexImpl(this, (string)(OrgDbFile.Named(_table.Element, "index", varItem)
             ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "Unknown index: " + varItem)).Attribute("name"));
-        public Index ActiveIndex => _table.ActiveIndexName == null ? null : new IndexImpl(this, _table.ActiveIndexName);
-        public void SetActiveIndex(object varIndex, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { _table.ActiveIndexName = this[varIndex].Name; _table.GoTop(); }
+        // A table always has an active index: the one set last, else its first (the server's default).
+        public Index ActiveIndex => (_table.ActiveIndexName ?? (string)Items.FirstOrDefault()?.Attribute("name")) is string name ? new IndexImpl(this, name) : null;
+        // An index object (as ActiveIndex returned it) or its name; none (null) restores the records' own order.
+        // The current record stays current in the new order.
+        public void SetActiveIndex(object varIndex, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL)
+        {
+            var current = _table.Eof ? null : (string)_table.Current.Attribute("oid");
+            _table.ActiveIndexName = varIndex == null ? null : this[varIndex is Index index ? index.Name : varIndex].Name;
+            _table.GoTop();
+            if (current != null) _table.FindOid(current);
+        }
         public void ActivateDefault(OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) { _table.ActiveIndexName = (string)Items.FirstOrDefault()?.Attribute("name"); _table.GoTop(); }
     }
 

@@ -1,5 +1,6 @@
 using System.Configuration;
 using braraVio.Common.ComponentModel;
+using braraVio.Common.Extensions.Data;
 using TB.ComponentModel;
 
 namespace braraVio.Shared.Windows.Behaviors
@@ -21,7 +22,7 @@ namespace braraVio.Shared.Windows.Behaviors
 				object val = settings[settingsName];
 				// A stored value that cannot be converted to T falls through to returning the
 				// default.
-				if (ObjectExtension.IsConvertibleTo<T>(val)) return val.To<T>();
+				if (val.IsConvertibleTo<T>()) return val.To<T>();
 			}
 			catch {
 				SettingsProperty prop = new SettingsProperty(settingsName);

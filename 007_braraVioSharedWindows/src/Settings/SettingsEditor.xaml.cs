@@ -73,10 +73,10 @@ namespace braraVio.Shared.Windows.Settings
         /// </summary>
         public IEnumerable<DockModeSelectorItem> DockModes { get; } = new List<DockModeSelectorItem>
         {
-            new DockModeSelectorItem(Resources.Text_Top, Dock.Top),
-            new DockModeSelectorItem(Resources.Text_Bottom, Dock.Bottom),
-            new DockModeSelectorItem(Resources.Text_Left, Dock.Left),
-            new DockModeSelectorItem(Resources.Text_Right, Dock.Right)
+            new DockModeSelectorItem(Properties.Resources.Text_Top, Dock.Top),
+            new DockModeSelectorItem(Properties.Resources.Text_Bottom, Dock.Bottom),
+            new DockModeSelectorItem(Properties.Resources.Text_Left, Dock.Left),
+            new DockModeSelectorItem(Properties.Resources.Text_Right, Dock.Right)
         };
     }
 }

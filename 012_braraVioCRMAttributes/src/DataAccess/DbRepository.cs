@@ -8,7 +8,6 @@ using System.Xml.Serialization;
 using braraVio.CRM.Attributes.DataModel;
 using braraVio.CRM.Model;
 using braraVio.CRM.OSWFG;
-using braraVio.CRM.OSWFG.DataModel;
 using Application = braraVio.Interop.Data.Application;
 using Attribute = braraVio.CRM.Attributes.DataModel.Attribute;
 using User = braraVio.CRM.Model.User;

@@ -1,4 +1,3 @@
-using braraVio.Common.Exceptions;
 using braraVio.Preview.Commands;
 using braraVio.Preview.FileOperations;
 using braraVio.Preview.Properties;

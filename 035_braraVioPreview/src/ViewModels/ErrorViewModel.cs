@@ -1,4 +1,3 @@
-using braraVio.Common.Exceptions;
 using System;
 
 namespace braraVio.Preview.ViewModels

@@ -1,5 +1,4 @@
 using log4net;
-using braraVio.Common.Exceptions;
 using braraVio.Preview.ExternalDocuments;
 using braraVio.Preview.FileOperations;
 using braraVio.Preview.Properties;

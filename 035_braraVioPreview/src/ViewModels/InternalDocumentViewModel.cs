@@ -1,7 +1,6 @@
 using log4net;
 using braraVio.Interop.DbServer;
 using braraVio.Preview.Commands;
-using braraVio.Preview.Controls;
 using braraVio.Preview.Resources.Localization;
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,3 @@
-using braraVio.Common.Exceptions;
 using braraVio.Interop.DbServer;
 using braraVio.Preview.Commands;
 using braraVio.Preview.Models.DTO;

@@ -7,6 +7,7 @@ namespace braraVio.Common.ServiceModel.ComponentModel
     public enum FormatterMode
     {
         Binary = 0x00,
-        JSON   = 0x01
+        JSON   = 0x01,
+        Massive = Binary
     }
 }

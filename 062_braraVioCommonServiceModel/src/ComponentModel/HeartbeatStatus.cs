@@ -7,6 +7,8 @@ namespace braraVio.Common.ServiceModel.ComponentModel
         IsAlive = 0,
         Broken  = 1,
         Timeout = 2,
-        Pending = 3
+        Pending = 3,
+        Alive   = IsAlive,
+        Suspended = Pending
     }
 }

@@ -12,7 +12,7 @@ namespace braraVio.OrgDataFacade.Extensions
 
         public static ParserRequest FilterParserRequest(this Table self)
         {
-            return self.FilterPrq;
+            return self.get_FilterPrq();
         }
 
         /// <summary>
@@ -39,12 +39,12 @@ namespace braraVio.OrgDataFacade.Extensions
         /// </summary>
         public static void SetFilterParserRequest(this Table self, string expression)
         {
-            self.FilterPrq = expression;
+            self.set_FilterPrq(expression);
         }
 
         public static ParserRequest DefaultValueParserRequest(this Field self)
         {
-            return self.DefaultValuePrq;
+            return self.get_DefaultValuePrq();
         }
 
         public static void SetRecord(this Table self, object value)
@@ -54,7 +54,7 @@ namespace braraVio.OrgDataFacade.Extensions
 
         public static ParserRequest SaveCheckParserRequest(this Field self)
         {
-            return self.SaveCheckPrq;
+            return self.get_SaveCheckPrq();
         }
     }
 }

@@ -248,14 +248,14 @@ namespace braraVio.OrgDataFacade.Model
             if (table.Properties.IsItem("ItemExpression"))
             {
                 var prop = table.Properties["ItemExpression"];
-                ItemExpressionValue = prop.Value;
+                ItemExpressionValue = prop.Value as string;
             }
 
             var activeMasterTable = table.ActiveMaster;
             if (activeMasterTable != null && activeMasterTable.Properties.IsItem("ItemExpression"))
             {
                 var prop = activeMasterTable.Properties["ItemExpression"];
-                ActiveMasterItemEpressionValue = prop.Value;
+                ActiveMasterItemEpressionValue = prop.Value as string;
             }
 
             foreach (var name in fieldNames)
@@ -396,14 +396,14 @@ namespace braraVio.OrgDataFacade.Model
             if (table.Properties.IsItem("ItemExpression"))
             {
                 var prop = table.Properties["ItemExpression"];
-                ItemExpressionValue = prop.Value;
+                ItemExpressionValue = prop.Value as string;
             }
 
             var activeMasterTable = table.ActiveMaster;
             if (activeMasterTable != null && activeMasterTable.Properties.IsItem("ItemExpression"))
             {
                 var prop = activeMasterTable.Properties["ItemExpression"];
-                ActiveMasterItemEpressionValue = prop.Value;
+                ActiveMasterItemEpressionValue = prop.Value as string;
             }
 
             foreach (var name in fieldNames)
@@ -782,7 +782,7 @@ namespace braraVio.OrgDataFacade.Model
                             // it is.
                             if (string.IsNullOrEmpty(saveParamenterRequest?.Expression))
                             {
-                                field.Value = field[OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_EMPTY];
+                                field.Value = field.get_SpecialValue(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_EMPTY);
                             }
 
                             // save value as is

@@ -16,6 +16,11 @@ namespace braraVio.Common.Extensions
         /// Returns the Guid in its "D" form, or null when there is none.
         /// </summary>
         public static string ToStringWithoutBraces(this Guid? value) => value?.ToString("D");
+
+        /// <summary>
+        /// Returns the Guid in its "B" form (hyphens, in braces), the form of the OrgDb record oids.
+        /// </summary>
+        public static string ToStringWithBraces(this Guid value) => value.ToString("B");
     }
 }
 

@@ -138,7 +138,7 @@ namespace braraVio.PortalConnector.Service.Model
                         //Don't use a LifetimeScope here: The scheduler may have been disposed already.
                         PortalConnectorService.IoCContainer.Resolve<NotifyChangesScheduler>().NotifyPropertyChanged(
                             nameof(PortalConnectorService.IsPortalConnected) + "," +
-                            nameof(PortalConnectorService.PoolInfo));
+                            "PoolInfo");
                     });
 
                     disconnect.Dispose();
@@ -178,7 +178,7 @@ namespace braraVio.PortalConnector.Service.Model
                         //Don't use a LifetimeScope here: The scheduler may have been disposed already.
                         PortalConnectorService.IoCContainer.Resolve<NotifyChangesScheduler>().NotifyPropertyChanged(
                             nameof(PortalConnectorService.IsPortalConnected) + "," +
-                            nameof(PortalConnectorService.PoolInfo));
+                            "PoolInfo");
                     });
                 }
             }

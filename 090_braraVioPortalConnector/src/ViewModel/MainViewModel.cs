@@ -24,7 +24,7 @@ using braraVio.Web.Public;
 
 namespace braraVio.PortalConnector.ViewModel
 {
-    public class MainViewModel : ViewModelBase, IDisposable
+    public partial class MainViewModel : ViewModelBase, IDisposable
     {
         private static readonly ILog _logger = LoggerExtensions.Logger(typeof(MainViewModel));
 

@@ -1,3 +1,4 @@
+using STATSTG = System.Runtime.InteropServices.ComTypes.STATSTG;
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,3 +1,4 @@
+using STATSTG = System.Runtime.InteropServices.ComTypes.STATSTG;
 using System;
 using System.IO;
 using System.Linq;

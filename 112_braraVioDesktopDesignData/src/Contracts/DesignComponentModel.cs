@@ -6,14 +6,17 @@ namespace braraVio.Design.Contracts.ComponentModel
 	{
 		Left,
 		Center,
-		Right
+		Right,
+		Stretch
 	}
 
 	public enum VerticalAlignment : short
 	{
 		Top,
 		Middle,
-		Bottom
+		Bottom,
+		Stretch,
+		Center = Middle
 	}
 
 	/// <summary>
@@ -22,7 +25,12 @@ namespace braraVio.Design.Contracts.ComponentModel
 	public enum StretchMode : short
 	{
 		Normal,
-		Stretch
+		Stretch,
+		// The modes of a legacy control's symbol that 103 maps (StretchModeConverter).
+		WordWrap,
+		Reset,
+		OriginalSize,
+		None = Normal
 	}
 
 	public enum DateTimeMode : short

@@ -19,6 +19,17 @@ namespace braraVio.Desktop.Design.Contracts
 	public interface ILayoutElement : IDataEntityBase
 	{
 		int Position { get; set; }
+
+		// The place, font and symbol of the element that 103's layout export sets.
+		double? Height { get; set; }
+		double? Width { get; set; }
+		double? Left { get; set; }
+		double? Top { get; set; }
+		string FontParserExpression { get; set; }
+		bool UseStandardFont { get; set; }
+		ISymbol Symbol { get; set; }
+		ISymbolGroup SymbolGroup { get; set; }
+		StretchMode SymbolStretchMode { get; set; }
 	}
 
 	public interface IVersionedLayout
@@ -57,6 +68,15 @@ namespace braraVio.Desktop.Design.Contracts
 
 	public interface ILayoutFont
 	{
+		// What 103's font export copies from a font of the desktop client.
+		string FontFamily { get; set; }
+		double FontSize { get; set; }
+		string Color { get; set; }
+		int ColorValue { get; set; }
+		bool IsBold { get; set; }
+		bool IsItalic { get; set; }
+		bool IsUnderline { get; set; }
+		bool IsStandardFont { get; set; }
 	}
 
 	public interface ITabControl
@@ -97,6 +117,7 @@ namespace braraVio.Desktop.Design.Contracts
 
 	public interface IWorkspaceColumn : IDataEntityBase, IOrderedItem<IWorkspace>
 	{
+		double Width { get; set; }
 	}
 
 	public interface IWorkspaceGroup

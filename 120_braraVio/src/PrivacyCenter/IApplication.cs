@@ -11,6 +11,6 @@ namespace braraVio.PrivacyCenter
     public interface IApplication
     {
         [DispId(1)]
-        void ShowPrivacyCenter(Application application);
+        void ShowPrivacyCenter(Interop.Data.Application application);
     }
 }

@@ -10,7 +10,10 @@ namespace braraVio.ServiceModel.ComponentModel
         IsAlive = 0,
         Broken = 1,
         Timeout = 2,
-        Pending = 3
+        Pending = 3,
+        Green = IsAlive,
+        Yellow = Timeout,
+        Red = Broken
     }
     
     public interface IHeartbeatObservable

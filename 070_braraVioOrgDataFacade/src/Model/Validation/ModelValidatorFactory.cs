@@ -81,13 +81,13 @@ namespace braraVio.OrgDataFacade.Model.Validation
 				validator.MemberName = field.Name;
 				validator.ValidationMode = ValidationMode.XPathLike;
 				validator.ValidationType = validationType;
-				validator.ValueType = field.Type;
+				validator.ValueType = (Public.Model.OrgDataValueTypes)field.Type;
 				switch( validationType ) {
 					case ValidationType.MaxLength:
 						// An explicit MOBVAL_Length wins. If it does not parse as an int, the
 						// type-based defaults below apply.
 						if( field.Properties.IsItem( _mobValLength ) ) {
-							if( int.TryParse( field.Properties[ _mobValLength ].Value, out int length ) ) {
+							if( int.TryParse( field.Properties[ _mobValLength ].Value?.ToString(), out int length ) ) {
 								validator.Length = length;
 								break;
 							}
@@ -96,7 +96,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 						switch( field.Type ) {
 							case OrgDbFieldTypesEnum.ORGDB_FIELDTYPE_DATE:
 								if( field.Properties.IsItem( _mobValEvalLength ) ) {
-									validator.Length = ModelValidatorFactory.EvaluateFieldLength( field.Properties[ _mobValEvalLength ].Value, culture );
+									validator.Length = ModelValidatorFactory.EvaluateFieldLength( field.Properties[ _mobValEvalLength ].Value?.ToString(), culture );
 									// A derived length of zero or less falls back to the culture's
 									// short date length.
 									if( validator.Length > 0 ) break;
@@ -123,7 +123,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 						break;
 
 					case ValidationType.Pattern:
-						ParserRequest pr = field.SaveCheckPrq;
+						ParserRequest pr = field.get_SaveCheckPrq();
 						if( pr == null )
 							return null;
 
@@ -303,7 +303,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 			CultureInfo culture)
 		{
 			if( field.Properties.IsItem( _mobValPattern ) ) {
-				return field.Properties[ _mobValPattern ].Value;
+				return field.Properties[ _mobValPattern ].Value?.ToString();
 			} else if( field.Properties.IsItem( _mobValEvalPattern ) ) {
 				string value = ( string ) field.Properties[ _mobValEvalPattern ].Value.ToString();
 
@@ -399,7 +399,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 		private static string EvaluateStringPattern(
 			Field field)
 		{
-			ParserRequest pr = field.SaveCheckPrq;
+			ParserRequest pr = field.get_SaveCheckPrq();
 			if( pr == null )
 				return null;
 

@@ -17,7 +17,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 	[KnownType(typeof(ValidationMode))]
 	[KnownType(typeof(ValidationType))]
 	[KnownType(typeof(OrgDataValueTypes))]
-	public class OrgDataValidator : IOrgDataValidator
+	public partial class OrgDataValidator : IOrgDataValidator
     {
         private static readonly ILog _logger = LoggerExtensions.Logger(typeof(OrgDataValidator));
 

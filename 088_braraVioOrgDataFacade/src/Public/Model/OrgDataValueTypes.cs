@@ -24,6 +24,12 @@ namespace braraVio.OrgDataFacade.Public.Model {
     Bool = 11,
 
     [EnumMember]
-    Array = 8192
+    Array = 8192,
+
+    String = Bstr,
+
+    Binary = Bstr,
+
+    DateTime = Date
   }
 }

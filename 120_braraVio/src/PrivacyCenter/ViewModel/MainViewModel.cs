@@ -2609,7 +2609,7 @@ namespace braraVio.PrivacyCenter.ViewModel
                 if (strSetting.Length > _maxStringLength) strSetting = strSetting.Substring(0, _maxStringLength);
                 if (pTable.Properties.IsItem(strSetting))
                 {
-                    return pTable.Properties[strSetting].Value;
+                    return (string)pTable.Properties[strSetting].Value;
                 }
                 else
                 {
@@ -2759,7 +2759,7 @@ namespace braraVio.PrivacyCenter.ViewModel
                 if (strSetting.Length > _maxStringLength) strSetting = strSetting.Substring(0, _maxStringLength);
                 if (orgDatabase.Parser.PersistVars.IsItem(strSetting))
                 {
-                    rtnString = orgDatabase.Parser.PersistVars[strSetting].Value;
+                    rtnString = (string[])orgDatabase.Parser.PersistVars[strSetting].Value;
                 }
                 else
                 {

@@ -17,6 +17,7 @@ namespace braraVio.OrgDataFacade.Public.Model.Validation
     /// The remote validation mode. 
     /// </summary>
     [EnumMember]
-    RemoteValidation
+    RemoteValidation,
+    XPathLike = LocalValidation
   }
 }

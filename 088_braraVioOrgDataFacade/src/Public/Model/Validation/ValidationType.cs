@@ -37,6 +37,15 @@ namespace braraVio.OrgDataFacade.Public.Model.Validation
     /// Corresponds to the VisibilityCommand.
     /// </summary>
     [EnumMember]
-    VisibilityValidator = 4
+    VisibilityValidator = 4,
+    /// <summary>
+    /// A value to check a regular expression (e-mail syntax, a date or time pattern).
+    /// </summary>
+    [EnumMember]
+    ExpressionPattern = 5,
+    MaxLength = MaximumLengthValidation,
+    Pattern = PatternValidation,
+    XPathEncode = ReadonlyValidator,
+    XPathEncodeNode = VisibilityValidator
   }
 }

@@ -1,0 +1,183 @@
+// Stand-in for the OrgDb parser's expressions beyond one literal or field reference, as the Outlook
+// sync's record filters and mail templates write them: comparisons (=, <>, <, >, <=, >=, Like),
+// AND, OR, NOT, parentheses, + and & on text and numbers, and the functions StringToDate,
+// DateToDouble, Iif, LCase, UCase, Trim, Now and Date. Each operand that is a literal or a field
+// reference is resolved as the rest of the stand-in resolves it (Items.cs), on the record the
+// request is evaluated for. A GetValues condition may also be given as text. Tables may be
+// written, and have masters when a relation names them as detail.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using System.Text.RegularExpressions;
+
+namespace braraVio.Interop.DbServer
+{
+    internal sealed class OrgDbExpression
+    {
+        private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE" };
+        private readonly ParserRequestImpl _request;
+        private readonly List<string> _tokens;
+        private int _position;
+
+        private OrgDbExpression(ParserRequestImpl request, string expression)
+        {
+            _request = request;
+            _tokens = Regex.Matches(expression, @"""[^""]*""|'[^']*'|<>|<=|>=|[=<>()+&,-]|[^\s=<>()+&,""'-]+")
+                .Cast<Match>().Select(m => m.Value).ToList();
+        }
+
+        /// <summary>
+        /// Evaluates an expression with operators or functions; a single operand is left to the caller.
+        /// </summary>
+        internal static bool TryEvaluate(ParserRequestImpl request, string expression, out object value)
+        {
+            value = null;
+            var parser = new OrgDbExpression(request, expression);
+            if (parser._tokens.Count < 2) return false;
+            if (char.IsLetter(parser._tokens[0][0]) && parser._tokens[1] == "(" && !Functions.Contains(parser._tokens[0].ToUpperInvariant())) return false;
+            value = parser.Or();
+            if (parser._position != parser._tokens.Count) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser cannot read '" + expression + "'");
+            return true;
+        }
+
+        private string Peek => _position < _tokens.Count ? _tokens[_position] : null;
+        private bool Accept(string token) { if (string.Equals(Peek, token, StringComparison.OrdinalIgnoreCase)) { _position++; return true; } return false; }
+        private string Next() => _position < _tokens.Count ? _tokens[_position++] : throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The expression ends too early.");
+
+        private object Or()
+        {
+            var left = And();
+            while (Accept("OR")) { var right = And(); left = Truth(left) || Truth(right); }
+            return left;
+        }
+
+        private object And()
+        {
+            var left = Not();
+            while (Accept("AND")) { var right = Not(); left = Truth(left) && Truth(right); }
+            return left;
+        }
+
+        private object Not() => Accept("NOT") ? (object)!Truth(Not()) : Comparison();
+
+        private object Comparison()
+        {
+            var left = Sum();
+            var op = Peek?.ToUpperInvariant();
+            if (op != "=" && op != "<>" && op != "<" && op != ">" && op != "<=" && op != ">=" && op != "LIKE") return left;
+            _position++;
+            var right = Sum();
+            if (op == "LIKE")
+                return Regex.IsMatch(Convert.ToString(left, CultureInfo.InvariantCulture) ?? "",
+                    "^" + Regex.Escape(Convert.ToString(right, CultureInfo.InvariantCulture) ?? "").Replace("\\*", ".*").Replace("\\?", ".").Replace("%", ".*") + "$", RegexOptions.IgnoreCase);
+            var order = Compare(left, right);
+            switch (op)
+            {
+                case "=": return order == 0;
+                case "<>": return order != 0;
+                case "<": return order < 0;
+                case ">": return order > 0;
+                case "<=": return order <= 0;
+                default: return order >= 0;
+            }
+        }
+
+        private object Sum()
+        {
+            var left = Unary();
+            while (Peek == "+" || Peek == "&" || Peek == "-")
+            {
+                var op = Next();
+                var right = Unary();
+                left = op != "&" && IsNumber(left) && IsNumber(right)
+                    ? (object)(op == "+" ? Number(left) + Number(right) : Number(left) - Number(right))
+                    : Convert.ToString(left, CultureInfo.InvariantCulture) + Convert.ToString(right, CultureInfo.InvariantCulture);
+            }
+            return left;
+        }
+
+        private object Unary() => Accept("-") ? (object)(-Number(Unary())) : Primary();
+
+        private object Primary()
+        {
+            if (Accept("("))
+            {
+                var inner = Or();
+                if (!Accept(")")) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "A parenthesis is not closed.");
+                return inner;
+            }
+            var token = Next();
+            if (Accept("("))
+            {
+                var arguments = new List<object>();
+                if (!Accept(")"))
+                {
+                    do arguments.Add(Or()); while (Accept(","));
+                    if (!Accept(")")) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "A function call is not closed.");
+                }
+                return Call(token, arguments);
+            }
+            // A literal or a field reference: resolved by the stand-in's parser on the same record.
+            return new ParserRequestImpl((ParserImpl)_request.Parent, token) { Table = _request.Table }.Resolve();
+        }
+
+        private static object Call(string name, IList<object> arguments)
+        {
+            switch (name.ToUpperInvariant())
+            {
+                case "STRINGTODATE":
+                    return DateTime.ParseExact(Convert.ToString(arguments[0], CultureInfo.InvariantCulture), Convert.ToString(arguments[1], CultureInfo.InvariantCulture), CultureInfo.InvariantCulture);
+                case "DATETODOUBLE":
+                    return arguments[0] is DateTime date ? date.ToOADate() : 0.0;
+                case "IIF":
+                    return Truth(arguments[0]) ? arguments[1] : arguments[2];
+                case "LCASE":
+                    return Convert.ToString(arguments[0], CultureInfo.InvariantCulture)?.ToLowerInvariant();
+                case "UCASE":
+                    return Convert.ToString(arguments[0], CultureInfo.InvariantCulture)?.ToUpperInvariant();
+                case "TRIM":
+                    return Convert.ToString(arguments[0], CultureInfo.InvariantCulture)?.Trim();
+                case "NOW":
+                    return DateTime.Now;
+                case "DATE":
+                    return DateTime.Today;
+                default:
+                    throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no function '" + name + "'");
+            }
+        }
+
+        private static bool Truth(object value) => value is bool flag ? flag : value != null && Convert.ToDouble(value, CultureInfo.InvariantCulture) != 0;
+
+        private static bool IsNumber(object value) => value is int || value is long || value is double || value is decimal || value is float;
+
+        private static double Number(object value) => value == null ? 0 : Convert.ToDouble(value, CultureInfo.InvariantCulture);
+
+        private static int Compare(object left, object right)
+        {
+            if (left is DateTime || right is DateTime)
+                return Nullable.Compare(Date(left), Date(right));
+            if (IsNumber(left) && IsNumber(right))
+                return Number(left).CompareTo(Number(right));
+            if (left is bool || right is bool)
+                return Truth(left).CompareTo(Truth(right));
+            return string.Compare(Convert.ToString(left, CultureInfo.InvariantCulture) ?? "", Convert.ToString(right, CultureInfo.InvariantCulture) ?? "", StringComparison.OrdinalIgnoreCase);
+        }
+
+        private static DateTime? Date(object value)
+            => value is DateTime date ? date
+             : value is double number ? DateTime.FromOADate(number)
+             : DateTime.TryParse(Convert.ToString(value, CultureInfo.InvariantCulture), CultureInfo.InvariantCulture, DateTimeStyles.None, out var parsed) ? parsed : (DateTime?)null;
+    }
+
+    internal sealed partial class TableImpl
+    {
+        // The file holds no permissions: every table may be written; it has masters when a relation names it as detail.
+        bool _Table.CanWrite => true;
+        bool _Table.MasterTables => MasterRelations.Count > 0;
+
+        // A GetValues condition given as text is read as a request of this table's session.
+        internal object ConditionRequest(object condition)
+            => condition is string text && !string.IsNullOrWhiteSpace(text) ? new ParserRequestImpl(new ParserImpl(Db), text) { Table = this } : condition;
+    }
+}

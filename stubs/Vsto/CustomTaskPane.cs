@@ -1,0 +1,10 @@
+// Stand-in for the VSTO runtime's Microsoft.Office.Tools.CustomTaskPane: the side pane that an Office
+// add-in shows in an Outlook explorer. The add-in keeps it and shows, hides and sizes it.
+namespace Microsoft.Office.Tools
+{
+    public interface CustomTaskPane
+    {
+        bool Visible { get; set; }
+        int Width { get; set; }
+    }
+}

@@ -1,0 +1,33 @@
+// Part of the xsp4 stand-in: lives in the site's ASP.NET application domain, takes the requests of
+// an HttpListener and hands each to the ASP.NET runtime.
+using System;
+using System.Net;
+using System.Threading;
+using System.Web;
+
+namespace WebHost
+{
+    public class SiteHost : MarshalByRefObject
+    {
+        private HttpListener _listener;
+
+        public void Start(string prefix)
+        {
+            _listener = new HttpListener();
+            _listener.Prefixes.Add(prefix);
+            _listener.Start();
+            new Thread(Listen) { IsBackground = true }.Start();
+        }
+
+        public override object InitializeLifetimeService() => null;
+
+        private void Listen()
+        {
+            while (_listener.IsListening)
+            {
+                var context = _listener.GetContext();
+                ThreadPool.QueueUserWorkItem(_ => HttpRuntime.ProcessRequest(new ListenerWorkerRequest(context)));
+            }
+        }
+    }
+}

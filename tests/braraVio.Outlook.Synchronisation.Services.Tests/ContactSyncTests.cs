@@ -1,0 +1,94 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading.Tasks;
+using braraVio.Interop.DbServer;
+using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
+using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Filing;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.Outlook;
+using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
+using Microsoft.Office.Interop.Outlook;
+using Xunit;
+
+namespace braraVio.Outlook.Synchronisation.Services.Tests
+{
+    public class ContactSyncTests
+    {
+        private static string DataFile(string name) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", name);
+
+        /// <summary>
+        /// The add-in's SynchronizeContacts: the user's "OutlookFavorit" addresses against the contacts
+        /// folder, each side by ID and modification time, the database winning a tie.
+        /// </summary>
+        [Fact]
+        public async Task Contacts_sync_both_ways_and_the_database_wins_a_tie()
+        {
+            Display.Ensure();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 1\n");
+            using var engine = new Engine("crm.xml");
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 2\n");
+            engine.TakeSnapshot();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 3\n");
+
+            var presenter = engine.Factory.Create<INotifyIconPresenter>();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 4\n");
+            presenter.Reset();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 5\n");
+            var folder = engine.Outlook.GetOutlookFolder(OlDefaultFolders.olFolderContacts, null);
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 6\n");
+            StoreFile.Load(folder, DataFile("contacts.xml"));
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 7\n");
+            engine.Factory.Create<IOutlookBaseRepository>().OlFolderData.ContactsTarget = folder;
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 8\n");
+            var gateway = engine.Factory.Create<IOlContactItem>();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 9\n");
+            gateway.SynchronizationType = SyncingType.Bulk;
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 10\n");
+
+            var service = engine.Factory.Create<IFilingService<SearchConfiguration, ImportConfiguration>>();
+            System.IO.File.AppendAllText("/tmp/trace.txt", "resolved\n");
+            var t = service.OlSynchronizationProc(gateway);
+            System.IO.File.AppendAllText("/tmp/trace.txt", "started\n");
+            await t;
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 11\n");
+            var result = await presenter.TaskCompletionSource.Task;
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 12\n");
+
+            var contacts = folder.Items.Cast<ContactItem>().ToDictionary(c => c.LastName, c => c);
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 13\n");
+            Assert.Equal("Neu AG", contacts["Alt"].CompanyName);          // Outlook newer: kept, and written to the record
+            Assert.Equal("Berg KG", contacts["Berg"].CompanyName);        // database newer: Outlook updated
+            Assert.Equal("Cord DB", contacts["Cord"].CompanyName);        // same time: the database wins
+            Assert.Equal("4", (string)contacts["Dorn"].UserProperties["orgID"].Value);   // new favourite: created in Outlook
+            Assert.False(contacts.ContainsKey("Fuchs"));                  // no longer a favourite: deleted in Outlook
+            Assert.False(contacts.ContainsKey("Ernst"));                  // contact deleted in Outlook: not created again
+            Assert.True(contacts.ContainsKey("Gans"));                    // not linked: left alone
+
+            var db = new ServerClass().Open(engine.DatabaseFile, "ADMIN", "secret");
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 14\n");
+            var addresses = db.Tables["Adressen"];
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 15\n");
+            addresses.Indexes.SetActiveIndex("ID");
+            System.IO.File.AppendAllText("/tmp/trace.txt", "step 16\n");
+            Assert.True(addresses.Find("1"));
+            Assert.Equal("Neu AG", addresses.Fields["Firma"].Value);
+            Assert.Contains("Von insgesamt", (string)result);
+            Assert.Equal("OutlookFavorit", FeatureOf(db, "4"));            // promoted from OutlookFavoritNeu
+            Assert.Null(FeatureOf(db, "5"));                              // the user's favourite removed
+        }
+
+        private static string FeatureOf(Database db, string addressId)
+        {
+            var table = db.Tables["Adressmerkmale"];
+            for (table.GoTop(); !table.Eof; table.Skip())
+            {
+                if ((string)table.Fields["AdressID"].Value == addressId && (string)table.Fields["Wert"].Value == "ADMIN")
+                    return (string)table.Fields["Merkmal"].Value;
+            }
+            return null;
+        }
+    }
+}

@@ -1,0 +1,66 @@
+Imports System.IO
+Imports System.Threading
+Imports braraVio.Interop.DbServer
+Imports Xunit
+
+''' <summary>
+''' The telephony client as the CRM starts it: one Application (the first one becomes the program's
+''' myApp) on a copy of the stand-in database crm-phone.odb, with the stand-in's first line open.
+''' Windows Forms draws on the X display in DISPLAY, else on an Xvfb that the fixture starts and
+''' that ends after this process.
+''' </summary>
+Public NotInheritable Class PhoneFixture
+    Implements IDisposable
+
+    Friend ReadOnly DbFile As String = Path.Combine(Path.GetTempPath(), "crm-phone-" & Guid.NewGuid.ToString("N") & ".odb")
+    Friend ReadOnly Db As Database
+    Friend ReadOnly App As braraVio.Phone.Application
+
+    Public Sub New()
+        If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then
+            Dim nDisplay As Integer = 130
+            While File.Exists("/tmp/.X" & nDisplay & "-lock")
+                nDisplay += 1
+            End While
+            ' The display lives as long as this process: windows of the program may still be drawn
+            ' while the test host ends.
+            Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb :" & nDisplay & " -screen 0 1024x768x24 -nolisten tcp & x=$!; while kill -0 " & Process.GetCurrentProcess().Id & " 2>/dev/null; do sleep 1; done; kill $x""") With {.UseShellExecute = False})
+            For i As Integer = 1 To 100
+                If File.Exists("/tmp/.X11-unix/X" & nDisplay) Then Exit For
+                Thread.Sleep(100)
+            Next
+            Environment.SetEnvironmentVariable("DISPLAY", ":" & nDisplay)
+        End If
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm-phone.odb"), DbFile)
+        Db = New Database
+        Db.Open(DbFile, "ADMIN", "secret")
+        App = New braraVio.Phone.Application()
+        App.UseDatabase(Db)
+        ' The location that the options dialog keeps: country 49, area 89.
+        App.oConfiguration.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_CountryCode", "49")
+        App.oConfiguration.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", "89")
+        App.oPhoneFunctions.Line_Open_And_Properties_Read("SolsaNor line 1")
+    End Sub
+
+    ''' <summary>The journal entry of the last call, once the caller search has named it (or after 10 s).</summary>
+    Friend Function LastCallNamed() As braraVio.Phone.TheCall
+        Dim oCall As braraVio.Phone.TheCall = App.Calls.Item(App.Calls.Count)
+        For i As Integer = 1 To 100
+            If oCall.CallerName <> "" Then Exit For
+            Thread.Sleep(100)
+        Next
+        Return oCall
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        App.SaveBeforeClose()
+        App.mainForm.Dispose()
+        File.Delete(DbFile)
+    End Sub
+
+End Class
+
+<CollectionDefinition("Phone")>
+Public Class PhoneCollection
+    Implements ICollectionFixture(Of PhoneFixture)
+End Class

@@ -1,0 +1,133 @@
+Imports System.Collections.Concurrent
+Imports braraVio.Phone
+Imports Microsoft.Win32
+Imports Xunit
+
+<Collection("Phone")>
+Public Class PhoneTests
+
+    Private ReadOnly f As PhoneFixture
+
+    Public Sub New(ByVal fixture As PhoneFixture)
+        f = fixture
+    End Sub
+
+    <Fact>
+    Public Sub MakeCall_ThenDropCall_GoesThroughTheCallStatesInOrder()
+        Dim oStates As New List(Of String)
+        Dim oAdd As clsPhoneFunctions.CallAddEventHandler = Sub(c) oStates.Add("add " & c.nStatus.ToString())
+        Dim oChanged As clsPhoneFunctions.CallChangedEventHandler = Sub(c) oStates.Add(c.nStatus.ToString())
+        Dim oRemoved As clsPhoneFunctions.CallRemovedEventHandler = Sub(c) oStates.Add("removed")
+        AddHandler f.App.oPhoneFunctions.CallAdd, oAdd
+        AddHandler f.App.oPhoneFunctions.CallChanged, oChanged
+        AddHandler f.App.oPhoneFunctions.CallRemoved, oRemoved
+        Try
+            Assert.True(f.App.ReadyForMakeCall("0301234567"))
+            Assert.True(f.App.MakeCall("0301234567"))
+            Assert.True(f.App.Connected)
+            Assert.True(f.App.DropCall())
+        Finally
+            RemoveHandler f.App.oPhoneFunctions.CallAdd, oAdd
+            RemoveHandler f.App.oPhoneFunctions.CallChanged, oChanged
+            RemoveHandler f.App.oPhoneFunctions.CallRemoved, oRemoved
+        End Try
+
+        Assert.Equal({"add etmcsDialing", "etmcsRingBack", "etmcsConnected", "etmcsDisconnected", "removed"}, oStates)
+        Assert.False(f.App.Connected)
+    End Sub
+
+    <Fact>
+    Public Sub Caller_IsFoundByTheSearchStrategies_AndAnUnknownNumberIsNot()
+        Dim oSearch As New clsSearch(New clsSearch.Delegate_Database_Search(AddressOf f.App.oDatabase.SearchContact))
+
+        ' An extension appended to Meyer's number: found once two digits are cut off.
+        Assert.Equal("Meyer Haustechnik GmbH", oSearch.Search("004930123456712", False))
+        ' A contact person's number, after the company's numbers did not match.
+        Assert.Equal("Anna Meyer", oSearch.Search("0049301234568", False))
+        Assert.Equal("", oSearch.Search("0049301111111", False))
+    End Sub
+
+    <Fact>
+    Public Sub Call_IsJournalledWithTheCaller_AndSavedAsACrmRecordByTheFieldAllocation()
+        Assert.True(f.App.MakeCall("0301234567"))
+        Dim oCall As TheCall = f.LastCallNamed()
+        Assert.True(f.App.DropCall())
+        Assert.Equal("Meyer Haustechnik GmbH", oCall.CallerName)
+
+        ' Telefonnotizen: SAR_0 (caller name) to Name, SAR_5 (external number) to Telefon,
+        ' SAR_10 (inbound) to Eingehend; the other values are not allocated.
+        Dim oRecords As New Collection
+        For Each sField As String In {"Name", "", "", "", "", "Telefon", "", "", "", "", "Eingehend"}
+            oRecords.Add(New clsConfiguration.rSaveRecord With {.field_c = "", .field_t = sField})
+        Next
+        Dim oTables As New Collection From {New clsConfiguration.rSaveTable With {.table = "Telefonnotizen", .cRecordsCollection = oRecords}}
+        f.App.oConfiguration.SetSaveTables(oTables)
+
+        Assert.True(f.App.oProtocolCalls.SaveRecord(oCall.EX_ProtocolListKey, "Telefonnotizen", False, "", "", ""))
+
+        Dim oTable = f.Db.Tables("Telefonnotizen")
+        oTable.GoBottom()
+        Assert.Equal("Meyer Haustechnik GmbH", oTable.Fields("Name").Value)
+        Assert.Equal(oCall.ExternalPhoneNo, oTable.Fields("Telefon").Value)
+        Assert.Equal(False, oTable.Fields("Eingehend").Value)
+        Assert.Equal("", CStr(oTable.Fields("Betreff").Value))
+        Assert.True(oCall.EX_IsSaved)
+    End Sub
+
+    <Fact>
+    Public Sub Numbers_AreCompletedByTheNumberList_AndDialedByTheLocation()
+        Assert.Equal("+49 (30) 1234567", f.App.CompleteNumber("030 1234567"))
+        Assert.Equal("+49 (170) 1234567", f.App.CompleteNumber("0170/1234567"))
+        Assert.Equal("+49 (89) 1234", f.App.CompleteNumber("1234"))
+        Assert.Equal("+43 (1) 5551234", f.App.CompleteNumber("+43 1 5551234"))
+
+        ' Own area: the subscriber number; own country: the trunk prefix; abroad: the whole number.
+        Assert.Equal("1234", modPhoneNum.GetNumber_TapiFromClip("+49 (89) 1234"))
+        Assert.Equal("0301234567", modPhoneNum.GetNumber_TapiFromClip("+49 (30) 1234567"))
+        Assert.Equal("004315551234", modPhoneNum.GetNumber_TapiFromClip("+43 (1) 5551234"))
+    End Sub
+
+    <Fact>
+    Public Sub SymeMexSearch_IsAnsweredThroughTheRegistryChannel()
+        ' SymeMex mode (its flag under HKLM) makes a new Application start the two channels.
+        Dim oFlag As RegistryKey = Registry.LocalMachine.CreateSubKey(clsRegistry.SYMEMEX_REG_KEY)
+        Dim oSymeMex As Application
+        oFlag.SetValue("TMC_Use_braraVio", "1")
+        Try
+            oSymeMex = New Application()
+        Finally
+            oFlag.DeleteValue("TMC_Use_braraVio")
+            oFlag.Close()
+        End Try
+        oSymeMex.UseDatabase(f.Db)
+
+        Dim oReplies As New BlockingCollection(Of String)
+        Dim oClient As New AppConnector.clsMain
+        AddHandler oClient.OnCallback, Sub(s) oReplies.Add(s)
+        oClient.Init("TB", "peldeVexTB", Nothing, "")
+        oClient.Send("SEARCH[&]0301234567")
+        oClient.Send("SEARCH[&]0301111111")
+
+        Dim sReply As String = Nothing
+        Assert.True(oReplies.TryTake(sReply, 10000))
+        Assert.Equal("RESEARCH[&]0301234567[&]Meyer Haustechnik GmbH", sReply)
+        Assert.True(oReplies.TryTake(sReply, 10000))
+        Assert.Equal("RESEARCH[&]0301111111[&]NOTFOUND", sReply)
+    End Sub
+
+    <Fact>
+    Public Sub MakeCall_IsRefused_WithoutAnOpenLine_AndForANumberWithLetters()
+        ' The device refuses an address with letters that are no dialing characters.
+        Assert.False(f.App.MakeCall("030 HELP ME"))
+        Assert.False(f.App.Connected)
+
+        Assert.True(f.App.oPhoneFunctions.CloseLine())
+        Try
+            Assert.False(f.App.ReadyForMakeCall("0301234567"))
+            Assert.False(f.App.MakeCall("0301234567"))
+        Finally
+            f.App.oPhoneFunctions.Line_Open_And_Properties_Read("SolsaNor line 1")
+        End Try
+    End Sub
+
+End Class
