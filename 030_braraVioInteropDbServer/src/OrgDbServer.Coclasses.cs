@@ -52,7 +52,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x60020044)]
         public virtual extern string ConnectionString { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020044)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020044)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
         [DispId(0x60020045)]
-        public virtual extern OrgDbTableTypesEnum TableType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020045)] get; }
+        public virtual extern OrgDbTableTypesEnum TableType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020045)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020045)] [param: In] set; }
         [DispId(0x60020046)]
         public virtual extern OrgDbOpenEnum OpenOptions { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020046)] get; }
         [DispId(0x6002005b)]
@@ -89,6 +89,8 @@ namespace braraVio.Interop.DbServer
         public virtual extern string ServerVersion { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010B)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6002010C)]
         public virtual extern string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010C)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(0x6002010D)]
+        public virtual extern Sessions Sessions { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002010D)] [return: MarshalAs(UnmanagedType.Interface)] get; }
     }
 
     public partial class PersistVarClass

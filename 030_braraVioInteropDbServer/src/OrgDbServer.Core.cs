@@ -292,7 +292,7 @@ namespace braraVio.Interop.DbServer
         [DispId(0x60010044)]
         string ConnectionString { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010044)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010044)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
         [DispId(0x60010045)]
-        OrgDbTableTypesEnum TableType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010045)] get; }
+        OrgDbTableTypesEnum TableType { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010045)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010045)] [param: In] set; }
         [DispId(0x60010046)]
         OrgDbOpenEnum OpenOptions { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60010046)] get; }
         [DispId(0x6001005b)]

@@ -37,6 +37,8 @@ namespace braraVio.Interop.DbServer
         string ServerVersion { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010B)] [return: MarshalAs(UnmanagedType.BStr)] get; }
         [DispId(0x6001010C)]
         string Title { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010C)] [return: MarshalAs(UnmanagedType.BStr)] get; [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010C)] [param: In, MarshalAs(UnmanagedType.BStr)] set; }
+        [DispId(0x6001010D)]
+        Sessions Sessions { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6001010D)] [return: MarshalAs(UnmanagedType.Interface)] get; }
     }
 
     public partial interface _Table
@@ -169,6 +171,10 @@ namespace braraVio.Interop.DbServer
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001E), SpecialName]
         [return: MarshalAs(UnmanagedType.Interface)]
         ParserRequest get_TitlePrq();
+        // The index's display name (the SQL export engine, 003, names indexes by it in its messages).
+        [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002001F), SpecialName]
+        [return: MarshalAs(UnmanagedType.BStr)]
+        string get_DisplayName([In] OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL);
     }
 
     public partial interface _PersistVar

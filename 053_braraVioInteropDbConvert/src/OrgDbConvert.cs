@@ -136,7 +136,7 @@ namespace braraVio.Interop.DbConvert {
     public void Dispose() {
       // Dispose relies on the finalizer to detach any remaining sinks and then suppresses it so it
       // does not run a second time.
-      this.Finalize();
+      typeof(object).GetMethod("Finalize", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(this, null);
       System.GC.SuppressFinalize(this);
     }
   }

@@ -1901,7 +1901,7 @@ Fehler2:
         ' The profile list is XML-serialized and passed through Common.Encrypt before being stored
         ' in the user settings. LoadProfilesFromConfig must use the matching Decrypt call with the
         ' same key argument.
-        My.Settings.ExportList = Common.Common.Encrypt(Me.XMLSerialize(Of List(Of Profile))(_profiles), "ENCRYPTION_KEY_PLACEHOLDER")
+        My.Settings.ExportList = Common.Crypto.Enigma.Encrypt(Me.XMLSerialize(Of List(Of Profile))(_profiles), "ENCRYPTION_KEY_PLACEHOLDER")
         My.Settings.Save()
     End Sub
 
@@ -1916,7 +1916,7 @@ Fehler2:
             If _logger.IsDebugEnabled Then _logger.Debug("Loading saved profiles from configuration file")
             Dim list As String = My.Settings.ExportList
             If Not String.IsNullOrEmpty(list) Then
-                _profiles = Me.XMLDeSerialize(Of List(Of Profile))(Common.Common.Decrypt(list, "ENCRYPTION_KEY_PLACEHOLDER"))
+                _profiles = Me.XMLDeSerialize(Of List(Of Profile))(Common.Crypto.Enigma.Decrypt(list, "ENCRYPTION_KEY_PLACEHOLDER"))
             End If
             cboSettings.Items.Clear()
             If Not _profiles Is Nothing Then

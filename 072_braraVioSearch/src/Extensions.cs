@@ -104,7 +104,7 @@ namespace braraVio.Search
                       .Select(g => g.Select(x => x.item));
         }
 
-        public static SQLFieldType GetTypeFromString(string type)
+        public static SQLFieldType GetTypeFromString(this string type)
         {
             // Checked in this order, so any type containing "char" is Text; a null type throws at
             // Contains.

@@ -7,6 +7,7 @@ namespace braraVio.Search
     {
         Digit,
         Text,
+        String = Text,
         Date,
         Uniqueidentifier,
         Unknown

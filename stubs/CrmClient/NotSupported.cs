@@ -20,8 +20,6 @@ namespace braraVio.Interop.Data
         void ApplicationEventsDisp_Event.remove_DocSourceSelected(ApplicationEventsDisp_DocSourceSelectedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_ActiveWorkspaceGroupChanged(ApplicationEventsDisp_ActiveWorkspaceGroupChangedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_ActiveWorkspaceGroupChanged(ApplicationEventsDisp_ActiveWorkspaceGroupChangedEventHandler A_1) => throw NotSupported();
-        void ApplicationEventsDisp_Event.add_ActiveWorkspaceChanged(ApplicationEventsDisp_ActiveWorkspaceChangedEventHandler A_1) => throw NotSupported();
-        void ApplicationEventsDisp_Event.remove_ActiveWorkspaceChanged(ApplicationEventsDisp_ActiveWorkspaceChangedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_MessageConfirmed(ApplicationEventsDisp_MessageConfirmedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.remove_MessageConfirmed(ApplicationEventsDisp_MessageConfirmedEventHandler A_1) => throw NotSupported();
         void ApplicationEventsDisp_Event.add_CommandAvailableEx(ApplicationEventsDisp_CommandAvailableExEventHandler A_1) => throw NotSupported();

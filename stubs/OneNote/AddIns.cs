@@ -43,7 +43,10 @@ namespace Microsoft.Office.Interop.OneNote
                         {
                             var addIn = new OneNoteAddIn(progId, Convert.ToString(addInKey.GetValue("Description") ?? addInKey.GetValue("FriendlyName") ?? progId));
                             AddIns.Add(addIn);
-                            if ((Convert.ToInt32(addInKey.GetValue("LoadBehavior") ?? 0) & 1) != 0) addIn.Connect = true;
+                            if ((Convert.ToInt32(addInKey.GetValue("LoadBehavior") ?? 0) & 1) == 0) continue;
+                            // An add-in that cannot be created or started stays unconnected; OneNote goes on.
+                            try { addIn.Connect = true; }
+                            catch (Exception e) { addIn.LoadError = e.Message; }
                         }
                     }
                 }
@@ -89,6 +92,9 @@ namespace Microsoft.Office.Interop.OneNote
         /// <summary>What the add-in hands out to other programs; the add-in sets it in OnConnection.</summary>
         public object Object { get; set; }
 
+        /// <summary>Why the add-in could not be connected at OneNote's start, if it could not.</summary>
+        public string LoadError { get; internal set; }
+
         /// <summary>The ribbon that OneNote shows for the add-in, once it is connected.</summary>
         public RibbonHost Ribbon { get; private set; }
 
@@ -105,11 +111,20 @@ namespace Microsoft.Office.Interop.OneNote
         private void Start()
         {
             _instance = Activator.CreateInstance(ClassOf(ProgId));
-            Array custom = new object[0];
-            Call("OnConnection", new ApplicationClass(), 1 /* ext_cm_Startup */, this, custom);
-            Call("OnAddInsUpdate", custom);
-            Call("OnStartupComplete", custom);
-            if (_instance is IRibbonExtensibility ribbon) Ribbon = new RibbonHost(_instance, ribbon.GetCustomUI("Microsoft.OneNote"));
+            try
+            {
+                Array custom = new object[0];
+                Call("OnConnection", new ApplicationClass(), 1 /* ext_cm_Startup */, this, custom);
+                Call("OnAddInsUpdate", custom);
+                Call("OnStartupComplete", custom);
+                if (_instance is IRibbonExtensibility ribbon) Ribbon = new RibbonHost(_instance, ribbon.GetCustomUI("Microsoft.OneNote"));
+            }
+            catch
+            {
+                _instance = null;
+                Object = null;
+                throw;
+            }
         }
 
         internal void Disconnect(bool beginShutdown)

@@ -40,7 +40,11 @@ namespace braraVio.Interop.DbServer
         public string FileName => Db.Path;
         public OrgDbOpenEnum OpenOptions { get; private set; }
         // A file with tableType="SQL" on its root stands for a database whose tables are in SQL Server.
-        public OrgDbTableTypesEnum TableType => (string)Db.Root.Attribute("tableType") == "SQL" ? OrgDbTableTypesEnum.ORGDB_TABLETYPE_SQL : OrgDbTableTypesEnum.ORGDB_TABLETYPE_KS;
+        public OrgDbTableTypesEnum TableType
+        {
+            get => (string)Db.Root.Attribute("tableType") == "SQL" ? OrgDbTableTypesEnum.ORGDB_TABLETYPE_SQL : OrgDbTableTypesEnum.ORGDB_TABLETYPE_KS;
+            set { Db.Root.SetAttributeValue("tableType", value == OrgDbTableTypesEnum.ORGDB_TABLETYPE_SQL ? "SQL" : null); Db.Changed(); }
+        }
         public string ConnectionString
         {
             get => (string)Db.Root.Attribute("connectionString") ?? "";

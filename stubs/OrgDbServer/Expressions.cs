@@ -127,7 +127,10 @@ namespace braraVio.Interop.DbServer
             switch (name.ToUpperInvariant())
             {
                 case "STRINGTODATE":
-                    return DateTime.ParseExact(Convert.ToString(arguments[0], CultureInfo.InvariantCulture), Convert.ToString(arguments[1], CultureInfo.InvariantCulture), CultureInfo.InvariantCulture);
+                    // By the format, or else (a date written out with its time) as a date of the current culture.
+                    var text = Convert.ToString(arguments[0], CultureInfo.InvariantCulture);
+                    return DateTime.TryParseExact(text, Convert.ToString(arguments[1], CultureInfo.InvariantCulture), CultureInfo.InvariantCulture, DateTimeStyles.None, out var exact)
+                        ? exact : DateTime.Parse(text, CultureInfo.CurrentCulture);
                 case "DATETODOUBLE":
                     return arguments[0] is DateTime date ? date.ToOADate() : 0.0;
                 case "IIF":
@@ -175,6 +178,20 @@ namespace braraVio.Interop.DbServer
         // The file holds no permissions: every table may be written; it has masters when a relation names it as detail.
         bool _Table.CanWrite => true;
         bool _Table.MasterTables => MasterRelations.Count > 0;
+
+        // The record that a request is evaluated on for GetValues, per thread: the table's own cursor
+        // stays where its callers put it, whichever thread reads values meanwhile.
+        [ThreadStatic] private static Dictionary<TableImpl, System.Xml.Linq.XElement> _evaluated;
+        internal System.Xml.Linq.XElement Evaluated => _evaluated != null && _evaluated.TryGetValue(this, out var record) ? record : null;
+
+        internal T EvaluateAt<T>(System.Xml.Linq.XElement record, Func<T> evaluate)
+        {
+            _evaluated = _evaluated ?? new Dictionary<TableImpl, System.Xml.Linq.XElement>();
+            var previous = Evaluated;
+            _evaluated[this] = record;
+            try { return evaluate(); }
+            finally { if (previous == null) _evaluated.Remove(this); else _evaluated[this] = previous; }
+        }
 
         // A GetValues condition given as text is read as a request of this table's session.
         internal object ConditionRequest(object condition)

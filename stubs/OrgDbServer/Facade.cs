@@ -56,7 +56,7 @@ namespace braraVio.Interop.DbServer
         string Index.Title => (string)Element?.Attribute("title") ?? Name;
 
         // The index key: the index field of the table's current record.
-        ParserRequest Index.ParserRequest => new ParserRequestImpl(new ParserImpl(Table.Db), Table.IndexField(Name)) { Table = Table };
+        ParserRequest Index.ParserRequest => new ParserRequestImpl(new ParserImpl(Table.Db), Table.IndexExpression(Name)) { Table = Table };
     }
 
     internal sealed partial class ParserRequestImpl
@@ -102,7 +102,7 @@ namespace braraVio.Interop.DbServer
         bool Document.CanRead => true;
         bool Document.CanWrite => true;
         int Document.Size => Data.Length;
-        bool Document.IsUrl => false;
-        string Document.LinkName => null;
+        bool Document.IsUrl => IsLink;   // a link to no file (TaskManager.cs)
+        string Document.LinkName => IsLink ? Name : null;
     }
 }

@@ -49,14 +49,7 @@ namespace braraVio.Interop.DbServer
             !(condition is ParserRequestImpl request) || At(record, () => Convert.ToBoolean(request.ResolveFor(this), CultureInfo.InvariantCulture));
 
         private T At<T>(XElement record, Func<T> evaluate)
-        {
-            var position = _position;
-            var buffer = Buffer;
-            Buffer = null;
-            _position = Records.IndexOf(record);
-            try { return evaluate(); }
-            finally { _position = position; Buffer = buffer; }
-        }
+            => EvaluateAt(record, evaluate);   // on this thread only (Expressions.cs)
     }
 
     internal sealed partial class ParserRequestImpl

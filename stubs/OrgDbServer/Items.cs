@@ -232,6 +232,7 @@ namespace braraVio.Interop.DbServer
             if (function != null) return new ParserRequestImpl(_parser, function.Value) { Table = Table }.Resolve();
             if (OrgDbExpression.TryEvaluate(this, e, out var evaluated)) return evaluated;   // operators and functions (Expressions.cs)
             if (TryResolveMore(e, out var more)) return more;   // ActiveTenant(), a=b (HtmlEMails.cs)
+            if (TryResolveTaskManager(e, out var oid)) return oid;   // RecordOid("Table") (TaskManager.cs)
             throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no '" + e + "'");
         }
     }

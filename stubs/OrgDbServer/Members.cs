@@ -52,7 +52,7 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class DocumentsImpl
     {
-        public Document CreateLink(string bstrLinkName) => DocumentImpl.FromFile(bstrLinkName);
+        public Document CreateLink(string bstrLinkName) => System.IO.File.Exists(bstrLinkName) ? DocumentImpl.FromFile(bstrLinkName) : DocumentImpl.Link(bstrLinkName);   // a URL: TaskManager.cs
     }
 
     internal sealed partial class TableImpl
@@ -69,7 +69,6 @@ namespace braraVio.Interop.DbServer
         string Permission.WindowsSD { get => throw NotSupported(); set => throw NotSupported(); }
         bool Permission.this[object varUser] => throw NotSupported();
         MemberPermissions Permission.get_Permissions(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
-        PermittedUsers Permission.get_Users(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
         Properties Permission.Properties => throw NotSupported();
         string Permission.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         int Permission.ItemIndex => throw NotSupported();

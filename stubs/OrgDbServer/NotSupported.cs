@@ -39,13 +39,11 @@ namespace braraVio.Interop.DbServer
         int _Database.MinPasswordLength { get => throw NotSupported(); set => throw NotSupported(); }
         Database _Database.NewSession1() => throw NotSupported();
         string _Database.Oid { get => throw NotSupported(); }
-        Permissions _Database.Permissions { get => throw NotSupported(); }
         void _Database.Reconnect(OrgDbReconnectTypesEnum Type) => throw NotSupported();
         string _Database.ReplicaId { get => throw NotSupported(); }
         void _Database.ResetFieldSqlNames() => throw NotSupported();
         void _Database.Rollback1() => throw NotSupported();
         Database _Database.SaveAs(string bstrPath, OrgDbSaveAsEnum Options, string bstrNewAdminUserName, object varsaTablesToSave) => throw NotSupported();
-        string _Database.ServerVersion { get => throw NotSupported(); }
         void _Database.set_DefaultReadPermission(object ppDefaultReadPermission) => throw NotSupported();
         void _Database.set_DefaultWritePermission(object ppDefaultWritePermission) => throw NotSupported();
         void _Database.set_ReadPermission(object ppPermission) => throw NotSupported();
@@ -221,12 +219,10 @@ namespace braraVio.Interop.DbServer
         object ParserRequest._EvaluateDummy() => throw NotSupported();
         bool ParserRequest.Deterministic { get => throw NotSupported(); }
         object ParserRequest.Evaluate1() => throw NotSupported();
-        string ParserRequest.get_SqlExpression(OrgDbSqlExpressionEnum Options) => throw NotSupported();
         bool ParserRequest.get_UsesCoreFunction(object varCoreFunction) => throw NotSupported();
         bool ParserRequest.get_UsesCustomFunction(object varCustomFunction) => throw NotSupported();
         bool ParserRequest.get_UsesPersistVar(object varPersistVar) => throw NotSupported();
         bool ParserRequest.OneField { get => throw NotSupported(); }
-        string ParserRequest.SqlExpression1 { get => throw NotSupported(); }
         bool ParserRequest.this[object varField] { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedCoreFunctions { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedCustomFunctions { get => throw NotSupported(); }
@@ -392,7 +388,6 @@ namespace braraVio.Interop.DbServer
         int User.ItemIndex { get => throw NotSupported(); }
         Users User.Parent { get => throw NotSupported(); }
         int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
-        GrantedPermissions User.Permissions { get => throw NotSupported(); }
         GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
         PermittedTenants User.Tenants1 { get => throw NotSupported(); }
         OrgDbUserActivityEnum User.this[object varLicense] { get => throw NotSupported(); set => throw NotSupported(); }

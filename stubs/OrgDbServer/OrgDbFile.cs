@@ -49,6 +49,7 @@ namespace braraVio.Interop.DbServer
 
         public static void Write(XElement e, object value)
         {
+            if (value is Enum) value = Convert.ToInt32(value, CultureInfo.InvariantCulture);   // an enum reaches COM as its number
             string type = value is int || value is short || value is long ? "int" : value is double || value is float || value is decimal ? "double"
                 : value is bool ? "bool" : value is DateTime ? "date" : null;
             e.SetAttributeValue("type", type);

@@ -116,6 +116,7 @@ namespace braraVio.Interop.DbServer
                 int next = Element.Elements("record").Select(r => int.TryParse(Convert.ToString(ValueOf(r, name), CultureInfo.InvariantCulture), out var n) ? n : 0).DefaultIfEmpty(0).Max() + 1;
                 SetCell(record, name, (string)counter.Attribute("type") == "LONG" ? (object)next : next.ToString(CultureInfo.InvariantCulture));
             }
+            FillGuids(record);   // guid="true" fields (TaskManager.cs)
             Buffer = null;
             Element.Add(record);
             Db.File.Changed();
@@ -152,6 +153,11 @@ namespace braraVio.Interop.DbServer
         // The values of the shown records, one column per record: row -2 holds the record's oid,
         // row -1 whether the user marked it, rows 0.. the requested fields.
         public Array GetValues(ref Array ppsaFieldsAndPrqs, int lRecCount = -1, OrgDbGetValuesEnum Options = OrgDbGetValuesEnum.ORGDB_GETVALUES_NORMAL, object varPrqCondition = null)
+        {
+            lock (Db.File) return ReadValues(ppsaFieldsAndPrqs, lRecCount, varPrqCondition);   // one reader of the file at a time (Expressions.cs)
+        }
+
+        private Array ReadValues(Array ppsaFieldsAndPrqs, int lRecCount, object varPrqCondition)
         {
             var fields = ppsaFieldsAndPrqs.Cast<object>().ToList();   // fields or parser requests (HtmlEMails.cs)
             var records = Records.Where(r => Meets(ConditionRequest(varPrqCondition), r)).ToList();

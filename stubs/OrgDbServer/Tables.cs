@@ -40,14 +40,14 @@ namespace braraVio.Interop.DbServer
             get
             {
                 var records = Element.Elements("record").Where(IsVisible).ToList();
-                var key = IndexField(ActiveIndexName);
-                return key == null ? records : records.OrderBy(r => Convert.ToString(ValueOf(r, key), CultureInfo.InvariantCulture), StringComparer.OrdinalIgnoreCase).ToList();
+                var key = IndexExpression(ActiveIndexName);   // a field or an expression (TaskManager.cs)
+                return key == null ? records : records.OrderBy(r => IndexKey(r, ActiveIndexName), StringComparer.OrdinalIgnoreCase).ToList();
             }
         }
 
         internal string IndexField(string index) => index == null ? null : (string)OrgDbFile.Named(Element, "index", index)?.Attribute("field");
         internal static object ValueOf(XElement record, string field) => OrgDbFile.Read(record?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), field, StringComparison.OrdinalIgnoreCase)));
-        internal XElement Current => Buffer ?? Records.ElementAtOrDefault(_position);
+        internal XElement Current => Evaluated ?? Buffer ?? Records.ElementAtOrDefault(_position);
 
         public Tables Parent => _parent;
         public string get_DisplayName(OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL) => Name;
@@ -67,8 +67,8 @@ namespace braraVio.Interop.DbServer
         // Find looks the key up in the active index, FindOid by record oid; both stay put when nothing matches.
         public bool Find(object varKey, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL)
         {
-            var key = IndexField(ActiveIndexName) ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "No active index on table " + Name);
-            return MoveTo(r => string.Equals(Convert.ToString(ValueOf(r, key), CultureInfo.InvariantCulture), Convert.ToString(varKey, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
+            if (IndexExpression(ActiveIndexName) == null) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "No active index on table " + Name);
+            return MoveTo(r => string.Equals(IndexKey(r, ActiveIndexName), Convert.ToString(varKey, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
         }
 
         public bool FindOid(string bstrOid, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) => MoveTo(r => SameOid((string)r.Attribute("oid"), bstrOid));
@@ -154,7 +154,7 @@ namespace braraVio.Interop.DbServer
                 var record = _parent.Table.Edit();
                 var cell = record.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
                 if (cell == null) record.Add(cell = new XElement("value", new XAttribute("field", Name)));
-                if (value is DocumentImpl doc) { cell.SetAttributeValue("type", "document"); cell.SetAttributeValue("name", doc.Name); cell.Value = Convert.ToBase64String(doc.Data); }
+                if (value is DocumentImpl doc) { cell.SetAttributeValue("type", "document"); cell.SetAttributeValue("name", doc.Name); cell.SetAttributeValue("link", doc.IsLink ? "true" : null); cell.Value = Convert.ToBase64String(doc.Data); }
                 else OrgDbFile.Write(cell, value);
             }
         }

@@ -83,9 +83,13 @@ namespace Microsoft.Office.Interop.Outlook
             }
         }
 
+        // Outlook reads a filter's dates by the regional settings of Windows; the stand-in's are
+        // German ones: the day comes first ("03/04/2025" and "03.04.2025" are the 3rd of April).
+        private static readonly string[] DayFirst = { "dd/MM/yyyy", "dd.MM.yyyy", "dd/MM/yyyy HH:mm", "dd.MM.yyyy HH:mm", "dd/MM/yyyy HH:mm:ss", "dd.MM.yyyy HH:mm:ss", "d/M/yyyy", "d.M.yyyy" };
+
         private static bool TryDate(string text, out DateTime date)
-            => DateTime.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.None, out date)
-               || DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, out date)
-               || DateTime.TryParse(text, new CultureInfo("de-DE"), DateTimeStyles.None, out date);
+            => DateTime.TryParseExact(text, DayFirst, CultureInfo.InvariantCulture, DateTimeStyles.None, out date)
+               || DateTime.TryParse(text, new CultureInfo("de-DE"), DateTimeStyles.None, out date)
+               || DateTime.TryParse(text, CultureInfo.InvariantCulture, DateTimeStyles.None, out date);
     }
 }

@@ -52,8 +52,22 @@ namespace WebHost
 
         public override string GetPathInfo() => string.Empty;
 
-        public override string MapPath(string virtualPath) =>
-            Path.Combine(HttpRuntime.AppDomainAppPath, virtualPath.TrimStart('/').Replace('/', Path.DirectorySeparatorChar));
+        /// <summary>
+        /// The file of a virtual path; its names are matched regardless of case, as on the Windows
+        /// file systems that the sites were written for (the views of "/mobile/adressen" are Adressen.cshtml).
+        /// </summary>
+        public override string MapPath(string virtualPath)
+        {
+            var path = HttpRuntime.AppDomainAppPath;
+            foreach (var name in virtualPath.Split(new[] { '/' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                var next = Path.Combine(path, name);
+                if (!File.Exists(next) && !Directory.Exists(next) && Directory.Exists(path))
+                    next = Directory.EnumerateFileSystemEntries(path).FirstOrDefault(e => string.Equals(Path.GetFileName(e), name, StringComparison.OrdinalIgnoreCase)) ?? next;
+                path = next;
+            }
+            return path;
+        }
 
         public override string GetKnownRequestHeader(int index) => _request.Headers[GetKnownRequestHeaderName(index)];
 

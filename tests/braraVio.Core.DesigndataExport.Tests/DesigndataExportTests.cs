@@ -1,8 +1,10 @@
 using System;
+using System.Collections.Generic;
 using System.ComponentModel;
 using System.IO;
 using Autofac;
 using braraVio.Common.ComponentModel;
+using braraVio.Core.DesigndataExport.Controller;
 using braraVio.Core.DesigndataExport.Extensions;
 using braraVio.Design.Contracts.ComponentModel;
 using braraVio.Desktop.Design.Contracts;
@@ -75,6 +77,24 @@ public class DesigndataExportTests
         Assert.Equal("Address.Name", workspace.ViewStateExpression);
 
         Assert.Throws<ArgumentNullException>(() => application.Workspaces["Sales"].FromKeyStorage(null));
+        application.Quit();
+    }
+
+    /// <summary>The image list export counts the client's image lists as its progress and writes nothing.</summary>
+    [Fact]
+    public async System.Threading.Tasks.Task ImageListExporter_reports_each_image_list_of_the_client()
+    {
+        var application = new ApplicationClass();
+        application.OpenDatabase(OdbFile, "ADMIN", "secret");
+        var progress = new List<string>();
+        await using var exporter = new ImageListExporter("Data Source=target", application);
+        exporter.EntityExecuting += (s, e) => progress.Add("executing " + e.Count);
+        exporter.NotifyProgress += (s, e) => progress.Add(e.Current + "/" + e.Total);
+        exporter.EntityExecuted += (s, e) => progress.Add("executed " + e.Count);
+
+        Assert.True(await exporter.ExecuteAsync());
+        Assert.Equal(new[] { "executing 2", "1/2", "2/2", "executed 2" }, progress);
+        Assert.Throws<NotSupportedException>(() => exporter.Execute());
         application.Quit();
     }
 }

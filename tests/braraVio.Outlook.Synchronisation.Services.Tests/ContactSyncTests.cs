@@ -27,38 +27,21 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         public async Task Contacts_sync_both_ways_and_the_database_wins_a_tie()
         {
             Display.Ensure();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 1\n");
             using var engine = new Engine("crm.xml");
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 2\n");
             engine.TakeSnapshot();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 3\n");
 
             var presenter = engine.Factory.Create<INotifyIconPresenter>();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 4\n");
             presenter.Reset();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 5\n");
             var folder = engine.Outlook.GetOutlookFolder(OlDefaultFolders.olFolderContacts, null);
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 6\n");
             StoreFile.Load(folder, DataFile("contacts.xml"));
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 7\n");
             engine.Factory.Create<IOutlookBaseRepository>().OlFolderData.ContactsTarget = folder;
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 8\n");
             var gateway = engine.Factory.Create<IOlContactItem>();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 9\n");
             gateway.SynchronizationType = SyncingType.Bulk;
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 10\n");
 
-            var service = engine.Factory.Create<IFilingService<SearchConfiguration, ImportConfiguration>>();
-            System.IO.File.AppendAllText("/tmp/trace.txt", "resolved\n");
-            var t = service.OlSynchronizationProc(gateway);
-            System.IO.File.AppendAllText("/tmp/trace.txt", "started\n");
-            await t;
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 11\n");
+            await engine.Factory.Create<IFilingService<SearchConfiguration, ImportConfiguration>>().OlSynchronizationProc(gateway);
             var result = await presenter.TaskCompletionSource.Task;
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 12\n");
 
             var contacts = folder.Items.Cast<ContactItem>().ToDictionary(c => c.LastName, c => c);
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 13\n");
             Assert.Equal("Neu AG", contacts["Alt"].CompanyName);          // Outlook newer: kept, and written to the record
             Assert.Equal("Berg KG", contacts["Berg"].CompanyName);        // database newer: Outlook updated
             Assert.Equal("Cord DB", contacts["Cord"].CompanyName);        // same time: the database wins
@@ -68,14 +51,12 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             Assert.True(contacts.ContainsKey("Gans"));                    // not linked: left alone
 
             var db = new ServerClass().Open(engine.DatabaseFile, "ADMIN", "secret");
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 14\n");
             var addresses = db.Tables["Adressen"];
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 15\n");
             addresses.Indexes.SetActiveIndex("ID");
-            System.IO.File.AppendAllText("/tmp/trace.txt", "step 16\n");
             Assert.True(addresses.Find("1"));
             Assert.Equal("Neu AG", addresses.Fields["Firma"].Value);
             Assert.Contains("Von insgesamt", (string)result);
+            Assert.Contains((string)result, presenter.NotifyIcon.BalloonTipText);   // the tray reports it
             Assert.Equal("OutlookFavorit", FeatureOf(db, "4"));            // promoted from OutlookFavoritNeu
             Assert.Null(FeatureOf(db, "5"));                              // the user's favourite removed
         }

@@ -6,6 +6,7 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Br
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
 using braraVio.Outlook.Synchronisation.Common.Installers;
 using braraVio.Outlook.Synchronisation.DataAccess.Installers;
 using braraVio.Outlook.Synchronisation.Gateways.Installers;
@@ -28,6 +29,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
     {
         public Engine(string databaseFile)
         {
+            Display.Ensure();
             DatabaseFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", databaseFile), DatabaseFile);
 
@@ -66,9 +68,14 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         /// <summary>The table snapshot that the filing context takes when it is initialised.</summary>
         public void TakeSnapshot() => Factory.Create<IStructuredTableProvider<SearchConfiguration, ImportConfiguration>>().TakeSnapshot(null).Wait();
 
+        /// <summary>
+        /// The container lives as long as the add-in (its disposables reach back into it while it is
+        /// disposed); the tray icon goes as the add-in's shutdown removes it (else its finalizer
+        /// would reach for the X connection after WinForms has closed it), and the database copy.
+        /// </summary>
         public void Dispose()
         {
-            Provider.Dispose();
+            Factory.Create<INotifyIconPresenter>().Dispose();
             File.Delete(DatabaseFile);
         }
     }

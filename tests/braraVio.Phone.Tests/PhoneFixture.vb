@@ -1,11 +1,14 @@
 Imports System.IO
 Imports System.Threading
 Imports braraVio.Interop.DbServer
+Imports braraVio.Phone
+Imports Microsoft.Win32
 Imports Xunit
 
 ''' <summary>
 ''' The telephony client as the CRM starts it: one Application (the first one becomes the program's
-''' myApp) on a copy of the stand-in database crm-phone.odb, with the stand-in's first line open.
+''' myApp) on a copy of the stand-in database crm-phone.odb, its window shown, which opens the line
+''' of the user's settings.
 ''' Windows Forms draws on the X display in DISPLAY, else on an Xvfb that the fixture starts and
 ''' that ends after this process.
 ''' </summary>
@@ -14,7 +17,7 @@ Public NotInheritable Class PhoneFixture
 
     Friend ReadOnly DbFile As String = Path.Combine(Path.GetTempPath(), "crm-phone-" & Guid.NewGuid.ToString("N") & ".odb")
     Friend ReadOnly Db As Database
-    Friend ReadOnly App As braraVio.Phone.Application
+    Friend ReadOnly App As Application
 
     Public Sub New()
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then
@@ -34,17 +37,17 @@ Public NotInheritable Class PhoneFixture
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm-phone.odb"), DbFile)
         Db = New Database
         Db.Open(DbFile, "ADMIN", "secret")
-        App = New braraVio.Phone.Application()
+        ' The user's settings are kept in the database (the flag in the registry's TypeD): the
+        ' user's line "SolsaNor line 1" and the location, country 49 and area 89.
+        Registry.CurrentUser.CreateSubKey(clsRegistry.PHONE_REG_KEY_D).SetValue("PELDEVEX_UserSettings.PELDEVEX_SaveInDBFlag", "1")
+        App = New Application()
         App.UseDatabase(Db)
-        ' The location that the options dialog keeps: country 49, area 89.
-        App.oConfiguration.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_CountryCode", "49")
-        App.oConfiguration.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", "89")
-        App.oPhoneFunctions.Line_Open_And_Properties_Read("SolsaNor line 1")
+        App.Visible = True
     End Sub
 
     ''' <summary>The journal entry of the last call, once the caller search has named it (or after 10 s).</summary>
-    Friend Function LastCallNamed() As braraVio.Phone.TheCall
-        Dim oCall As braraVio.Phone.TheCall = App.Calls.Item(App.Calls.Count)
+    Friend Function LastCallNamed() As TheCall
+        Dim oCall As TheCall = App.Calls.Item(App.Calls.Count)
         For i As Integer = 1 To 100
             If oCall.CallerName <> "" Then Exit For
             Thread.Sleep(100)
@@ -54,7 +57,6 @@ Public NotInheritable Class PhoneFixture
 
     Public Sub Dispose() Implements IDisposable.Dispose
         App.SaveBeforeClose()
-        App.mainForm.Dispose()
         File.Delete(DbFile)
     End Sub
 

@@ -14,10 +14,14 @@ Public Class PhoneTests
 
     <Fact>
     Public Sub MakeCall_ThenDropCall_GoesThroughTheCallStatesInOrder()
-        Dim oStates As New List(Of String)
-        Dim oAdd As clsPhoneFunctions.CallAddEventHandler = Sub(c) oStates.Add("add " & c.nStatus.ToString())
-        Dim oChanged As clsPhoneFunctions.CallChangedEventHandler = Sub(c) oStates.Add(c.nStatus.ToString())
-        Dim oRemoved As clsPhoneFunctions.CallRemovedEventHandler = Sub(c) oStates.Add("removed")
+        Dim oStates As New List(Of TMCall.etmCallState)
+        Dim nAdded, nRemoved As Integer
+        Dim oAdd As clsPhoneFunctions.CallAddEventHandler = Sub(c)
+                                                                 nAdded += 1
+                                                                 oStates.Add(c.nStatus)
+                                                             End Sub
+        Dim oChanged As clsPhoneFunctions.CallChangedEventHandler = Sub(c) oStates.Add(c.nStatus)
+        Dim oRemoved As clsPhoneFunctions.CallRemovedEventHandler = Sub(c) nRemoved += 1
         AddHandler f.App.oPhoneFunctions.CallAdd, oAdd
         AddHandler f.App.oPhoneFunctions.CallChanged, oChanged
         AddHandler f.App.oPhoneFunctions.CallRemoved, oRemoved
@@ -32,7 +36,9 @@ Public Class PhoneTests
             RemoveHandler f.App.oPhoneFunctions.CallRemoved, oRemoved
         End Try
 
-        Assert.Equal({"add etmcsDialing", "etmcsRingBack", "etmcsConnected", "etmcsDisconnected", "removed"}, oStates)
+        Assert.Equal(New TMCall.etmCallState() {TMCall.etmCallState.etmcsDialing, TMCall.etmCallState.etmcsRingBack, TMCall.etmCallState.etmcsConnected, TMCall.etmCallState.etmcsDisconnected}, oStates.ToArray())
+        Assert.Equal(1, nAdded)
+        Assert.Equal(1, nRemoved)
         Assert.False(f.App.Connected)
     End Sub
 
@@ -106,20 +112,22 @@ Public Class PhoneTests
         AddHandler oClient.OnCallback, Sub(s) oReplies.Add(s)
         oClient.Init("TB", "peldeVexTB", Nothing, "")
         oClient.Send("SEARCH[&]0301234567")
-        oClient.Send("SEARCH[&]0301111111")
+        oClient.Send("SEARCH[&]HELP ME")
 
         Dim sReply As String = Nothing
         Assert.True(oReplies.TryTake(sReply, 10000))
         Assert.Equal("RESEARCH[&]0301234567[&]Meyer Haustechnik GmbH", sReply)
         Assert.True(oReplies.TryTake(sReply, 10000))
-        Assert.Equal("RESEARCH[&]0301111111[&]NOTFOUND", sReply)
+        ' A number with letters is not searched.
+        Assert.Equal("RESEARCH[&]HELP ME[&]NOTFOUND", sReply)
     End Sub
 
     <Fact>
     Public Sub MakeCall_IsRefused_WithoutAnOpenLine_AndForANumberWithLetters()
-        ' The device refuses an address with letters that are no dialing characters.
-        Assert.False(f.App.MakeCall("030 HELP ME"))
-        Assert.False(f.App.Connected)
+        ' The number's letters are dropped: nothing is left to dial, and the device refuses it.
+        Dim nCalls As Integer = f.App.Calls.Count
+        Assert.False(f.App.MakeCall("HELP ME"))
+        Assert.Equal(nCalls, f.App.Calls.Count)
 
         Assert.True(f.App.oPhoneFunctions.CloseLine())
         Try

@@ -24,6 +24,8 @@ Public Class ExportTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(_folder, True)
+        ' btnGo_Click keeps the inputs in the user's registry (Mono's, under ~/.mono/registry).
+        Microsoft.Win32.Registry.CurrentUser.DeleteSubKeyTree("Software\braraVio Software\braraVio WEB 2010 Konfigurationstool", False)
     End Sub
 
     Private Function Form() As Form1

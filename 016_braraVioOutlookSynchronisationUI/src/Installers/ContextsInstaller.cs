@@ -42,7 +42,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Installers
 
                 .AddSingleton<IStepComposer>(sp => sp.GetRequiredService<FilingContext>())
 
-                .AddSingleton<IStepComposer>(sp => sp.GetRequiredService<IFilingContext<SearchCategory, SearchConfiguration, ImportConfiguration, GroupInfo, ItemCollectionChangedEventArgs>>())
+                .AddSingleton<IStepComposer>(sp => (IStepComposer)sp.GetRequiredService<IFilingContext<SearchCategory, SearchConfiguration, ImportConfiguration, GroupInfo, ItemCollectionChangedEventArgs>>())
 
                 .AddTransient<IErrorContext, ErrorContext>()
 

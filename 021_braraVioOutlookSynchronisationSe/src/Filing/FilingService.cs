@@ -15,7 +15,6 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Queries;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
-using braraVio.Outlook.Synchronisation.API.Interfaces.Models.Config.Enums;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Models.Config.Settings;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.Results;
@@ -719,7 +718,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
             // A table without an ImportConfiguration property is never a sync target. The property
             // holds XML, and any ImportType element with a matching DataType attribute qualifies.
             // The comparison ignores case.
-            if (!table.Properties.TryReadProperty("ImportConfiguration", out var import))
+            if (!table.Properties.TryReadProperty("ImportConfiguration", out string import))
                 return false;
 
             return XDocument.Parse(import)

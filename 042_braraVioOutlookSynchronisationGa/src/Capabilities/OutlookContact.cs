@@ -11,17 +11,13 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Capabilities;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.Outlook;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
-using braraVio.Outlook.Synchronisation.Gateways.Managers;
-using braraVio.Outlook.Synchronisation.Gateways.UnitOfWorks;
-using braraVio.Outlook.Synchronisation.Models.DbModels.Generic;
-using braraVio.Outlook.Synchronisation.Models.DbModels.ObjectBidEvents.OutlookObject;
 using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
 using System.Windows;
 using System.Windows.Media.Imaging;
 
 namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
 {
-    internal sealed class OutlookContact : BaseFileable, IFileable, braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Queries.IQueryable, IDisposable
+    internal sealed class OutlookContact : BaseFileable, IFileable, braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Queries.IQueryable, IDisposable, IOutlookContact
     {
         #region Private Members
 

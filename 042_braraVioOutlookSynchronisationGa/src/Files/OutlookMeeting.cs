@@ -16,7 +16,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
     using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
     using Application = Microsoft.Office.Interop.Outlook.Application;
     using Exception = System.Exception;
-    using API.Constants;
+    using Outlook = API.Constants.Outlook;
 
 
     /// <summary>
@@ -26,7 +26,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Files.IOutlookMeeting" />
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Capabilities.IFileable" />
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Queries.IQueryable" />
-    internal sealed class OutlookMeeting : BaseFileable, IOutlookMeeting
+    internal sealed partial class OutlookMeeting : BaseFileable, IOutlookMeeting
     {
         /// <summary>
         /// The appointment

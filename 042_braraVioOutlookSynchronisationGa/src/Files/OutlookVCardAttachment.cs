@@ -25,7 +25,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Files.IOlVCardAttachment" />
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Capabilities.IFileable" />
     /// <seealso cref="braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Queries.IQueryable" />
-    internal sealed class OutlookVCardAttachment : BaseFileable, IOlVCardAttachment
+    internal sealed partial class OutlookVCardAttachment : BaseFileable, IOlVCardAttachment
     {
         /// <summary>
         /// The is disposed

@@ -30,7 +30,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
     /// slot three from the end is the record id, and the slot four from the end is the last-change
     /// time; every lookup below depends on these offsets.
     /// </summary>
-    internal class OlAppointmentItem : BaseOlItem, IOlAppointmentItem
+    internal partial class OlAppointmentItem : BaseOlItem, IOlAppointmentItem
     {
         public OlAppointmentItem(IOrgActivityRepository activityRepository,
             IBraraVioRepository braraVioRepository,
@@ -154,7 +154,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
         /// database records as the primary set. GetResult swaps the lists back so callers always
         /// get the same order.
         /// </summary>
-        public override async Task<(IEnumerable<object[]> primary, IEnumerable<object[]> secondary)>
+        public override async Task<(IEnumerable<object[]> Records, IEnumerable<object[]> OlItems)>
             CompareObjects(
                 Dictionary<string, string[,]> fieldMappingsPairs, CancellationToken token)
         {

@@ -152,7 +152,7 @@ internal partial class OlContactItem : BaseOlItem, IOlContactItem
     /// <param name="token"> Thread cancellation token </param>
     /// <returns>A tuple containing two elements. The first element is the collection of records added or updated, and the second element is the collection of Outlook items added or updated.</returns>
     /// <exception cref="NotImplementedException"> Thrown when the synchronization type is not implemented</exception>
-    public override async Task<(IEnumerable<object[]> recordsAddedOrUpd, IEnumerable<object[]> olItemsAddedOrUpd)>
+    public override async Task<(IEnumerable<object[]> Records, IEnumerable<object[]> OlItems)>
         CompareObjects(Dictionary<string, string[,]> fieldMappingsPairs, CancellationToken token)
     {
         switch (SynchronizationType)

@@ -64,7 +64,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         Comment = Properties.Resources.CommentImported,
                         Expression = ksFunction.SourceCode,
                         Name = ksFunction.Name,
-                        ReturnType = ksFunction.ReturnType
+                        ReturnType = (braraVio.Data.Contracts.ComponentModel.PropertyType)ksFunction.ReturnType
                     };
 
                     // Properties are parsed for both new and existing functions.

@@ -606,7 +606,7 @@ namespace braraVio.Core.MetadataExport.Controller
       return ngEntry.PropertyGroup?.Properties?.Count() ?? 0;
     }
 
-    protected void ParseProperties(IEntityWithProperties ngEntity, Properties ksProperties)
+    protected void ParseProperties(IEntityWithProperties ngEntity, braraVio.Interop.Data.Properties ksProperties)
     {
       // Items of other types in the collection are skipped. Properties must not be null here,
       // because Add is called on it directly.

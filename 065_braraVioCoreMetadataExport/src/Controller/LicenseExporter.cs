@@ -414,6 +414,7 @@ namespace braraVio.Core.MetadataExport.Controller
         public static string LicensesFile { get; set; } = "LicenseDescriptors.xml";
         private readonly IDictionary<string, LicenseInfo> _licenseInfo = new Dictionary<string, LicenseInfo>();
         private readonly IDictionary<string, LicenseInfo> _featureInfo = new Dictionary<string, LicenseInfo>();
+        private int _currentPosition;
 
         private ILicensingDataFacade _licensingDataFacade;
     }

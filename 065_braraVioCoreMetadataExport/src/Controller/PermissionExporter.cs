@@ -19,6 +19,8 @@ using braraVio.Interop.Data;
 using braraVio.Interop.DbServer;
 using braraVio.Security.Contracts;
 using braraVio.Security.Data;
+using Permission = braraVio.Interop.DbServer.Permission;
+using Property = braraVio.Interop.DbServer.Property;
 
 namespace braraVio.Core.MetadataExport.Controller;
 
@@ -120,7 +122,7 @@ public class PermissionExporter : ExporterBase2
         return ngExportCount;
     }
 
-    private void ExportPermissionProperties(IEntityWithProperties ngPermission, Permission ksPermission)
+    private void ExportPermissionProperties(IEntityWithProperties ngPermission, braraVio.Interop.DbServer.Permission ksPermission)
     {
         OnNotifyEntityExecuting(typeof(IDataProperties), ksPermission.Name, ksPermission.Properties.Count);
         int nProps = 0;

@@ -114,8 +114,8 @@ public class PersistedVariablesExporter : ExporterBase2
 					Scope.Resolve<PersistedVariable>(new PositionalParameter(0, id), new PositionalParameter(1, name));
 				v.Comment = Properties.Resources.CommentImported;
 				v.Expression = ksPVar.ParserRequestExpression();
-				v.Options = ksPVar.Options;
-				v.ValueType = ksPVar.Type;
+				v.Options = (PersistVarOptions)ksPVar.Options;
+				v.ValueType = (braraVio.Data.Contracts.ComponentModel.PropertyType)ksPVar.Type;
 				if (ksPVar.Table != null && Guid.TryParse(ksPVar.Table.Oid, out var tableOid))
 				{
 					v.TableDescriptorObjectId = tableOid;

@@ -109,7 +109,7 @@ public class SumExpressionsExporter : ExporterBase2
 				Expression = ksExpression.SumExpression(),
 				GroupByExpression = ksExpression.GroupByExpression(),
 				Name = title,
-				Options = ksExpression.Options(),
+				Options = (SumExpressionOption)ksExpression.Options,
 				StaticTitle = ksExpression.StaticTitle,
 				TitleExpression = ksExpression.TitleExpression(),
 				Table = targetTable

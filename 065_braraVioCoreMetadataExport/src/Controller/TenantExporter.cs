@@ -123,7 +123,7 @@ namespace braraVio.Core.MetadataExport.Controller {
 		}
 
 		private async Task<ITenant> ExportTenantAsync(Tenant ksTenant) {
-			OnNotifyEntryExecuting(typeof(ITenant), ksTenant.DisplayName[OrgDbDisplayNameEnum.dsplnmEntity] ?? ksTenant.Name);
+			OnNotifyEntryExecuting(typeof(ITenant), ksTenant[OrgDbDisplayNameEnum.dsplnmEntity] ?? ksTenant.Name);
 
 			// A Guid.Empty identifier gets a fresh Guid on every run, so rerunning creates another
 			// tenant instead of updating the one created before.
@@ -142,7 +142,7 @@ namespace braraVio.Core.MetadataExport.Controller {
 			var export = existing as Metadata.Shared.Tenant ?? new Metadata.Shared.Tenant(objectId, ksTenant.Name);
 
 			// some additional information from the legacy tenant
-			export.DisplayName = ksTenant.DisplayName[OrgDbDisplayNameEnum.dsplnmEntity];
+			export.DisplayName = ksTenant[OrgDbDisplayNameEnum.dsplnmEntity];
 			export.SqlCookie = ksTenant.SqlCookie;
 
 			export.TitleExpression = ksTenant.TitleExpression();

@@ -25,6 +25,7 @@ using braraVio.Security.Contracts;
 using braraVio.Security.Shared.SqlProvider;
 using DbServer = braraVio.Interop.DbServer;
 using SecurityData = braraVio.Security.Data;
+using IPermission = braraVio.Data.Contracts.IPermission;
 
 namespace braraVio.Core.MetadataExport.Controller
 {

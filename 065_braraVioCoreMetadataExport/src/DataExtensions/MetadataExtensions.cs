@@ -23,7 +23,7 @@ namespace braraVio.Core.MetadataExport.DataExtensions
                 new TableDescriptor(objectId, name)
                 {
                     Comment = string.Concat(ksTable.Name, " (Imported from ODB)"),
-                    MultiTenancyOptions = ksTable.MultitenancyOptions,
+                    MultiTenancyOptions = (braraVio.Data.Contracts.ComponentModel.MultiTenancyOptions)ksTable.MultitenancyOptions,
 
                     StaticTitle = ksTable.StaticTitle,
                     TitleExpression = ksTable.TitleExpression(),
@@ -66,7 +66,7 @@ namespace braraVio.Core.MetadataExport.DataExtensions
                     TableObjectId = tableObjectId,
                     Name = ksField.Name,
                     SqlName = ksField.SqlName ?? ksField.Name,
-                    ValueType = ksField.Type,
+                    ValueType = (PropertyType)ksField.Type,
                     Comment = string.Concat(name, " - Imported from ODB"),
                     IsDocument = ksField.Type == OrgDbFieldTypesEnum.OrgDbFieldTypesEnum_Document,
                     IsNoInput = ksField.NoInput,
@@ -92,7 +92,7 @@ namespace braraVio.Core.MetadataExport.DataExtensions
 
             // LookupObjectId is set through reflection, which also reaches a non-public setter. It
             // stays unset when the field has no lookup values or the property is not found.
-            var prop = typeof(FieldDescriptor).GetProperty(nameof(IFieldDescriptor.LookupObjectId), BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance);
+            var prop = typeof(FieldDescriptor).GetProperty(nameof(FieldDescriptor.LookupObjectId), BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.Instance);
             if (ksValues != null) {
                 if (prop != null)
                     prop.SetValue(result, ksValues.ObjectId());

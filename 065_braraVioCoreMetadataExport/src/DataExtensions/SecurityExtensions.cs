@@ -20,7 +20,7 @@ namespace braraVio.Core.MetadataExport.DataExtensions
         /// When no scope is given, the scope of the resolved ISecurityContext is used. Oid must
         /// parse as a Guid, or Guid.Parse throws a FormatException.
         /// </summary>
-        public static IUser FromKeyStorage(this User ksUser, ILifetimeScope scope = null, bool isBuiltIn = false, bool hasAcl = false)
+        public static IUser FromKeyStorage(this braraVio.Interop.DbServer.User ksUser, ILifetimeScope scope = null, bool isBuiltIn = false, bool hasAcl = false)
         {
             scope = scope ?? ComponentFactory.GetService<ISecurityContext>().Scope;
             return scope.Resolve<IUser>(new TypedParameter(typeof(Guid), Guid.Parse(ksUser.Oid)), new TypedParameter(typeof(string), ksUser.Name),

@@ -9,13 +9,13 @@ namespace braraVio.Common.Interop
     {
         /// <summary>
         /// Releases the runtime callable wrapper when the object is a COM object: all its references
-        /// when <paramref name="finalRelease"/> is set, else one. A managed object (such as the OrgDb
+        /// when <paramref name="forceRelease"/> is set, else one. A managed object (such as the OrgDb
         /// stand-in's) is left alone.
         /// </summary>
-        public static void ReleaseIfComObject(this object self, bool finalRelease = false)
+        public static void ReleaseIfComObject(this object self, bool forceRelease = false)
         {
             if (self == null || !Marshal.IsComObject(self)) return;
-            if (finalRelease) Marshal.FinalReleaseComObject(self);
+            if (forceRelease) Marshal.FinalReleaseComObject(self);
             else Marshal.ReleaseComObject(self);
         }
     }

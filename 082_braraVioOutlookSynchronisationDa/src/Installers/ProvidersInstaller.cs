@@ -1,4 +1,3 @@
-using Castle.Facilities.FactorySupport;
 using Castle.Windsor;
 
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;

@@ -13,7 +13,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
     /// Holds the database application and its two sessions; one instance is shared, as registered
     /// in SessionProvidersInstaller.
     /// </summary>
-    internal sealed class SessionProvider : ISessionProvider
+    internal sealed partial class SessionProvider : ISessionProvider
     {
         #region Fields
 

@@ -16,6 +16,8 @@ namespace braraVio.Core.Interop.Extensions
 
         public static Guid ObjectId(this Workspace self) => ToObjectId(self._Oid);
 
+        public static Guid ObjectId(this WorkspaceGroup self) => ToObjectId(self._Oid);
+
         public static Guid ObjectId(this WorkspaceColumn self) => ToObjectId(self._Oid);
 
         public static Guid ObjectId(this WorkspaceFrame self) => ToObjectId(self._Oid);

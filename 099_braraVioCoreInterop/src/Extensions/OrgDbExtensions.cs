@@ -32,6 +32,9 @@ namespace braraVio.Core.Interop.Extensions
 
         public static Guid ObjectId(this Permission self) => ToObjectId(self._Oid);
 
+        // A user's id in its text form (Oid), as the user exporter (065) reads it.
+        public static Guid ObjectId(this User self) => Guid.Parse(self.Oid);
+
         internal static Guid ToObjectId(string oid) => string.IsNullOrEmpty(oid) ? Guid.Empty : new Guid(Encoding.Unicode.GetBytes(oid));
 
         // The expression text of a parser request; none when the item has no request.
@@ -70,6 +73,18 @@ namespace braraVio.Core.Interop.Extensions
         public static string SaveValueExpression(this Field self) => ExpressionOf(self.get_SaveValuePrq());
 
         public static string ParserExpression(this Index self) => ExpressionOf(self.ParserRequest);
+
+        // The parser requests themselves, for the SQL export engine (003), which translates them.
+        public static ParserRequest ReadPermissionListParserRequest(this Table self) => self.get_ReadPermissionListPrq();
+
+        public static ParserRequest ReadUserListParserRequest(this Table self) => self.get_ReadUserListPrq();
+
+        public static ParserRequest SaveCheckParserRequest(this Field self) => self.get_SaveCheckPrq();
+
+        // Whether a database property or a licence of that name stands in the collection.
+        public static bool Contains(this braraVio.Interop.DbServer.Properties self, string name) => self.IsItem(name);
+
+        public static bool Contains(this Licenses self, string name) => self.IsItem(name);
 
         public static string ParserRequestExpression(this PersistVar self) => ExpressionOf(self.get_ParserRequest());
 

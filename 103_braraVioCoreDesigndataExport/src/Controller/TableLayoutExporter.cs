@@ -363,7 +363,7 @@ public class TableLayoutExporter : ExporterBase2
     /// </summary>
     private async Task ExportListColumnsAsync(
         TableLayout ksLayout,
-        ILayoutFrame parent,
+        LayoutFrame parent,
         DesignDataContext context)
     {
         int total = ksLayout.ListColumns.Count;
@@ -423,7 +423,7 @@ public class TableLayoutExporter : ExporterBase2
     /// </summary>
     private async Task ExportControlsAsync(
         TableLayout ksLayout,
-        ILayoutFrame parent,
+        LayoutFrame parent,
         DesignDataContext context)
     {
         int total = ksLayout.FormControls.Count;

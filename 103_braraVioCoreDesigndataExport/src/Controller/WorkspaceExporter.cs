@@ -38,6 +38,7 @@ using braraVio.Metadata.Entity;
 using Model = braraVio.Desktop.Design.Data.Model;
 using Workspace = braraVio.Interop.Data.Workspace;
 using WorkspaceColumn = braraVio.Interop.Data.WorkspaceColumn;
+using Property = braraVio.Interop.DbServer.Property;
 
 #endregion
 

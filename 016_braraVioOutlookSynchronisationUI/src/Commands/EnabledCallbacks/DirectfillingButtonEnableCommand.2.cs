@@ -6,7 +6,7 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Commands.
 namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.EnabledCallbacks
 {
     [Export(typeof(IDirectfillingButtonEnableCommand))]
-    class DirectfillingButtonEnableCommand : BaseEnableCommand, IDirectfillingButtonEnableCommand
+    partial class DirectfillingButtonEnableCommand : BaseEnableCommand, IDirectfillingButtonEnableCommand
     {
         public override bool CanExecute(object parameter)
         {

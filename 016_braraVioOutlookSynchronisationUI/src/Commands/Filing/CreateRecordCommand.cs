@@ -2,7 +2,6 @@ using braraVio.Interop.DbServer;
 using braraVio.Interop.Data;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
-using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Releases;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Commands.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;

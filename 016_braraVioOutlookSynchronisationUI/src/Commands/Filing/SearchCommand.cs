@@ -1,10 +1,7 @@
 using braraVio.Interop.DbServer;
-using braraVio.Outlook.Synchronisation.API.Enums.Log;
 using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Common.Exceptions;
-using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Connections;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;
-using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.UnitsOfWork;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Capabilities;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
@@ -174,7 +171,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
 
             try
             {
-                FilingContext.MatchActiveTenant(matching: null, clearOnMismatch: false);
+                FilingContext.MatchActiveTenant(null, false);
 
                 FilingContext.Mode = FilingMode.Search;
                 // PreSearch is set before any query runs; SearchCompleted is set only after the
@@ -528,7 +525,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
                             {
                                 // A COM failure for one group is recorded and only that group is
                                 // skipped; the other groups still run.
-                                values = table.GetValues(ref @params, nRows: -1,
+                                values = table.GetValues(ref @params, -1,
                                         (OrgDbGetValuesEnum)(OrgDbGetValuesEnum.ORGDB_GETVALUES_RECORD_OID | OrgDbGetValuesEnum.ORGDB_GETVALUES_ENCODE_OUTPUT),
                                         compositeExpression);
                             }

@@ -12,9 +12,6 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
     using Common.Exceptions;
     using Common.Helpers.Extensions.BraraVio;
     using Common.Helpers.Extensions.System;
-    using Common.Helpers.Extensions.System.IO;
-    using Common.Infrastructure.Attributes;
-    using Common.Serialization;
     using Common.Wrappers.Localization;
     using Interop.DbServer;
     using Models.Config.Settings;
@@ -707,7 +704,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
             // refreshed and the background active tenant is left unchanged.
             if (string.Equals(backGroundActiveTenant.Name, activeTenant.Name))
             {
-                this.ActiveTenant = activeTenant.get_DisplayName(OrgDbDisplayNameEnum.orgDbDisplayNormal);
+                this.ActiveTenant = activeTenant[OrgDbDisplayNameEnum.orgDbDisplayNormal];
                 return;
             }
 
@@ -719,7 +716,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
                                                          .First(x => x.Name == activeTenant.Name));
             this._sessionProvider.BackgroundSession.Tables.ActiveTenant = tenant;
 
-            this.ActiveTenant = tenant.get_DisplayName(OrgDbDisplayNameEnum.orgDbDisplayNormal);
+            this.ActiveTenant = tenant[OrgDbDisplayNameEnum.orgDbDisplayNormal];
         }
 
         public void VisualizeSearchResults(IEnumerable<IRecordInfo<GroupInfo>> matches, IEnumerable<IFileable> elements)

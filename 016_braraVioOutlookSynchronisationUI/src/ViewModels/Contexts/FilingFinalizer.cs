@@ -1,13 +1,10 @@
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;
-using braraVio.Outlook.Synchronisation.API.Interfaces.IO.Reading;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
-using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Configuration;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.UI;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Selections;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
-using braraVio.Outlook.Synchronisation.UIInfrastructure.Components.Base;
 using System;
 using System.Collections.ObjectModel;
 using System.Linq;

@@ -8,7 +8,6 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Commands.Filing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
-using braraVio.Outlook.Synchronisation.Models.DTO.DS;
 using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
 
 namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
@@ -76,7 +75,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
 				PermittedTenants permittedTenants = comReleasePool.Infuse(((_Table)table).Tenants);
 				return "Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar." + Environment.NewLine + "Berechtigte Mandanten: " + permittedTenants.OfType<Tenant>().Select(delegate (Tenant x)
 				{
-					return comReleasePool.Infuse(x).get_DisplayName(OrgDbDisplayNameEnum.orgDbDisplayName);
+					return comReleasePool.Infuse(x)[OrgDbDisplayNameEnum.orgDbDisplayName];
 				}).Aggregate((string c, string n) => c + ", " + n);
 			}
 		}

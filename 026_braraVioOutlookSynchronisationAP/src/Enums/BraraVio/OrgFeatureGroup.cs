@@ -6,5 +6,7 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.BraraVio
     public enum OrgFeatureGroup
     {
         Standard,
+        // The group that the sync puts the user's new "OutlookFavorit" markers into.
+        DiverseInformationen,
     }
 }

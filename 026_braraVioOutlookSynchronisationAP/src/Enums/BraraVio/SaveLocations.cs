@@ -7,6 +7,9 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.BraraVio
     {
         Default = 0x0,
         Internal = 0x1,
-        External = 0x2
+        External = 0x2,
+        // The spellings that callers use for these values.
+        Database = Internal,
+        FileSystem = External
     }
 }

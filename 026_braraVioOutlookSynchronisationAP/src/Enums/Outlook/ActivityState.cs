@@ -10,5 +10,14 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
         Searching,
         Idle,
         Erroneous,
+        // The spellings that callers use for these values.
+        NotConnected = Disconnected,
+        Connecting = Initializing,
+        Preparing = Initializing,
+        PreSearch = Searching,
+        NothingToDo = Idle,
+        Ready = Idle,
+        SearchCompleted = Idle,
+        Error = Erroneous,
     }
 }

@@ -10,5 +10,12 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
         Failed,
         Completed,
         CompletedWithWarnings,
+        // The spellings that callers use for these values.
+        Busy = Running,
+        Successful = Completed,
+        Warning = CompletedWithWarnings,
+        Error = Failed,
+        TargetAssociated = Completed,
+        TargetChanged = CompletedWithWarnings,
     }
 }

@@ -7,5 +7,7 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
     {
         HTML,
         TXT,
+        // The spelling that the mail builder uses.
+        Text = TXT,
     }
 }

@@ -10,5 +10,7 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
         Appointment,
         Task,
         Email,
+        // The spelling that callers use for this value.
+        ContactItem = Contact,
     }
 }

@@ -8,5 +8,18 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Syncing
         None,
         Single,
         Bulk,
+        // The spellings that callers use for these values, matched by meaning: an Outlook item
+        // filed into its record (None), one record brought to Outlook (Single), all tables both
+        // ways (Bulk).
+        Default = None,
+        Download = None,
+        SyncRecords = None,
+        LocalUpdate = None,
+        Upload = Single,
+        ReloadRecord = Single,
+        Duplicates = Single,
+        DownloadUpload = Bulk,
+        SyncOlItems = Bulk,
+        Both = Bulk,
     }
 }

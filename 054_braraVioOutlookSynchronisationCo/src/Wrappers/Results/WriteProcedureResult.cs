@@ -6,7 +6,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Wrappers.Results
 
     using Exceptions;
 
-    public sealed class WriteProcedureResult : IWriteProcedureResult<Warning>
+    internal sealed class WriteProcedureResult : IWriteProcedureResult<Warning>
     {
         public WriteProcedureResult()
         {

@@ -389,7 +389,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                             case OrgDbFieldTypesEnum.oDBftYESNO:
                                 switch (queryType)
                                 {
-                                    case QueryType.Constant:
+                                    case QueryType.Default:
                                         break;
                                     case QueryType.Expression:
                                         break;
@@ -426,7 +426,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                                 }
                                 alteFieldObject.Value = fieldMappings[i, 0];
                                 break;
-                            case QueryType.Constant:
+                            case QueryType.Default:
                                 {
                                     object value = record[i];
                                     // Array values such as category lists are stored as one text

@@ -5,7 +5,6 @@ using System.Threading;
 using System.Threading.Tasks;
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Synchronisation.Common.Wrappers.Localization;
-using braraVio.Outlook.Synchronisation.API.Extentions.System;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.BraraVio;
@@ -88,7 +87,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 
                 // The synchronisation prerequisite filter must be set on the table; without it the
                 // read would cover the whole table, so this fails instead.
-                if (!properties.TryReadProperty("OSOLS_AppointmentsSyncPrq", ref filter))
+                if (!properties.TryReadProperty("OSOLS_AppointmentsSyncPrq", out filter))
                 {
                     throw new ArgumentException(string.Format(ResourcesDecoder.ActivityPropertiesWrongValue, "OSOLS_AppointmentsSyncPrq", read.Table.Name));
                 }

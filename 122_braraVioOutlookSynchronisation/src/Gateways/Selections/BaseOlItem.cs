@@ -266,16 +266,8 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
                     return strItem;
                 //ADO DateTime, Dateiformat.
                 case OrgDbFieldTypesEnum.dbdate:
-                case OrgDbFieldTypesEnum.dbdatetime:
-                case OrgDbFieldTypesEnum.dbtime:
                 case OrgDbFieldTypesEnum.dbbool:
-                case OrgDbFieldTypesEnum.dbmime:
-                case OrgDbFieldTypesEnum.dbobjectpath:
-                case OrgDbFieldTypesEnum.dbfilename:
                 case OrgDbFieldTypesEnum.dbimageinfo:
-                case OrgDbFieldTypesEnum.dbdynamic:
-                case OrgDbFieldTypesEnum.dbnote:
-                case OrgDbFieldTypesEnum.dbreminder:
                 default:
                     break;
             }

@@ -6,6 +6,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using Microsoft.Office.Interop.Outlook;
 using braraVio.Interop.DbServer;
+using Table = braraVio.Interop.DbServer.Table;
 using braraVio.Outlook.Synchronisation.Contracts.DataAccess.Repositories.BraraVio;
 using braraVio.Outlook.Synchronisation.Contracts.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.Contracts.Gateways.Selections;
@@ -17,7 +18,6 @@ using braraVio.Outlook.Synchronisation.Shared.Enums.Syncing;
 using braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.BraraVio;
 using braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.System;
 using braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook;
-using braraVio.Outlook.Synchronisation.Shared.Helpers.Operations.Syncing;
 
 namespace braraVio.Outlook.Synchronisation.Gateways.Selections
 {

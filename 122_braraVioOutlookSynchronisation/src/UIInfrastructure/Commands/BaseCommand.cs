@@ -31,5 +31,10 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands
         /// Does not check CanExecute; callers must do that if they need it.
         /// </summary>
         public void Execute(object parameter) => ExecuteCallback(parameter);
+
+        /// <summary>
+        /// The predicate that a derived command hands to CanExecuteCallback.
+        /// </summary>
+        protected virtual bool CanExecuteSubscriber(object parameter) => true;
     }
 }

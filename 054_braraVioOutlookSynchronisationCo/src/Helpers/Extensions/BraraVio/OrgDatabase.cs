@@ -41,7 +41,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
                 FileInfo databaseWorkEnvironment = new FileInfo(database.FileName);
                 // Normalize applies Unicode normalization to the string; it does not canonicalize
                 // the path.
-                return System.IO.Path.Combine(databaseWorkEnvironment.DirectoryName, path).Normalize();
+                return global::System.IO.Path.Combine(databaseWorkEnvironment.DirectoryName, path).Normalize();
             }
 
             return path;

@@ -86,7 +86,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
                 Document doc = database.Documents.CreateLink(targetFullName);
                 field.Value = doc;
             }
-            catch (System.Exception)
+            catch (global::System.Exception)
             {
 
                 throw;
@@ -106,7 +106,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
                 Document doc = database.Documents.CreateDocumentFromTemplate(fileName);
                 field.Value = doc;
             }
-            catch (System.Runtime.InteropServices.COMException e)
+            catch (global::System.Runtime.InteropServices.COMException e)
             {
                 throw e;
             }

@@ -18,10 +18,10 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.Outlook
             if (string.IsNullOrEmpty(folderName))
             {
                 string message = ResourcesDecoder.MissingFolderName + string.Format(ResourcesDecoder.CheckProperties, "OSOLS_ContactPath", "OSOLS_AppointmentPath");
-                throw new System.ArgumentNullException(nameof(folderName), message);
+                throw new global::System.ArgumentNullException(nameof(folderName), message);
             }
 
-            if (folder.Name.Equals(folderName, System.StringComparison.OrdinalIgnoreCase))
+            if (folder.Name.Equals(folderName, global::System.StringComparison.OrdinalIgnoreCase))
             {
                 return folder;
             }
@@ -30,7 +30,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.Outlook
 
             // Only immediate subfolders are searched; a folder of the same name deeper in the tree
             // is not found and a new one is added here.
-            MAPIFolder targetFolder = subFolders.Cast<Folder>().FirstOrDefault(folderItem => folderItem.Name.Equals(folderName, System.StringComparison.OrdinalIgnoreCase));
+            MAPIFolder targetFolder = subFolders.Cast<Folder>().FirstOrDefault(folderItem => folderItem.Name.Equals(folderName, global::System.StringComparison.OrdinalIgnoreCase));
             return (Folder)(targetFolder ?? subFolders.Add(folderName, olDefaultFolder));
         }
 

@@ -193,7 +193,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System
         /// Shows a message box; 
         /// returns true if result is Yes OR OK
         /// </summary>
-        public static bool ShowMessageBox(this string message, string title, int button, int image, int mbxResult = 0, int options = 0)
+        public static bool ShowMessageBox(this string message, string title, int button = 0, int image = 0, int mbxResult = 0, int options = 0)
         {
             // The integers must be values of the WPF message box enums; they are cast without
             // checks.

@@ -19,7 +19,7 @@ namespace braraVio.Outlook.Synchronisation.Contracts.Gateways.Selections
         /// The tuple is taken from the comparison service, so its two sequences are the ones Save
         /// receives as records and olItems.
         /// </summary>
-        Task<(IEnumerable<object[]>, IEnumerable<object[]>)> Compare(ISyncDataComparison<ISyncable> syncDataComparison,
+        Task<(IEnumerable<object[]> records, IEnumerable<object[]> olItems)> Compare(ISyncDataComparison<ISyncable> syncDataComparison,
             INotifyIconPresenter viewModel, Dictionary<string, string[,]> fieldMappingsPairs);
 
         Task Save(ISyncDataSave<ISyncable> saveService, IEnumerable<object[]> records, IEnumerable<object[]> olItems,
@@ -32,7 +32,7 @@ namespace braraVio.Outlook.Synchronisation.Contracts.Gateways.Selections
 
         Task RetrieveOlItems(KeyValuePair<string, string[,]> fieldMappingsPair, CancellationToken token);
 
-        Task<(IEnumerable<object[]>, IEnumerable<object[]>)> CompareObjects(
+        Task<(IEnumerable<object[]> records, IEnumerable<object[]> olItems)> CompareObjects(
             Dictionary<string, string[,]> fieldMappingsPairs, CancellationToken token);
 
         Task SaveRecords(IEnumerable<object[]> records, KeyValuePair<string, string[,]> fieldMappingsPair,

@@ -13,7 +13,7 @@ namespace braraVio.Outlook.Synchronisation.Contracts.Services.Modules
         /// <summary>
         /// Item1 and Item2 match the records and olItems arguments of the save service.
         /// </summary>
-        Task<(IEnumerable<object[]>, IEnumerable<object[]>)> ExecuteComparisonAsync(T syncable,
+        Task<(IEnumerable<object[]> Values, IEnumerable<object[]> OlItems)> ExecuteComparisonAsync(T syncable,
             INotifyIconPresenter viewModel, Dictionary<string, string[,]> fieldMappingsPairs);
     }
 }

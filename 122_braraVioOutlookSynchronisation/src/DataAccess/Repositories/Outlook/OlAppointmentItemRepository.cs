@@ -16,6 +16,7 @@ using Exception = System.Exception;
 
 namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.Outlook
 {
+    using BraraVio = braraVio.Outlook.Synchronisation.Shared.Enums.BraraVio;
     /// <summary>
     /// Appointment variant of the Outlook repository. It reads the AppointmentsTarget folder
     /// through an Outlook Table, then updates or creates AppointmentItems from the incoming rows.

@@ -16,6 +16,7 @@ using Exception = System.Exception;
 
 namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.Outlook
 {
+    using BraraVio = braraVio.Outlook.Synchronisation.Shared.Enums.BraraVio;
     /// <summary>
     /// Contact variant of the Outlook repository. It reads the ContactsTarget folder and updates or
     /// creates ContactItems.

@@ -7,6 +7,10 @@ namespace braraVio.Outlook.Synchronisation.Shared.Enums.Syncing
         /// </summary>
         None = 0,
         Single = 1,
-        Bulk = 2
+        Bulk = 2,
+        // The spellings that the save module uses for these values.
+        Duplicated = None,
+        Differenced = Single,
+        Synchronized = Bulk
     }
 }

@@ -28,7 +28,7 @@ namespace braraVio.Outlook.Synchronisation.Contracts.DataAccess.Repositories.Bra
         /// targetColumn picks which column of fieldMappings supplies field names; direction depends
         /// on isStartedSyncOnOutlook.
         /// </summary>
-        Array GetFields(Table table, string[,] fieldMappings, bool isStartedSyncOnOutlook, int targetColumn);
+        Array GetFields(Table table, string[,] fieldMappings, bool isStartedSyncOnOutlook, int targetColumn = 2);
         Field[] GetForeignKeys(Table featureTable);
     }
 }

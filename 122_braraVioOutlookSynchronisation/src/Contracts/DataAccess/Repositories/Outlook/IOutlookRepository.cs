@@ -1,8 +1,5 @@
 using braraVio.Outlook.Synchronisation.Contracts.Managers.Transformers.Arrays;
 using braraVio.Outlook.Synchronisation.Contracts.UIInfrastructure.ViewModels.NotificationArea;
-using ProfileTypeEnum = braraVio.Outlook.Synchronisation.Shared.Enums.Profile.ProfileType;
-using BeforePowerUsageActionTypeEnum =
-    braraVio.Outlook.Synchronisation.Shared.Enums.Power.BeforePowerUsageActionType;
 using Microsoft.Office.Interop.Outlook;
 using braraVio.Interop.DbServer;
 using System.Threading.Tasks;

@@ -277,12 +277,8 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook
                                 }
                                 case OrgDbFieldTypesEnum.Bool:
                                 case OrgDbFieldTypesEnum.Byte:
-                                case OrgDbFieldTypesEnum.Int:
-                                case OrgDbFieldTypesEnum.Word:
                                 case OrgDbFieldTypesEnum.Text:
-                                case OrgDbFieldTypesEnum.Xs:
                                 case OrgDbFieldTypesEnum.Real:
-                                case OrgDbFieldTypesEnum.Memo:
                                 default:
                                     // For unmapped non-date fields, a null or empty incoming value
                                     // is skipped, so the existing value is kept. The named fields

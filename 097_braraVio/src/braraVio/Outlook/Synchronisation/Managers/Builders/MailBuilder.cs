@@ -16,7 +16,7 @@ namespace braraVio.Outlook.Synchronisation.Managers.Builders
 	/// <summary>
 	/// Builder Klasse, welche man für die Erzeugung einer Outlook Mail benutzt.
 	/// </summary>
-	internal class MailBuilder
+	internal class MailBuilder : API.Interfaces.Managers.Builders.IMailBuilder
 	{
 		private Database _database;
 

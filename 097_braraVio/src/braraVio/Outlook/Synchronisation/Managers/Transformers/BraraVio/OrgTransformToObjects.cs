@@ -1,6 +1,6 @@
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Transformers.Arrays;
-using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using System.Collections.Generic;
 using System.Threading;
 

@@ -1,6 +1,7 @@
 using Microsoft.Office.Interop.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
-using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.Outlook;
 using braraVio.Outlook.Synchronisation.Common.Wrappers.Localization;
 using System;
 using System.Collections.Generic;

@@ -1,7 +1,7 @@
 using Microsoft.Office.Interop.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Transformers.Arrays;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
-using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using System.Collections.Generic;
 using System.Threading;
 using System.Threading.Tasks;

@@ -1,0 +1,12 @@
+using System.Collections.Generic;
+using System.Threading.Tasks;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
+
+namespace braraVio.Outlook.Synchronisation.API.Interfaces.Services.Modules
+{
+    public interface ISyncDataDownload<in T> where T : ISyncable
+    {
+        Task ExecuteDownloadAsync(T syncable, INotifyIconPresenter viewModel, Dictionary<string, string[,]> fieldMappingsPairs, string userName);
+    }
+}

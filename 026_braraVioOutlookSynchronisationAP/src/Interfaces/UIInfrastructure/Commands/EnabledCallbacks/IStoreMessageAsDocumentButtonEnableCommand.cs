@@ -1,0 +1,6 @@
+namespace braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Commands.EnabledCallbacks
+{
+    public interface IStoreMessageAsDocumentButtonEnableCommand : IBaseEnableCommand
+    {
+    }
+}

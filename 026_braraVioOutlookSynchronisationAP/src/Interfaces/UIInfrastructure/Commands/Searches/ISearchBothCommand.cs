@@ -1,0 +1,6 @@
+namespace braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.Commands.Searches
+{
+    public interface ISearchBothCommand : IBaseSearchCommand
+    {
+    }
+}

@@ -1,0 +1,58 @@
+using System.Collections.Generic;
+using System.Linq;
+using braraVio.AddOns.TaskManager.Model;
+using Xunit;
+
+namespace braraVio.AddOns.TaskManager.Model.Tests
+{
+    public class ModelTests
+    {
+        private static readonly Group Sales = new Group("Vertrieb");
+        private static readonly User Admin = new User("ADMIN", "Administrator", new List<Group> { Sales });
+        private static readonly User Meier = new User("MEIER", "Hans Meier");
+
+        private static Task NewTask(string subject, User responsible, User createdBy)
+            => new Task(responsible, createdBy) { Subject = subject };
+
+        [Fact]
+        public void Filter_SelectsTheUsersOpenTasks_AndTheOptionsWidenIt()
+        {
+            var own = NewTask("eigene", Admin, Admin);
+            var done = NewTask("erledigt", Admin, Admin);
+            done.Status = Status.Complete.ToString();
+            var delegated = NewTask("delegiert", Meier, Admin);
+            var foreign = NewTask("fremd", Meier, Meier);
+            var group = new Task(User.EmptyUser(), Meier) { Subject = "Gruppe", ResponsibleGroup = Sales };
+            var tasks = new[] { own, done, delegated, foreign, group };
+
+            var filter = new Filter { ShowForResponsibleUser = Admin };
+            Assert.Equal(new[] { "eigene", "Gruppe" }, tasks.Where(filter.GetSpecification().IsSatisfiedBy).Select(t => t.Subject));
+
+            filter.ToggleShowCompletedTasks();
+            filter.ToggleShowDelegatedTasks();
+            Assert.Equal(new[] { "eigene", "erledigt", "delegiert", "Gruppe" }, tasks.Where(filter.GetSpecification().IsSatisfiedBy).Select(t => t.Subject));
+
+            own.Category = "Vertrieb";
+            filter.ShowForSpecifiedCategories = "Vertrieb";
+            Assert.Equal(new[] { "eigene" }, tasks.Where(filter.GetSpecification().IsSatisfiedBy).Select(t => t.Subject));
+        }
+
+        [Fact]
+        public void Filter_RoundTripsThroughTheUserSettings()
+        {
+            var filter = new Filter { ShowForResponsibleUser = Admin, ShowForSpecifiedCategories = "Vertrieb; Messe", ShowUpcomingTasks = 7 };
+            filter.ToggleShowCompletedTasks();
+            filter.ToggleShowGroupTasks();
+            filter.SaveFilterSettings();
+
+            var loaded = new Filter { ShowForResponsibleUser = Admin };
+            loaded.LoadFilterSettings();
+            Assert.True(loaded.ShowCompletedTasks);
+            Assert.False(loaded.ShowGroupTasks);
+            Assert.True(loaded.ShowUserTasks);
+            Assert.Equal("Vertrieb; Messe", loaded.ShowForSpecifiedCategories);
+            Assert.Equal(7, loaded.ShowUpcomingTasks);
+            Assert.True(loaded.UpcomingTasksNextWeek);
+        }
+    }
+}

@@ -1,0 +1,92 @@
+Imports System.IO
+Imports braraVio.AddOns.TaskManager.Model
+Imports braraVio.AddOns.TaskManager.Model.Exceptions
+Imports braraVio.AddOns.TaskManager.Repository
+Imports braraVio.Interop.DbServer
+Imports Xunit
+
+Public Class RepositoryTests
+
+    ' A copy of the example database for each test, opened as ADMIN.
+    Private Shared Function OpenCopy() As Database
+        Dim copy As String = Path.Combine(Path.GetTempPath(), "ostm-" & Guid.NewGuid().ToString("N") & ".odb")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "crm.odb"), copy)
+        Return New ServerClass().Open(copy, "ADMIN", "secret")
+    End Function
+
+    <Fact>
+    Public Sub Task_IsInsertedReadUpdatedAndDeleted_AndAStaleCopyIsRefused()
+        Dim db As Database = OpenCopy()
+        Dim repository As New DbServerTaskRepository(db)
+        Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()
+
+        Dim task As New Task(admin, admin) With {.Subject = "Angebot nachfassen", .EndDate = New Date(2030, 3, 14)}
+        repository.Insert(task)
+
+        ' Another session reads what the first one wrote.
+        Dim other As Database = db.NewSession()
+        Dim read As ITask = New DbServerTaskRepository(other).GetById(task.Id)
+        Assert.Equal("Angebot nachfassen", read.Subject)
+        Assert.Equal("ADMIN", read.Responsible.Name)
+        Assert.Equal(New Date(2030, 3, 14), read.EndDate.Value)
+
+        Dim stale As ITask = repository.GetById(task.Id)
+        read.Subject = "Angebot nachgefasst"
+        Call New DbServerTaskRepository(other).Update(read)
+        Assert.Equal("Angebot nachgefasst", repository.GetById(task.Id).Subject)
+
+        ' The copy read before the other session's save is refused by the version check.
+        stale.Subject = "Angebot verworfen"
+        Assert.Throws(Of TaskChangedByAnotherUserException)(Sub() repository.Update(stale))
+
+        repository.Delete(repository.GetById(task.Id))
+        Assert.Null(repository.GetById(task.Id))
+    End Sub
+
+    <Fact>
+    Public Sub RecurringTask_GetsOneOpenOccurrence_AndTheNextOneWhenItIsDone()
+        Dim db As Database = OpenCopy()
+        Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()
+        Dim definition As New Task(admin, admin) With {
+            .Subject = "Wochenbericht", .IsRecurring = True,
+            .RepeatPeriod = New Repeat With {.RepeatType = RepeatType.Daily, .RepeatEvery = 1, .RepeatStartDate = New Date(2030, 3, 14)},
+            .RepeatInfo = New RepeatInfo()}
+        Call New DbServerTaskRepository(db).Insert(definition)
+
+        ' Making the repository creates the open occurrence, once.
+        Dim created As New DbServerTaskRepository(db)
+        Dim repository As New DbServerTaskRepository(db)
+        Dim occurrences = repository.GetAll().Where(Function(t) t.RecurringParentId = definition.Id).ToList()
+        Dim first As ITask = Assert.Single(occurrences)
+        Assert.Equal(New Date(2030, 3, 14), first.EndDate.Value)
+
+        first.DoneInPercent = 100
+        repository.Update(first)
+        Dim open As ITask = Assert.Single(repository.GetAll().Where(Function(t) t.RecurringParentId = definition.Id AndAlso t.DoneInPercent < 100))
+        Assert.Equal(New Date(2030, 3, 15), open.EndDate.Value)
+        Assert.Equal(2, repository.GetById(definition.Id).RepeatInfo.RepetitionsCount)
+    End Sub
+
+    <Fact>
+    Public Sub Alarms_AreReadFromTheAlarmPropertyOfATable()
+        ' The task manager's own session of the client's database, beside the client.
+        Dim client As New braraVio.Interop.Data.ApplicationClass()
+        client.UseDatabase(OpenCopy())
+        Dim db As Database = client.Database.NewSession()
+        Dim alarms As New DbAlarmRepository(db, client)
+        Assert.Equal("", String.Join(" | ", alarms.RepositoryCreationExceptions.Select(Function(e) e.ToString())))
+        Assert.Equal("", String.Join(" | ", alarms.InvalidAlarms.Select(Function(a) a.TableName & ":" & a.InvalidExpression.ToString())))
+
+        Dim all As IList(Of IAlarm) = alarms.GetAll()
+        Assert.Equal(2, all.Count)
+
+        ' The user's filter keeps the appointment ADMIN is responsible for.
+        Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()
+        Dim mine As IAlarm = Assert.Single(alarms.GetAlarms(New Filter With {.ShowForResponsibleUser = admin}))
+        Assert.Equal("Messe vorbereiten", mine.Subject)
+        Assert.Equal(New Date(2030, 3, 14, 10, 0, 0), mine.EndDate.Value)
+        Assert.Equal("MEIER", mine.CreatedBy.Name)
+        Assert.Equal("Termine", mine.LinkedRecord.TableName)
+    End Sub
+
+End Class

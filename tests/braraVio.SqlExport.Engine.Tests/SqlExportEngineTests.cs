@@ -1,0 +1,139 @@
+using System;
+using System.Collections.Generic;
+using System.Data.SqlClient;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Net.Sockets;
+using System.Threading.Tasks;
+using braraVio.Common.Crypto;
+using Microsoft.Win32;
+using Xunit;
+
+namespace braraVio.SqlExport.Engine.Tests;
+
+public class SqlExportEngineTests
+{
+    // The registration of the braraVio program whose folder holds Scripts\ (ScriptController).
+    private const string ServerClsid = @"CLSID\{814C1295-C409-4F53-B97F-EA53E739236F}\LocalServer32";
+
+    // A SQL Server address where none listens: the engine's SQL work ends at its connection.
+    private static string NoSqlServer(string database)
+    {
+        var listener = new TcpListener(IPAddress.Loopback, 0);
+        listener.Start();
+        int port = ((IPEndPoint)listener.LocalEndpoint).Port;
+        listener.Stop();
+        return $"Data Source=localhost,{port};Initial Catalog={database};User ID=sa;Password=x;Connect Timeout=3";
+    }
+
+    private static Engine70 NewEngine(List<string> messages)
+    {
+        var engine = new Engine70();
+        engine.LogMessage += message => messages.Add(message);
+        return engine;
+    }
+
+    [Fact]
+    public async Task Scripts_run_only_when_their_certificate_verifies()
+    {
+        string install = Path.Combine(Path.GetTempPath(), "SqlExportScripts" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(Path.Combine(install, "Programs"));
+        Directory.CreateDirectory(Path.Combine(install, "Scripts"));
+        string server = Path.Combine(install, "Programs", "OrgDbServer.exe");
+        File.WriteAllText(server, "");
+        string key = (Environment.Is64BitOperatingSystem ? @"WOW6432Node\" : "") + ServerClsid;
+        using (RegistryKey registration = Registry.ClassesRoot.CreateSubKey(key))
+            registration.SetValue("", server);
+
+        // A script signed as the braraVio scripts are: its text, then the comment with the text's hash.
+        const string script = "UPDATE [<<SQL-ORG-DB-NAME>>].dbo.[__Org_DbProps] SET [Value] = N'1' WHERE [Name] = N'Test'";
+        string certificate = "\n/* **\n" + PasswordHashProvider.CreateHash(script) + "\n*/\n";
+        File.WriteAllText(Path.Combine(install, "Scripts", "signed.sql"), script + certificate);
+        File.WriteAllText(Path.Combine(install, "Scripts", "altered.sql"), script.Replace("N'1'", "N'2'") + certificate);
+
+        var messages = new List<string>();
+        using var engine = NewEngine(messages);
+        engine.DatabasePath = Path.Combine(install, "crm.odb");
+        engine.ConnectionString = NoSqlServer("crm");
+        engine.Options = ExportOptionsEnum.OSE_EXPORT_SCRIPTS_ONLY;
+        await engine.RunAsync();
+
+        string After(string file) => messages[messages.IndexOf("Bearbeite: " + file) + 1];
+        Assert.Equal("Zertifikat konnte nicht validiert werden!", After("altered.sql"));
+        // The signed script goes on to the SQL Server, which is not there.
+        Assert.StartsWith("Fehler: ", After("signed.sql"));
+        Assert.True(engine.Success);
+        Registry.ClassesRoot.DeleteSubKeyTree(key, false);
+    }
+
+    [Fact]
+    public async Task Export_reads_the_database_and_its_options_then_stops_at_the_sql_connection()
+    {
+        string folder = Path.Combine(Path.GetTempPath(), "SqlExport" + Guid.NewGuid().ToString("N"));
+        Directory.CreateDirectory(folder);
+        string odb = Path.Combine(folder, "export.odb");
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "export.odb"), odb);
+
+        var messages = new List<string>();
+        using var engine = NewEngine(messages);
+        engine.DatabasePath = odb;
+        engine.UserName = "ADMIN";
+        engine.Password = "secret";
+        engine.DestSqlDatabase = "crm";
+        engine.ConnectionString = NoSqlServer("crm");
+        engine.Options = ExportOptionsEnum.OSE_EXPORT_FROM_ODB;
+
+        await Assert.ThrowsAsync<SqlException>(() => engine.RunAsync());
+
+        Assert.Contains("braraVio Version 5.2.0", messages);
+        Assert.Contains("Benutzername: ADMIN", messages);
+        Assert.Contains("Erkannte Option: NESTED_READ_PERMISSION_TRIGGERS", messages);
+        Assert.Contains("Stelle Verbindung zum SQL-Server her.", messages);
+        Assert.Contains("Beim Export ist ein Fehler aufgetreten.", messages);
+        Assert.False(engine.Success);
+        // The protocol of the run lies beside the database.
+        Assert.Single(Directory.GetFiles(Path.Combine(folder, "Logs", "OrgSqlExport")));
+        // The source keeps its data: no backup is made of a failed run.
+        Assert.Equal(new[] { odb }, Directory.GetFiles(folder));
+    }
+
+    [Fact]
+    public void Export_stops_when_the_server_is_newer_than_the_engine()
+    {
+        // A program whose configuration names the newer server: its own application domain.
+        string folder = AppDomain.CurrentDomain.BaseDirectory;
+        var setup = new AppDomainSetup { ApplicationBase = folder, ConfigurationFile = Path.Combine(folder, "newer-server.config") };
+        AppDomain program = AppDomain.CreateDomain("newer OrgDb server", null, setup);
+        try
+        {
+            var run = (EngineRun)program.CreateInstanceAndUnwrap(typeof(EngineRun).Assembly.FullName, typeof(EngineRun).FullName);
+            string[] messages = run.Export(Path.Combine(folder, "export.odb"));
+
+            Assert.Equal(typeof(Diagnostics.VersionMismatchException).FullName, messages[0]);
+            Assert.Contains("Die Version des SQL-Exports (7.0.0.0) ist älter als die Version des braraVio-Servers (7.1.0). Bitte führen Sie das Setup erneut aus.", messages);
+            // The database is not opened.
+            Assert.DoesNotContain("Benutzername: ADMIN", messages);
+        }
+        finally
+        {
+            AppDomain.Unload(program);
+        }
+    }
+}
+
+/// <summary>
+/// An export run in another application domain: the exception's type, then the engine's messages.
+/// </summary>
+public class EngineRun : MarshalByRefObject
+{
+    public string[] Export(string odb)
+    {
+        var messages = new List<string>();
+        using var engine = new Engine70 { DatabasePath = odb, UserName = "ADMIN", Password = "secret", Options = ExportOptionsEnum.OSE_EXPORT_FROM_ODB };
+        engine.LogMessage += message => messages.Add(message);
+        Exception error = Record.Exception(() => engine.Run());
+        messages.Insert(0, (error is AggregateException aggregate ? aggregate.InnerException : error)?.GetType().FullName);
+        return messages.ToArray();
+    }
+}
