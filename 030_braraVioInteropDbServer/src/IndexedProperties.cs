@@ -36,6 +36,8 @@ namespace braraVio.Interop.DbServer
 
         public static string get_DisplayName(this BinaryObject binaryObject, OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL) => binaryObject[Options];
 
+        public static string get_DisplayName(this Tenant tenant, OrgDbDisplayNameEnum Options = OrgDbDisplayNameEnum.ORGDB_DISPLAYNAME_NORMAL) => tenant[Options];
+
         // License.HasFeature[FeatureCode], which C# cannot declare beside the UsersCount indexer: the
         // task manager (084) asks for it as a method; it is read by name, through IDispatch.
         public static bool HasFeature(this License license, string FeatureCode)

@@ -42,5 +42,25 @@ namespace braraVio.Interop.Extensions
                 field.Value = database.Documents.CreateDocumentFromTemplate(fileName);
             }
         }
+
+        /// <summary>
+        /// Puts the content into the document field as a file of this name (the ePost filing, 077,
+        /// stores a mail so).
+        /// </summary>
+        public static void SetDocument(this Field field, string fileName, byte[] bytes)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), System.Guid.NewGuid().ToString("N"));
+            string file = Path.Combine(folder, Path.GetFileName(fileName));
+            Directory.CreateDirectory(folder);
+            File.WriteAllBytes(file, bytes);
+            try
+            {
+                field.SetDocument(file, SaveLocations.Default);
+            }
+            finally
+            {
+                Directory.Delete(folder, true);
+            }
+        }
     }
 }

@@ -150,11 +150,11 @@ namespace braraVio.CRM.OneNote
                 if (string.IsNullOrEmpty(_officeVersion))
                 {
                     ErrorWindow.ShowErrorWindow(
-                        title: Strings.AppTitle, 
-                        textE: Strings.Err_OfficeNotSupported, 
-                        textF: "", 
+                        caption: Strings.AppTitle, 
+                        message: Strings.Err_OfficeNotSupported, 
+                        moreInfo: "", 
                         owner: _rcoWindow, 
-                        type: ErrorWindow.MessageTypeEnum.Error);
+                        messageType: ErrorWindow.MessageTypeEnum.Error);
                     return;
                 }
 

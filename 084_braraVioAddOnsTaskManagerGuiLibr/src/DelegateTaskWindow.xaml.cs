@@ -6,6 +6,7 @@ using System.Windows.Ink;
 using System.Windows.Media.Animation;
 
 using braraVio.AddOns.TaskManager.Model;
+using braraVio.AddOns.TaskManager.Model.Exceptions;
 using braraVio.AddOns.TaskManager.Gui.Library.Resources.Globalization;
 
 namespace braraVio.AddOns.TaskManager.Gui.Library

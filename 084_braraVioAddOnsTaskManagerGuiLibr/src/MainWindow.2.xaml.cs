@@ -13,16 +13,10 @@ using System.Xml.Serialization;
 using Telerik.Windows.Controls;
 using Telerik.Windows.Data;
 using log4net;
-using braraVio.AddOns.TaskManager.Gui.Library.Actions;
-using braraVio.AddOns.TaskManager.Gui.Library.Extensions;
-using braraVio.AddOns.TaskManager.Gui.Library.Resources.ColumnChooser;
 using braraVio.AddOns.TaskManager.Gui.Library.Resources.Globalization;
-using braraVio.AddOns.TaskManager.Gui.Library.TelerikGUI.Groupings;
 using braraVio.AddOns.TaskManager.Model;
-using braraVio.AddOns.TaskManager.Model.Implementations.BusinessObjects;
 using braraVio.AddOns.TaskManager.Model.Specifications;
 using braraVio.Interop.Data;
-using braraVio.AddOns.TaskManager.Model.Implementations.Persistence;
 using braraVio.Interop.DbServer;
 
 namespace braraVio.AddOns.TaskManager.Gui.Library

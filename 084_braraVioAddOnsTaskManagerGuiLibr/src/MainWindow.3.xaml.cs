@@ -11,7 +11,6 @@ using System.Windows.Media.Imaging;
 using Hardcodet.Wpf.TaskbarNotification;
 using Telerik.Windows.Controls;
 using Telerik.Windows.Controls.GridView;
-using Telerik.Windows.Controls.Navigation;
 using Telerik.Windows.Data;
 using Telerik.Windows.Persistence;
 using Telerik.Windows.Persistence.Storage;

@@ -258,8 +258,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 				// occurrences.
 				if (CurrentTask.RecurringParentId == Guid.Empty)
 				{
-					TextBlockRepeatTaskTitle.Text = Resources.Globalization.Strings.Label_SettingsForRecurringTasks;
-					RepeatControl.Initialize(CurrentTask);
+					TextBlockRepeatTaskTitle.Text = Library.Resources.Globalization.Strings.Label_SettingsForRecurringTasks;
+					RepeatControl.Initialize((Model.ITask)CurrentTask);
 					// The handler is added again on every execution and is never removed here.
 					// Each run adds one more subscription.
 					RepeatControl.CreateRecurringTask += RepeatControl_CreateRecurringTaskDefinition;
@@ -267,7 +267,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 				}
 				else
 				{
-					TextBlockRepeatTaskTitle.Text = Resources.Globalization.Strings.Label_SettingsForFutureRecurringTasks;
+					TextBlockRepeatTaskTitle.Text = Library.Resources.Globalization.Strings.Label_SettingsForFutureRecurringTasks;
 
 					var recurringParentTask = _taskRepository.GetById(CurrentTask.RecurringParentId);
 					RepeatTaskEditControl.Initialize(recurringParentTask, _userRepository, _recordLinkService, _persistVarRepository);
@@ -458,11 +458,11 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 			{
 				if (task.UnRead)
 				{
-					((MenuItem)(menu.Items[(menu.Items.Count - 3)])).Header = Resources.Globalization.Strings.MenuItem_MarkAsRead;
+					((MenuItem)(menu.Items[(menu.Items.Count - 3)])).Header = Library.Resources.Globalization.Strings.MenuItem_MarkAsRead;
 				}
 				else
 				{
-					((MenuItem)(menu.Items[(menu.Items.Count - 3)])).Header = Resources.Globalization.Strings.MenuItem_MarkAsUnread;
+					((MenuItem)(menu.Items[(menu.Items.Count - 3)])).Header = Library.Resources.Globalization.Strings.MenuItem_MarkAsUnread;
 				}
 			}
 		}
@@ -905,8 +905,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 				{
 					// The dialog offers only Yes and No, so the Cancel branch below is never
 					// reached and the filter change is never cancelled from here.
-					MessageBoxResult result = MessageBox.Show(string.Format(Resources.Globalization.Strings.MsgBox_AskSave, CurrentTask.Subject),
-					  Resources.Globalization.Strings.ApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question);
+					MessageBoxResult result = MessageBox.Show(string.Format(Library.Resources.Globalization.Strings.MsgBox_AskSave, CurrentTask.Subject),
+					  Library.Resources.Globalization.Strings.ApplicationTitle, MessageBoxButton.YesNo, MessageBoxImage.Question);
 
 					switch (result)
 					{

@@ -10,7 +10,6 @@ using System.Windows.Threading;
 using Microsoft.Win32;
 using Telerik.Windows.Controls;
 using Telerik.Windows.Controls.GridView;
-using Telerik.Windows.Controls.Navigation;
 using Telerik.Windows.Data;
 using braraVio.AddOns.TaskManager.Model;
 using braraVio.AddOns.TaskManager.Model.EventArguments;

@@ -8,12 +8,8 @@ using System.Windows.Controls.Ribbon;
 using System.Windows.Media;
 using System.Xml.Serialization;
 using log4net;
-using braraVio.AddOns.TaskManager.Gui.Library.Commands;
-using braraVio.AddOns.TaskManager.Gui.Library.Converter;
-using braraVio.AddOns.TaskManager.Gui.Library.Utils;
 using braraVio.AddOns.TaskManager.Model;
 using braraVio.AddOns.TaskManager.Repository;
-using braraVio.AddOns.TaskManager.Repository.Exceptions;
 
 namespace braraVio.AddOns.TaskManager.Gui.Library
 {
@@ -34,7 +30,9 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         private enum ProfileEnum
         {
             Normal,
-            Compact
+            Compact,
+            Standard = Normal,   // spellings of other partial files, by meaning
+            Small = Compact
         };
         #endregion
 

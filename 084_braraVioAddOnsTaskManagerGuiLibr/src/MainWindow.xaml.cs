@@ -13,10 +13,8 @@ using System.Windows.Data;
 using Hardcodet.Wpf.TaskbarNotification;
 using log4net;
 using System.Windows.Threading;
-using braraVio.AddOns.TaskManager.Gui.Library.Common;
 using braraVio.AddOns.TaskManager.Gui.Library.Resources.Globalization;
 using braraVio.AddOns.TaskManager.Gui.Library.TelerikHelperClasses;
-using braraVio.AddOns.TaskManager.OneNote;
 using braraVio.Interop.DbServer;
 using braraVio.AddOns.TaskManager.Model;
 using braraVio.AddOns.TaskManager.Repository;
@@ -41,7 +39,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         private IRecordLinkService _recordLinkService;
         private readonly Interop.DbServer.Database _database;
         private readonly Interop.Data.Application _data;
-        private object _orgOlscSync;
+        private dynamic _orgOlscSync;
         private ObservableCollection<IAbstractTask> _currentTasks;
         private const double SaveProfileTimeout = 1000;
         private DispatcherTimer _timerRefreshTasks;
@@ -769,7 +767,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 
             try
             {
-                User user = _userRepository.GetCurrentUser();
+                Model.User user = _userRepository.GetCurrentUser();
                 // The current user is passed for both user parameters of the new task.
                 Task task = new Task(user, user);
                 task.PropertyChanged += newTask_PropertyChanged;

@@ -422,7 +422,7 @@ Partial Public Class DbAlarmRepository
 
         For Each table As Interop.DbServer.Table In _database.Tables
             If table.CanRead Then
-                For Each p As [Property] In table.Properties
+                For Each p As Interop.DbServer.Property In table.Properties
                     If Left(p.Name.ToLower, 5) = "alarm" AndAlso Not String.IsNullOrEmpty(p.Value) Then
 
 
@@ -1066,7 +1066,7 @@ Partial Public Class DbAlarmRepository
                 AndAlso filter.ShowForResponsibleGroup.Name <> "" Then
 
                     conditionUser = "("
-                    For Each user As User In filter.ShowForResponsibleGroup.Users
+                    For Each user As Model.User In filter.ShowForResponsibleGroup.Users
                         ' Embedded quotes are doubled so a user name cannot end the string
                         ' literal. Matching is case-insensitive.
                         conditionUser = conditionUser & "LCase(" & alarmDefinition.ResponsibleExp & ") = LCase(""" & Replace(user.Name, """", """""") & """) Or "
@@ -1382,9 +1382,9 @@ Partial Public Class DbAlarmRepository
         If _logger.IsDebugEnabled Then _logger.Debug("'Dirty' flag reseted.")
     End Sub
 
-    Private Function GetUserByNameOrEmptyUser(userName As String) As User
+    Private Function GetUserByNameOrEmptyUser(userName As String) As Model.User
         If String.IsNullOrEmpty(userName) Then
-            Return User.EmptyUser()
+            Return Model.User.EmptyUser()
         Else
             Return _dbUserRepository.GetUserByName(userName)
         End If

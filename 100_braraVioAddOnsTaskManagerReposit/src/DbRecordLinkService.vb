@@ -314,7 +314,7 @@ Public Class DbRecordLinkService
 
         Dim vData As String()
         Dim vTemp As String()
-        Dim usr As User = _orgData.Database.Users.CurrentUser
+        Dim usr As Interop.DbServer.User = _orgData.Database.Users.CurrentUser
 
         If usr.PrivateProperties.IsItem("DefaultWorkspaces") Then
             'Sammle alle Einträge mit dem Namen der Tabelle

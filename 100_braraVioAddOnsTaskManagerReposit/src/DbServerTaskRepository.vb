@@ -538,7 +538,7 @@ Public Class DbServerTaskRepository
 
                 If filter.ShowUserTasks Then
                     expressionPart = "("
-                    For Each user As User In filter.ShowForResponsibleGroup.Users
+                    For Each user As Model.User In filter.ShowForResponsibleGroup.Users
                         expressionPart += "OSTM_Tasks->Responsible = """ & user.Name & """ Or "
                     Next
                     expressionPart = expressionPart.Substring(0, expressionPart.Length - 4) + ")" 'Remove last " Or ", and bracket
@@ -603,7 +603,7 @@ Public Class DbServerTaskRepository
     Private Function PrqRepeatCondition() As ParserRequest
         If _logger.IsDebugEnabled Then _logger.Debug("Creating parser request for repeat tasks.")
 
-        Dim currUser As User = _dbUserRepository.GetCurrentUser
+        Dim currUser As Model.User = _dbUserRepository.GetCurrentUser
         ' These are recurring definitions where the current user, or one of the user's groups,
         ' is responsible.
         Dim expression As String = "OSTM_Tasks->IsRecurring = True" & " And " + "(OSTM_Tasks->Responsible = " & Chr(34) & currUser.Name & Chr(34)
@@ -660,7 +660,7 @@ Public Class DbServerTaskRepository
                         With recurringTask
                             .RecurringParentId = recurringTaskDefinition.Id
                             .DoneInPercent = 0
-                            .DoneBy = User.EmptyUser
+                            .DoneBy = Model.User.EmptyUser
                             Dim querySourceId As DateTime
                             ' The next due date follows the last due date if there is one.
                             ' Otherwise it follows the last creation date. The first
@@ -1131,8 +1131,8 @@ Public Class DbServerTaskRepository
         End Try
     End Function
 
-    Private Function GetUserByNameOrEmptyUser(userName As String) As User
-        If (String.IsNullOrEmpty(userName)) Then Return User.EmptyUser
+    Private Function GetUserByNameOrEmptyUser(userName As String) As Model.User
+        If (String.IsNullOrEmpty(userName)) Then Return Model.User.EmptyUser
 
         Return _dbUserRepository.GetUserByName(userName)
     End Function

@@ -16,7 +16,15 @@ namespace braraVio.AddOns.TaskManager.Model
         InWaiting,
         Deferred,
         Complete,
-        ReadyMade
+        ReadyMade,
+        // The spellings of 100's repositories and 084's delegation, by meaning; Prepare and
+        // Unclassified (an alarm without a status) have no counterpart.
+        Prepare,
+        Unclassified,
+        Completed = Complete,
+        Accepted = Acknowledged,
+        Waiting = InWaiting,
+        NeedsAction = NotStarted
     }
 
     /// <summary>

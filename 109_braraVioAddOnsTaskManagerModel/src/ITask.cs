@@ -9,7 +9,14 @@ namespace braraVio.AddOns.TaskManager.Model
     /// </summary>
     public enum RepeatType : int
     {
-        Daily, On_weekdays, Every_M_W_F, Every_T_T, Every_week, Every_month, Every_year
+        Daily, On_weekdays, Every_M_W_F, Every_T_T, Every_week, Every_month, Every_year,
+        // 084's spellings, by meaning
+        OnWeekdays = On_weekdays,
+        EveryMWF = Every_M_W_F,
+        EveryTT = Every_T_T,
+        Weekly = Every_week,
+        Monthly = Every_month,
+        Yearly = Every_year
     }
 
     /// <summary>
@@ -22,7 +29,10 @@ namespace braraVio.AddOns.TaskManager.Model
 
     public enum WindowLocationEnum : int
     {
-        Embedded, Window
+        Embedded, Window,
+        // 084's spellings, by meaning: the reminder embedded in the main window, or in a window of its own
+        Normal = Embedded,
+        Fixed = Window
     }
 
     /// <summary>
@@ -44,7 +54,17 @@ namespace braraVio.AddOns.TaskManager.Model
         Days_3 = 4320,
         Days_4 = 5760,
         Week_1 = 10080,
-        Weeks_2 = 20160
+        Weeks_2 = 20160,
+        // 084's spellings, by meaning
+        Minute10 = Minutes_10,
+        TenMinutes = Minutes_10,
+        Hour_2 = Hours_2,
+        Hour_4 = Hours_4,
+        Hour_8 = Hours_8,
+        Day_2 = Days_2,
+        Day_3 = Days_3,
+        Day_4 = Days_4,
+        Week_2 = Weeks_2
     }
 
     /// <summary>
@@ -125,6 +145,7 @@ namespace braraVio.AddOns.TaskManager.Model
         void Insert(ITask task);
         void Update(ITask task);
         void Delete(ITask task);
+        void DeleteAll();
         /// <summary>
         /// Marks the task read or unread by id without loading it.
         /// </summary>

@@ -92,7 +92,8 @@ namespace braraVio.AddOns.TaskManager.Model
             ResponsibleExp = 2,
             CompleteExp = 3,
             DueDateExp = 4,
-            PreAlarmExp = 5
+            PreAlarmExp = 5,
+            Valid = AllCorrect   // 100's spelling
         }
     }
 

@@ -69,6 +69,11 @@ namespace braraVio.AddOns.TaskManager.Model
             _taskRepository.Delete(task);
         }
 
+        public void DeleteAll()
+        {
+            _taskRepository.DeleteAll();
+        }
+
         public IList<ITask> GetTasks(Filter filter)
         {
             var tasks = _taskRepository.GetTasks(filter);

@@ -36,6 +36,15 @@ namespace braraVio.AddOns.TaskManager.Model
         public string ResponsibleMemberName { get; set; }       
 
         public int StartFromToday { get; set; }
+
+        /// <summary>
+        /// Values of StartFromToday with a name: none starts the task today.
+        /// </summary>
+        public enum Today
+        {
+            none = 0
+        }
+
         public int Duration { get; set; }
         public bool Remind { get; set; }
         public int RemindBeforeEnd { get; set; }

@@ -83,6 +83,11 @@ namespace ADODB
             _position++;
         }
 
+        public void MoveFirst()
+        {
+            _position = 0;
+        }
+
         public void AddNew()
         {
             DataRow row = Table.NewRow();

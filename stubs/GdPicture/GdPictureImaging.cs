@@ -52,7 +52,9 @@ namespace GdPicture
             if (!File.Exists(filePath)) { Stat(GdPictureStatus.FileNotFound); return 0; }
             try
             {
-                using (var source = System.Drawing.Image.FromFile(filePath))
+                // Read through a stream, so that the file name goes through the runtime's path handling.
+                using (var stream = new MemoryStream(File.ReadAllBytes(filePath)))
+                using (var source = System.Drawing.Image.FromStream(stream))
                 {
                     var image = new GdPictureImage();
                     image.Pages.Add(new GdPicturePage(new Bitmap(source), BitDepthOf(source.PixelFormat), source.VerticalResolution));
@@ -143,8 +145,35 @@ namespace GdPicture
             }
         }
 
-        public GdPictureStatus Rotate(int imageId, System.Drawing.RotateFlipType rotation)
-            => OnPage(imageId, page => page.Bitmap.RotateFlip(rotation));
+        // Turned clockwise by quarter turns, then mirrored left to right for the FlipX values; the
+        // pixels are moved here (libgdiplus' own RotateFlip is not used).
+        public GdPictureStatus Rotate(int imageId, System.Drawing.RotateFlipType rotation) => OnPage(imageId, page =>
+        {
+            int turns = (int)rotation & 3;
+            bool flip = ((int)rotation & 4) != 0;
+            if (turns == 0 && !flip) return;
+            int w = page.Bitmap.Width, h = page.Bitmap.Height;
+            int nw = turns % 2 == 1 ? h : w, nh = turns % 2 == 1 ? w : h;
+            var source = page.GetPixels();
+            var target = new byte[source.Length];
+            for (int y = 0; y < h; y++)
+                for (int x = 0; x < w; x++)
+                {
+                    int nx, ny;
+                    switch (turns)
+                    {
+                        case 1: nx = h - 1 - y; ny = x; break;
+                        case 2: nx = w - 1 - x; ny = h - 1 - y; break;
+                        case 3: nx = y; ny = w - 1 - x; break;
+                        default: nx = x; ny = y; break;
+                    }
+                    if (flip) nx = nw - 1 - nx;
+                    Buffer.BlockCopy(source, (y * w + x) * 3, target, (ny * nw + nx) * 3, 3);
+                }
+            var turned = new GdPicturePage(new Bitmap(nw, nh, PixelFormat.Format24bppRgb), page.BitDepth, page.Resolution);
+            turned.SetPixels(target);
+            page.Replace(turned.Bitmap);
+        });
 
         public GdPictureStatus Rotate(int imageId, RotateFlipType rotation)
             => Rotate(imageId, (System.Drawing.RotateFlipType)(int)rotation);
@@ -280,13 +309,18 @@ namespace GdPicture
             using (var parameters = new EncoderParameters(1))
             {
                 parameters.Param[0] = new EncoderParameter(System.Drawing.Imaging.Encoder.Quality, (long)Math.Max(1, Math.Min(100, quality)));
-                page.Bitmap.Save(filePath, encoder, parameters);
+                using (var file = File.Create(filePath)) page.Bitmap.Save(file, encoder, parameters);
             }
         });
 
-        public GdPictureStatus SaveAsPNG(int imageId, string filePath) => OnPage(imageId, page => page.Bitmap.Save(filePath, ImageFormat.Png));
-        public GdPictureStatus SaveAsBMP(int imageId, string filePath) => OnPage(imageId, page => page.Bitmap.Save(filePath, ImageFormat.Bmp));
-        public GdPictureStatus SaveAsGIF(int imageId, string filePath) => OnPage(imageId, page => page.Bitmap.Save(filePath, ImageFormat.Gif));
+        public GdPictureStatus SaveAsPNG(int imageId, string filePath) => OnPage(imageId, page => Save(page, filePath, ImageFormat.Png));
+        public GdPictureStatus SaveAsBMP(int imageId, string filePath) => OnPage(imageId, page => Save(page, filePath, ImageFormat.Bmp));
+        public GdPictureStatus SaveAsGIF(int imageId, string filePath) => OnPage(imageId, page => Save(page, filePath, ImageFormat.Gif));
+
+        private static void Save(GdPicturePage page, string filePath, ImageFormat format)
+        {
+            using (var file = File.Create(filePath)) page.Bitmap.Save(file, format);
+        }
 
         // The current page as a one-page TIFF file.
         public GdPictureStatus SaveAsTIFF(int imageId, string filePath, TiffCompression compression)

@@ -314,7 +314,6 @@ namespace braraVio.Interop.DbServer
         bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
         bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
         int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
-        global::System.Array _Table.Sum(object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
         SumExpressions _Table.SumExpressions { get => throw NotSupported(); }
         PermittedTenants _Table.Tenants { get => throw NotSupported(); }
         void _Table.UnmarkAll() => throw NotSupported();

@@ -68,7 +68,8 @@ namespace braraVio.Interop.DbServer
         public bool Find(object varKey, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL)
         {
             if (IndexExpression(ActiveIndexName) == null) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "No active index on table " + Name);
-            return MoveTo(r => string.Equals(IndexKey(r, ActiveIndexName), Convert.ToString(varKey, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
+            return MoveTo(r => string.Equals(IndexKey(r, ActiveIndexName), Convert.ToString(varKey, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase))
+                || ((Nav & OrgDbNavEnum.ORGDB_NAV_NOEOF) != 0 && FindNext(varKey));   // WebClient.cs
         }
 
         public bool FindOid(string bstrOid, OrgDbNavEnum Nav = OrgDbNavEnum.ORGDB_NAV_NORMAL) => MoveTo(r => SameOid((string)r.Attribute("oid"), bstrOid));

@@ -47,6 +47,8 @@ namespace Telerik.Web.UI
     public class TimeView
     {
         public TimeSpan Interval { get; set; } = new TimeSpan(1, 0, 0);
+
+        public string TimeFormat { get; set; }
     }
 
     public class PopupButton

@@ -12,6 +12,8 @@ using System.Web.UI.WebControls;
 
 namespace Telerik.Web.UI
 {
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadSplitter : WebControl
     {
         public RadSplitter() : base(HtmlTextWriterTag.Div) { }
@@ -19,6 +21,8 @@ namespace Telerik.Web.UI
         public Orientation Orientation { get; set; }
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadPane : WebControl
     {
         public RadPane() : base(HtmlTextWriterTag.Div) { }
@@ -44,6 +48,8 @@ namespace Telerik.Web.UI
         }
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadSplitBar : WebControl
     {
         public RadSplitBar() : base(HtmlTextWriterTag.Div) { }
@@ -64,11 +70,15 @@ namespace Telerik.Web.UI
         }
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadDockZone : WebControl
     {
         public RadDockZone() : base(HtmlTextWriterTag.Div) { }
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadDockLayout : WebControl
     {
         public RadDockLayout() : base(HtmlTextWriterTag.Div) { }
@@ -128,6 +138,8 @@ namespace Telerik.Web.UI
     {
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadProgressArea : WebControl
     {
         public RadProgressArea() : base(HtmlTextWriterTag.Div) { }

@@ -31,6 +31,12 @@ namespace Telerik.Web.UI
         public bool Selected { get; set; }
 
         public bool Checked { get; set; }
+
+        /// <summary>The value of the list's DataKeyField in the row the item was bound to.</summary>
+        public object DataKey { get; set; }
+
+        /// <summary>The item's position in its list.</summary>
+        public int Index { get; internal set; }
     }
 
     public class RadComboBoxItem : RadListItemBase
@@ -73,7 +79,14 @@ namespace Telerik.Web.UI
         protected RadListControlBase(HtmlTextWriterTag tag) : base(tag) { }
 
         [PersistenceMode(PersistenceMode.InnerProperty)]
-        public List<TItem> Items => _items;
+        public List<TItem> Items
+        {
+            get
+            {
+                for (var i = 0; i < _items.Count; i++) _items[i].Index = i;
+                return _items;
+            }
+        }
 
         public bool AutoPostBack { get; set; }
 
@@ -82,6 +95,8 @@ namespace Telerik.Web.UI
         public string DataTextField { get; set; }
 
         public string DataValueField { get; set; }
+
+        public string DataKeyField { get; set; }
 
         public int SelectedIndex
         {
@@ -100,9 +115,9 @@ namespace Telerik.Web.UI
             set => SelectedIndex = _items.FindIndex(i => i.Value == value);
         }
 
-        public TItem FindItemByValue(string value) => _items.FirstOrDefault(i => i.Value == value);
+        public TItem FindItemByValue(string value) => Items.FirstOrDefault(i => i.Value == value);
 
-        public TItem FindItemByText(string text) => _items.FirstOrDefault(i => i.Text == text);
+        public TItem FindItemByText(string text) => Items.FirstOrDefault(i => i.Text == text);
 
         public void ClearSelection() => _items.ForEach(i => i.Selected = false);
 
@@ -117,7 +132,7 @@ namespace Telerik.Web.UI
             {
                 var text = Convert.ToString(string.IsNullOrEmpty(DataTextField) ? row : DataBinder.GetPropertyValue(row, DataTextField));
                 var value = string.IsNullOrEmpty(DataValueField) ? text : Convert.ToString(DataBinder.GetPropertyValue(row, DataValueField));
-                _items.Add(new TItem { Text = text, Value = value });
+                _items.Add(new TItem { Text = text, Value = value, DataKey = string.IsNullOrEmpty(DataKeyField) ? null : DataBinder.GetPropertyValue(row, DataKeyField) });
             }
             DataBound?.Invoke(this, EventArgs.Empty);
         }
@@ -140,7 +155,7 @@ namespace Telerik.Web.UI
             return new object[]
             {
                 base.SaveViewState(),
-                _items.Select(i => new[] { i.Text, i.Value, i.Selected ? "1" : "", i.Checked ? "1" : "" }).ToArray()
+                _items.Select(i => new[] { i.Text, i.Value, i.Selected ? "1" : "", i.Checked ? "1" : "", Convert.ToString(i.DataKey) }).ToArray()
             };
         }
 
@@ -151,7 +166,7 @@ namespace Telerik.Web.UI
             _items.Clear();
             foreach (var item in (string[][])state[1])
             {
-                _items.Add(new TItem { Text = item[0], Value = item[1], Selected = item[2] == "1", Checked = item[3] == "1" });
+                _items.Add(new TItem { Text = item[0], Value = item[1], Selected = item[2] == "1", Checked = item[3] == "1", DataKey = item[4] });
             }
         }
 
@@ -240,7 +255,7 @@ namespace Telerik.Web.UI
             if (!AllowCustomText) RenderOptions(writer);
         }
 
-        protected override void RenderEndTag(HtmlTextWriter writer)
+        public override void RenderEndTag(HtmlTextWriter writer)
         {
             base.RenderEndTag(writer);
             if (!AllowCustomText) return;
@@ -293,7 +308,7 @@ namespace Telerik.Web.UI
 
         protected override void RenderContents(HtmlTextWriter writer) => RenderOptions(writer);
 
-        protected override void RenderEndTag(HtmlTextWriter writer)
+        public override void RenderEndTag(HtmlTextWriter writer)
         {
             base.RenderEndTag(writer);
             if (!CheckBoxes) return;

@@ -311,6 +311,8 @@ namespace Telerik.Web.UI
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadMultiPage : WebControl
     {
         public RadMultiPage() : base(HtmlTextWriterTag.Div) { PageViews = new RadPageViewCollection(this); }
@@ -320,6 +322,8 @@ namespace Telerik.Web.UI
         public int SelectedIndex { get; set; }
     }
 
+    [ParseChildren(false)]
+    [PersistChildren(true)]
     public class RadPageView : WebControl
     {
         public RadPageView() : base(HtmlTextWriterTag.Div) { }

@@ -2,9 +2,7 @@
 // its App.config (127.0.0.1) until it is stopped.
 using System;
 using System.Configuration;
-using System.ServiceModel;
 using System.Threading;
-using braraVio.Web.UserAgentService;
 
 namespace UserAgentService
 {
@@ -14,11 +12,8 @@ namespace UserAgentService
         {
             var settings = ConfigurationManager.AppSettings;
             var address = new Uri(settings["Address"]);
-            var service = new UserAgentServiceStandIn(settings["AccountKey"], settings["LogFile"]);
-            using (var host = new ServiceHost(service))
+            using (UserAgentServiceStandIn.Open(address, settings["AccountKey"], settings["LogFile"]))
             {
-                host.AddServiceEndpoint(typeof(IUserAgentService), new BasicHttpBinding(BasicHttpSecurityMode.None), address);
-                host.Open();
                 Console.WriteLine("UserAgentService listening on {0}, calls logged to {1}", address, settings["LogFile"]);
                 Thread.Sleep(Timeout.Infinite);
             }

@@ -28,6 +28,17 @@ namespace UserAgentService
             _logFile = logFile;
         }
 
+        /// <summary>
+        /// Hosts a new service on the address (BasicHttpBinding, no security), opened.
+        /// </summary>
+        public static ServiceHost Open(Uri address, string accountKey, string logFile)
+        {
+            var host = new ServiceHost(new UserAgentServiceStandIn(accountKey, logFile));
+            host.AddServiceEndpoint(typeof(IUserAgentService), new BasicHttpBinding(BasicHttpSecurityMode.None), address);
+            host.Open();
+            return host;
+        }
+
         public string Authenticate(string license, string password)
         {
             Log("Authenticate", license);

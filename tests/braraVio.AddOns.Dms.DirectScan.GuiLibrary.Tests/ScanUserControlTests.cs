@@ -49,10 +49,11 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary.Tests
                 Environment.SetEnvironmentVariable("GDPICTURE_TWAIN_SOURCE", Path.Combine(Folder, "scanner"));
                 // The control puts its folder on the Windows search path "Path", which Windows always has.
                 Environment.SetEnvironmentVariable("Path", Environment.GetEnvironmentVariable("PATH"));
-                // A message box answers as a user who closes it: Cancel, No, OK.
+                // A message box answers as a user who closes it: Cancel, No, OK. The progress window
+                // of a save closes by itself.
                 _dismisser.Tick += (sender, e) =>
                 {
-                    foreach (var dialog in Application.OpenForms.Cast<Form>().Where(f => f != _form).ToList())
+                    foreach (var dialog in Application.OpenForms.Cast<Form>().Where(f => f != _form && !(f is ProgressWindow)).ToList())
                     {
                         Dialogs.Add(dialog.Text);
                         dialog.Close();

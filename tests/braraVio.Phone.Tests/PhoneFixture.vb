@@ -22,7 +22,7 @@ Public NotInheritable Class PhoneFixture
     Public Sub New()
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then
             Dim nDisplay As Integer = 130
-            While File.Exists("/tmp/.X" & nDisplay & "-lock")
+            While File.Exists("/tmp/.X" & nDisplay & "-lock") OrElse File.Exists("/tmp/.X11-unix/X" & nDisplay)
                 nDisplay += 1
             End While
             ' The display lives as long as this process: windows of the program may still be drawn

@@ -21,7 +21,8 @@ public sealed class ProviderPoolTests
 
         var adapter = domain.GetAdapter(session, "crm");
 
-        Assert.Equal((new[] { "local" }, ProviderState.Connected, Site.DbFile), (pool.DomainNames.ToArray(), adapter.State, adapter.Provider.ConnectionString));
+        Assert.Equal(new[] { "local" }, pool.DomainNames);
+        Assert.Equal((ProviderState.Connected, Site.DbFile), (adapter.State, adapter.Provider.ConnectionString));
         Assert.Same(adapter, session.ProviderAdapter);
         Assert.Same(adapter, domain.ActiveAdapters[session.SessionId]);
 

@@ -4,7 +4,9 @@ using System.IO;
 using System.Security.Principal;
 using System.ServiceModel;
 using System.Text;
+using System.Threading.Tasks;
 using System.Web;
+using System.Web.Hosting;
 using System.Web.Mvc;
 using System.Web.Routing;
 using Autofac;
@@ -15,7 +17,6 @@ using braraVio.Web.ComponentModel;
 using braraVio.Web.Data;
 using braraVio.Web.Provider;
 using braraVio.Web.Public;
-using braraVio.Web.UserAgentService;
 using Moq;
 using Newtonsoft.Json.Linq;
 using UserAgentService;
@@ -34,6 +35,12 @@ public sealed class Site : IDisposable
 
     public Site()
     {
+        // Mono's System.Web reads the settings of a site while a request (HttpContext.Current) is
+        // under way: the test folder is the site's folder (.appPath, .appVPath; its web.config is
+        // app.config), hosted as xsp4 marks it (Mono's ApplicationHost key).
+        AppDomain.CurrentDomain.SetData(".appPath", AppDomain.CurrentDomain.BaseDirectory);
+        AppDomain.CurrentDomain.SetData(".appVPath", "/");
+        AppDomain.CurrentDomain.SetData(".:!MonoAspNetHostedApp!:.", "yes");
         Directory.CreateDirectory(Dir);
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm.odb"), DbFile);
         using (var context = new OrgDataWebContext("OrgDataWebContext"))
@@ -44,9 +51,7 @@ public sealed class Site : IDisposable
 
         new Application().Start();
 
-        _userAgentService = new ServiceHost(new UserAgentServiceStandIn(AccountKey, Path.Combine(Dir, "useragent.log")));
-        _userAgentService.AddServiceEndpoint(typeof(IUserAgentService), new BasicHttpBinding(BasicHttpSecurityMode.None), "http://127.0.0.1:18077/UserAgentService");
-        _userAgentService.Open();
+        _userAgentService = UserAgentServiceStandIn.Open(new Uri("http://127.0.0.1:18077/UserAgentService"), AccountKey, Path.Combine(Dir, "useragent.log"));
     }
 
     public static string Dir { get; } = Path.Combine(Path.GetTempPath(), "braravioweb-" + Guid.NewGuid().ToString("N"));
@@ -66,7 +71,7 @@ public sealed class Site : IDisposable
     /// </summary>
     public static void NewRequest(string user = null)
     {
-        HttpContext.Current = new HttpContext(new HttpRequest("", "http://localhost/", ""), new HttpResponse(new StringWriter()));
+        HttpContext.Current = new HttpContext(new Request());
         if (user != null)
             HttpContext.Current.User = new GenericPrincipal(new GenericIdentity(user), new string[0]);
     }
@@ -119,6 +124,15 @@ public sealed class Site : IDisposable
     }
 
     /// <summary>
+    /// The JSON of an asynchronous action, called on the request (which an await leaves behind).
+    /// </summary>
+    public static async Task<JObject> Json(HttpContext request, Func<Task<ActionResult>> action)
+    {
+        HttpContext.Current = request;
+        return Json(await action());
+    }
+
+    /// <summary>
     /// Signs the user in as the login does, but opens the database without a licence type: the
     /// tests of the data begin behind the licence check.
     /// </summary>
@@ -133,6 +147,19 @@ public sealed class Site : IDisposable
         Assert.True(adapter.Provider.TryOpen("ADMIN", "secret"));
         Cache.Put(session, user);
         return adapter;
+    }
+
+    /// <summary>
+    /// A request to the test folder as the site (its web.config is app.config).
+    /// </summary>
+    private sealed class Request : SimpleWorkerRequest
+    {
+        public Request()
+            : base("/", AppDomain.CurrentDomain.BaseDirectory, "", "", new StringWriter())
+        {
+        }
+
+        public override string MapPath(string path) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, path.TrimStart('/'));
     }
 
     private sealed class Application : WebApiApplication

@@ -71,7 +71,7 @@ namespace braraVio.OrgDataFacade.Model
         /// not passed to the base Save even though it is a data member.
         /// </summary>
         private static readonly string[] _updateFieldNames =
-         { "An", "Anrede", "Vorname", "Name", "Zusatz", "Strasse", "Plz", "Ort", "Land", "Kurzname", "Sperre", "Referenz", "Telefon1", "Telefax", "EMail" };
+         { "An", "Anrede", "Vorname", "Name", "Zusatz", "Strasse", "Plz", "Ort", "Land", "Kurzname", "Sperrvermerk", "Referenz", "Telefon1", "Telefax", "EMail" };
 
         #endregion Fields
 

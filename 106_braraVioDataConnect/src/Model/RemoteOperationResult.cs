@@ -27,7 +27,7 @@ namespace braraVio.DataConnect.Model
          {
             var bf = new BinaryFormatter();
 
-            using (var ms = new MemoryStream())
+            using (var ms = new MemoryStream(binaryArray))
             {
                return
                   (RemoteOperationResult<T>) bf.Deserialize(ms);

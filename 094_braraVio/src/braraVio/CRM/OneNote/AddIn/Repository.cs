@@ -7,6 +7,7 @@ using System;
 using System.Globalization;
 using System.Linq;
 using System.Xml.Linq;
+using Application = braraVio.Interop.Data.Application;
 
 namespace braraVio.CRM.OneNote.AddIn
 {

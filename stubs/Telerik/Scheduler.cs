@@ -1,0 +1,306 @@
+// Stand-in for Telerik RadScheduler (Telerik.Web.UI RadScheduler, Appointment and the scheduler's
+// event arguments): a plain WebControl that renders the appointments of its visible range as a list.
+// It binds its data source (a list of objects) to appointments through the Data...Field names,
+// raising AppointmentDataBound for each; the custom attribute names are copied into each
+// appointment's attributes. The appointments and the selected date are kept in the view state; the
+// previous and next links move the selected date by one view and raise NavigationCommand and
+// NavigationComplete. The list offers no edit form, so the form and update events are never raised.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Drawing;
+using System.Globalization;
+using System.Linq;
+using System.Web.UI;
+using System.Web.UI.WebControls;
+
+namespace Telerik.Web.UI
+{
+    public enum SchedulerViewType
+    {
+        DayView,
+        WeekView,
+        MonthView
+    }
+
+    public enum SchedulerFormMode
+    {
+        Hidden,
+        Insert,
+        Edit,
+        AdvancedInsert,
+        AdvancedEdit
+    }
+
+    public enum SchedulerNavigationCommand
+    {
+        NavigateToPreviousPeriod,
+        NavigateToNextPeriod
+    }
+
+    public class Appointment
+    {
+        public Appointment() { }
+
+        public Appointment(object id, DateTime start, DateTime end, string subject)
+        {
+            ID = id;
+            Start = start;
+            End = end;
+            Subject = subject;
+        }
+
+        public object ID { get; set; }
+
+        public string Subject { get; set; }
+
+        public DateTime Start { get; set; }
+
+        public DateTime End { get; set; }
+
+        public Color ForeColor { get; set; }
+
+        public Color BackColor { get; set; }
+
+        public object DataItem { get; internal set; }
+
+        public AttributeCollection Attributes { get; } = new AttributeCollection(new StateBag(true));
+    }
+
+    public class AppointmentCollection : IEnumerable<Appointment>
+    {
+        private readonly List<Appointment> _appointments = new List<Appointment>();
+
+        public int Count => _appointments.Count;
+
+        public Appointment this[int index] => _appointments[index];
+
+        public Appointment FindByID(object id) => _appointments.FirstOrDefault(a => Equals(Convert.ToString(a.ID), Convert.ToString(id)));
+
+        internal void Add(Appointment appointment) => _appointments.Add(appointment);
+
+        internal void Clear() => _appointments.Clear();
+
+        public IEnumerator<Appointment> GetEnumerator() => _appointments.GetEnumerator();
+
+        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+    }
+
+    public class SchedulerAppointmentContainer : Control, INamingContainer
+    {
+        public SchedulerAppointmentContainer(Appointment appointment, SchedulerFormMode mode)
+        {
+            Appointment = appointment;
+            Mode = mode;
+        }
+
+        public Appointment Appointment { get; }
+
+        public SchedulerFormMode Mode { get; }
+    }
+
+    public class SchedulerEventArgs : EventArgs
+    {
+        public SchedulerEventArgs(Appointment appointment) { Appointment = appointment; }
+
+        public Appointment Appointment { get; }
+    }
+
+    public class SchedulerCancelEventArgs : SchedulerEventArgs
+    {
+        public SchedulerCancelEventArgs(Appointment appointment) : base(appointment) { }
+
+        public bool Cancel { get; set; }
+    }
+
+    public class AppointmentUpdateEventArgs : SchedulerCancelEventArgs
+    {
+        public AppointmentUpdateEventArgs(Appointment appointment, Appointment modifiedAppointment) : base(appointment) { ModifiedAppointment = modifiedAppointment; }
+
+        public Appointment ModifiedAppointment { get; }
+    }
+
+    public class AppointmentCommandEventArgs : EventArgs
+    {
+        public AppointmentCommandEventArgs(SchedulerAppointmentContainer container, string commandName)
+        {
+            Container = container;
+            CommandName = commandName;
+        }
+
+        public SchedulerAppointmentContainer Container { get; }
+
+        public string CommandName { get; }
+    }
+
+    public class SchedulerFormCreatedEventArgs : EventArgs
+    {
+        public SchedulerFormCreatedEventArgs(SchedulerAppointmentContainer container) { Container = container; }
+
+        public SchedulerAppointmentContainer Container { get; }
+
+        public Appointment Appointment => Container.Appointment;
+    }
+
+    public class SchedulerNavigationCommandEventArgs : EventArgs
+    {
+        public SchedulerNavigationCommandEventArgs(SchedulerNavigationCommand command, DateTime selectedDate)
+        {
+            Command = command;
+            SelectedDate = selectedDate;
+        }
+
+        public SchedulerNavigationCommand Command { get; }
+
+        public DateTime SelectedDate { get; set; }
+
+        public bool Cancel { get; set; }
+    }
+
+    public class SchedulerNavigationCompleteEventArgs : EventArgs
+    {
+        public SchedulerNavigationCompleteEventArgs(SchedulerNavigationCommand command) { Command = command; }
+
+        public SchedulerNavigationCommand Command { get; }
+    }
+
+    public class RadScheduler : WebControl, IPostBackEventHandler
+    {
+        public RadScheduler() : base(HtmlTextWriterTag.Div) { }
+
+        public object DataSource { get; set; }
+
+        public string DataKeyField { get; set; }
+
+        public string DataSubjectField { get; set; }
+
+        public string DataStartField { get; set; }
+
+        public string DataEndField { get; set; }
+
+        /// <summary>Comma-separated names of the data item's properties copied into each appointment's attributes.</summary>
+        public string CustomAttributeNames { get; set; }
+
+        public SchedulerViewType SelectedView { get; set; }
+
+        public int MinutesPerRow { get; set; } = 30;
+
+        public CultureInfo Culture { get; set; } = CultureInfo.CurrentCulture;
+
+        public DateTime SelectedDate
+        {
+            get => (DateTime?)ViewState["SelectedDate"] ?? DateTime.Today;
+            set => ViewState["SelectedDate"] = value.Date;
+        }
+
+        public DateTime VisibleRangeStart
+        {
+            get
+            {
+                switch (SelectedView)
+                {
+                    case SchedulerViewType.WeekView:
+                        var offset = ((int)SelectedDate.DayOfWeek - (int)Culture.DateTimeFormat.FirstDayOfWeek + 7) % 7;
+                        return SelectedDate.AddDays(-offset);
+                    case SchedulerViewType.MonthView:
+                        return new DateTime(SelectedDate.Year, SelectedDate.Month, 1);
+                    default:
+                        return SelectedDate;
+                }
+            }
+        }
+
+        /// <summary>The end of the visible range (exclusive).</summary>
+        public DateTime VisibleRangeEnd => SelectedView == SchedulerViewType.MonthView ? VisibleRangeStart.AddMonths(1) : VisibleRangeStart.AddDays(SelectedView == SchedulerViewType.WeekView ? 7 : 1);
+
+        public AppointmentCollection Appointments { get; } = new AppointmentCollection();
+
+        public event EventHandler<SchedulerEventArgs> AppointmentDataBound;
+        public event EventHandler<AppointmentCommandEventArgs> AppointmentCommand;
+        public event EventHandler<SchedulerCancelEventArgs> AppointmentDelete;
+        public event EventHandler<AppointmentUpdateEventArgs> AppointmentUpdate;
+        public event EventHandler<SchedulerFormCreatedEventArgs> FormCreated;
+        public event EventHandler<SchedulerNavigationCommandEventArgs> NavigationCommand;
+        public event EventHandler<SchedulerNavigationCompleteEventArgs> NavigationComplete;
+
+        protected override void OnDataBinding(EventArgs e)
+        {
+            base.OnDataBinding(e);
+            if (DataSource == null) return;
+            Appointments.Clear();
+            var attributeNames = (CustomAttributeNames ?? string.Empty).Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(n => n.Trim());
+            foreach (var item in (IEnumerable)DataSource)
+            {
+                var appointment = new Appointment(
+                    DataBinder.GetPropertyValue(item, DataKeyField),
+                    Convert.ToDateTime(DataBinder.GetPropertyValue(item, DataStartField)),
+                    Convert.ToDateTime(DataBinder.GetPropertyValue(item, DataEndField)),
+                    Convert.ToString(DataBinder.GetPropertyValue(item, DataSubjectField))) { DataItem = item };
+                foreach (var name in attributeNames) appointment.Attributes[name] = Convert.ToString(DataBinder.GetPropertyValue(item, name));
+                Appointments.Add(appointment);
+                AppointmentDataBound?.Invoke(this, new SchedulerEventArgs(appointment));
+            }
+        }
+
+        protected override object SaveViewState()
+        {
+            return new object[]
+            {
+                base.SaveViewState(),
+                Appointments.Select(a => new object[]
+                {
+                    Convert.ToString(a.ID), a.Subject, a.Start, a.End, a.ForeColor.ToArgb(),
+                    a.Attributes.Keys.Cast<string>().Select(k => new Pair(k, a.Attributes[k])).ToArray()
+                }).ToArray()
+            };
+        }
+
+        protected override void LoadViewState(object savedState)
+        {
+            var state = (object[])savedState;
+            base.LoadViewState(state[0]);
+            Appointments.Clear();
+            foreach (object[] saved in (object[])state[1])
+            {
+                var appointment = new Appointment(saved[0], (DateTime)saved[2], (DateTime)saved[3], (string)saved[1]) { ForeColor = Color.FromArgb((int)saved[4]) };
+                foreach (Pair attribute in (Pair[])saved[5]) appointment.Attributes[(string)attribute.First] = (string)attribute.Second;
+                Appointments.Add(appointment);
+            }
+        }
+
+        public void RaisePostBackEvent(string eventArgument)
+        {
+            var command = eventArgument == "next" ? SchedulerNavigationCommand.NavigateToNextPeriod : SchedulerNavigationCommand.NavigateToPreviousPeriod;
+            var sign = command == SchedulerNavigationCommand.NavigateToNextPeriod ? 1 : -1;
+            var target = SelectedView == SchedulerViewType.MonthView ? SelectedDate.AddMonths(sign) : SelectedDate.AddDays(sign * (SelectedView == SchedulerViewType.WeekView ? 7 : 1));
+            var args = new SchedulerNavigationCommandEventArgs(command, target);
+            NavigationCommand?.Invoke(this, args);
+            if (args.Cancel) return;
+            SelectedDate = args.SelectedDate;
+            NavigationComplete?.Invoke(this, new SchedulerNavigationCompleteEventArgs(command));
+        }
+
+        protected override void RenderContents(HtmlTextWriter writer)
+        {
+            writer.AddAttribute(HtmlTextWriterAttribute.Href, Page.ClientScript.GetPostBackClientHyperlink(this, "prev"));
+            writer.RenderBeginTag(HtmlTextWriterTag.A);
+            writer.Write("&lt;");
+            writer.RenderEndTag();
+            writer.Write(" {0:d} - {1:d} ", VisibleRangeStart, VisibleRangeEnd.AddDays(-1));
+            writer.AddAttribute(HtmlTextWriterAttribute.Href, Page.ClientScript.GetPostBackClientHyperlink(this, "next"));
+            writer.RenderBeginTag(HtmlTextWriterTag.A);
+            writer.Write("&gt;");
+            writer.RenderEndTag();
+            writer.RenderBeginTag(HtmlTextWriterTag.Ul);
+            foreach (var appointment in Appointments.OrderBy(a => a.Start))
+            {
+                writer.AddAttribute("data-id", Convert.ToString(appointment.ID));
+                if (!appointment.ForeColor.IsEmpty && appointment.ForeColor.ToArgb() != 0) writer.AddStyleAttribute(HtmlTextWriterStyle.Color, ColorTranslator.ToHtml(appointment.ForeColor));
+                writer.RenderBeginTag(HtmlTextWriterTag.Li);
+                writer.WriteEncodedText(string.Format(Culture, "{0:g} - {1:g} {2}", appointment.Start, appointment.End, appointment.Subject));
+                writer.RenderEndTag();
+            }
+            writer.RenderEndTag();
+        }
+    }
+}
