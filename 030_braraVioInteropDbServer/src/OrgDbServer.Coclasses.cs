@@ -59,6 +59,7 @@ namespace braraVio.Interop.DbServer
         public virtual extern Licenses Licenses { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x6002005b)] [return: MarshalAs(UnmanagedType.Interface)] get; }
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime), DispId(0x60020070), SpecialName]
         public virtual extern bool get_LicenseHasFeature([In, MarshalAs(UnmanagedType.BStr)] string bstrFeatureCode);
+        public virtual extern bool this[[In, MarshalAs(UnmanagedType.BStr)] string bstrFeatureCode] { [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType=MethodCodeType.Runtime)] get; }
     }
 
     public partial class DatabaseClass

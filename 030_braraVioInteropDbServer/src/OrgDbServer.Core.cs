@@ -12,6 +12,8 @@ namespace braraVio.Interop.DbServer
     [ComImport, Guid("C8410554-3416-4E7D-8003-CDBB6EEEFC2F"), CoClass(typeof(DatabaseClass))]
     public interface Database : _Database, DatabaseEventsDisp_Event
     {
+        // Whether the database's licence has the feature: 033 asks Database["OSDDSOCR"].
+        bool this[[In, MarshalAs(UnmanagedType.BStr)] string bstrFeatureCode] { get; }
     }
 
     [ComImport, Guid("AAC36741-4782-4029-951A-EAB885745F3B"), TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]

@@ -19,8 +19,6 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
     {
         #region globales
 
-        private IContainer components = null;
-        
         /// <summary>
         /// These licence flags decide whether the PDF/A and searchable-text toggles can ever be
         /// switched on.

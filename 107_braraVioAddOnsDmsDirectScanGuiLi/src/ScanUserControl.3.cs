@@ -7,7 +7,6 @@ using System.IO;
 using System.Diagnostics;
 using GdPicture;
 using System.Reflection;
-using braraVio.Essentials;
 using System.Runtime.InteropServices;
 
 namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
@@ -570,8 +569,8 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                 _gdpictureImaging.TwainCloseSource();
                 _gdpictureImaging.TwainCloseSourceManager(this.Handle);
 
-                if (this.OnSaveDocumentToDatabase != null)
-                    this.OnSaveDocumentToDatabase(this, new SaveDocumentToDatabaseEventArgs(filename, pLocation2save));
+                if (this.SaveDocumentToDatabaseEvent != null)
+                    this.SaveDocumentToDatabaseEvent(this, new SaveDocumentToDatabaseEventArgs(filename, pLocation2save));
 
                 if (File.Exists(filename)) File.Delete(filename);
             }

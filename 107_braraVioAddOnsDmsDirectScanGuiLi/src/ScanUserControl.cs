@@ -2,10 +2,6 @@ using System;
 using System.ComponentModel;
 using GdPicture;
 using System.Windows.Forms;
-using braraVio.AddOns.Dms.DirectScan.AppConsole;
-using braraVio.AddOns.Dms.DirectScan.BusinessLogic;
-using braraVio.AddOns.DMS.DirectScan.WindowsConsoleAppLibrary;
-using braraVio.AddOns.Dms.DirectScan.BusinessLogic.ContentObjects;
 using Object = System.Object;
 
 namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
@@ -265,11 +261,6 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
 
         #region Events
 
-        /// <summary>
-        /// Raised when a document is to be filed, so the host application performs the actual
-        /// storage. If no handler is attached, raising it does nothing and nothing is stored.
-        /// </summary>
-        public event EventHandler<SaveDocumentToDatabaseEventArgs> SaveDocumentToDatabase;
         /// <summary>
         /// Raised so the host can show its own notice about PDF output; this control does not
         /// display that notice itself.

@@ -9,7 +9,7 @@ Imports System.Reflection
 
         Public Function Main(args As String()) As Integer
             If args.Length < 5 Then
-                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user)")
+                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user, @field:Table.Field = a field; + @press <name> presses a button of the add-on's window)")
                 Return 1
             End If
             ' The add-on assemblies beside the host are loaded first, so CreateObject finds their classes.
@@ -37,9 +37,16 @@ Imports System.Reflection
                 If token = "+" Then calls.Add(New List(Of String)) Else calls.Last().Add(token)
             Next
             For Each [call] As List(Of String) In calls
+                ' "@press <name>": a user's click on the named button of the add-on's window, once it is there and enabled.
+                If [call](0) = "@press" Then
+                    UserPresses([call].Skip(1))
+                    Continue For
+                End If
                 Dim exitCode As Integer = Invoke(addOn, args(3), [call](0), [call].Skip(1).ToArray(), app)
                 If exitCode <> 0 Then Return exitCode
             Next
+            ' As in the client, the add-on's windows live on while the user works in them.
+            If _presses IsNot Nothing Then WaitForWindows()
             app.Quit()
             Return 0
         End Function
@@ -71,9 +78,79 @@ Imports System.Reflection
             If token = "@db" Then Return app.Database
             If token = "@app" Then Return app
             If token = "@user" Then Return app.Database.Users.CurrentUser
+            ' @field:Table.Field is a field of the table, standing on the table's first record.
+            If token.StartsWith("@field:") Then
+                Dim names As String() = token.Substring(7).Split("."c)
+                Return app.Database.Tables(names(0)).Fields(names(1))
+            End If
             If type.IsByRef Then type = type.GetElementType()
             If type Is GetType(Object) OrElse type Is GetType(String) Then Return token
             If type.IsEnum Then Return [Enum].Parse(type, token, True)
             Return Convert.ChangeType(token, type, Globalization.CultureInfo.InvariantCulture)
         End Function
+
+        Private _presses As Queue(Of String)
+
+        Private Sub UserPresses(names As IEnumerable(Of String))
+            If _presses Is Nothing Then
+                _presses = New Queue(Of String)
+                Dim timer As New Windows.Forms.Timer With {.Interval = 300}
+                AddHandler timer.Tick, Sub() PressNext()
+                timer.Start()
+            End If
+            For Each name As String In names
+                _presses.Enqueue(name)
+            Next
+        End Sub
+
+        ' Runs in the message loop of whatever window is open, a modal dialog's too.
+        Private Sub PressNext()
+            If _presses.Count = 0 Then Return
+            For Each form As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form).ToList()
+                Dim target As Object = FindItem(form, _presses.Peek())
+                If target Is Nothing Then Continue For
+                Console.WriteLine("Pressed: {0}", _presses.Dequeue())
+                If TypeOf target Is Windows.Forms.ToolStripSplitButton Then
+                    DirectCast(target, Windows.Forms.ToolStripSplitButton).PerformButtonClick()
+                ElseIf TypeOf target Is Windows.Forms.ToolStripItem Then
+                    DirectCast(target, Windows.Forms.ToolStripItem).PerformClick()
+                Else
+                    DirectCast(target, Windows.Forms.Button).PerformClick()
+                End If
+                Return
+            Next
+        End Sub
+
+        ' An enabled button or tool strip item of that name in the window.
+        Private Function FindItem(parent As Windows.Forms.Control, name As String) As Object
+            For Each control As Windows.Forms.Control In parent.Controls
+                If control.Name = name AndAlso TypeOf control Is Windows.Forms.Button AndAlso control.Enabled Then Return control
+                If TypeOf control Is Windows.Forms.ToolStrip Then
+                    Dim item As Object = FindToolStripItem(DirectCast(control, Windows.Forms.ToolStrip).Items, name)
+                    If item IsNot Nothing Then Return item
+                End If
+                Dim inner As Object = FindItem(control, name)
+                If inner IsNot Nothing Then Return inner
+            Next
+            Return Nothing
+        End Function
+
+        Private Function FindToolStripItem(items As Windows.Forms.ToolStripItemCollection, name As String) As Object
+            For Each item As Windows.Forms.ToolStripItem In items
+                If item.Name = name AndAlso item.Enabled Then Return item
+                If TypeOf item Is Windows.Forms.ToolStripDropDownItem Then
+                    Dim inner As Object = FindToolStripItem(DirectCast(item, Windows.Forms.ToolStripDropDownItem).DropDownItems, name)
+                    If inner IsNot Nothing Then Return inner
+                End If
+            Next
+            Return Nothing
+        End Function
+
+        Private Sub WaitForWindows()
+            Dim until As DateTime = DateTime.Now.AddMinutes(5)
+            Do While (_presses.Count > 0 OrElse Windows.Forms.Application.OpenForms.Count > 0) AndAlso DateTime.Now < until
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+        End Sub
     End Module

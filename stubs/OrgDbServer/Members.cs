@@ -50,6 +50,12 @@ namespace braraVio.Interop.DbServer
         public string Name { get; set; }
     }
 
+    public partial class DatabaseClass
+    {
+        // The feature question as an indexer: not licensed, like every licence question here.
+        public bool this[string bstrFeatureCode] => get_LicenseHasFeature(bstrFeatureCode);
+    }
+
     internal sealed partial class DocumentsImpl
     {
         public Document CreateLink(string bstrLinkName) => System.IO.File.Exists(bstrLinkName) ? DocumentImpl.FromFile(bstrLinkName) : DocumentImpl.Link(bstrLinkName);   // a URL: TaskManager.cs

@@ -65,6 +65,7 @@ public class SqlExportEngineTests
         Assert.StartsWith("Fehler: ", After("signed.sql"));
         Assert.True(engine.Success);
         Registry.ClassesRoot.DeleteSubKeyTree(key, false);
+        Directory.Delete(install, true);
     }
 
     [Fact]
@@ -96,6 +97,7 @@ public class SqlExportEngineTests
         Assert.Single(Directory.GetFiles(Path.Combine(folder, "Logs", "OrgSqlExport")));
         // The source keeps its data: no backup is made of a failed run.
         Assert.Equal(new[] { odb }, Directory.GetFiles(folder));
+        Directory.Delete(folder, true);
     }
 
     [Fact]

@@ -103,7 +103,7 @@ namespace braraVio.DMS_DirectScanWPF.Commands
                 //Check if record from field is the same as from when the image was initially opened
 
                 SaveLocations orgSaveLocation;
-                string ret = orgDocField.Parent.Parent.Properties["SaveDocumentInDatabase"].Value;
+                string ret = Convert.ToString(orgDocField.Parent.Parent.Properties["SaveDocumentInDatabase"].Value);
                 // Any value other than TRUE, compared case-insensitively, means file storage only.
                 if (ret.ToUpper() == "TRUE")
                 {

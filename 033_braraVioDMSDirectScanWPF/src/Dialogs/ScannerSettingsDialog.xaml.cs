@@ -230,7 +230,7 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
 
                 if (lighter == "DEFAULT")
                 {
-                    OutputFormatCombobox.SelectedItem = ICImageOutputFormat.TIFF;
+                    OutputFormatCombobox.SelectedItem = ImageComponents.WPF.ImgScan.ICImageOutputFormat.TIFF;
                 }
             }
         }

@@ -1,0 +1,127 @@
+Imports System.IO
+Imports System.Net.Http
+Imports System.Text.RegularExpressions
+
+''' <summary>
+''' The web client's jobs through the served site: the login and its licence check, then, behind the
+''' check, the frameset, a form page of the address layout, the calendar on 066, the alarm list and
+''' SendSms on the Confidence Center stand-in.
+''' </summary>
+<Collection("site")>
+Public Class SiteTests
+
+    Private ReadOnly _site As TestSite
+
+    Public Sub New(site As TestSite)
+        _site = site
+    End Sub
+
+    Private Function Login(user As String, password As String) As String
+        Dim client As HttpClient = _site.NewClient()
+        Dim page As String = TestSite.GetPage(client, "login.aspx")
+        Assert.Contains("<option value=""Templates/CRM"">", page)
+        Return TestSite.PostBack(client, "login.aspx", page, New Dictionary(Of String, String) From {
+            {"cboDatabase", "Templates/CRM"}, {"txtUsername", user}, {"txtPassword", password}, {"btnLogin", "Anmelden"}})
+    End Function
+
+    Private Shared Function ErrorMessage(page As String) As String
+        Return Net.WebUtility.HtmlDecode(Regex.Match(page, "<span id=""lblErrorMessage""[^>]*>([^<]*)</span>").Groups(1).Value)
+    End Function
+
+    <Fact>
+    Public Sub Login_IsRefusedForWantOfTheWebClientLicence()
+        Dim page As String = Login("ADMIN", "secret")
+
+        Assert.Equal("Die AddOn-Lizenz ""OSWEBCL"" wurde nicht gefunden. Bitte wenden Sie sich an Ihren Datenbank-Administrator.", ErrorMessage(page))
+    End Sub
+
+    <Fact>
+    Public Sub Login_WithAWrongPassword_IsRefusedByTheDatabase()
+        Dim page As String = Login("ADMIN", "falsch")
+
+        Assert.Equal("Die Datenbank konnte nicht geöffnet werden: Wrong password (Das Kennwort ist falsch.)", ErrorMessage(page))
+    End Sub
+
+    <Fact>
+    Public Sub Frameset_IsBuiltFromTheWorkspaceOfConfigXml()
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "generateFrames.aspx?WorkspaceGroup=Kontakte&Layout=Adressen")
+
+        Assert.Contains("<frameset cols=""205,*""><frame src=""navibar.aspx"" name=""__OSWEBCL_Navibar""", page)
+        Assert.Contains("<frame src=""tablenavibar.aspx?activeTable=Adressen"" name=""__OSWEBCL_TableNavibar""", page)
+        Assert.Contains("<frame scrolling=""no"" name=""Adressen"" src=""generateFramePage.aspx?active=true&layout=Adressen&view=FormControls&Workspace=Adressen"" />", page)
+    End Sub
+
+    <Fact>
+    Public Sub FormPage_IsFilledFromTheRecordAndSavesAChangedField()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "generateFramePage.aspx?active=true&layout=Adressen&view=FormControls&Workspace=Adressen"
+        Dim page As String = TestSite.GetPage(client, url)
+        Dim boxes As Dictionary(Of String, Match) = Regex.Matches(page, "<input type=""text"" value=""([^""]*)"" maxlength=""\d+"" name=""([^""]+)"" id=""[^""]+"" fieldId=""(\w+)""").Cast(Of Match)().ToDictionary(Function(m) m.Groups(3).Value)
+        Assert.Equal({"Schmidt", "Peter", "Hamburg"}, {"Name", "Vorname", "Ort"}.Select(Function(f) boxes(f).Groups(1).Value).ToArray())
+        Assert.Contains("<td>Weber</td><td>Julia</td><td>Köln</td>", page)
+
+        Dim ort As String = boxes("Ort").Groups(2).Value
+        Dim saved As String = TestSite.PostBack(client, url, page, New Dictionary(Of String, String) From {
+            {boxes("Name").Groups(2).Value, "Schmidt"}, {boxes("Vorname").Groups(2).Value, "Peter"}, {ort, "Bremen"},
+            {"changedFields", "##" & ort & "##"}, {"btnSaveDS", "Speichern"}})
+
+        Assert.Contains("value=""Bremen""", saved)
+        Dim record As XElement = XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb")).Descendants("record").First(Function(r) CStr(r.Attribute("oid")) = "{6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c}")
+        Assert.Equal("Bremen", record.Elements("value").Single(Function(v) CStr(v.Attribute("field")) = "Ort").Value)
+    End Sub
+
+    <Fact>
+    Public Sub FormPage_OfAnUnknownLayout_StaysEmpty()
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "generateFramePage.aspx?layout=Unbekannt&view=FormControls&Workspace=Adressen")
+
+        Assert.DoesNotContain("fieldId=", page)
+        Assert.Contains("<span id=""lblPageTitle""></span>", page)
+    End Sub
+
+    <Fact>
+    Public Sub FormPage_OfALayoutOutsideTheTemplate_IsRefused()
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "generateFramePage.aspx?layout=..%2F..%2F..%2Fweb&view=FormControls&Workspace=Adressen")
+
+        Assert.Contains("alert(""The requested layout does not exist."");top.location.href='login.aspx';", page)
+    End Sub
+
+    <Fact>
+    Public Sub Calendar_ListsTheWeeksEntriesOf066InTheUsersColours()
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "calendar.aspx")
+
+        Dim entries As String() = Regex.Matches(page, "<li data-id=""[^""]+"" style=""color:([^;]+);"">([^<]+)</li>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value & " " & Net.WebUtility.HtmlDecode(m.Groups(2).Value)).ToArray()
+        Assert.Equal(2, entries.Length)
+        Assert.EndsWith("Besprechung Schmidt", entries(0))
+        Assert.StartsWith("#FF0000", entries(0))
+        Assert.EndsWith("Rückruf Weber", entries(1))
+        Assert.StartsWith("#0000FF", entries(1))
+        Assert.Contains(">2 Termine<", page)
+    End Sub
+
+    <Fact>
+    Public Sub AlarmList_ShowsTheUsersDueAlarms()
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "Alarmliste.aspx")
+
+        Assert.Contains("style=""color:Red;"">", page)
+        Assert.Contains("<td>{4e5f6071-8293-4a4b-b5c6-d7e8f90a1b2c}</td><td>16.12.2024</td><td>N</td><td>Angebot nachfassen</td>", page)
+        Assert.DoesNotContain("Rückruf Weber", page)
+        Assert.Contains("id=""lblAlarmsCount"">1<", page)
+    End Sub
+
+    <Fact>
+    Public Sub SendSms_HandsTheMessageToTheConfidenceCenter()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "SendSms.aspx?table=Adressen&recordoid=%7B6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c%7D&txt=%22Ihr%20Termin%20steht.%22&num=Adressen-%3EMobil"
+        Dim page As String = TestSite.GetPage(client, url)
+        Assert.Contains("SMS an +49 170 1234567", page)
+
+        TestSite.PostBack(client, url, page, New Dictionary(Of String, String) From {
+            {"sms_text", "Ihr Termin steht."}, {"sms_username", "demo"}, {"sms_passwd", "secret"}, {"sms_type", "256"}, {"sms_dt", "16.12.2024 10:00"}, {"sms_btn_ok", "Senden"}})
+
+        Dim sms As XElement = XElement.Load(Directory.GetFiles(_site.SmsFolder).Single())
+        Assert.Equal("+49 170 1234567", CStr(sms.Attribute("recipient")))
+        Assert.Equal("256", CStr(sms.Attribute("transport")))
+        Assert.Equal("Ihr Termin steht.", sms.Value)
+    End Sub
+
+End Class
