@@ -23,7 +23,17 @@ public enum ExportOptionsEnum
 	OSE_EXPORT_DROP_EXISTING_SQL_DB = 0x40,
 	OSE_EXPORT_IGNORE_MISSING_OBJECTS = 0x80,
 	OSE_EXPORT_FORCE_REINDEX = 0x200,
-	OSE_EXPORT_FORCE_NO_REUSE = 0x400
+	OSE_EXPORT_FORCE_NO_REUSE = 0x400,
+	// The names that the GUI (123) gives the same options.
+	ExportFromOdb = OSE_EXPORT_FROM_ODB,
+	ExportFromSql = OSE_EXPORT_FROM_SQL,
+	MakeConsistent = OSE_EXPORT_MAKE_CONSISTENT,
+	StructureOnly = OSE_EXPORT_STRUCTURE_ONLY,
+	ExecuteScriptsOnly = OSE_EXPORT_SCRIPTS_ONLY,
+	DeleteExisting = OSE_EXPORT_DROP_EXISTING_SQL_DB,
+	ExportMissingObjects = OSE_EXPORT_IGNORE_MISSING_OBJECTS,
+	ForceIndex = OSE_EXPORT_FORCE_REINDEX,
+	ForceTableRebuild = OSE_EXPORT_FORCE_NO_REUSE
 }
 
 
@@ -62,5 +72,7 @@ public enum ExportOptionsInternal
 	ExportFromOdbEx = 0xa9800,
 	ExportFromSqlEx = 0xb6000,
 	MakeConsistentEx = 0x752080,
-	CopyOdb = 0x20000
+	CopyOdb = 0x20000,
+	// The GUI's (123) test of a database file opens it with no option set.
+	Test = StructureOnly
 }

@@ -732,7 +732,7 @@ public sealed class ExportRunner : ControllerBase
                     Field targetField = targetTable.Fields[targetName];
                     foreach (Index index in targetTable.Indexes)
                     {
-                        if (index.ParserRequest().UsesField[targetField])
+                        if (index.ParserRequest[targetField])
                         {
                             tableInfo.ForceRebuildIndexes = true;
                             break;
@@ -781,7 +781,7 @@ public sealed class ExportRunner : ControllerBase
         foreach (Index targetIndex in table.Indexes)
         {
             bool isFieldTypeIndex = false;
-            ParserRequest request = targetIndex.ParserRequest();
+            ParserRequest request = targetIndex.ParserRequest;
 
             if (request.OneField)
             {
@@ -820,7 +820,7 @@ public sealed class ExportRunner : ControllerBase
             }
             else
             {
-                var request2 = targetIndex.ParserRequest();
+                var request2 = targetIndex.ParserRequest;
                 Field[] fields = (Field[])request2.UsedFields;
                 string firstField = fields[0].Name;
                 if (fields[0].Type == OrgDbFieldTypesEnum.orgDbFieldTypeString && fields[0].StringLength == 0)
@@ -1031,7 +1031,7 @@ public sealed class ExportRunner : ControllerBase
 
         string updateColumns = OrgDbController.GetUpdateColumnsForParserRequest(ExportControllerBase.GetTableRecordPermPrq(targetTable, permissionType));
 
-        string updateExpression = ExportControllerBase.GetTableRecordPermPrq(targetTable, permissionType).SqlExpression[OrgDbSqlExpressionEnum.orgSqlExpressionSelectColumn] + debugTimeStamp;
+        string updateExpression = ExportControllerBase.GetTableRecordPermPrq(targetTable, permissionType).get_SqlExpression(OrgDbSqlExpressionEnum.orgSqlExpressionSelectColumn) + debugTimeStamp;
         // The value is cut to 256 characters to fit the nvarchar(256) column created in
         // AppendRecordPermissionField.
         updateExpression = $"SUBSTRING({updateExpression}, 1, 256)";
@@ -1072,7 +1072,7 @@ public sealed class ExportRunner : ControllerBase
                 // a warning is issued.
                 if (OrgDbController.IsParserRequestTranslatable(request, OrgDbSqlExpressionEnum.orgSqlExpressionFilled))
                 {
-                    constraintExpression = request.SqlExpression[OrgDbSqlExpressionEnum.orgSqlExpressionConstraint];
+                    constraintExpression = request.get_SqlExpression(OrgDbSqlExpressionEnum.orgSqlExpressionConstraint);
                     usesOtherTable = ParserRequestUsesOtherTable(request, targetTable);
                 }
 

@@ -9,5 +9,11 @@ public enum TableExportEventAction
 	ExportStarting = 1,
 	ExportProgress = 2,
 	ExportFinished = 3,
-	ExportTerminated = 4
+	ExportTerminated = 4,
+	// The names that the GUI (123) gives the same actions.
+	TableExportInit = ExportInitializing,
+	TableExportCountAvailable = ExportStarting,
+	TableExportPerform = ExportProgress,
+	TableExportTableTypeExportCompleted = ExportFinished,
+	TableExportCompleted = ExportTerminated
 }

@@ -27,14 +27,14 @@ Public NotInheritable Class PhoneFixture
             End While
             ' The display lives as long as this process: windows of the program may still be drawn
             ' while the test host ends.
-            Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb :" & nDisplay & " -screen 0 1024x768x24 -nolisten tcp & x=$!; while kill -0 " & Process.GetCurrentProcess().Id & " 2>/dev/null; do sleep 1; done; kill $x""") With {.UseShellExecute = False})
+            Process.Start(New ProcessStartInfo("sh", "-c ""(Xvfb :" & nDisplay & " -screen 0 1024x768x24 -nolisten tcp & x=$!; while kill -0 " & Process.GetCurrentProcess().Id & "; do sleep 1; done; kill $x) >/dev/null 2>&1 &""") With {.UseShellExecute = False}).WaitForExit()
             For i As Integer = 1 To 100
                 If File.Exists("/tmp/.X11-unix/X" & nDisplay) Then Exit For
                 Thread.Sleep(100)
             Next
             Environment.SetEnvironmentVariable("DISPLAY", ":" & nDisplay)
         End If
-        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm-phone.odb"), DbFile)
+        File.Copy(Path.Combine(Path.GetDirectoryName(GetType(PhoneFixture).Assembly.Location), "crm-phone.odb"), DbFile)
         Db = New Database
         Db.Open(DbFile, "ADMIN", "secret")
         ' The user's settings are kept in the database (the flag in the registry's TypeD): the

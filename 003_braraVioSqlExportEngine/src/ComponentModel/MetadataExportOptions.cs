@@ -38,5 +38,23 @@ public enum MetadataExportOptions
 	DocumentsKeepTempFiles = 0x400000,
 	DocumentsKeepTempFolder = 0x800000,
 	DocumentsMask = 0xff0000,
-	Verbose = 0x8000
+	Verbose = 0x8000,
+	// The names that the GUI (123) gives the same options.
+	MetadataUsersPermissions = Security,
+	MetadataLicenses = Licenses,
+	MetadataTables = Tables,
+	MetadataPersistVars = PersistVars,
+	MetadataCustomFunctions = CustomFunctions,
+	Header = DatabaseOptions,
+	MetadataBinaryObjects = BinaryObjects,
+	MetadataTenants = Tenants,
+	Workspaces = LayoutWorkspaces,
+	WorkspaceGroups = LayoutWorkspaceGroups,
+	CreateIndex = DocumentsCreateIndexes,
+	ReCreateIndex = DocumentsRecreateIndexes,
+	CreateThumbnails = DocumentsCreateThumbs,
+	ReCreateThumbnails = DocumentsRecreateThumbs,
+	IsFastExport = DocumentsIsFastMode,
+	KeepTempFiles = DocumentsKeepTempFiles,
+	KeepTempFolder = DocumentsKeepTempFolder
 }

@@ -72,7 +72,7 @@ namespace braraVio.SqlExport.Engine.Controllers
                     // The licence lookup is cached after the first call, so later licence changes
                     // on an open database are not seen. Only the COM access is locked; the read of
                     // the cache is not.
-                    _hasRecordPermissionFeature = OrgDatabase.Licenses.DbLicense.HasFeature["DSB"];
+                    _hasRecordPermissionFeature = OrgDatabase.get_LicenseHasFeature("DSB");
                 }
                 return _hasRecordPermissionFeature.Value;
             }
@@ -207,7 +207,7 @@ namespace braraVio.SqlExport.Engine.Controllers
             {
                 foreach (OrgDbDef.Index index in table.Indexes)
                 {
-                    var request = index.ParserRequest();
+                    var request = index.ParserRequest;
                     if (IsParserRequestTranslatable(request)) continue;
                     // The header line is printed again before each index that cannot be
                     // translated. Every index is still reported before the cancel happens.
@@ -271,7 +271,7 @@ namespace braraVio.SqlExport.Engine.Controllers
                             // and these are joined with " Or ". Strings are compared in upper case
                             // with doubled quotes, so the value ab"c becomes UCase(expr) =
                             // "AB""C".
-                            var request = index.ParserRequest();
+                            var request = index.ParserRequest;
                             if (duplicates[idx] is string)
                             {
                                 conditionPart = $"UCase({request.Expression}) = \"{duplicates[idx].ToString().Replace("\"", "\"\"").ToUpperInvariant()}\"";
@@ -450,12 +450,12 @@ namespace braraVio.SqlExport.Engine.Controllers
 
         public static string GetDisplayName(OrgDbDef.Index index)
         {
-            return index.DisplayName[OrgDbDef.OrgDbDisplayNameEnum.OrgDbDisplayNameFull];
+            return index.get_DisplayName(OrgDbDef.OrgDbDisplayNameEnum.OrgDbDisplayNameFull);
         }
 
         public static string GetDisplayName(OrgDbDef.Table table)
         {
-            return table.DisplayName[OrgDbDef.OrgDbDisplayNameEnum.OrgDbDisplayNameFull];
+            return table.get_DisplayName(OrgDbDef.OrgDbDisplayNameEnum.OrgDbDisplayNameFull);
         }
 
         public void GetIndirectDetailRelations(OrgDbDef.Table pTable, ref OrgDbDef.Relation[] aIndirectDetailRelations, IDictionary<OrgDbDef.Table, OrgDbDef.Relation> dictParentRelations)
@@ -676,7 +676,7 @@ namespace braraVio.SqlExport.Engine.Controllers
             {
                 // Translatability is judged only by whether building the SQL expression throws. A
                 // null request counts as translatable.
-                parserRequest?.SqlExpression[options].ToString();
+                parserRequest?.get_SqlExpression(options).ToString();
                 return true;
             }
             catch (Exception)
@@ -709,7 +709,7 @@ namespace braraVio.SqlExport.Engine.Controllers
         public void OpenReadTransaction()
         {
             if (OrgDatabase is null) return;
-            _readAccess = OrgDatabase.Access[OrgDbDef.OrgDbTransactionTypesEnum.OrgDbTransactionTypeRead];
+            _readAccess = OrgDatabase.get_Access(OrgDbDef.OrgDbTransactionTypesEnum.OrgDbTransactionTypeRead);
             _readAccess.BeginTransaction(false);
         }
         public ExportOptionsInternal ParseDbOptions()

@@ -433,7 +433,7 @@ namespace braraVio.SqlExport.Engine.Controllers
         /// <returns>Returns a dictionaries joined keys and values. It can be used in SQL DML query scripts.</returns>
         public static string JoinFieldDefinitionStringFromDictFieldTypes(
             braraVio.SqlExport.Engine.Model.TableInformation tableInfo,
-            braraVio.SqlExport.Engine.Model.TableInformation.TransformationCycleEnum pass)
+            braraVio.SqlExport.Engine.Model.TableInformation.TransformationCycleEnum pass = braraVio.SqlExport.Engine.Model.TableInformation.TransformationCycleEnum.TRANSFORMATION_CYCLE_FIRST)
         {
             var dict = tableInfo.AddFieldTypesDictionary(pass);
             if (dict.Count == 0)

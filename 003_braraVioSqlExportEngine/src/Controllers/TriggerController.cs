@@ -80,7 +80,7 @@ namespace braraVio.SqlExport.Engine.Controllers
 			var first1 = false;
 			foreach (Index targetTableIndex in targetTable.Indexes)
 			{
-				var parserRequest = targetTableIndex.ParserRequest();
+				var parserRequest = targetTableIndex.ParserRequest;
 				if (targetTableIndex.AutoCount)
 				{
 					OnUserMessage(
@@ -89,7 +89,7 @@ namespace braraVio.SqlExport.Engine.Controllers
 					// Normally the auto-count column is the first field of the index expression.
 					// When the index is backed by a redundant field, that field is numbered
 					// instead.
-					var autoCountField = parserRequest.UsedFields[0].Name;
+					var autoCountField = ((Field[])parserRequest.UsedFields)[0].Name;
 					if (tableInfo.RedundantFieldIndexesDictionary.ContainsKey(targetTableIndex.Name))
 					{
 						autoCountField = OrgDbController.GetIndexFieldName(targetTableIndex);

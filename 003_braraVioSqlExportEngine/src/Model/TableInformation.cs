@@ -28,6 +28,7 @@ namespace braraVio.SqlExport.Engine.Model
             /// </summary>
             TRANSFORMATION_CYCLE_MAX,
             TRANSFORMATION_CYCLE_LAST = TRANSFORMATION_CYCLE_TWO,
+            TRANSFORMATION_CYCLE_SECOND = TRANSFORMATION_CYCLE_TWO,
             /// <summary>
             /// This is used as an array length, so it must be one more than LAST. With LAST = 1
             /// that gives 2.

@@ -59,6 +59,9 @@ using MetadataTenant = braraVio.Metadata.Entity.Tenant;
 
 namespace braraVio.SqlExport.Gui.ViewModels
 {
+  // The COM class braraVio.SqlExport.Gui.Application would hide WPF's Application here.
+  using Application = System.Windows.Application;
+
   public class MainViewModel : ViewModelBase
   {
     private static readonly ILog _logger = LoggerExtensions.Logger(typeof (MainViewModel));
