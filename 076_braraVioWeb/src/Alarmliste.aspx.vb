@@ -11,7 +11,7 @@ Namespace braraVio.Web
 Partial Public Class Alarmliste
     Inherits System.Web.UI.Page
     Public gfDebug As Boolean = False
-    Private mServer As Interop.DbServer.Server
+    Private mServer As Object
     Private mDatabase As Interop.DbServer.Database
     Public Const clAlarmKeyCompareLength As Long = 44
     Private Enum TimeRelativeEnum
@@ -64,7 +64,7 @@ Partial Public Class Alarmliste
         End If
 
         SyncLock Session
-            mServer = CType(Session.Contents("mServer"), Interop.DbServer.Server)
+            mServer = Session.Contents("mServer")
             mDatabase = CType(Session.Contents("mDatabase"), Interop.DbServer.Database)
         End SyncLock
         _isGeneric = CBool(Session("mGeneric"))

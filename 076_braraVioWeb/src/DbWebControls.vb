@@ -384,7 +384,7 @@ Public Class FormControl
             _top = value
         End Set
     End Property
-    Private _defaultFont As Boolean
+    Private _defaultFont As Boolean = True
     ''' <summary>
     ''' To determin if the font is default (false = not default)
     ''' </summary>
@@ -399,7 +399,7 @@ Public Class FormControl
             _defaultFont = value
         End Set
     End Property
-    Private _font As Font
+    Private _font As New Font
 
     Public Property Font() As Font
         Get
@@ -571,12 +571,11 @@ Public Class WebSupport
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shared Function GetBraravioServerObject() As Server
-        Dim srv As Server
+    Public Shared Function GetBraravioServerObject() As Object
+        Dim srv As Object
         SyncLock (HttpContext.Current.Session)
-            ' Returns Nothing when "mServer" was never stored. The cast throws if another type
-            ' sits under that key.
-            srv = DirectCast(HttpContext.Current.Session("mServer"), Server)
+            ' Returns Nothing when "mServer" was never stored.
+            srv = HttpContext.Current.Session("mServer")
         End SyncLock
         Return srv
     End Function

@@ -6,7 +6,7 @@ Namespace braraVio.Web
         Inherits Page
 
         Private Shared _logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(Memo))
-        Private _server As Interop.DbServer.Server
+        Private _server As Object
         Private _database As Interop.DbServer.Database
         Private _field As String = String.Empty
         Private _recordOid As String = String.Empty

@@ -12,7 +12,7 @@ Partial Public Class SendSms
 
 #Region "Members"
 
-    Private _server As Server
+    Private _server As Object
 
     Private _database As Database
 

@@ -25,7 +25,7 @@ Partial Class ctl_Calendar
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(navibar))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     ''' <summary>
@@ -51,7 +51,7 @@ Partial Class ctl_Calendar
             ' interleaving the two reads.
             If (Session("mServer") IsNot Nothing) Then
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

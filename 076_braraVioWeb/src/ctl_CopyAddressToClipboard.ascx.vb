@@ -5,7 +5,7 @@ Namespace braraVio.Web
 Public Class ctl_CopyAddressToClipboard
     Inherits System.Web.UI.UserControl
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
     Private Shared _logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(ctl_CopyAddressToClipboard))
 
@@ -20,7 +20,7 @@ Public Class ctl_CopyAddressToClipboard
 
                 ' ja, wieder auslesen
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             End If

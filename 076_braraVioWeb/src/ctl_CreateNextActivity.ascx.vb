@@ -8,7 +8,7 @@ Public Class ctl_CreateNextActivity
 
 #Region "Variablen"
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     Private _recordOid As String = String.Empty
@@ -76,7 +76,7 @@ Public Class ctl_CreateNextActivity
 
                 ' ja, wieder auslesen
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             End If

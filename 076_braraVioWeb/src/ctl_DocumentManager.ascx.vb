@@ -14,7 +14,7 @@ Partial Public Class ctl_DocumentManager
 
 #Region " Properties "
     Private Shared _logger As ILog = log4net.LogManager.GetLogger(GetType(ctl_DocumentManager))
-    Private _server As Interop.DbServer.Server
+    Private _server As Object
     Private _database As Interop.DbServer.Database
 
     Public Property IsDownload As Boolean = False

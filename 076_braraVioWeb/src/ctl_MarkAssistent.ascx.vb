@@ -9,7 +9,7 @@ Partial Class ctl_MarkAssistent
 
     Private Shared _logger As ILog = _
      LogManager.GetLogger(GetType(ctl_MarkAssistent))
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     Private _tableName As String

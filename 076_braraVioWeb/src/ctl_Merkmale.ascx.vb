@@ -13,7 +13,7 @@ Public Class ctl_Merkmale
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(ctl_Merkmale))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
     Private _table As Table
     Private _recordOid As String = String.Empty
@@ -28,7 +28,7 @@ Public Class ctl_Merkmale
             ' in the session for later requests.
             If Session("mServer") IsNot Nothing Then
                 SyncLock Session
-                    _server = DirectCast(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = DirectCast(Session("mDatabase"), Database)
                 End SyncLock
             Else

@@ -25,7 +25,7 @@ Public Class ctl_OSKTS_AddEntries
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(ctl_OSKTS_AddEntries))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     Const tableName As String = "OSKTS_Kenntnisnahmen"
@@ -35,7 +35,7 @@ Public Class ctl_OSKTS_AddEntries
             ' The connection is opened once per session and reused on later requests.
             If Session("mServer") IsNot Nothing Then
                 SyncLock (Session)
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

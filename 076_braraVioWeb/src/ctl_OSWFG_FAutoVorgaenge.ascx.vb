@@ -15,7 +15,7 @@ Partial Public Class ctl_OSWFG_FAutoVorgaenge
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(ctl_OSWFG_FAutoVorgaenge))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -24,7 +24,7 @@ Partial Public Class ctl_OSWFG_FAutoVorgaenge
             ' does.
             If Session("mServer") IsNot Nothing Then
                 SyncLock (Session)
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

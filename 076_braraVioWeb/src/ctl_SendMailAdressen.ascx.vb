@@ -26,7 +26,7 @@ Partial Public Class ctl_SendMailAdressen
     ''' Both handles come from the session when present, so one opened database is shared by every
     ''' request of a session.
     ''' </summary>
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     ''' <summary>
@@ -86,7 +86,7 @@ Partial Public Class ctl_SendMailAdressen
             ' a session.
             If Not Session("mServer") Is Nothing Then
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

@@ -20,7 +20,7 @@ Public Class ctl_ShowRouteDB
     Private Const csReiseauskunftURL As String = "http://www.reiseauskunft.bahn.de/bin/detect.exe/bin/query.exe/dn?"
 
     'Private global variables
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
 #Region "Page Events"
@@ -39,7 +39,7 @@ Public Class ctl_ShowRouteDB
         Try
             If Not Session("mServer") Is Nothing Then
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

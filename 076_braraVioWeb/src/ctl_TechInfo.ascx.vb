@@ -5,7 +5,7 @@ Public Class ctl_TechInfo
 #Region "Variablen"
 
     Private Shared _logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(ctl_TechInfo))
-    Private _server As Interop.DbServer.Server
+    Private _server As Object
     Private _database As Interop.DbServer.Database
 
 #End Region
@@ -15,7 +15,7 @@ Public Class ctl_TechInfo
         Try
             If (Session.Item("mServer") IsNot Nothing) Then
                 SyncLock Session
-                    _server = DirectCast(Session.Item("mServer"), Interop.DbServer.Server)
+                    _server = Session.Item("mServer")
                     _database = DirectCast(Session.Item("mDatabase"), Interop.DbServer.Database)
                 End SyncLock
             Else

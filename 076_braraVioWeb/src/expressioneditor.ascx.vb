@@ -38,7 +38,7 @@ Public Class ctl_ExpressionEditor
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(ctl_ExpressionEditor))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load

@@ -194,7 +194,7 @@ Partial Public Class generateFramePage
         End If
         ' Workspace groups are read from the fourth child of the root element. Each group's first
         ' child lists its workspaces by their Name attribute.
-        For Each child As Xml.XmlNode In config.DocumentElement.ChildNodes(3).ChildNodes
+        For Each child As System.Xml.XmlNode In config.DocumentElement.ChildNodes(3).ChildNodes
             If Not child.HasChildNodes Then Continue For
 
             For Each grandChild As XmlNode In child.ChildNodes(0).ChildNodes

@@ -110,7 +110,7 @@ Partial Public Class generateFramePage
 
                         ' The entry added above stands for no user and carries an empty value. The
                         ' user named "development" is left out, compared case-insensitively.
-                        For Each user In Me._database.Users
+                        For Each user As Interop.DbServer.User In Me._database.Users
                             If user.Name.ToString().ToLower() <> "development" Then
                                 prop.Items.Add(New ListItem(user.Name & " (" & user.FullName & ")", user.Name))
                             End If

@@ -412,11 +412,11 @@ Partial Public Class generateFramePage
             Dim _tableLayoutFile As String = _fullConfigFile.Replace("config.xml", "TableLayouts/" & tableLayout & ".xml")
             Dim xTable As String = String.Empty
 
-            Dim xDoc As Xml.XmlDocument
+            Dim xDoc As System.Xml.XmlDocument
             If _isGeneric Then
                 xDoc = LoadXmlDocumentFromFile(_tableLayoutFile)
             Else
-                xDoc = New Xml.XmlDocument
+                xDoc = New System.Xml.XmlDocument
                 ' This branch reads the Static2 global resource under _activeLayout; tableLayout
                 ' is used only for the file path.
                 xDoc.LoadXml(GetGlobalResourceObject("Static2", _activeLayout))
@@ -431,20 +431,20 @@ Partial Public Class generateFramePage
                 ' Column definitions are the children of the root's second child node. Each must
                 ' carry every attribute read below. A missing one throws, the outer Catch logs it,
                 ' and columns added before that point stay in the list.
-                For Each _node As Xml.XmlNode In xDoc.DocumentElement.ChildNodes(1).ChildNodes
+                For Each _node As System.Xml.XmlNode In xDoc.DocumentElement.ChildNodes(1).ChildNodes
 
-                    Dim _field As String = _node.Attributes.Item("Field").Value
-                    Dim _request As String = _node.Attributes.Item("ParserRequest").Value
-                    Dim _headerText As String = _node.Attributes.Item("HeaderText").Value
-                    Dim _name As String = _node.Attributes.Item("Name").Value
-                    Dim _fontPrq As String = _node.Attributes.Item("FontPrq").Value
-                    Dim _align As String = _node.Attributes.Item("Align").Value
-                    Dim _width As String = _node.Attributes.Item("Width").Value
-                    Dim _imageList As String = _node.Attributes.Item("ImageList").Value
+                    Dim _field As String = _node.Attributes("Field").Value
+                    Dim _request As String = _node.Attributes("ParserRequest").Value
+                    Dim _headerText As String = _node.Attributes("HeaderText").Value
+                    Dim _name As String = _node.Attributes("Name").Value
+                    Dim _fontPrq As String = _node.Attributes("FontPrq").Value
+                    Dim _align As String = _node.Attributes("Align").Value
+                    Dim _width As String = _node.Attributes("Width").Value
+                    Dim _imageList As String = _node.Attributes("ImageList").Value
                     ' The attribute text is converted to Boolean, so it must read "True" or
                     ' "False"; anything else throws.
-                    Dim _defaultFont As Boolean = _node.Attributes.Item("DefaultFont").Value
-                    Dim _properties As String = _node.Attributes.Item("CustomOptions").Value
+                    Dim _defaultFont As Boolean = _node.Attributes("DefaultFont").Value
+                    Dim _properties As String = _node.Attributes("CustomOptions").Value
 
                     Dim _font As New BaseFont
 
@@ -456,7 +456,7 @@ Partial Public Class generateFramePage
                     If Not _defaultFont Then
                         ' Font settings come from the first child of the column node and are read
                         ' only when DefaultFont is False.
-                        For Each _attribute As Xml.XmlAttribute In _node.ChildNodes.Item(0).Attributes
+                        For Each _attribute As System.Xml.XmlAttribute In _node.ChildNodes.Item(0).Attributes
                             Select Case _attribute.Name
                                 Case "FaceName"
                                     _font.Family = _attribute.Value

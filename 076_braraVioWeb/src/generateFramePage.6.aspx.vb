@@ -157,10 +157,10 @@ Partial Public Class generateFramePage
         ' The string and number add numerically. Top moves down 6px and height shrinks 6px, so the
         ' bottom edge stays put: top "10px" and height "100px" give 16px and 94px. The caption
         ' sits at the original top, on the border line.
-        frameControl.Style.Add("left", Unit.Parse(CInt(Replace(strLeft, "px", "") + 0)).ToString())
-        frameControl.Style.Add("top", Unit.Parse(CInt(Replace(strTop, "px", "") + 6)).ToString())
-        frameControl.Style.Add("width", Unit.Parse(CInt(Replace(strWidth, "px", "") + 3)).ToString())
-        frameControl.Style.Add("height", Unit.Parse(CInt(Replace(strHeight, "px", "") - 6)).ToString())
+        frameControl.Style.Add("left", Unit.Parse(CInt(Strings.Replace(strLeft, "px", "") + 0)).ToString())
+        frameControl.Style.Add("top", Unit.Parse(CInt(Strings.Replace(strTop, "px", "") + 6)).ToString())
+        frameControl.Style.Add("width", Unit.Parse(CInt(Strings.Replace(strWidth, "px", "") + 3)).ToString())
+        frameControl.Style.Add("height", Unit.Parse(CInt(Strings.Replace(strHeight, "px", "") - 6)).ToString())
         frameControl.BackColor = Drawing.Color.Transparent
         frameControl.BorderColor = Drawing.Color.Silver
         frameControl.BorderStyle = BorderStyle.Solid
@@ -190,8 +190,8 @@ Partial Public Class generateFramePage
             Catch ex As Exception
                 If _logger.IsErrorEnabled Then _logger.Error("Exception while evaluating prq for frame", ex)
             End Try
-            headerText.Style.Add("left", Unit.Parse(CInt(Replace(strLeft, "px", "") + 5)).ToString())
-            headerText.Style.Add("top", Unit.Parse(CInt(Replace(strTop, "px", "") + 0)).ToString())
+            headerText.Style.Add("left", Unit.Parse(CInt(Strings.Replace(strLeft, "px", "") + 5)).ToString())
+            headerText.Style.Add("top", Unit.Parse(CInt(Strings.Replace(strTop, "px", "") + 0)).ToString())
             headerText.CssClass = "ClassFrameLabel"
             If defaultFont = False Then
                 headerText.Style.Add("font-family", CStr(FontArray("FaceName")))

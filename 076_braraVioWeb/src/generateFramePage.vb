@@ -218,7 +218,7 @@ Partial Public Class generateFramePage
 
             ' Type must be present. It is trimmed but matched case-sensitively, and an unknown
             ' type creates nothing and logs nothing.
-            Select Case node.Attributes.Item("Type").Value.ToString.Trim
+            Select Case node.Attributes("Type").Value.ToString.Trim
                 Case "ORGDATA_CONTROL_ACTIVEX"
                     ' Each attribute read by name in the branches below is required. A missing one
                     ' gives a null reference and aborts this control only.

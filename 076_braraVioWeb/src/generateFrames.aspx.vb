@@ -20,12 +20,7 @@ Partial Public Class generateFramePage
     Inherits System.Web.UI.Page
 
 #Region "Member variables"
-    Private _database As Database
-    Private _activeLayout As String
-    Private _columnList As List(Of ListColumn)
-    Private _override As Boolean
 
-    Private Shared _logger As log4net.ILog
 #End Region
 
     Private Sub radList_ItemDataBound(ByVal sender As Object, ByVal e As GridItemEventArgs) Handles radList.ItemDataBound
@@ -83,11 +78,9 @@ Partial Public Class generateFramePage
         End Try
     End Sub
 #Region "Table Cache"
-    Private WithEvents _table As braraVio.Interop.DbServer.Table
 
 #End Region
 
-    Private _pageChanged As Boolean
 
     Private Sub radList_NeedDataSource(ByVal source As Object, ByVal e As GridNeedDataSourceEventArgs) Handles radList.NeedDataSource
         GetListColumnsForTableLayout(_activeLayout, _columnList, False)
@@ -248,13 +241,9 @@ Partial Public Class generateFramePage
 #End Region
 
 #Region "Fields"
-    Protected WithEvents radList As Telerik.Web.UI.RadGrid
 
 #End Region
-    Protected WithEvents documentField As System.Web.UI.WebControls.HiddenField
 
-    Protected WithEvents menuTenants As Telerik.Web.UI.RadContextMenu
-    Protected WithEvents menuPage As Telerik.Web.UI.RadContextMenu
 
     ''' <summary>
     ''' delete an assigned file 
@@ -290,7 +279,6 @@ Partial Public Class generateFramePage
         End Try
     End Sub
 
-    Protected WithEvents myScriptManager As Telerik.Web.UI.RadScriptManager
     Private Sub menuPage_ItemClick(ByVal sender As Object, ByVal e As RadMenuEventArgs) Handles menuPage.ItemClick
         Try
             Try
@@ -339,7 +327,6 @@ Partial Public Class generateFramePage
         End Try
     End Sub
 
-    Private _userFonts As SortedList(Of String, BaseFont)
 
     Private Sub _table_BeforeDelete(ByRef pbContinue As Boolean)
         ' Writing the current UTC time into Cache/<table>.cache marks that table's cache as stale

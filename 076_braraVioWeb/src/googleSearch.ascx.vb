@@ -19,7 +19,7 @@ Public Class ctl_GoogleSearch
 
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(ctl_GoogleSearch))
 
-    Private _server As Server
+    Private _server As Object
     Private _database As Database
 
 #Region " -Events- "
@@ -28,7 +28,7 @@ Public Class ctl_GoogleSearch
         Try
             If (Session("mServer") IsNot Nothing) Then
                 SyncLock Session
-                    _server = CType(Session("mServer"), Server)
+                    _server = Session("mServer")
                     _database = CType(Session("mDatabase"), Database)
                 End SyncLock
             Else

@@ -195,7 +195,7 @@ Partial Public Class login
                 ' The last path segment is the folder name, e.g. "C:\site\Templates\Sales" gives
                 ' text "Sales" and value "Templates/Sales", which DoLogin later maps with
                 ' Server.MapPath.
-                strTemp = Split(dir, "\")
+                strTemp = Split(dir, IO.Path.DirectorySeparatorChar)
                 strActPath = "Templates/" + strTemp(UBound(strTemp))
                 ' Version-control folders are not offered as templates.
                 If strTemp(UBound(strTemp)) <> ".svn" And strTemp(UBound(strTemp)) <> "_svn" Then

@@ -9,7 +9,7 @@ Partial Public Class navibar
     Inherits System.Web.UI.Page
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(navibar))
 #Region "Members"
-    Private _server As Interop.DbServer.Server
+    Private _server As Object
     Private _database As Interop.DbServer.Database
     Private _isGeneric As Boolean = False
 

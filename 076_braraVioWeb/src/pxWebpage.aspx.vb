@@ -30,7 +30,7 @@ Partial Public Class generateFramePage
     ''' Holds the braravio server object
     ''' </summary>
     ''' <remarks></remarks>
-    Private _server As Interop.DbServer.Server
+    Private _server As Object
 
     ''' <summary>
     ''' Holds the braravio database object

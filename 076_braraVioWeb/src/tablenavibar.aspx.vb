@@ -13,7 +13,7 @@ Public Class tablenavibar
     Private Shared _logger As ILog = LogManager.GetLogger(GetType(tablenavibar))
 
     'the current server
-    Private _server As Server
+    Private _server As Object
     'the current opened data server
     Private _database As Database
 

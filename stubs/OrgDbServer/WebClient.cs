@@ -1,11 +1,11 @@
 // Stand-in for the OrgDb server's members that the web client (076) reaches late-bound (VB binds a
 // member that the interop interface lacks through the server's IDispatch): the field's value in an
 // evaluation mode (the indexed property Field.SpecialValue(Mode)) and its default-value request, the
-// database's transaction access, a table's Read (the current record read again), its detail state
-// and mark permission, an index's key on the current record and its request; and a Find that is not
-// to fail (ORGDB_NAV_NOEOF), as the alarm list seeks a user's alarm keys: it stops on the first key
-// that sorts after the one sought. The file grants what the stand-in grants elsewhere: every
-// permission.
+// database's transaction access and licence features (none), a table's Read (the current record
+// read again), its detail state and mark permission, an index's key on the current record and its
+// request; and a Find that is not to fail (ORGDB_NAV_NOEOF), as the alarm list seeks a user's alarm
+// keys: it stops on the first key that sorts after the one sought. The file grants what the
+// stand-in grants elsewhere: every permission.
 using System;
 using System.Globalization;
 
@@ -21,6 +21,9 @@ namespace braraVio.Interop.DbServer
     public partial class DatabaseClass
     {
         public Access Access => get_Access();
+
+        // A licence question: the stand-in holds no licence, so no feature is licensed.
+        public bool LicenseHasFeature(string bstrFeatureCode) => get_LicenseHasFeature(bstrFeatureCode);
     }
 
     internal sealed partial class TableImpl

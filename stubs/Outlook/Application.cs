@@ -18,10 +18,26 @@ namespace Microsoft.Office.Interop.Outlook
         NameSpace GetNamespace(string Type);
         dynamic CreateItem(OlItemType ItemType);
         Explorer ActiveExplorer();
+        /// <summary>The window of the item that was displayed last (null when none is open).</summary>
+        Inspector ActiveInspector();
+        void Quit();
     }
 
-    public class ApplicationClass : Application
+    /// <summary>Outlook's application events: Quit is raised when Outlook closes (the host calls Quit).</summary>
+    public interface ApplicationEvents_11_Event
     {
+        event ApplicationEvents_11_QuitEventHandler Quit;
+    }
+
+    public delegate void ApplicationEvents_11_QuitEventHandler();
+
+    public class ApplicationClass : Application, ApplicationEvents_11_Event
+    {
+        private static ApplicationEvents_11_QuitEventHandler _quit;
+        event ApplicationEvents_11_QuitEventHandler ApplicationEvents_11_Event.Quit { add => _quit += value; remove => _quit -= value; }
+        public Inspector ActiveInspector() => SharedSession.ActiveInspector;
+        public void Quit() => _quit?.Invoke();
+
         private static readonly NameSpace SharedSession = new NameSpace();
 
         public NameSpace Session => SharedSession;
@@ -45,6 +61,7 @@ namespace Microsoft.Office.Interop.Outlook
         }
 
         public Accounts Accounts { get; }
+        internal Inspector ActiveInspector { get; set; }
         public Stores Stores => new Stores { DefaultStore };
         public Folders Folders => new Folders(null, new List<Folder> { DefaultStore.Root });
         public Recipient CurrentUser => new Recipient(this, Accounts.First().SmtpAddress);
@@ -170,6 +187,8 @@ namespace Microsoft.Office.Interop.Outlook
         private readonly OutlookItem _item;
         internal Inspector(OutlookItem item) { _item = item; }
         public dynamic CurrentItem => _item;
+        /// <summary>The Word editor of the item's window; no Word runs beside the stand-in.</summary>
+        public dynamic WordEditor => null;
         public void Close(OlInspectorClose SaveMode) => _item.Close(SaveMode);
     }
 

@@ -102,7 +102,18 @@ namespace Microsoft.Office.Interop.Outlook
             Folder = null;
         }
 
-        public void Display(object Modal = null) { }
+        /// <summary>
+        /// Opens the item's window: the stand-in shows the item as its file form (header block and
+        /// body) on the error output, as its message boxes do.
+        /// </summary>
+        public void Display(object Modal = null)
+        {
+            var shown = System.IO.Path.GetTempFileName();
+            StoreFile.WriteItem(this, shown);
+            Console.Error.WriteLine("[Outlook] " + System.IO.File.ReadAllText(shown));
+            System.IO.File.Delete(shown);
+            (Session ?? new ApplicationClass().Session).ActiveInspector = new Inspector(this);
+        }
 
         /// <summary>Closes the item's window: the Close handlers run first and may cancel.</summary>
         public void Close(OlInspectorClose SaveMode)
@@ -110,6 +121,8 @@ namespace Microsoft.Office.Interop.Outlook
             var cancel = false;
             _close?.Invoke(ref cancel);
             if (cancel) return;
+            var session = Session ?? new ApplicationClass().Session;
+            if (ReferenceEquals((object)session.ActiveInspector?.CurrentItem, this)) session.ActiveInspector = null;
             if (SaveMode == OlInspectorClose.olSave) Save();
         }
 

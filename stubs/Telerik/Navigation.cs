@@ -388,7 +388,7 @@ namespace Telerik.Web.UI
                 writer.RenderBeginTag(HtmlTextWriterTag.Img);
                 writer.RenderEndTag();
             }
-            writer.WriteEncodedText(Text);
+            writer.Write(Text);   // a panel item's text is markup
             writer.RenderEndTag();
             if (Items.Count == 0) return;
             if (!Expanded) writer.AddStyleAttribute(HtmlTextWriterStyle.Display, "none");

@@ -81,7 +81,7 @@ namespace braraVio.Web.Configuration
 
         protected override ConfigurationElement CreateNewElement()
         {
-            return new ProviderInstanceCollection();
+            return new ProviderInstance();
         }
 
         protected override object GetElementKey(ConfigurationElement element)

@@ -1,0 +1,1 @@
+<%@ Application Language="C#" Inherits="braraVio.Web.Global_asax" %>

@@ -1,0 +1,1 @@
+<%@ Application Inherits="braraVio.Web.WebApiApplication" Language="C#" %>

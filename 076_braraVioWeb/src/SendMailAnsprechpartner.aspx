@@ -1,0 +1,11 @@
+<%@ Page Language="C#" AutoEventWireup="false" Inherits="braraVio.Web.SendMailAnsprechpartner" %>
+<%@ Register Src="~/ctl_SendMailAdressen.ascx" TagPrefix="uc" TagName="ctl_SendMailAdressen" %>
+<!DOCTYPE html>
+<html>
+<head runat="server"><title>braraVio Web</title></head>
+<body>
+<form id="form1" runat="server">
+<uc:ctl_SendMailAdressen ID="xx1" runat="server" />
+</form>
+</body>
+</html>
