@@ -462,7 +462,7 @@ Partial Public Class login
             'Kopfdaten einlesen
             xml = WebSupport.LoadXmlDocumentFromFile(configFile)
             If xml.DocumentElement.ChildNodes.Item(4) Is Nothing = False Then
-                For Each xmlNode In xml.DocumentElement.ChildNodes.Item(3).ChildNodes
+                For Each xmlNode In xml.DocumentElement.ChildNodes.Item(4).ChildNodes
                     ' Each child element's own name becomes a session key holding its first
                     ' child's value; an element without content throws, which ends the loop and is
                     ' only logged.

@@ -115,7 +115,7 @@ namespace braraVio.CRM.Protocol.Resources.Localization {
         }
         
         /// <summary>
-        ///   Looks up a localized string similar to The navigation URL depends on an open database...{0}{0}It seems that the current open database belongs not to any navigation URL... {0}{0}Please check that non the other application in the taskbar has an open database of this GUID{0}...{0}{0}{1}.
+        ///   Looks up a localized string similar to The navigation URL depends on an open database...{0}{0}It seems that the current open database belongs not to any navigation URL... {0}{0}Please check that non the other application in the taskbar has an open database of this GUID{0}...{0}{1}{2}.
         /// </summary>
         public static string Info_NoGuidDatabase {
             get {
