@@ -780,7 +780,7 @@ namespace SolsaNor
     [System.Runtime.InteropServices.ComSourceInterfacesAttribute("SolsaNor.__APITimer\0\0")]
     [System.Runtime.InteropServices.ClassInterfaceAttribute(System.Runtime.InteropServices.ClassInterfaceType.None)]
     [System.Runtime.InteropServices.GuidAttribute("210A6B90-3FE9-48EB-9B35-4B26C87DA277")]
-    public class APITimerClass : _APITimer, APITimer, __APITimer_Event
+    public partial class APITimerClass : _APITimer, APITimer, __APITimer_Event
 	{
         /// <summary>
         /// Implemented by the COM object through the runtime, not in managed code. The argument is

@@ -30,7 +30,7 @@ namespace SolsaNor
 	[ComImport]
 	[Guid("F3768F26-D2B7-4D98-801A-5E0EA1D0B0A2")]
 	[TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-	public interface _TAPI
+	public partial interface _TAPI
 	{
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
 		[DispId(1610809354)]
@@ -92,7 +92,7 @@ namespace SolsaNor
 	[Guid("CF970285-6C2C-4296-A188-36D1AE4BD50D")]
 	[DefaultMember("Key")]
 	[TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-	public interface _TAPICall
+	public partial interface _TAPICall
 	{
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
 		[SpecialName]
@@ -237,7 +237,7 @@ namespace SolsaNor
 	[Guid("73446999-62EA-4BFB-AFB1-12397CAFD235")]
 	[DefaultMember("Key")]
 	[TypeLibType(TypeLibTypeFlags.FHidden | TypeLibTypeFlags.FDual | TypeLibTypeFlags.FNonExtensible | TypeLibTypeFlags.FDispatchable)]
-	public interface _TAPILine
+	public partial interface _TAPILine
 	{
 		[MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime)]
 		[DispId(1610809464)]

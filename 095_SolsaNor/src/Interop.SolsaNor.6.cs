@@ -673,6 +673,11 @@ namespace SolsaNor {
         /// so 247 is not 255.
         /// </summary>
         LINECALLORIGIN_ALL = 247,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        tplcoOutbound = LINECALLORIGIN_OUTBOUND,
+        tplcoInternal = LINECALLORIGIN_INTERNAL,
+        tplcoExternal = LINECALLORIGIN_EXTERNAL,
+        tplcoInbound = LINECALLORIGIN_INBOUND,
     }
     
     [System.Runtime.InteropServices.GuidAttribute("81C9138E-8B7F-46D6-A48A-4DEDAE1A03C4")]

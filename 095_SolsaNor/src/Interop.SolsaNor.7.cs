@@ -41,6 +41,9 @@ namespace SolsaNor
         LINECALLPRIVILEGE_OWNER = 4,
         
         LINECALLPRIVILEGE_ALL = 7,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        TAPILINECALLPRIVILEGE_MONITOR = LINECALLPRIVILEGE_MONITOR,
+        TAPILINECALLPRIVILEGE_OWNER = LINECALLPRIVILEGE_OWNER,
     }
 
     
@@ -138,6 +141,22 @@ namespace SolsaNor
 
         /// LINECALLSTATE_ALL -> 0x0000FFFF
         LINECALLSTATE_ALL = 65535,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        TAPILINECALLSTATE_DIALTONE = LINECALLSTATE_DIALTONE,
+        TAPILINECALLSTATE_CONNECTED = LINECALLSTATE_CONNECTED,
+        tplcsOffering = LINECALLSTATE_OFFERING,
+        tplcsAccepted = LINECALLSTATE_ACCEPTED,
+        tplcsDialTone = LINECALLSTATE_DIALTONE,
+        tplcsDialling = LINECALLSTATE_DIALING,
+        tplcsRingBack = LINECALLSTATE_RINGBACK,
+        tplcsBusy = LINECALLSTATE_BUSY,
+        tplcsConnected = LINECALLSTATE_CONNECTED,
+        tplcsProceeding = LINECALLSTATE_PROCEEDING,
+        tplcsOnHold = LINECALLSTATE_ONHOLD,
+        tplcsConferenced = LINECALLSTATE_CONFERENCED,
+        tplcsOnHoldPendConf = LINECALLSTATE_ONHOLDPENDCONF,
+        tplcsOnHoldPendTransfer = LINECALLSTATE_ONHOLDPENDTRANSFER,
+        tplcsDisconnected = LINECALLSTATE_DISCONNECTED,
     }
 
     
@@ -297,6 +316,8 @@ namespace SolsaNor
         LINEDIGITMODE_DTMFEND = 4,
         
         LINEDIGITMODE_ALL = 7,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        tpdmDTMF = LINEDIGITMODE_DTMF,
     }
     
     [global::System.Runtime.InteropServices.GuidAttribute("FEE07A21-FCDE-461E-8840-81E417C4FC1F")]
@@ -464,6 +485,8 @@ namespace SolsaNor
 
         /// LINEMEDIAMODE_ALL -> 0x00007FFE
         LINEMEDIAMODE_ALL = 32766,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        TAPIMEDIAMODE_INTERACTIVEVOICE = LINEMEDIAMODE_INTERACTIVEVOICE,
     }
     
     [global::System.Runtime.InteropServices.GuidAttribute("8865F461-351E-4607-8FD4-A86D8F916CCB")]
@@ -516,6 +539,9 @@ namespace SolsaNor
         LINEREQUESTMODE_MEDIACALL = 2,
         
         LINEREQUESTMODE_DROP = 4,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        TAPI_REQUESTMODE_MAKECALL = LINEREQUESTMODE_MAKECALL,
+        TAPI_REQUESTMODE_DROPCALL = LINEREQUESTMODE_DROP,
     }
     
     [global::System.Runtime.InteropServices.GuidAttribute("BD6FE07F-AC89-476A-AB65-46729B49D362")]
@@ -630,6 +656,9 @@ namespace SolsaNor
         LINETRANSFERMODE_CONFERENCE = 2,
         
         LINETRANSFERMODE_ALL = 3,
+        // The spellings that 101 braraVio.Phone uses for these values.
+        tptBLINDTRANSFER = LINETRANSFERMODE_TRANSFER,
+        tptCONFERENCE = LINETRANSFERMODE_CONFERENCE,
     }
     
     [global::System.Runtime.InteropServices.GuidAttribute("B1072379-7D9B-4819-ACF2-4A515F69CA63")]

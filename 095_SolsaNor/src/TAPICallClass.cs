@@ -13,7 +13,7 @@ namespace SolsaNor
     /// bind to the wrong slot.
     /// </summary>
     [DefaultMember("Key"), ComImport, Guid("21438D75-8D4B-467B-8A8F-D6F8228C4EEE"), ClassInterface(ClassInterfaceType.None)]
-    public class TAPICallClass : _TAPICall, TAPICall
+    public partial class TAPICallClass : _TAPICall, TAPICall
     {
         /// <summary>
         /// A getter and its setter share a DispId because they are the two accessors of one COM

@@ -11,7 +11,7 @@ namespace SolsaNor
     /// terminator ends the list of source interfaces that ComSourceInterfaces expects.
     /// </summary>
     [Guid("CC1B1BCA-151D-493B-B07A-6C0242AAC33B"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("SolsaNor.__TAPICalls\0\0"), ComImport]
-    public class TAPICallsClass : _TAPICalls, TAPICalls, __TAPICalls_Event, IEnumerable
+    public partial class TAPICallsClass : _TAPICalls, TAPICalls, __TAPICalls_Event, IEnumerable
     {
         /// <summary>
         /// DispId -4 is the standard COM NewEnum slot. The custom marshaler wraps the native

@@ -10,7 +10,7 @@ namespace SolsaNor
     /// new. The line and call objects come from the component itself.
     /// </summary>
     [Guid("CDF3A322-85CB-4E34-A47E-D6350D79F16F"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("SolsaNor.__TAPI\0\0"), TypeLibType(TypeLibTypeFlags.FCanCreate), ComImport]
-    public class TAPIClass : _TAPI, TAPI, __TAPI_Event
+    public partial class TAPIClass : _TAPI, TAPI, __TAPI_Event
     {
         /// <summary>
         /// Lifecycle entry points are exposed as plain calls. Nothing in the managed code enforces

@@ -11,7 +11,7 @@ namespace SolsaNor
     /// native component.
     /// </summary>
     [DefaultMember("Key"), ComImport, ClassInterface(ClassInterfaceType.None), Guid("87D412CE-C005-4741-A39B-B91DB41F552D")]
-    public class TAPILineClass : _TAPILine, TAPILine
+    public partial class TAPILineClass : _TAPILine, TAPILine
     {
         [MethodImpl(MethodImplOptions.InternalCall, MethodCodeType = MethodCodeType.Runtime), DispId(1610809464)]
         public virtual extern bool LineClose();

@@ -11,7 +11,7 @@ namespace SolsaNor
     /// ends with a double NUL terminator.
     /// </summary>
     [ComImport, Guid("BE427F33-CF44-4646-8FD1-107B33CC84EB"), ClassInterface(ClassInterfaceType.None), ComSourceInterfaces("SolsaNor.__TAPILines\0\0")]
-    public class TAPILinesClass : _TAPILines, TAPILines, __TAPILines_Event, IEnumerable
+    public partial class TAPILinesClass : _TAPILines, TAPILines, __TAPILines_Event, IEnumerable
     {
         /// <summary>
         /// DispId -4 is NewEnum, adapted by the custom marshaler so that foreach can walk the

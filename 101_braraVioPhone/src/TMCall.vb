@@ -45,7 +45,7 @@ Friend Class TMCall
                 mstrAddress = Value
                 ' On the first refresh the address is announced only when the provider allows
                 ' address changes. Later changes are always announced.
-                If (Not mbFirstRefresh) Or mTAPICall.Line.Provider.AllowAddressChange Then
+                If (Not mbFirstRefresh) Or mTAPICall.Line.Provider.get_AllowAddressChange() Then
                     RaiseEvent AddressChanged(Value, mState)
                 End If
                 mbChanged = True
@@ -355,27 +355,27 @@ NormalExit:
             If State = 0 Then
                 ' State is 0 only when no TAPI state has matched on any refresh so far, because
                 ' the enum starts at 1 and an unmatched state keeps the previous value.
-                If .Origin And SolsaNor.eTAPILineCallOrigins.tplcoInbound Then
+                If .get_Origin() And SolsaNor.eTAPILineCallOrigin.tplcoInbound Then
 
                     ' Can't tell the difference between Offering this would be dialing
                     State = etmCallState.etmcsOffering
 
-                ElseIf .Origin And SolsaNor.eTAPILineCallOrigins.tplcoOutbound Then
+                ElseIf .get_Origin() And SolsaNor.eTAPILineCallOrigin.tplcoOutbound Then
                     State = etmCallState.etmcsDialing
                 End If
             End If
 
             ' Set the Address
 
-            If Len(.ConnectedID) Then
+            If Len(.get_ConnectedID()) Then
                 ' The connected number takes priority over the called or caller number. If no
                 ' origin matches, Address keeps its previous value.
-                Address = mTAPICall.ConnectedID
-            ElseIf .Origin And SolsaNor.eTAPILineCallOrigins.tplcoOutbound Then
+                Address = mTAPICall.get_ConnectedID()
+            ElseIf .get_Origin() And SolsaNor.eTAPILineCallOrigin.tplcoOutbound Then
                 Address = mTAPICall.CalledID
-            ElseIf .Origin And (SolsaNor.eTAPILineCallOrigins.tplcoInternal Or
-                             SolsaNor.eTAPILineCallOrigins.tplcoExternal Or
-                             SolsaNor.eTAPILineCallOrigins.tplcoInbound) Then
+            ElseIf .get_Origin() And (SolsaNor.eTAPILineCallOrigin.tplcoInternal Or
+                             SolsaNor.eTAPILineCallOrigin.tplcoExternal Or
+                             SolsaNor.eTAPILineCallOrigin.tplcoInbound) Then
                 Address = mTAPICall.CallerID
             End If
 
@@ -420,5 +420,12 @@ NormalExit:
         etmcsDisconnected = 7
         etmcsProceeding = 8
         etmcsRingBack = 9
+        ' The names that the active calls and the protocol list use as well: dial tone is reported
+        ' as Dialing (see Refresh); the other four states are never set by Refresh.
+        etmcsDialtone = etmcsDialing
+        etmcsOnHoldPendingConf = 10
+        etmcsOnHoldPendingTransfer = 11
+        etmcsIdle = 12
+        etmcsUnknown = 13
     End Enum
 End Class

@@ -26,21 +26,21 @@ Imports Microsoft.Win32
 
     Friend ReadOnly Property EnableConference() As Boolean
         Get
-            EnableConference = mTAPILine.Provider.EnableConference
+            EnableConference = mTAPILine.Provider.get_EnableConference()
 
         End Get
     End Property
 
     Friend ReadOnly Property EnableTransfer() As Boolean
         Get
-            EnableTransfer = mTAPILine.Provider.EnableTransfer
+            EnableTransfer = mTAPILine.Provider.get_EnableTransfer()
 
         End Get
     End Property
 
     Friend ReadOnly Property EnableHold() As Boolean
         Get
-            EnableHold = mTAPILine.Provider.EnableHold
+            EnableHold = mTAPILine.Provider.get_EnableHold()
 
         End Get
     End Property
@@ -101,7 +101,7 @@ Imports Microsoft.Win32
 
     Friend ReadOnly Property TelephoneNumber() As String
         Get
-            TelephoneNumber = mTAPILine.TelephoneNumber
+            TelephoneNumber = mTAPILine.get_TelephoneNumber()
         End Get
     End Property
 

@@ -160,11 +160,11 @@ Friend Class TMclsEngine
 		Dim TMLine As TMLine = mTMLines.Item(TAPICall.Line.Key)
 		If TMLine Is Nothing Then
 
-		ElseIf ((TAPICall.Origin And LINECALLORIGIN_CONFERENCE) <> 0) Then
+		ElseIf ((TAPICall.get_Origin() And SolsaNor.eTAPILineCallOrigin.LINECALLORIGIN_CONFERENCE) <> 0) Then
 			RaiseEvent DebugLog("Conference Call wird nicht gemeldet")
 
 		ElseIf ((TAPICall.CallState And (LINECALLSTATE_DISCONNECTED Or LINECALLSTATE_IDLE)) <> 0) Then
-			RaiseEvent DebugLog("Sterbender Call wird nicht gemeldet, CallState = " & TMmodMain.TAPIText.TAPILineCallStates(TAPICall.CallState, ", "))
+			RaiseEvent DebugLog("Sterbender Call wird nicht gemeldet, CallState = " & TMmodMain.TAPIText.get_TAPILineCallStates(TAPICall.CallState, ", "))
 
 		ElseIf TMLine.IsOpen Then
 

@@ -23,7 +23,7 @@ Friend Class clsCTIClientRegistry
             ' This reuses the main form's timer, so Tick runs on the UI thread and handlers
             ' may touch controls. If the main form does not exist yet, the error is logged and
             ' nothing is polled.
-            oTimer = braraVio.modMain.myApp.mainForm.timReg
+            oTimer = braraVio.Phone.modMain.myApp.mainForm.timReg
             ' At 300 ms there are about three reads per second, so a message can wait up to
             ' that long before it is raised.
             oTimer.Interval = 300

@@ -46,7 +46,7 @@ Public Class clsCTILineName
     Private Function LineName_From_TeliBarRegistry_Get() As String
         Dim sResult As String = String.Empty
         Try
-            sResult = braraVio.modRegistry_TeliBar.GetRegValueHKCU_TeliBar("Networking", "Eaz", "")
+            sResult = braraVio.Phone.modRegistry_TeliBar.GetRegValueHKCU_TeliBar("Networking", "Eaz", "")
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
@@ -56,10 +56,10 @@ Public Class clsCTILineName
     Private Function LineName_From_SymeMexRegistry_Get() As String
         Dim sResult As String = String.Empty
         Try
-            sResult = braraVio.modRegistry_SymeMex.GetRegValueHKCU_SymeMex("Client\Networking", "Eaz", "")
+            sResult = braraVio.Phone.modRegistry_SymeMex.GetRegValueHKCU_SymeMex("Client\Networking", "Eaz", "")
             ' Falls back to the literal HKCU path when the helper's lookup returns empty.
             If String.IsNullOrEmpty(sResult) Then
-                sResult = braraVio.modRegistry.GetRegValue(Registry.CurrentUser, "SOFTWARE\SymeMex\Client\Networking", "Eaz", "")
+                sResult = braraVio.Phone.modRegistry.GetRegValue(Registry.CurrentUser, "SOFTWARE\SymeMex\Client\Networking", "Eaz", "")
             End If
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
@@ -71,7 +71,7 @@ Public Class clsCTILineName
         Dim sResult As String = String.Empty
         Try
             ' Passing sResult as the default means a missing value yields String.Empty.
-            sResult = braraVio.modRegistry.GetRegValue(Registry.CurrentUser, "SOFTWARE\ROMICO\1A-Client\Networking", "Eaz", sResult)
+            sResult = braraVio.Phone.modRegistry.GetRegValue(Registry.CurrentUser, "SOFTWARE\ROMICO\1A-Client\Networking", "Eaz", sResult)
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try

@@ -35,7 +35,7 @@ Public Class clsCTI_Client_DataExchange
             ' CBool accepts "0", "1", "True" and "False". Any other text throws, which is
             ' logged, and the method returns False. A missing value defaults to "0", which
             ' means disabled.
-            bResult = CBool(braraVio.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client("braraVio", "Enabled", "0"))
+            bResult = CBool(braraVio.Phone.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client("braraVio", "Enabled", "0"))
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
@@ -45,7 +45,7 @@ Public Class clsCTI_Client_DataExchange
     Friend Shared Function Check_Hide() As Boolean
         Dim bResult As Boolean = False
         Try
-            bResult = CBool(braraVio.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client("braraVio", "Hide", "0"))
+            bResult = CBool(braraVio.Phone.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client("braraVio", "Hide", "0"))
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
@@ -78,7 +78,7 @@ Public Class clsCTI_Client_DataExchange
     Private Function Contact_Open_Param_Get() As String
         Dim sResult As String = String.Empty
         Try
-            sResult = braraVio.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client(sRegistryPath_SubKey, "Contact_Open", "")
+            sResult = braraVio.Phone.modRegistry_CTI_Client.GetRegValueHKCU_CTI_Client(sRegistryPath_SubKey, "Contact_Open", "")
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
@@ -88,7 +88,7 @@ Public Class clsCTI_Client_DataExchange
     Private Function Contact_Open_Param_Clear() As String
         Dim sResult As String = String.Empty
         Try
-            braraVio.modRegistry_CTI_Client.WriteRegValueHKCU_CTI_Client(sRegistryPath_SubKey, "Contact_Open", "")
+            braraVio.Phone.modRegistry_CTI_Client.WriteRegValueHKCU_CTI_Client(sRegistryPath_SubKey, "Contact_Open", "")
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try

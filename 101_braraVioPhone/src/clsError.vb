@@ -1,7 +1,5 @@
 Imports System.Reflection
-<System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None), _
-System.Runtime.InteropServices.Guid("553948ae-d6ce-45db-a382-ee232aca3246"), _
-Microsoft.VisualBasic.ComClass("553948ae-d6ce-45db-a382-ee232aca3246", _
+<Microsoft.VisualBasic.ComClass("553948ae-d6ce-45db-a382-ee232aca3246", _
 "553695e1-7235-483c-8825-e8b54af6d165", "552be1ac-7a7e-4336-11b1-325fa1341534")> Public Class clsError
 
 #Region "COM GUIDs"

@@ -149,7 +149,7 @@ Imports SolsaNor
 
 			sLog = sLog & "CallID: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).CallID.ToString() & vbNewLine
 			sLog = sLog & "CompletionID: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).CompletionID.ToString() & vbNewLine
-			sLog = sLog & "ConnectedID: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).ConnectedID.ToString() & vbNewLine
+			sLog = sLog & "ConnectedID: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).get_ConnectedID().ToString() & vbNewLine
 			sLog = sLog & "ConnectedIDName: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).ConnectedIDName.ToString() & vbNewLine
 			sLog = sLog & "Display: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).Display.ToString() & vbNewLine
 			sLog = sLog & "UserUserInfo: " & CType(TMCall.TAPICall, SolsaNor._TAPICall).UserUserInfo.ToString() & vbNewLine
@@ -1130,7 +1130,7 @@ Imports SolsaNor
                    LineDropCall = CTIClient.Drop
                Else
                    For Each TMCall In TM.TMLines.Item(sctLine.nId).Calls
-                       If sCallKey = TMCall.Key Then
+                       If sCallKey = TMCall.Key Or sCallKey = "" Then
                            LineDropCall = TMCall.CallDrop
                            Exit For
                        End If

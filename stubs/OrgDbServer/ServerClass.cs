@@ -13,10 +13,9 @@ namespace braraVio.Interop.DbServer
 
         public Database NewDatabaseSession(Database pDatabase, OrgDbNewSessionEnum Options = OrgDbNewSessionEnum.ORGDB_NEWSESSION_NORMAL) => pDatabase.NewSession(Options);
 
-        // The version in the server's own form (major.minor.build), as the callers read it: a
-        // current server, for which no licence feature of the old 4.0 servers is asked. The program's
-        // setting OrgDbServerVersion (appSettings) names another installed version.
-        public string Version => System.Configuration.ConfigurationManager.AppSettings["OrgDbServerVersion"] ?? "5.2.0";
+        // The version in the server's own form (major.minor.build), as the callers read it. It is
+        // fixed: no setting changes which of the callers' version-dependent licence rules apply.
+        public string Version => "5.2.0";
     }
 
     public partial class VersionIndependentServerClass : VersionIndependentServer

@@ -1,5 +1,7 @@
 Imports System.Collections.Concurrent
 Imports braraVio.Phone
+Imports System.Reflection
+Imports System.Threading
 Imports Microsoft.Win32
 Imports Xunit
 
@@ -114,12 +116,20 @@ Public Class PhoneTests
         oClient.Send("SEARCH[&]0301234567")
         oClient.Send("SEARCH[&]HELP ME")
 
-        Dim sReply As String = Nothing
-        Assert.True(oReplies.TryTake(sReply, 10000))
+        Dim sReply As String = Nothing, sReply2 As String = Nothing
+        oReplies.TryTake(sReply, 10000)
+        oReplies.TryTake(sReply2, 10000)
+        ' clsMain has no stop of its own: its polling loops end on their flag, before the test
+        ' domain is unloaded (an aborted loop reports the abort in a message box).
+        For Each oChannel As AppConnector.clsMain In {oClient, oSymeMex.symemexConnector, oSymeMex.telibookConnector}
+            GetType(AppConnector.clsMain).GetField("bStopThread", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(oChannel, True)
+        Next
+        Thread.Sleep(1000)
+        Registry.CurrentUser.DeleteSubKeyTree("SOFTWARE\SymeMex\Client\AppConnector", False)
+
         Assert.Equal("RESEARCH[&]0301234567[&]Meyer Haustechnik GmbH", sReply)
-        Assert.True(oReplies.TryTake(sReply, 10000))
         ' A number with letters is not searched.
-        Assert.Equal("RESEARCH[&]HELP ME[&]NOTFOUND", sReply)
+        Assert.Equal("RESEARCH[&]HELP ME[&]NOTFOUND", sReply2)
     End Sub
 
     <Fact>

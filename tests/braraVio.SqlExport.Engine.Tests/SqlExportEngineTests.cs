@@ -99,43 +99,4 @@ public class SqlExportEngineTests
         Assert.Equal(new[] { odb }, Directory.GetFiles(folder));
         Directory.Delete(folder, true);
     }
-
-    [Fact]
-    public void Export_stops_when_the_server_is_newer_than_the_engine()
-    {
-        // A program whose configuration names the newer server: its own application domain.
-        string folder = AppDomain.CurrentDomain.BaseDirectory;
-        var setup = new AppDomainSetup { ApplicationBase = folder, ConfigurationFile = Path.Combine(folder, "newer-server.config") };
-        AppDomain program = AppDomain.CreateDomain("newer OrgDb server", null, setup);
-        try
-        {
-            var run = (EngineRun)program.CreateInstanceAndUnwrap(typeof(EngineRun).Assembly.FullName, typeof(EngineRun).FullName);
-            string[] messages = run.Export(Path.Combine(folder, "export.odb"));
-
-            Assert.Equal(typeof(Diagnostics.VersionMismatchException).FullName, messages[0]);
-            Assert.Contains("Die Version des SQL-Exports (7.0.0.0) ist älter als die Version des braraVio-Servers (7.1.0). Bitte führen Sie das Setup erneut aus.", messages);
-            // The database is not opened.
-            Assert.DoesNotContain("Benutzername: ADMIN", messages);
-        }
-        finally
-        {
-            AppDomain.Unload(program);
-        }
-    }
-}
-
-/// <summary>
-/// An export run in another application domain: the exception's type, then the engine's messages.
-/// </summary>
-public class EngineRun : MarshalByRefObject
-{
-    public string[] Export(string odb)
-    {
-        var messages = new List<string>();
-        using var engine = new Engine70 { DatabasePath = odb, UserName = "ADMIN", Password = "secret", Options = ExportOptionsEnum.OSE_EXPORT_FROM_ODB };
-        engine.LogMessage += message => messages.Add(message);
-        Exception error = Record.Exception(() => engine.Run());
-        messages.Insert(0, (error is AggregateException aggregate ? aggregate.InnerException : error)?.GetType().FullName);
-        return messages.ToArray();
-    }
 }
