@@ -9,6 +9,7 @@ using System.Threading;
 using System.Windows.Forms;
 using BitMiracle.LibTiff.Classic;
 using PdfSharp.Pdf.IO;
+using braraVio.Tests.Shared;
 using Xunit;
 using Timer = System.Windows.Forms.Timer;
 

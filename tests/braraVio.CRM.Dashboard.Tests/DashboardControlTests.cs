@@ -4,6 +4,7 @@ using System.Runtime.ExceptionServices;
 using System.Threading;
 using System.Windows.Forms;
 using braraVio.Interop.DbServer;
+using braraVio.Tests.Shared;
 using Xunit;
 
 namespace braraVio.CRM.Dashboard.Tests

@@ -7,6 +7,7 @@ using System.Linq;
 using System.Text;
 using System.Windows.Forms;
 using Syncfusion.Windows.Forms.PdfViewer;
+using braraVio.Tests.Shared;
 using Xunit;
 
 namespace braraVio.Preview.Tests

@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The X display that Mono's Windows Forms draws on: the one in DISPLAY (xvfb-run), else an Xvfb that
 ''' this fixture starts on a free display number (which Xvfb reports once it is ready) and stops afterwards.
+''' Linked into the Visual Basic test projects that draw WinForms controls.
 ''' </summary>
 Public NotInheritable Class Display
     Implements IDisposable

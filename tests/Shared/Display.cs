@@ -1,13 +1,12 @@
 using System;
 using System.Diagnostics;
-using System.IO;
-using System.Threading;
 
-namespace braraVio.AddOns.VisiCard.Tests
+namespace braraVio.Tests.Shared
 {
     /// <summary>
     /// The X display that Mono's Windows Forms draws on: the one in DISPLAY (xvfb-run), else an
-    /// Xvfb that this fixture starts on a free display number and stops afterwards.
+    /// Xvfb that this fixture starts on a free display number (which Xvfb reports once it is ready)
+    /// and stops afterwards. Linked into the test projects that draw WinForms controls.
     /// </summary>
     public sealed class Display : IDisposable
     {
@@ -17,19 +16,16 @@ namespace braraVio.AddOns.VisiCard.Tests
         {
             if (!string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")))
                 return;
-            var number = 130;
-            while (File.Exists("/tmp/.X" + number + "-lock"))
-                number++;
-            _xvfb = Process.Start(new ProcessStartInfo("Xvfb", ":" + number + " -screen 0 1280x1024x24 -nolisten tcp") { UseShellExecute = false });
-            for (var i = 0; i < 100 && !File.Exists("/tmp/.X11-unix/X" + number); i++)
-                Thread.Sleep(100);
-            Environment.SetEnvironmentVariable("DISPLAY", ":" + number);
+
+            _xvfb = Process.Start(new ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp") { UseShellExecute = false, RedirectStandardOutput = true });
+            Environment.SetEnvironmentVariable("DISPLAY", ":" + _xvfb.StandardOutput.ReadLine());
         }
 
         public void Dispose()
         {
             if (_xvfb == null)
                 return;
+            // SIGTERM, so that Xvfb removes its lock file.
             Process.Start("kill", _xvfb.Id.ToString()).WaitForExit();
             _xvfb.WaitForExit();
         }
