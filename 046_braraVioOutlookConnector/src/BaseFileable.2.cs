@@ -14,7 +14,7 @@ namespace braraVio.Outlook.Connector
     /// Base for items that can be filed. Responses is filled between BeginQuery and EndQuery, and
     /// OlItems collects one mapped row per item for multi-line selections.
     /// </summary>
-    public abstract class BaseFileable
+    public abstract class BaseFileable : ePost.Filing.IFileable
     {
         protected BaseFileable()
         {
@@ -24,9 +24,9 @@ namespace braraVio.Outlook.Connector
             OrgTableName = null;
         }
 
-        public string OrgId { get; protected set; }
-        public string OrgTableName { get; protected set; }
-        public bool IsRecurring { get; protected set; }
+        public string OrgId { get; set; }
+        public string OrgTableName { get; set; }
+        public bool IsRecurring { get; set; }
 
         /// <summary>
         /// For Multi line selections, this caches the selected elements.

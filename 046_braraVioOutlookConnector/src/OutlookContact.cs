@@ -19,7 +19,7 @@ namespace braraVio.Outlook.Connector
     /// Exposes an Outlook contact as a fileable, queryable item and owns its COM reference until
     /// disposed.
     /// </summary>
-    internal sealed class OutlookContact : BaseFileable, IQueryable, IDisposable
+    internal sealed class OutlookContact : BaseFileable, braraVio.ePost.Filing.IQueryable, IDisposable
     {
         private ContactItem _contact;
         private bool _isDisposed;

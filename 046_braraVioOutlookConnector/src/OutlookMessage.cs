@@ -148,7 +148,7 @@ namespace braraVio.Outlook.Connector
 
             // With StoreMessageAsDocument off, "mime" still answers, with null, so RespondsTo
             // stays true either way.
-            if (!ThisAddIn.FilingContext.StoreMessageAsDocument)
+            if (ThisAddIn.FilingContext.StoreMessageAsDocument != true)
                 Responses.Add("mime", () => null);
             else
                 Responses.Add("mime", GetDocument);

@@ -17,7 +17,6 @@ using Path = System.IO.Path;
 using Resources = braraVio.Outlook.Connector.Properties.Resources;
 using AIS = braraVio.Interop.Data;
 using AId = braraVio.Interop.DbServer;
-using IFile = braraVio.Interop.Data.IFile;
 using IQueryable = braraVio.ePost.Filing.IQueryable;
 using Task = System.Threading.Tasks.Task;
 

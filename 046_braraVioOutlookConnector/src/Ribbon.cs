@@ -1068,7 +1068,7 @@ public partial class Ribbon : IRibbonExtensibility, IInitializable
             // Contacts also need features in the database. Without any, positioning reports the
             // item as not linked, and filing asks for confirmation.
             var existFeatures = await _factory.Create<IOrgFeatureRepository>()
-                .QueryAreExistingFeaturesAsync(orgId, orgTableName);
+                .QueryAreExistingFeaturesAsync(orgId, orgTableName, CancellationToken.None);
             if (existFeatures)
             {
                 return result;

@@ -22,7 +22,7 @@ using Microsoft.Practices.ServiceLocation;
 using Database = braraVio.Interop.DbServer.Database;
 using FieldMapping = braraVio.ePost.Filing.Models.Serialization.FieldMapping;
 using Tables = braraVio.Interop.DbServer.Tables;
-using Application = braraVio.Interop.DbServer.Application;
+using Application = braraVio.Interop.Data.Application;
 using SysEnum = braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.System.SysEnum;
 using ImportConfiguration = braraVio.ePost.Filing.Models.Serialization.ImportConfiguration;
 using ImportType = braraVio.ePost.Filing.Models.Serialization.ImportType;

@@ -73,7 +73,7 @@ namespace braraVio.ePost.Filing
 						// With setDocument false, document fields are skipped without a warning.
 						if (!setDocument) return;
 
-						var document = x.Value as Document;
+						var document = x.Value as Contracts.Document;
 						// A value that is not a Document is skipped without a warning.
 						if (document != null) field.SetDocument(document.Filename, document.Bytes);
 					}

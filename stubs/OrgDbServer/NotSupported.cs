@@ -354,7 +354,6 @@ namespace braraVio.Interop.DbServer
         void Tenant.set_Permission(object ppPermission) => throw NotSupported();
         void Tenant.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
         string Tenant.StaticTitle { get => throw NotSupported(); set => throw NotSupported(); }
-        string Tenant.this[OrgDbDisplayNameEnum Options] { get => throw NotSupported(); }
         AuthorizedUsers Tenant.Users { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }

@@ -6,7 +6,7 @@
 // object, then calls the automation object's methods (SynchronizeContacts shows its messages;
 // SynchronizeContact takes a table of the database). At the end it lists the contacts folder and
 // quits Outlook, which shuts the add-in down.
-//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>]]...
+//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>[:<record OID>]]]...
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -27,7 +27,7 @@ namespace OutlookHost
         {
             if (args.Length < 3)
             {
-                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>]]...");
+                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>[:<record OID>]]]...");
                 return 1;
             }
             var calls = args.Skip(3).ToList();
@@ -53,11 +53,12 @@ namespace OutlookHost
             crm.OpenDatabase(args[0], args[1], args[2]);
             ((dynamic)automation).Register(crm);
             // Register returns while the add-in still connects; the user sees it done when the
-            // ribbon's options are enabled.
-            var enabled = ribbon.GetType().GetMethod("GetEnabled");
+            // filing pane shows the connection (its context is connected).
+            var filing = panes.Select(p => p.Control.Controls.Cast<System.Windows.Forms.Control>().FirstOrDefault()).FirstOrDefault();
+            var context = filing?.GetType().GetProperty("FilingContext")?.GetValue(filing);
             var connecting = DateTime.Now.AddSeconds(30);
-            while (!(bool)enabled.Invoke(ribbon, new object[] { new Control("deleteafterarchivingbutton") }) && DateTime.Now < connecting)
-                System.Threading.Thread.Sleep(100);
+            while (context != null && !(bool)context.GetType().GetProperty("IsConnected").GetValue(context) && DateTime.Now < connecting)
+                Pump();
             Console.WriteLine("CRM client registered: {0}; connectionstate: {1}", args[0],
                 ribbon.GetType().GetMethod("GetLabel").Invoke(ribbon, new object[] { new Control("connectionstate") }));
 
@@ -66,15 +67,22 @@ namespace OutlookHost
                 var method = calls[i];
                 object argument = true;
                 if (method == "SynchronizeContact" || method == "SynchronizeAppointment")
-                    argument = crm.Database.Tables[calls[++i]];
+                {
+                    // <table>:<record OID>: the user stands on that record of the table.
+                    var target = calls[++i].Split(':');
+                    var table = crm.Database.Tables[target[0]];
+                    if (target.Length > 1) table.FindOid(target[1]);
+                    argument = table;
+                }
                 var call = (Task)automation.GetType().GetMethod(method).Invoke(automation, new[] { argument });
                 try
                 {
+                    while (!call.IsCompleted) Pump();
                     call.Wait();
                     // The call returns once the sync has started; the CRM's macro waits while the
                     // add-in reports it busy.
                     var until = DateTime.Now.AddSeconds(60);
-                    while (((dynamic)automation).IsBusy && DateTime.Now < until) System.Threading.Thread.Sleep(100);
+                    while (((dynamic)automation).IsBusy && DateTime.Now < until) Pump();
                     Console.WriteLine("{0}: done", method);
                 }
                 catch (AggregateException e)
@@ -92,6 +100,13 @@ namespace OutlookHost
             addIn.OnShutdown();
             crm.Quit();
             return 0;
+        }
+
+        /// <summary>Outlook's UI thread runs its message loop while the user waits: the add-in's awaits come back on it.</summary>
+        private static void Pump()
+        {
+            System.Windows.Forms.Application.DoEvents();
+            System.Threading.Thread.Sleep(20);
         }
 
         /// <summary>As Office does: the add-in's start object, created with the runtime's factory and the host's objects.</summary>

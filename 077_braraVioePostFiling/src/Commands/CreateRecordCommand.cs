@@ -89,7 +89,7 @@ namespace braraVio.ePost.Filing.Commands
       try
       {
         var app = SessionProvider.Application;
-        ApplicationExtensions.SetActiveWindow(app);
+        app.SetActiveWindow();
 
         using (var pool = new ComReleasePool())
         {

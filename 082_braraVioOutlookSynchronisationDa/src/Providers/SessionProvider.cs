@@ -1,5 +1,6 @@
 using System;
 using System.Runtime.InteropServices;
+using braraVio.Common.Interop;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Providers;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
@@ -70,7 +71,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
 
                 // Touching Users proves the session responds, and the returned COM object is
                 // released at once so no reference stays open.
-                Marshal.ReleaseComObject(BackgroundSession.Users);
+                BackgroundSession.Users.ReleaseIfComObject();
 
                 return true;
             }

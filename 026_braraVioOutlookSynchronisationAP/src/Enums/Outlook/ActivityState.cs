@@ -19,5 +19,6 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
         Ready = Idle,
         SearchCompleted = Idle,
         Error = Erroneous,
+        DirectStoreMode = Idle,
     }
 }

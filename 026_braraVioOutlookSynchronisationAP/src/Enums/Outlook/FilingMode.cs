@@ -9,5 +9,7 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Outlook
         Search,
         Direct,
         Directer,
+        // The spelling of the Outlook add-in's ribbon (046): filing straight into the import table.
+        DirectStore = Directer,
     }
 }

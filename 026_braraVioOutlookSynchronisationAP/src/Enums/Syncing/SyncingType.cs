@@ -21,5 +21,8 @@ namespace braraVio.Outlook.Synchronisation.API.Enums.Syncing
         DownloadUpload = Bulk,
         SyncOlItems = Bulk,
         Both = Bulk,
+        // The Outlook add-in's automation object (046): one table's record (Adding), all tables (Ignored).
+        Adding = Single,
+        Ignored = Bulk,
     }
 }

@@ -210,9 +210,9 @@ namespace braraVio.Outlook
 
 					// A negative CheckExpression result is taken as a valid expression; otherwise
 					// the text is written literally.
-					if (odb.Parser.CheckExpression(expression, ParserPos: out _) < 0)
+					if (odb.Parser.CheckExpression(expression, out _) < 0)
 					{
-						var parserEvalResult = odb.Parser.CreateRequest(expression, Flags: OrgDbCreateRequestEnum.orgDbNone).Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue);
+						var parserEvalResult = odb.Parser.CreateRequest(expression, OrgDbCreateRequestEnum.orgDbNone).Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue);
 						var eval = (string)parserEvalResult;
 
 						if (string.IsNullOrEmpty(eval))
@@ -260,9 +260,9 @@ namespace braraVio.Outlook
 					foreach (Match match in matches)
 					{
 						var exp = match.Value.Replace(oldValue: "%%", newValue: string.Empty);
-						if (odb.Parser.CheckExpression(exp, ParserPos: out _) < 0)
+						if (odb.Parser.CheckExpression(exp, out _) < 0)
 						{
-							var result = odb.Parser.CreateRequest(exp, Flags: OrgDbCreateRequestEnum.orgDbNone)
+							var result = odb.Parser.CreateRequest(exp, OrgDbCreateRequestEnum.orgDbNone)
 									.Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue); 
 
 							if (result == null) 
@@ -328,9 +328,9 @@ namespace braraVio.Outlook
 
 				// Evaluated values that are blank are dropped, while lines that are not valid
 				// expressions are kept as literal addresses.
-				if (odb.Parser.CheckExpression(expression, ParserPos: out _) < 0)
+				if (odb.Parser.CheckExpression(expression, out _) < 0)
 				{
-					var result = odb.Parser.CreateRequest(expression, Flags: OrgDbCreateRequestEnum.orgDbNone)
+					var result = odb.Parser.CreateRequest(expression, OrgDbCreateRequestEnum.orgDbNone)
 						.Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue);
 					var res = (string)result;
 
@@ -369,9 +369,9 @@ namespace braraVio.Outlook
 				//strip the expression markers
 				if (expression.StartsWith("%%") && expression.EndsWith("%%"))
 					expression = expression.Replace(oldValue: "%%", newValue: string.Empty);
-				if (odb.Parser.CheckExpression(expression, ParserPos: out _) < 0)
+				if (odb.Parser.CheckExpression(expression, out _) < 0)
 				{
-					var result = odb.Parser.CreateRequest(expression, Flags: OrgDbCreateRequestEnum.orgDbNone)
+					var result = odb.Parser.CreateRequest(expression, OrgDbCreateRequestEnum.orgDbNone)
 						.Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue);
 					// A null result adds nothing to the signature.
 					eval += (string)result;

@@ -51,11 +51,11 @@ namespace braraVio.Outlook
 			if (string.IsNullOrEmpty(table))
 				return;  //if we don´t want to save email in db, we need no informations in this step!
 
-			if (!_database.Tables.IsItem(pId: _tableName))
+			if (!_database.Tables.IsItem(_tableName))
 			{
 				throw new Exception(message: "Table doesn`t exists!");
 			}
-			_targetTable = _database.Tables[pId: _tableName];
+			_targetTable = _database.Tables[_tableName];
 		}
 
 		internal void Save(string emailPath, string mailBody)
@@ -84,7 +84,7 @@ namespace braraVio.Outlook
 			
 				// The record is positioned before any field is set, so Memo and the document land
 				// in the right record.
-				if (!_targetTable.FindOid(rKey: _recordOid, Flags: OrgDbNavEnum.orgDbNavNoNavigate))
+				if (!_targetTable.FindOid(_recordOid, OrgDbNavEnum.orgDbNavNoNavigate))
 				{
 					Log.FatalFormat("Unable to continue - recOid {0} not found - aborting request", _recordOid);
 					throw new RecordOidMissingException("Der Datensatz, in der die Mail gespeichert werden sollte, kann nicht gefunden werden.");
@@ -187,12 +187,12 @@ namespace braraVio.Outlook
 			if (Log.IsDebugEnabled) Log.Debug(message: "Entering...");
 			try
 			{
-				var expression = (string) targetTable.Properties[propName: Resources.DocumentLinkNameProperty].Value;
+				var expression = (string) targetTable.Properties[Resources.DocumentLinkNameProperty].Value;
 				// Only exactly -1 counts as valid here; in all failure paths the record OID
 				// becomes the document name.
-				if (_database.Parser.CheckExpression(expression, ParserPos: out _) == -1)
+				if (_database.Parser.CheckExpression(expression, out _) == -1)
 				{
-					var targetDocumentName = (string) _database.Parser.CreateRequest(expression, Flags: OrgDbCreateRequestEnum.orgDbNone)
+					var targetDocumentName = (string) _database.Parser.CreateRequest(expression, OrgDbCreateRequestEnum.orgDbNone)
 						.Evaluate(Mode: OrgDbFieldEvalModesEnum.orgDbFetchValue);
 					
 					if (string.IsNullOrEmpty(targetDocumentName))
@@ -228,7 +228,7 @@ namespace braraVio.Outlook
 			{
 				// The property must parse as "True" or "False" in any letter case; anything else
 				// or a missing property means internal storage.
-				return bool.Parse((string) targetTable.Properties[propName: Resources.DocumentSaveLocationProperty].Value);
+				return bool.Parse((string) targetTable.Properties[Resources.DocumentSaveLocationProperty].Value);
 			}
 			catch (Exception)
 			{

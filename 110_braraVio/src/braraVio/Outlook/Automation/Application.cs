@@ -61,7 +61,7 @@ namespace braraVio.Outlook.Automation
 
         public void CreateFromTemplate(object document, string table, string field, string recordOid)
         {
-            var ddoc = document as Document;
+            var ddoc = document as Interop.DbServer.Document;
             if (ddoc == null) throw new ArgumentNullException("Parameter: \"document\" is null - aborting request");
             FileInfo fileInfo = null;
             try
@@ -112,7 +112,7 @@ namespace braraVio.Outlook.Automation
             try
             {
                 var d1 = DateTime.Now;
-                var template = GetTemplate<Template>(templatePath);
+                var template = GetTemplate<Synchronisation.Models.DTO.Outlook.Template>(templatePath);
                 // Relative resources referenced by the template are resolved against the template
                 // file's own folder.
                 template.TemplatePath = Path.GetDirectoryName(templatePath);

@@ -7,6 +7,9 @@ namespace braraVio.Outlook.Synchronisation.Shared.Enums.BraraVio
         /// <summary>
         /// Explicit numbers keep stored query types stable.
         /// </summary>
-        ParserRequest = 2
+        ParserRequest = 2,
+        // The spelling of the ePost filing (077) and the add-in (046): a mapping whose value is not
+        // an Outlook column.
+        Query = ParserRequest
     }
 }

@@ -11,6 +11,11 @@ namespace braraVio.Outlook.Synchronisation.Shared.Enums.Syncing
         // The spellings that the save module uses for these values.
         Duplicated = None,
         Differenced = Single,
-        Synchronized = Bulk
+        Synchronized = Bulk,
+        // The spellings of the ePost filing (077): an Outlook item filed into its record, one record
+        // brought to Outlook, all tables both ways.
+        Download = None,
+        Upload = Single,
+        Sync = Bulk
     }
 }

@@ -1,0 +1,131 @@
+using System;
+using System.IO;
+using System.Linq;
+using System.Threading;
+using System.Xml.Linq;
+using braraVio.Interop.DbServer;
+using braraVio.Outlook.Connector.Composition.DI;
+using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
+using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
+using Microsoft.Extensions.DependencyInjection;
+using Xunit;
+using Ol = Microsoft.Office.Interop.Outlook;
+
+namespace braraVio.Outlook.Connector.Tests
+{
+    /// <summary>
+    /// The add-in in Outlook, as the CRM's macros use it: its automation object registers the CRM
+    /// client (the client's database, a copy of the sync tests' one, with the user's favourite
+    /// addresses) and synchronises the contacts folder.
+    /// </summary>
+    public sealed class AddInTests : IClassFixture<Office>, IDisposable
+    {
+        private readonly string _file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
+        private readonly Office _office;
+        private readonly braraVio.Interop.Data.ApplicationClass _client = new braraVio.Interop.Data.ApplicationClass();
+        private readonly Ol.MAPIFolder _contacts;
+
+        public AddInTests(Office office)
+        {
+            _office = office;
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "crm.xml"), _file);
+            _client.OpenDatabase(_file, "ADMIN", "secret");
+            _contacts = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderContacts);
+            Ol.StoreFile.Load(_contacts, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "contacts.xml"));
+        }
+
+        /// <summary>
+        /// Started by Office, the add-in puts its filing pane into the active explorer, hands Office
+        /// its ribbon (the filing tab) and its automation object.
+        /// </summary>
+        [Fact]
+        public void The_add_in_starts_with_its_pane_ribbon_and_automation_object()
+        {
+            var pane = _office.AddIn.CustomTaskPanes.Single();
+            Assert.Equal("Ablage in braraVio", pane.Title);
+            Assert.Same(_office.Outlook.ActiveExplorer(), pane.Window);
+
+            var ribbon = (Ribbon)_office.Ribbon;
+            var tab = XDocument.Parse(ribbon.GetCustomUI("Microsoft.Outlook.Explorer")).Descendants().Single(e => e.Name.LocalName == "tab");
+            Assert.Equal("archivetab", (string)tab.Attribute("id"));
+            Assert.Equal("Ablage in braraVio", ribbon.GetLabel(new Control("archivetab")));
+            Assert.IsType<Automation.Application>(_office.Automation);
+        }
+
+        /// <summary>
+        /// Register connects the client; the licence check refuses the mass synchronisation, and the
+        /// sync that runs behind it (as SynchronizeContacts starts it) brings the user's favourite
+        /// addresses and the contacts folder together.
+        /// </summary>
+        [Fact]
+        public void Register_connects_the_client_and_the_sync_behind_the_licence_check_fills_the_contacts_folder()
+        {
+            Register();
+            var provider = Bootstrapper.Provider;
+            _office.Run(() => provider.GetRequiredService<INotifyIconPresenter>().Reset());
+            provider.GetRequiredService<IOutlookBaseRepository>().OlFolderData.ContactsTarget = (Ol.Folder)_contacts;
+            var gateway = provider.GetRequiredService<IInstanceFactory>().Create<IOlContactItem>();
+            gateway.SynchronizationType = SyncingType.Ignored;
+
+            var result = _office.Run(() => ThisAddIn.FilingContext.OlSynchronizationProcAsync(gateway));
+
+            Assert.Contains("Von insgesamt", (string)result.Result);
+            var contacts = _contacts.Items.Cast<Ol.ContactItem>().ToDictionary(c => c.LastName);
+            Assert.Equal("4", (string)contacts["Dorn"].UserProperties["orgID"].Value);   // a new favourite: created
+            Assert.Equal("Berg KG", contacts["Berg"].CompanyName);                      // the record is newer
+            var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
+            Assert.True(addresses.FindOid("a1"));
+            Assert.Equal("Neu AG", addresses.Fields["Firma"].Value);                   // the contact is newer
+        }
+
+        /// <summary>
+        /// Without the licence feature OSOLS the mass synchronisation stops before any item: the
+        /// pane shows the missing licence and the contacts stay as they were.
+        /// </summary>
+        [Fact]
+        public void Without_the_licence_feature_the_synchronisation_is_refused()
+        {
+            Register();
+
+            _office.Run(() => _office.Automation.SynchronizeContacts(false)).Wait();
+
+            WaitUntil(() => _office.AddIn.CustomTaskPanes.Single().Control.Controls.Cast<System.Windows.Forms.Control>().Single().GetType().Name == "MissingLicenceControl");
+            Assert.Equal("Neu AG", _contacts.Items.Cast<Ol.ContactItem>().Single(c => c.LastName == "Alt").CompanyName);
+            Assert.DoesNotContain(_contacts.Items.Cast<Ol.ContactItem>(), c => c.LastName == "Dorn");
+        }
+
+        /// <summary>As the CRM's macro: registers the client; the add-in is connected once its filing context is.</summary>
+        private void Register()
+        {
+            _office.Run(() => _office.Automation.Register(_client));
+            WaitUntil(() => ThisAddIn.FilingContext.IsConnected && _office.Run(() => _office.Automation.IsBusy) == false);
+        }
+
+        private static void WaitUntil(Func<bool> condition)
+        {
+            var until = DateTime.Now.AddSeconds(30);
+            while (!condition())
+            {
+                Assert.True(DateTime.Now < until, "timed out");
+                Thread.Sleep(50);
+            }
+        }
+
+        public void Dispose()
+        {
+            _client.Quit();
+            File.Delete(_file);
+        }
+
+        private sealed class Control : Microsoft.Office.Core.IRibbonControl
+        {
+            public Control(string id) { Id = id; }
+            public string Id { get; }
+            public object Context => null;
+            public string Tag => "";
+        }
+    }
+}
