@@ -32,12 +32,16 @@ namespace SpiceLogic.WpfHtmlEditor
             panel.Children.Add(_source);
             base.Content = panel;
             _source.TextChanged += (s, e) => HtmlChanged?.Invoke(this, EventArgs.Empty);
+            _source.ContextMenuOpening += (s, e) => ContextMenuShowing?.Invoke(this, new EditorEventArgs.ContextMenuShowingEventArgs());
             Editor = new EditorCommands(_source);
             Selection = new EditorSelection(_source);
             StateQuery = new EditorStateQuery(_source);
         }
 
         public event EventHandler HtmlChanged;
+
+        // Raised before the editor's context menu opens.
+        public event EventHandler<EditorEventArgs.ContextMenuShowingEventArgs> ContextMenuShowing;
 
         public string BodyHtml
         {

@@ -610,6 +610,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
     public void Initialize(Interop.Data.Application data)
     {
       _data = data;
+      _data.add_Command(OnOrgApplicationCommand);
     }
 
   #endregion Public Methods
