@@ -15,6 +15,7 @@ using Xunit;
 
 namespace braraVio.Outlook.Synchronisation.Services.Tests
 {
+    [Collection(nameof(Engine))]
     public class AppointmentSyncTests
     {
         private static string DataFile(string name) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", name);
@@ -27,7 +28,6 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         [Fact]
         public async Task Appointments_sync_both_ways()
         {
-            Display.Ensure();
             using var engine = new Engine("crm.xml");
             engine.TakeSnapshot();
 

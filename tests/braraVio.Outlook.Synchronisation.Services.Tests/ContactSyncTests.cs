@@ -15,6 +15,7 @@ using Xunit;
 
 namespace braraVio.Outlook.Synchronisation.Services.Tests
 {
+    [Collection(nameof(Engine))]
     public class ContactSyncTests
     {
         private static string DataFile(string name) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", name);
@@ -26,7 +27,6 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         [Fact]
         public async Task Contacts_sync_both_ways_and_the_database_wins_a_tie()
         {
-            Display.Ensure();
             using var engine = new Engine("crm.xml");
             engine.TakeSnapshot();
 

@@ -15,7 +15,9 @@ using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
 using braraVio.Outlook.Synchronisation.Models.Installers;
 using braraVio.Outlook.Synchronisation.Services.Installers;
 using braraVio.Outlook.Synchronisation.UIInfrastructure.Installers;
+using braraVio.Tests.Shared;
 using Microsoft.Extensions.DependencyInjection;
+using Xunit;
 using Ol = Microsoft.Office.Interop.Outlook;
 
 namespace braraVio.Outlook.Synchronisation.Services.Tests
@@ -29,7 +31,9 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
     {
         public Engine(string databaseFile)
         {
-            Display.Ensure();
+            // No message loop runs in a test: continuations must not be posted to a WinForms
+            // context that the tray icon's controls would install on the test's thread.
+            System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = false;
             DatabaseFile = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
             File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", databaseFile), DatabaseFile);
 
@@ -78,5 +82,16 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             Factory.Create<INotifyIconPresenter>().Dispose();
             File.Delete(DatabaseFile);
         }
+    }
+
+    /// <summary>
+    /// The engine's tray icon is a WinForms NotifyIcon, which needs an X display: one Xvfb for all
+    /// the engine's tests (tests/Shared/Display.cs), which take turns, as one add-in would: Mono's
+    /// WinForms keeps one balloon window for all tray icons, and its controls are not meant for
+    /// several threads.
+    /// </summary>
+    [CollectionDefinition(nameof(Engine))]
+    public sealed class EngineCollection : ICollectionFixture<Display>
+    {
     }
 }

@@ -16,6 +16,7 @@ using Xunit;
 
 namespace braraVio.Outlook.Synchronisation.Services.Tests
 {
+    [Collection(nameof(Engine))]
     public class FilingTests
     {
         private static string DataFile(string name) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", name);
@@ -30,7 +31,6 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         [Fact]
         public async Task A_mail_filed_into_a_record_is_stored_as_a_document()
         {
-            Display.Ensure();
             using var engine = new Engine("crm.xml");
             engine.TakeSnapshot();
             var inbox = (Folder)engine.Outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox);

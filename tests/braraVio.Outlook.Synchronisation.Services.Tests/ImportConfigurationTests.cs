@@ -12,6 +12,7 @@ using Xunit;
 
 namespace braraVio.Outlook.Synchronisation.Services.Tests
 {
+    [Collection(nameof(Engine))]
     public class ImportConfigurationTests
     {
         /// <summary>

@@ -14,11 +14,11 @@ using braraVio.Outlook.Synchronisation.Factories;
 using braraVio.Outlook.Synchronisation.Shared.Enums.Syncing;
 using Microsoft.Office.Interop.Outlook;
 using Xunit;
-using Display = braraVio.Outlook.Synchronisation.Services.Tests.Display;
+using Display = braraVio.Tests.Shared.Display;
 
 namespace braraVio.Outlook.Synchronisation.Tests
 {
-    public class SyncingFactoryTests
+    public class SyncingFactoryTests : IClassFixture<Display>
     {
         private static string DataFile(string name) => Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", name);
 
@@ -30,7 +30,8 @@ namespace braraVio.Outlook.Synchronisation.Tests
         [Fact]
         public async Task The_syncing_factory_syncs_contacts_and_the_tray_reports_it()
         {
-            Display.Ensure();
+            // The tray icon's controls must not install a WinForms context on the test's thread (no message loop runs).
+            System.Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = false;
             var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
             File.Copy(DataFile("crm.xml"), file);
             var db = new ServerClass().Open(file, "ADMIN", "secret").NewSession();

@@ -1,6 +1,13 @@
-// Stand-in for WPF's PresentationCore (Mono has no WPF): elements, media and input types as the
-// add-in's views and view models touch them when they are created. Nothing is drawn: there is no
-// screen, no visual tree above an element and no window handle.
+// Stand-in for WPF's PresentationCore (Mono has no WPF): elements, routed events, media and input
+// types as the parts touch them when they run below their windows: the type of 004's
+// Attachment.Icon and of 035's document entries' Image (a mail's attachment list or a record's
+// document list exists only if it loads), the Loaded event of the launcher's views (048), the
+// filing elements' icons of the Outlook sync engine (021), and what the Outlook add-in's (046) and
+// the ePost filing's (077) views and view models create. Nothing is drawn: there is no screen, no
+// visual tree above an element and no window handle; an image is kept, not decoded.
+// Compiled against WPF's WindowsBase (reference assembly): at run time it works on Mono's own
+// WindowsBase (beside CrmHost and most tests) as on the stand-in stubs/WindowsBase (beside
+// OutlookHost and the tests of 046 and 077).
 using System.IO;
 
 namespace System.Windows
@@ -120,6 +127,7 @@ namespace System.Windows.Media
     {
         public SolidColorBrush(Color color) { Color = color; }
         public Color Color { get; }
+        protected override Freezable CreateInstanceCore() => new SolidColorBrush(Color);
     }
 
     public abstract class ImageSource : Freezable
@@ -142,6 +150,7 @@ namespace System.Windows.Media.Imaging
         public Uri UriSource { get; set; }
         public void BeginInit() { }
         public void EndInit() { }
+        protected override Freezable CreateInstanceCore() => new BitmapImage();
     }
 
     public class BitmapSizeOptions

@@ -1,6 +1,9 @@
-// Stand-in for WPF's framework elements and controls (PresentationFramework; Mono has no WPF):
-// created by the views' constructors, holding their data context, names and resources; nothing
-// is laid out or drawn, no template is applied and no item is generated.
+// Stand-in for WPF's framework elements, windows and controls (PresentationFramework; Mono has no
+// WPF): created by the views' constructors, holding their data context, names and resources; nothing
+// is laid out or drawn, no template is applied and no item is generated. A class that holds windows
+// or controls (111's Server, 079's repository, the Outlook add-in's views) loads, so its work below
+// them runs; a window that is shown as a dialog (the launcher's views, 048) gets its Loaded event and
+// closes at once, answering false.
 using System.Collections;
 using System.Globalization;
 
@@ -16,6 +19,7 @@ namespace System.Windows
     public class FrameworkElement : UIElement
     {
         public static readonly DependencyProperty DefaultStyleKeyProperty = DependencyProperty.Register("DefaultStyleKey", typeof(object), typeof(FrameworkElement));
+        // Registered, so 111's Server leaves the language as it is (it overrides it only when WPF has none).
         public static readonly DependencyProperty LanguageProperty = DependencyProperty.Register("Language", typeof(object), typeof(FrameworkElement));
         private object _dataContext;
 
@@ -37,6 +41,8 @@ namespace System.Windows
 
         public void BringIntoView() { }
         public virtual void OnApplyTemplate() { }
+
+        protected void OnLoaded() => Loaded?.Invoke(this, new RoutedEventArgs());
     }
 
     public abstract class FrameworkTemplate
@@ -50,6 +56,18 @@ namespace System.Windows
 
     public class Window : Controls.ContentControl
     {
+        // virtual, as the launcher's views implement their interface's Title through it
+        public virtual string Title { get; set; }
+
+        public bool? ShowDialog()
+        {
+            OnLoaded();
+            return false;
+        }
+
+        public void Close()
+        {
+        }
     }
 }
 
@@ -86,6 +104,46 @@ namespace System.Windows.Controls
     }
 
     public class DockPanel : FrameworkElement
+    {
+    }
+
+    public class TextBlock : FrameworkElement
+    {
+    }
+
+    public class TextBox : Control
+    {
+    }
+
+    public class DatePicker : Control
+    {
+    }
+
+    public class Button : ContentControl
+    {
+    }
+
+    public class CheckBox : ContentControl
+    {
+    }
+
+    public class RadioButton : ContentControl
+    {
+    }
+
+    public class GroupBox : ContentControl
+    {
+    }
+
+    public class Expander : ContentControl
+    {
+    }
+
+    public class TreeView : ItemsControl
+    {
+    }
+
+    public class ListBox : Primitives.Selector
     {
     }
 
