@@ -6,7 +6,8 @@ namespace braraVio.Tests.Shared
     /// <summary>
     /// The X display that Mono's Windows Forms draws on: the one in DISPLAY (xvfb-run), else an
     /// Xvfb that this fixture starts on a free display number (which Xvfb reports once it is ready)
-    /// and stops afterwards. Linked into the test projects that draw WinForms controls.
+    /// and stops afterwards; -noreset, because the Xvfb that start beside it probe its socket, and a
+    /// reset would drop the first connection. Linked into the test projects that draw WinForms controls.
     /// </summary>
     public sealed class Display : IDisposable
     {
@@ -17,7 +18,7 @@ namespace braraVio.Tests.Shared
             if (!string.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")))
                 return;
 
-            _xvfb = Process.Start(new ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp") { UseShellExecute = false, RedirectStandardOutput = true });
+            _xvfb = Process.Start(new ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp -noreset") { UseShellExecute = false, RedirectStandardOutput = true });
             Environment.SetEnvironmentVariable("DISPLAY", ":" + _xvfb.StandardOutput.ReadLine());
         }
 

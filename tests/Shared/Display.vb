@@ -1,6 +1,7 @@
 ''' <summary>
 ''' The X display that Mono's Windows Forms draws on: the one in DISPLAY (xvfb-run), else an Xvfb that
-''' this fixture starts on a free display number (which Xvfb reports once it is ready) and stops afterwards.
+''' this fixture starts on a free display number (which Xvfb reports once it is ready) and stops afterwards;
+''' -noreset, because the Xvfb that start beside it probe its socket, and a reset would drop the first connection.
 ''' Linked into the Visual Basic test projects that draw WinForms controls.
 ''' </summary>
 Public NotInheritable Class Display
@@ -10,7 +11,7 @@ Public NotInheritable Class Display
 
     Public Sub New()
         If Not String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then Return
-        _xvfb = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        _xvfb = Process.Start(New ProcessStartInfo("Xvfb", "-displayfd 1 -screen 0 1280x1024x24 -nolisten tcp -noreset") With {.UseShellExecute = False, .RedirectStandardOutput = True})
         Environment.SetEnvironmentVariable("DISPLAY", ":" & _xvfb.StandardOutput.ReadLine())
     End Sub
 

@@ -21,18 +21,12 @@ Public NotInheritable Class PhoneFixture
 
     Public Sub New()
         If String.IsNullOrEmpty(Environment.GetEnvironmentVariable("DISPLAY")) Then
-            Dim nDisplay As Integer = 130
-            While File.Exists("/tmp/.X" & nDisplay & "-lock") OrElse File.Exists("/tmp/.X11-unix/X" & nDisplay)
-                nDisplay += 1
-            End While
             ' The display lives as long as this process: windows of the program may still be drawn
-            ' while the test host ends.
-            Process.Start(New ProcessStartInfo("sh", "-c ""(Xvfb :" & nDisplay & " -screen 0 1024x768x24 -nolisten tcp & x=$!; while kill -0 " & Process.GetCurrentProcess().Id & "; do sleep 1; done; kill $x) >/dev/null 2>&1 &""") With {.UseShellExecute = False}).WaitForExit()
-            For i As Integer = 1 To 100
-                If File.Exists("/tmp/.X11-unix/X" & nDisplay) Then Exit For
-                Thread.Sleep(100)
-            Next
-            Environment.SetEnvironmentVariable("DISPLAY", ":" & nDisplay)
+            ' while the test host ends. Xvfb takes a free display number and reports it once it is
+            ' ready; -noreset, because the Xvfb that start beside it probe its socket.
+            Dim oShell As Process = Process.Start(New ProcessStartInfo("sh", "-c ""Xvfb -displayfd 1 -screen 0 1024x768x24 -nolisten tcp -noreset 2>/dev/null & x=$!; (while kill -0 " & Process.GetCurrentProcess().Id & "; do sleep 1; done; kill $x) >/dev/null 2>&1 &""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            Dim sDisplay As String = oShell.StandardOutput.ReadLine()
+            Environment.SetEnvironmentVariable("DISPLAY", ":" & sDisplay)
         End If
         File.Copy(Path.Combine(Path.GetDirectoryName(GetType(PhoneFixture).Assembly.Location), "crm-phone.odb"), DbFile)
         Db = New Database
