@@ -4,8 +4,6 @@ using System.Drawing;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Runtime.ExceptionServices;
-using System.Threading;
 using System.Windows.Forms;
 using BitMiracle.LibTiff.Classic;
 using PdfSharp.Pdf.IO;
@@ -23,18 +21,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary.Tests
     {
         // The window, its control and the dialogs live on one thread of their own, as in a host.
         private static void OnUiThread(Action<ScanWindow> test)
-        {
-            Exception error = null;
-            var thread = new Thread(() =>
-            {
-                try { using (var window = new ScanWindow()) test(window); }
-                catch (Exception e) { error = e; }
-            });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            if (!thread.Join(TimeSpan.FromMinutes(3))) throw new TimeoutException("The scan window did not finish.");
-            if (error != null) ExceptionDispatchInfo.Capture(error).Throw();
-        }
+            => UiThread.Run(() => { using (var window = new ScanWindow()) test(window); }, TimeSpan.FromMinutes(3), "The scan window did not finish.");
 
         private sealed class ScanWindow : IDisposable
         {

@@ -2,8 +2,6 @@ using System;
 using System.Drawing;
 using System.IO;
 using System.Linq;
-using System.Runtime.ExceptionServices;
-using System.Threading;
 using System.Windows.Forms;
 using braraVio.Interop.DbServer;
 using braraVio.Tests.Shared;
@@ -49,17 +47,7 @@ namespace braraVio.AddOns.VisiCard.Tests
             return file;
         }
 
-        private static T OnUiThread<T>(Func<T> test)
-        {
-            T result = default(T);
-            Exception error = null;
-            var thread = new Thread(() => { try { result = test(); } catch (Exception e) { error = e; } });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            if (!thread.Join(TimeSpan.FromMinutes(3))) throw new TimeoutException("Scan did not finish.");
-            if (error != null) ExceptionDispatchInfo.Capture(error).Throw();
-            return result;
-        }
+        private static T OnUiThread<T>(Func<T> test) => UiThread.Run(test, TimeSpan.FromMinutes(3), "Scan did not finish.");
 
         [Fact]
         public void TheOcrTextOfACardHasItsWordsAndRebuiltSpaces()

@@ -1,7 +1,5 @@
 using System;
 using System.Reflection;
-using System.Runtime.ExceptionServices;
-using System.Threading;
 using System.Windows.Forms;
 using braraVio.Interop.DbServer;
 using braraVio.Tests.Shared;
@@ -16,15 +14,7 @@ namespace braraVio.CRM.Dashboard.Tests
     /// </summary>
     public class DashboardControlTests : IClassFixture<Display>
     {
-        private static void OnUiThread(Action test)
-        {
-            Exception error = null;
-            var thread = new Thread(() => { try { test(); } catch (Exception e) { error = e; } });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            if (!thread.Join(TimeSpan.FromMinutes(2))) throw new TimeoutException("The dashboard did not finish.");
-            if (error != null) ExceptionDispatchInfo.Capture(error).Throw();
-        }
+        private static void OnUiThread(Action test) => UiThread.Run(test, TimeSpan.FromMinutes(2), "The dashboard did not finish.");
 
         private static T Private<T>(object control, string name)
             => (T)control.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);

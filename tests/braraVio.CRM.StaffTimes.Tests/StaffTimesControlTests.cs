@@ -1,8 +1,6 @@
 using System;
 using System.IO;
 using System.Reflection;
-using System.Runtime.ExceptionServices;
-using System.Threading;
 using System.Windows.Forms;
 using braraVio.Interop.DbServer;
 using braraVio.Tests.Shared;
@@ -19,15 +17,7 @@ namespace braraVio.CRM.StaffTimes.Tests
     /// </summary>
     public class StaffTimesControlTests : IClassFixture<Display>
     {
-        private static void OnUiThread(Action test)
-        {
-            Exception error = null;
-            var thread = new Thread(() => { try { test(); } catch (Exception e) { error = e; } });
-            thread.SetApartmentState(ApartmentState.STA);
-            thread.Start();
-            if (!thread.Join(TimeSpan.FromMinutes(2))) throw new TimeoutException("RefreshReport did not finish.");
-            if (error != null) ExceptionDispatchInfo.Capture(error).Throw();
-        }
+        private static void OnUiThread(Action test) => UiThread.Run(test, TimeSpan.FromMinutes(2), "RefreshReport did not finish.");
 
         private static T Private<T>(object control, string name)
             => (T)control.GetType().GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(control);
