@@ -5,6 +5,7 @@ using System.Xml.Linq;
 using braraVio.Interop.Data;
 using Microsoft.Office.Core;
 using Microsoft.Office.Interop.OneNote;
+using braraVio.Tests.Shared;
 using Xunit;
 using CrmApplication = braraVio.Interop.Data.ApplicationClass;
 
@@ -13,31 +14,14 @@ namespace braraVio.CRM.OneNote.AddIn.Tests
     public class RibbonTests
     {
         private static readonly XNamespace One = "http://schemas.microsoft.com/office/onenote/2013/onenote";
-        private static readonly string Data = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data");
 
-        static RibbonTests()
-        {
-            // The installed OneNote and the add-in's registration, in a registry of the tests' own.
-            var registry = Path.Combine(Path.GetTempPath(), "onenote-registry-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(Data, "registry"), registry);
-            Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (var file in Directory.GetFiles(from)) File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (var folder in Directory.GetDirectories(from)) Copy(folder, Path.Combine(to, Path.GetFileName(folder)));
-        }
+        // The installed OneNote and the add-in's registration, in a registry of the tests' own.
+        static RibbonTests() => OneNoteData.UseOwnRegistry();
 
         [Fact]
         public void CurrentPageNewActivity_CreatesAnActivityWithThePageLink_OnceTheCrmIsRegistered()
         {
-            var folder = Path.Combine(Path.GetTempPath(), "onenote-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            File.Copy(Path.Combine(Data, "crm.odb"), Path.Combine(folder, "crm.odb"));
-            File.Copy(Path.Combine(Data, "notebooks.xml"), Path.Combine(folder, "notebooks.xml"));
-            Environment.SetEnvironmentVariable("ONENOTE_NOTEBOOKS", Path.Combine(folder, "notebooks.xml"));
+            var folder = OneNoteData.NewFolder();
 
             // OneNote starts and connects the add-in (OnConnection), which loads its ribbon.
             var oneNote = new Microsoft.Office.Interop.OneNote.ApplicationClass();

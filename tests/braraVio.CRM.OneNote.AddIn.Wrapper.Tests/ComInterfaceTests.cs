@@ -3,6 +3,7 @@ using System.IO;
 using System.Linq;
 using Microsoft.Office.Core;
 using Microsoft.Office.Interop.OneNote;
+using braraVio.Tests.Shared;
 using Xunit;
 using CrmApplication = braraVio.Interop.Data.ApplicationClass;
 
@@ -10,31 +11,14 @@ namespace braraVio.CRM.OneNote.AddIn.Wrapper.Tests
 {
     public class ComInterfaceTests
     {
-        private static readonly string Data = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data");
 
-        static ComInterfaceTests()
-        {
-            // The installed OneNote and the add-in's registration, in a registry of the tests' own.
-            var registry = Path.Combine(Path.GetTempPath(), "onenote-registry-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(Data, "registry"), registry);
-            Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (var file in Directory.GetFiles(from)) File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (var folder in Directory.GetDirectories(from)) Copy(folder, Path.Combine(to, Path.GetFileName(folder)));
-        }
+        // The installed OneNote and the add-in's registration, in a registry of the tests' own.
+        static ComInterfaceTests() => OneNoteData.UseOwnRegistry();
 
         [Fact]
         public void SetOneNoteReference_FindsTheAddIn_AndRegistersTheApplication()
         {
-            var folder = Path.Combine(Path.GetTempPath(), "onenote-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            File.Copy(Path.Combine(Data, "crm.odb"), Path.Combine(folder, "crm.odb"));
-            File.Copy(Path.Combine(Data, "notebooks.xml"), Path.Combine(folder, "notebooks.xml"));
-            Environment.SetEnvironmentVariable("ONENOTE_NOTEBOOKS", Path.Combine(folder, "notebooks.xml"));
+            var folder = OneNoteData.NewFolder();
             var crm = new CrmApplication();
             crm.OpenDatabase(Path.Combine(folder, "crm.odb"), "ADMIN", "secret");
 

@@ -4,6 +4,7 @@ using System.Linq;
 using System.Reflection;
 using System.Xml.Linq;
 using braraVio.Interop.Data;
+using braraVio.Tests.Shared;
 using Xunit;
 using ON = Microsoft.Office.Interop.OneNote;
 
@@ -13,32 +14,15 @@ namespace braraVio.CRM.OneNote.Tests
     {
         private static readonly XNamespace One = "http://schemas.microsoft.com/office/onenote/2013/onenote";
         private const string Cards = "{5C2D6B1A-3E4F-4A5B-8C7D-9E0F1A2B3C4D}{1}{B0}";
-        private static readonly string Data = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data");
 
-        static OneNoteTests()
-        {
-            // The installed OneNote (its version key) in a registry of the tests' own.
-            var registry = Path.Combine(Path.GetTempPath(), "onenote-registry-" + Guid.NewGuid().ToString("N"));
-            Copy(Path.Combine(Data, "registry"), registry);
-            Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", registry);
-        }
-
-        private static void Copy(string from, string to)
-        {
-            Directory.CreateDirectory(to);
-            foreach (var file in Directory.GetFiles(from)) File.Copy(file, Path.Combine(to, Path.GetFileName(file)));
-            foreach (var folder in Directory.GetDirectories(from)) Copy(folder, Path.Combine(to, Path.GetFileName(folder)));
-        }
+        // The installed OneNote (its version key) in a registry of the tests' own.
+        static OneNoteTests() => OneNoteData.UseOwnRegistry();
 
         // A CRM client on a copy of the example database, showing the table, and OneNote on a copy of the notebooks.
         private static ApplicationClass Start(string table, out string notebooks)
         {
-            var folder = Path.Combine(Path.GetTempPath(), "onenote-" + Guid.NewGuid().ToString("N"));
-            Directory.CreateDirectory(folder);
-            File.Copy(Path.Combine(Data, "crm.odb"), Path.Combine(folder, "crm.odb"));
+            var folder = OneNoteData.NewFolder();
             notebooks = Path.Combine(folder, "notebooks.xml");
-            File.Copy(Path.Combine(Data, "notebooks.xml"), notebooks);
-            Environment.SetEnvironmentVariable("ONENOTE_NOTEBOOKS", notebooks);
             var crm = new ApplicationClass();
             crm.OpenDatabase(Path.Combine(folder, "crm.odb"), "ADMIN", "secret");
             crm.ShowTable(crm.Database.Tables[table]);
