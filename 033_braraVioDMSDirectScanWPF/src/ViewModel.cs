@@ -183,6 +183,7 @@ namespace braraVio.DMS_DirectScanWPF
             NextPage = new NextPage(this);
             PreviousPage = new PreviousPage(this);
             ShowImageProps = new ShowImageProps(this);
+            ScanFromSourceAndSaveToBraravio = new ScanFromSourceAndSaveToBraravio(this);
 
             LockAllUiElementsDuringThreadExecution = false;
 
