@@ -95,6 +95,28 @@ namespace braraVio.Preview.Tests
             Assert.True(document.MustSavedOnDisk(".xml"));
         }
 
+        [Fact]
+        public void TheSelectedEntryGoesToThePreviewControlByNameAndBytes()
+        {
+            _application.ShowTable(_application.Database.Tables["Address"]);
+            var relay = new TableChangedWrapper(_application.ActiveTable);
+            // Behind the licence check: the manager passes FT's answer as canPreviewAll.
+            var document = new InternalDocumentViewModel(_application.ActiveTable.Fields["Letter"].Document, new[] { ".doc" }, true, relay);
+            var viewModel = new PreviewViewModel();
+            var changed = new List<string>();
+            viewModel.PropertyChanged += (sender, e) => changed.Add(e.PropertyName);
+
+            viewModel.SelectedDocument = document;
+
+            Assert.Contains("PreviewDocument", changed);
+            Assert.Equal("Letter.txt", viewModel.PreviewDocument.Name);
+            Assert.Equal("Dear customer,\nyour order has shipped.\n", System.Text.Encoding.UTF8.GetString(viewModel.PreviewDocument.Bytes));
+            // A type on the bad list is saved to disk and previewed by its path.
+            viewModel.SelectedDocument = new InternalDocumentViewModel(_application.ActiveTable.Fields["Letter"].Document, new[] { ".txt" }, true, relay);
+            Assert.Equal("Dear customer,\nyour order has shipped.\n", File.ReadAllText(viewModel.PreviewDocument.Name));
+            Assert.Null(viewModel.PreviewDocument.Bytes);
+        }
+
         /// <summary>The extensions saved to disk for the preview: the user's property, else the database's, else the setting.</summary>
         [Theory]
         [InlineData(".msg", ".msg")]

@@ -109,6 +109,26 @@ namespace braraVio.Preview.ViewModels
 
                 _selectedDocument = value;
                 NotifyPropertyChanged("SelectedDocument");
+                NotifyPropertyChanged("PreviewDocument");
+            }
+        }
+
+        /// <summary>
+        /// The selected entry as the preview control takes it: a linked file by its path, a stored
+        /// one by name and bytes, saved to disk first where its type must be (MustSavedOnDisk).
+        /// </summary>
+        public PreviewDocument PreviewDocument
+        {
+            get
+            {
+                var document = _selectedDocument;
+                if (document == null || document.SizeInBytes == 0 || !document.PreviewAllowed)
+                    return PreviewDocument.Empty;
+                if (document.IsLinkedDocument)
+                    return new PreviewDocument { Name = document.FilePath };
+                if (document.MustSavedOnDisk(document.FileExtension))
+                    return new PreviewDocument { Name = document.SaveOnTempPath(document.FileExtension) };
+                return new PreviewDocument { Name = document.FieldName + document.FileExtension, Bytes = document.GetBytesFromInternalDocument() };
             }
         }
 
