@@ -3,6 +3,8 @@ using System.IO;
 using System.Linq;
 using System.ServiceModel.Channels;
 using braraVio.Common.ServiceModel;
+using braraVio.Common.ServiceModel.ComponentModel;
+using braraVio.OrgDataFacade.Public;
 using braraVio.DataConnect.Model;
 using Autofac;
 using braraVio.OrgDataFacade.Model;
@@ -21,9 +23,87 @@ public sealed class RemoteDataProviderTests : IDisposable
     {
         Directory.CreateDirectory(_dir);
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm.odb"), Path.Combine(_dir, "crm.odb"));
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "portal.odb"), Path.Combine(_dir, "portal.odb"));
     }
 
     public void Dispose() => Directory.Delete(_dir, true);
+
+    private static readonly string[] Fields = { "Name", "Ort" };
+
+    private static RemoteDataProvider Connect(IOrgDataProvider provider)
+    {
+        Assert.Equal(0, provider.Open("PORTAL", "hafen7", null));
+        var remote = new RemoteDataProvider();
+        remote.SetProvider(provider, "7.0");
+        return remote;
+    }
+
+    // The request goes in the given format; the service answers in its configured one (MessageFormatter.CurrentFormat).
+    private static RemoteOperationResult Ask<T>(Func<Message, Message> job, MessageBodyBase<T> request, FormatterMode mode) where T : class
+    {
+        MessageFormatter.CurrentFormat = mode;
+        try
+        {
+            var result = MessageFormatter.CreateFromMessage<RemoteOperationResult>(job(MessageFormatter.CreateMessage(MessageVersion.Default, "Request", request, mode)));
+            Assert.True(result.Success, string.Join("; ", result.Errors.Select(e => e.Message + " " + e.ExceptionTypename)));
+            return result;
+        }
+        finally { MessageFormatter.CurrentFormat = FormatterMode.JSON; }
+    }
+
+    private static string[] Names(RemoteOperationResult result) => ((IListQueryResult)result.Result).List.Cast<OrgDataShortAddress>().Select(a => a.Name).ToArray();
+
+    [Theory, InlineData(FormatterMode.JSON), InlineData(FormatterMode.Binary)]
+    public void ChangeIndex_AnswersTheEntriesInTheOrderOfTheIndex(FormatterMode mode)
+    {
+        using var service = new PortalConnectorService();
+        using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
+        var request = new RemoteChangeIndexRequest(typeof(IOrgDataShortAddress).AssemblyQualifiedName, "Ort", null, 2, -1, Fields);
+
+        Assert.Equal(new[] { "Jansen", "Petersen" }, Names(Ask(Connect(provider).ChangeIndex, request, mode)));
+    }
+
+    [Theory, InlineData(FormatterMode.JSON), InlineData(FormatterMode.Binary)]
+    public void GetIndexesFor_AnswersTheIndexesOfTheTable(FormatterMode mode)
+    {
+        using var service = new PortalConnectorService();
+        using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
+
+        var result = Ask(Connect(provider).GetIndexesFor, new RemoteIndexRequest<IOrgDataShortAddress>(), mode);
+
+        Assert.Equal(new[] { "Name:Nachname", "Ort:Stadt" }, ((IOrgDataIndexDescriptor[])result.Result).Select(i => i.Name + ":" + i.Title));
+    }
+
+    [Theory, InlineData(FormatterMode.JSON), InlineData(FormatterMode.Binary)]
+    public void Save_InsertsANewRecordAndWritesAChangedOne(FormatterMode mode)
+    {
+        using var service = new PortalConnectorService();
+        using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
+        var remote = Connect(provider);
+        var added = (OrgDataShortAddress)provider.GetNewRecord<IOrgDataShortAddress>(null);
+        added.Name = "Nielsen";
+        added.Ort = "Aabenraa";
+        var changed = (OrgDataShortAddress)provider.GetSingleEntry<IOrgDataShortAddress>(Guid.Parse("7d1e2f30a4b54c6d8e9f00112233a002"), null);
+        changed.Ort = "Leer";
+
+        Ask(remote.Save, new RemoteSaveRequest(added), mode);
+        Ask(remote.Save, new RemoteSaveRequest(changed), mode);
+
+        var all = provider.GetAll<IOrgDataShortAddress>(Fields).Select(a => a.Name + "/" + ((OrgDataShortAddress)a).Ort);
+        Assert.Equal(new[] { "Petersen/Flensburg", "Jansen/Leer", "Dahl/Odense", "Nielsen/Aabenraa" }, all);
+    }
+
+    [Theory, InlineData(FormatterMode.JSON), InlineData(FormatterMode.Binary)]
+    public void GetList_WithoutAnOidAnswersFromTheTop(FormatterMode mode)
+    {
+        using var service = new PortalConnectorService();
+        using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
+
+        var result = Ask(Connect(provider).GetList, new RemoteListRequest(typeof(IOrgDataShortAddress), 2, Fields), mode);
+
+        Assert.Equal(new[] { "Petersen", "Jansen" }, Names(result));
+        Assert.Equal(3, ((IListQueryResult)result.Result).CountRecords);
+    }
 
     [Fact]
     public void RemoteDataProvider_AnswersAListRequestThroughTheOrgDataProvider()

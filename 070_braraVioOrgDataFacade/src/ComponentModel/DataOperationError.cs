@@ -3,6 +3,7 @@ using braraVio.OrgDataFacade.Public.ComponentModel;
 
 namespace braraVio.OrgDataFacade.ComponentModel
 {
+	[System.Serializable]
 	public class DataOperationError : IDataOperationError
 	{
 		#region Implementation of IDataOperationError

@@ -12,6 +12,7 @@ using System.Threading.Tasks;
 using Autofac;
 using log4net;
 using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
 using braraVio.Common.ServiceModel;
@@ -51,7 +52,7 @@ namespace braraVio.PortalConnector.Service.Model {
             LastAccess = DateTime.UtcNow;
             var result = new RemoteOperationResult();
             try {
-                var request = MessageFormatter.CreateFromMessage<IRemoteChangeIndexRequest>(requestMessage);
+                var request = MessageFormatter.CreateFromMessage<RemoteChangeIndexRequest>(requestMessage);
                 MethodInfo provType = typeof(IOrgDataProvider).GetMethod("ChangeIndex", new[] { typeof(string), typeof(string), typeof(int), typeof(int), typeof(IEnumerable<string>) });
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
@@ -275,6 +276,7 @@ namespace braraVio.PortalConnector.Service.Model {
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
                 result.Result = indizes.ToArray();
+                result.Success = true;
                 return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
             } catch (COMException cex) {
                 _logger.Error(cex, "FAILED retrieving indexes!");
@@ -556,7 +558,7 @@ namespace braraVio.PortalConnector.Service.Model {
                     throw new InvalidCastException();
                 }
                 MethodInfo ptype = provType.MakeGenericMethod(type);
-                if (!(ptype.Invoke(Provider, new object[] { request.Value }) is IDataOperationResult qResult)) {
+                if (!(ptype.Invoke(Provider, new object[] { request.Value is JObject value ? value.ToObject(type) : request.Value }) is IDataOperationResult qResult)) {
                     _logger.Warn($"FAILED saving a {request.Typename}! - no result was returned");
                     result.Errors.Add(new RemoteOperationError { Message = string.Format("FAILED saving type {0}!", request.Typename), ExceptionTypename = typeof(NullReferenceException).AssemblyQualifiedName });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
@@ -592,7 +594,7 @@ namespace braraVio.PortalConnector.Service.Model {
             if (args != null && args.Any()) {
                 argtypes.AddRange(args.Where(p => p != null).Select(arg => arg.GetType()));
             }
-            MethodInfo provType = argtypes.Any()
+            MethodInfo provType = argtypes.Any() && argtypes.Count == args.Length
                 ? typeof(IOrgDataProvider).GetMethod(action, argtypes.ToArray())
                 : typeof(IOrgDataProvider).GetMethod(action);
             var type = Type.GetType(typename);

@@ -1,5 +1,6 @@
 namespace braraVio.DataConnect.Model
 {
+   [System.Serializable]
    public class RemoteDeleteRequest<T> : RemoteDeleteRequest where T : class
    {
       public RemoteDeleteRequest()
@@ -8,6 +9,7 @@ namespace braraVio.DataConnect.Model
       }
    }
 
+   [System.Serializable]
    public class RemoteDeleteRequest : Common.ServiceModel.MessageBodyBase<RemoteDeleteRequest>
    {
       public string Oid { get; set; }

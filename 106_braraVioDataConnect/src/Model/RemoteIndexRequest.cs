@@ -6,7 +6,7 @@ namespace braraVio.DataConnect.Model
    [Serializable]
    public class RemoteIndexRequest : Common.ServiceModel.MessageBodyBase<RemoteIndexRequest>
    {
-      public string Typename { get; protected set; }
+      public string Typename { get; set; }
    }
 
    [Serializable]

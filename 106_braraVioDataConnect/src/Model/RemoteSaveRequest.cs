@@ -5,6 +5,7 @@ using braraVio.Web.Public;
 
 namespace braraVio.DataConnect.Model
 {
+   [Serializable]
    public class RemoteSaveRequest<T> : RemoteSaveRequest where T : class
    {
       public new T Value
@@ -42,6 +43,7 @@ namespace braraVio.DataConnect.Model
       }
    }
 
+   [Serializable]
    public class RemoteSaveRequest : Common.ServiceModel.MessageBodyBase<RemoteSaveRequest>
    {
       public int ComError { get; set; }
