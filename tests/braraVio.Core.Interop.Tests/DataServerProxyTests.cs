@@ -67,4 +67,17 @@ public class DataServerProxyTests
         Assert.Throws<System.InvalidOperationException>(() =>
             unconfigured.Login("ADMIN", new NetworkCredential("", "secret").SecurePassword));
     }
+
+    [Fact]
+    public void GetProperty_answers_a_property_of_the_file_as_the_exporters_read_it()
+    {
+        using var server = NewServer();
+        var database = server.Open(Path.Combine(System.AppDomain.CurrentDomain.BaseDirectory, "properties.odb"), "KASSE",
+            new NetworkCredential("", "taler9").SecurePassword);
+
+        // 065's UserExporter casts what AsDataProperty makes to 058's DataProperty.
+        var property = (braraVio.Data.Shared.DataProperty)database.GetProperty("Filialen");
+
+        Assert.Equal(("Filialen", (object)3), (property.Name, property.Value));
+    }
 }

@@ -1,6 +1,7 @@
 using System;
 using Autofac;
 using braraVio.Data.Contracts.Entity;
+using braraVio.Data.Shared;
 using braraVio.Interop.DbServer;
 
 namespace braraVio.Core.Interop.Extensions
@@ -8,11 +9,11 @@ namespace braraVio.Core.Interop.Extensions
     public static class PropertyExtensions
     {
         /// <summary>
-        /// The property of the new data model (the IDataProperty that the scope registers) with the
-        /// name and value of an OrgDb property.
+        /// The property of the new data model with the name and value of an OrgDb property: 058's
+        /// DataProperty, the type that 065's exporters cast it to (the IDataProperty of the program's
+        /// container, 051's entity, has no constructor for a name and a value).
         /// </summary>
         public static IDataProperty AsDataProperty(this Property property, ILifetimeScope scope) =>
-            scope.Resolve<IDataProperty>(new TypedParameter(typeof(Guid), Guid.Empty),
-                new TypedParameter(typeof(string), property.Name), new TypedParameter(typeof(object), property.Value));
+            new DataProperty(Guid.Empty, property.Name, property.Value);
     }
 }
