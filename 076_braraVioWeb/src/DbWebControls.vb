@@ -256,10 +256,7 @@ Public Class FormControl
             _isDynamicArray = value
         End Set
     End Property
-    ''' <summary>
-    ''' Nothing until assigned, so readers of Properties must allow for a missing dictionary.
-    ''' </summary>
-    Private _properties As Dictionary(Of String, String)
+    Private _properties As New Dictionary(Of String, String)
     ''' <summary>
     ''' Properties of braraVio defined for the control
     ''' </summary>

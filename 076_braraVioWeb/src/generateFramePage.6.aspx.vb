@@ -33,10 +33,10 @@ Partial Public Class generateFramePage
             If _isGeneric = True Then
                 ' Replace user-specific template dir e.g. \Templates\<user> with \Templates\ in order to make it generic
                 Dim strResult() As String
-                ' Everything after the first "\Templates\" in the layout path is reused. A path
+                ' Everything after the first "\Templates\" in the layout path (Mono's MapPath gives "/") is reused. A path
                 ' without that segment makes strResult(1) throw, which is logged below, and no
                 ' button is added.
-                strResult = Split(_layoutPath, "\Templates\")
+                strResult = Split(_layoutPath.Replace("/", "\"), "\Templates\")
                 strImagePath = "Templates/" + strResult(1) + "/Icons/"
             Else
                 strImagePath = "Library/Images/Icons/Default/"

@@ -303,7 +303,6 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class TableImpl
     {
         string _Table._RecordOid { get => throw NotSupported(); }
-        bool _Table.CanDelete { get => throw NotSupported(); }
         global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
         void _Table.MarkCondition(ParserRequest pParserRequest, ref int plMarkedCount) => throw NotSupported();
         int _Table.RelatedRecCount { get => throw NotSupported(); }
@@ -311,8 +310,6 @@ namespace braraVio.Interop.DbServer
         void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
         void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
         void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
-        bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
-        bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
         int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
         SumExpressions _Table.SumExpressions { get => throw NotSupported(); }
         PermittedTenants _Table.Tenants { get => throw NotSupported(); }

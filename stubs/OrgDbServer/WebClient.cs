@@ -2,10 +2,10 @@
 // member that the interop interface lacks through the server's IDispatch): the field's value in an
 // evaluation mode (the indexed property Field.SpecialValue(Mode)) and its default-value request, the
 // database's transaction access and licence features (none), a table's Read (the current record
-// read again), its detail state and mark permission, an index's key on the current record and its
-// request; and a Find that is not to fail (ORGDB_NAV_NOEOF), as the alarm list seeks a user's alarm
-// keys: it stops on the first key that sorts after the one sought. The file grants what the
-// stand-in grants elsewhere: every permission.
+// read again), its detail state, mark and delete permission and which records it shows (marked, not
+// marked), an index's key on the current record and its request; and a Find that is not to fail
+// (ORGDB_NAV_NOEOF), as the alarm list seeks a user's alarm keys: it stops on the first key that
+// sorts after the one sought. The file grants what the stand-in grants elsewhere: every permission.
 using System;
 using System.Globalization;
 
@@ -40,6 +40,11 @@ namespace braraVio.Interop.DbServer
         public bool CanDeleteDetail => DetailRecords;
 
         public bool CanMark => true;
+
+        // The navigation bar's buttons: which records are shown, and whether one may be deleted.
+        bool _Table.ShowMarked { get => _showMarked; set => SetShowMarked(value); }
+        bool _Table.ShowNotMarked { get => _showNotMarked; set => SetShowNotMarked(value); }
+        bool _Table.CanDelete => true;
 
         private bool FindNext(object varKey)
         {

@@ -54,7 +54,8 @@ namespace WebHost
 
         /// <summary>
         /// The file of a virtual path; its names are matched regardless of case, as on the Windows
-        /// file systems that the sites were written for (the views of "/mobile/adressen" are Adressen.cshtml).
+        /// file systems that the sites were written for (the views of "/mobile/adressen" are Adressen.cshtml);
+        /// a folder's path ends in a separator, as on IIS (`MapPath("Library/Plugin/") + name`).
         /// </summary>
         public override string MapPath(string virtualPath)
         {
@@ -66,7 +67,7 @@ namespace WebHost
                     next = Directory.EnumerateFileSystemEntries(path).FirstOrDefault(e => string.Equals(Path.GetFileName(e), name, StringComparison.OrdinalIgnoreCase)) ?? next;
                 path = next;
             }
-            return path;
+            return virtualPath.EndsWith("/") ? path.TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar : path;
         }
 
         public override string GetKnownRequestHeader(int index) => _request.Headers[GetKnownRequestHeaderName(index)];

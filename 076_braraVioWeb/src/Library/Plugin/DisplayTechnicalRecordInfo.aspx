@@ -2,7 +2,7 @@
 <%@ Register Src="~/ctl_TechInfo.ascx" TagPrefix="uc" TagName="ctl_TechInfo" %>
 <!DOCTYPE html>
 <html>
-<head runat="server"><title id="pageTitle" runat="server"></title></head>
+<head runat="server"><title id="pageTitle" runat="server">Technische Informationen {0}</title></head>
 <body>
 <form id="form1" runat="server">
 <uc:ctl_TechInfo ID="tech1" runat="server" />
