@@ -30,7 +30,7 @@ namespace ConfidenceCenter
             var address = new Uri($"http://127.0.0.1:{port}/BriefManager");
             using (var host = new ServiceHost(typeof(BriefManager), address))
             {
-                host.AddServiceEndpoint(typeof(IBriefManager), new BasicHttpBinding(), string.Empty);
+                host.AddServiceEndpoint(typeof(IBriefManager), new BasicHttpBinding { HostNameComparisonMode = HostNameComparisonMode.Exact }, string.Empty);   // Exact: only 127.0.0.1, not every interface
                 host.Open();
                 Console.WriteLine("Confidence Center stand-in listening on {0}, keeping messages in {1}", address, BriefManager.MessageFolder);
                 Thread.Sleep(Timeout.Infinite);
