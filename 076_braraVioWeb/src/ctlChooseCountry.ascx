@@ -10,6 +10,6 @@
 <telerik:RadTextBox ID="txtInternational" runat="server" />
 <telerik:RadTextBox ID="txtShort" runat="server" />
 <asp:Panel ID="pnlGrid" runat="server" />
-<telerik:RadGrid ID="gvCountries" runat="server" />
+<telerik:RadGrid ID="gvCountries" runat="server"><MasterTableView DataKeyNames="Short" /></telerik:RadGrid>
 <asp:Button ID="btnOk" runat="server" Text="OK" />
 <asp:Button ID="btnCancel" runat="server" Text="Abbrechen" />

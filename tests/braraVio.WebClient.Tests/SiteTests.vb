@@ -4,8 +4,9 @@ Imports System.Text.RegularExpressions
 
 ''' <summary>
 ''' The web client's jobs through the served site: the login and its licence check, then, behind the
-''' check, the frameset, a form page of the address layout, the calendar on 066, the alarm list and
-''' SendSms on the Confidence Center stand-in.
+''' check, the frameset, a form page of the address layout, and the dialogs opened from the links of the
+''' pages: the calendar on 066, the alarm list, SendSms on the Confidence Center stand-in, TechInfo and
+''' the country choice.
 ''' </summary>
 <Collection("site")>
 Public Class SiteTests
@@ -87,7 +88,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub Calendar_ListsTheWeeksEntriesOf066InTheUsersColours()
-        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "calendar.aspx")
+        Dim page As String = TestSite.OpenFromNavibar(_site.LoggedInClient(), "Kalender")
 
         Dim entries As String() = Regex.Matches(page, "<li data-id=""[^""]+"" style=""color:([^;]+);"">([^<]+)</li>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value & " " & Net.WebUtility.HtmlDecode(m.Groups(2).Value)).ToArray()
         Assert.Equal(2, entries.Length)
@@ -100,7 +101,7 @@ Public Class SiteTests
 
     <Fact>
     Public Sub AlarmList_ShowsTheUsersDueAlarms()
-        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "Alarmliste.aspx")
+        Dim page As String = TestSite.OpenFromNavibar(_site.LoggedInClient(), "Alarmliste")
 
         Assert.Contains("style=""color:Red;"">", page)
         Assert.Contains("<td>{4e5f6071-8293-4a4b-b5c6-d7e8f90a1b2c}</td><td>16.12.2024</td><td>N</td><td>Angebot nachfassen</td>", page)
@@ -111,7 +112,9 @@ Public Class SiteTests
     <Fact>
     Public Sub SendSms_HandsTheMessageToTheConfidenceCenter()
         Dim client As HttpClient = _site.LoggedInClient()
-        Const url As String = "SendSms.aspx?table=Adressen&recordoid=%7B6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c%7D&txt=%22Ihr%20Termin%20steht.%22&num=Adressen-%3EMobil"
+        Dim form As String = Net.WebUtility.HtmlDecode(TestSite.GetPage(client, "generateFramePage.aspx?active=true&layout=Adressen&view=FormControls&Workspace=Adressen"))
+        Dim url As String = Regex.Match(form, "value=""SMS"" onclick=""window.open\('([^']+)'").Groups(1).Value
+        Assert.StartsWith("Library/Plugin/SendSms.aspx?table=Adressen&recordoid={6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c}&txt=%22Ihr+Termin+steht.%22", url)
         Dim page As String = TestSite.GetPage(client, url)
         Assert.Contains("SMS an +49 170 1234567", page)
 
@@ -122,6 +125,36 @@ Public Class SiteTests
         Assert.Equal("+49 170 1234567", CStr(sms.Attribute("recipient")))
         Assert.Equal("256", CStr(sms.Attribute("transport")))
         Assert.Equal("Ihr Termin steht.", sms.Value)
+    End Sub
+
+    <Fact>
+    Public Sub TechInfo_FromTheNavigationBar_ShowsWhoCreatedAndChangedTheRecord()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "tablenavibar.aspx?activeTable=Adressen"
+        ' What the form page's SetCurrentTable('Adressen') does: it names the table to the bar and updates its buttons.
+        Dim bar As String = TestSite.PostBack(client, url, TestSite.GetPage(client, url), New Dictionary(Of String, String) From {{"selectedTable", "Adressen"}, {"btnUpdateButtons", "x"}})
+        Dim info As String = Regex.Match(bar, "__doPostBack\(&#39;tbBraravio&#39;,&#39;(\d+)&#39;\)"" title="""">Info<").Groups(1).Value
+        bar = Net.WebUtility.HtmlDecode(TestSite.PostBack(client, url, bar, New Dictionary(Of String, String) From {{"selectedTable", "Adressen"}, {"__EVENTTARGET", "tbBraravio"}, {"__EVENTARGUMENT", info}}))
+
+        Dim page As String = TestSite.GetPage(client, Regex.Match(bar, "window.open\('([^']+)'").Groups(1).Value)
+
+        Assert.Matches("<title>\s*Technische Informationen Adressen\s*</title>", page)
+        Assert.Contains("id=""tech1_lblCreatedByValue"">MUELLER<", page)
+        Assert.Contains("id=""tech1_lblModifyDateValue"">02.12.2024 15:45:00<", page)
+    End Sub
+
+    <Fact>
+    Public Sub ChooseCountry_SavesTheChosenCountryOnTheAddress()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "Library/Plugin/ChooseCountry.aspx?table=Adressen&recordoid=%7B6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c%7D"
+        Dim page As String = TestSite.GetPage(client, url)
+        Assert.Matches("<tr class=""selected""[^>]*>\s*<td>Deutschland</td>", page)
+
+        page = TestSite.PostBack(client, url, page, New Dictionary(Of String, String) From {{"__EVENTTARGET", "choose1$gvCountries"}, {"__EVENTARGUMENT", "RowClick$2"}})
+        TestSite.PostBack(client, url, page, New Dictionary(Of String, String) From {{"choose1$btnOk", "OK"}})
+
+        Dim record As XElement = XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb")).Descendants("record").First(Function(r) CStr(r.Attribute("oid")) = "{6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c}")
+        Assert.Equal("CH", record.Elements("value").Single(Function(v) CStr(v.Attribute("field")) = "Land").Value)
     End Sub
 
 End Class

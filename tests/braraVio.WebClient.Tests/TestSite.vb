@@ -35,7 +35,7 @@ Public Class TestSite
                 IO.File.Copy(file, Path.Combine(Root, Path.GetFileName(file)))
             Next
         Next
-        Dim folders As New List(Of String) From {"bin", "App_GlobalResources", "App_Data"}
+        Dim folders As New List(Of String) From {"bin", "App_GlobalResources", "App_Data", "Library"}
         If withTemplates Then folders.Add("Templates")
         For Each folder As String In folders
             CopyFolder(Path.Combine(site, folder), Path.Combine(Root, folder))
@@ -79,6 +79,13 @@ Public Class TestSite
 
     Public Shared Function GetPage(client As HttpClient, url As String) As String
         Return client.GetStringAsync(url).Result
+    End Function
+
+    ''' <summary>Follows the navigation bar's entry (its onclick opens the frameset with a plug-in frame) to the plug-in page.</summary>
+    Public Shared Function OpenFromNavibar(client As HttpClient, entry As String) As String
+        Dim navibar As String = Net.WebUtility.HtmlDecode(GetPage(client, "navibar.aspx"))
+        Dim frameset As String = GetPage(client, Regex.Match(navibar, "<li onclick=""top.location.href='([^']+)';""[^>]*><a href=""#"">" & entry & "<").Groups(1).Value)
+        Return GetPage(client, Regex.Match(frameset, "<frame src=""([^""]+)"" name=""__OSWEBCL_Plugin""").Groups(1).Value)
     End Function
 
     ''' <summary>Posts the page back with its hidden fields and the given fields (a button's name and text among them).</summary>
