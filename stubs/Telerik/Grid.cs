@@ -124,9 +124,6 @@ namespace Telerik.Web.UI
         [System.ComponentModel.TypeConverter(typeof(StringArrayConverter))]
         public string[] DataKeyNames { get; set; } = new string[0];
 
-        [System.ComponentModel.TypeConverter(typeof(StringArrayConverter))]
-        public string[] ClientDataKeyNames { get; set; } = new string[0];
-
         public GridDataItem FindItemByKeyValue(string keyName, object keyValue) => Items.FirstOrDefault(i => Equals(i.GetDataKeyValue(keyName), keyValue));
 
         /// <summary>A row filter in DataView syntax, applied to a table data source.</summary>
@@ -162,7 +159,6 @@ namespace Telerik.Web.UI
 
     public class GridPageChangedEventArgs : EventArgs
     {
-        public int NewPageIndex { get; set; }
     }
 
     public class GridColumnCreatedEventArgs : EventArgs
@@ -187,10 +183,6 @@ namespace Telerik.Web.UI
         public object DataSource { get; set; }
 
         public bool AllowMultiRowSelection { get; set; }
-
-        public bool AllowPaging { get; set; }
-
-        public int PageSize { get; set; } = 10;
 
         public bool AutoGenerateColumns
         {

@@ -40,8 +40,6 @@ namespace Telerik.Web.UI
     public class DateInput
     {
         public string DisplayDateFormat { get; set; }
-
-        public string DateFormat { get; set; }
     }
 
     public class TimeView

@@ -26,26 +26,6 @@ namespace Telerik.Web.UI
     public class RadPane : WebControl
     {
         public RadPane() : base(HtmlTextWriterTag.Div) { }
-
-        public string ContentUrl { get; set; }
-
-        public string Scrolling { get; set; }
-
-        /// <summary>A pane with a content URL shows that page in a frame.</summary>
-        protected override void RenderContents(HtmlTextWriter writer)
-        {
-            if (string.IsNullOrEmpty(ContentUrl))
-            {
-                base.RenderContents(writer);
-                return;
-            }
-            writer.AddAttribute(HtmlTextWriterAttribute.Src, ResolveClientUrl(ContentUrl));
-            writer.AddAttribute(HtmlTextWriterAttribute.Name, ID);
-            writer.AddStyleAttribute(HtmlTextWriterStyle.Width, "100%");
-            writer.AddStyleAttribute(HtmlTextWriterStyle.Height, "100%");
-            writer.RenderBeginTag(HtmlTextWriterTag.Iframe);
-            writer.RenderEndTag();
-        }
     }
 
     [ParseChildren(false)]
@@ -111,8 +91,6 @@ namespace Telerik.Web.UI
 
     public class RadAjaxManager : Control
     {
-        public string DefaultLoadingPanelID { get; set; }
-
         /// <summary>Raised for each AJAX setting as it is created; this stand-in makes none.</summary>
         public event EventHandler<AjaxSettingCreatedEventArgs> AjaxSettingCreated;
     }
@@ -169,13 +147,7 @@ namespace Telerik.Web.UI
 
         public static UploadedFile FromHttpPostedFile(HttpPostedFile file) => new UploadedFile(file);
 
-        public string FileName => _file.FileName;
-
-        public long ContentLength => _file.ContentLength;
-
         public string ContentType => _file.ContentType;
-
-        public Stream InputStream => _file.InputStream;
 
         public string GetName() => Path.GetFileName(_file.FileName);
 

@@ -55,16 +55,14 @@ namespace Telerik.Web.UI
 
     public class RadComboBoxSelectedIndexChangedEventArgs : EventArgs
     {
-        public RadComboBoxSelectedIndexChangedEventArgs(string text, string oldText, string value, string oldValue)
+        public RadComboBoxSelectedIndexChangedEventArgs(string text, string value, string oldValue)
         {
             Text = text;
-            OldText = oldText;
             Value = value;
             OldValue = oldValue;
         }
 
         public string Text { get; }
-        public string OldText { get; }
         public string Value { get; }
         public string OldValue { get; }
     }
@@ -229,7 +227,7 @@ namespace Telerik.Web.UI
             SelectedIndex = index;
             _text = index < 0 && AllowCustomText ? posted : null;
             if (Text == oldText && SelectedValue == oldValue) return false;
-            _change = new RadComboBoxSelectedIndexChangedEventArgs(Text, oldText, SelectedValue, oldValue);
+            _change = new RadComboBoxSelectedIndexChangedEventArgs(Text, SelectedValue, oldValue);
             return true;
         }
 
@@ -270,8 +268,6 @@ namespace Telerik.Web.UI
     {
         public RadListBox() : base(HtmlTextWriterTag.Select) { }
 
-        public ListSelectionMode SelectionMode { get; set; }
-
         public bool CheckBoxes { get; set; }
 
         public IList<RadListBoxItem> SelectedItems => Items.Where(i => i.Selected).ToList();
@@ -302,7 +298,6 @@ namespace Telerik.Web.UI
             AddPostBackOnChange();
             writer.AddAttribute(HtmlTextWriterAttribute.Name, UniqueID);
             writer.AddAttribute(HtmlTextWriterAttribute.Size, Math.Max(2, Items.Count).ToString());
-            if (SelectionMode == ListSelectionMode.Multiple) writer.AddAttribute(HtmlTextWriterAttribute.Multiple, "multiple");
             base.AddAttributesToRender(writer);
         }
 

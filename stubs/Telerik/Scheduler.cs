@@ -1,10 +1,9 @@
 // Stand-in for Telerik RadScheduler (Telerik.Web.UI RadScheduler, Appointment and the scheduler's
 // event arguments): a plain WebControl that renders the appointments of its visible range as a list.
 // It binds its data source (a list of objects) to appointments through the Data...Field names,
-// raising AppointmentDataBound for each; the custom attribute names are copied into each
-// appointment's attributes. The appointments and the selected date are kept in the view state; the
-// previous and next links move the selected date by one view and raise NavigationCommand and
-// NavigationComplete. The list offers no edit form, so the form and update events are never raised.
+// raising AppointmentDataBound for each. The appointments and the selected date are kept in the
+// view state; the previous and next links move the selected date by one view and raise
+// NavigationCommand and NavigationComplete. The list offers no edit form, so the form and update events are never raised.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -178,9 +177,6 @@ namespace Telerik.Web.UI
 
         public string DataEndField { get; set; }
 
-        /// <summary>Comma-separated names of the data item's properties copied into each appointment's attributes.</summary>
-        public string CustomAttributeNames { get; set; }
-
         public SchedulerViewType SelectedView { get; set; }
 
         public int MinutesPerRow { get; set; } = 30;
@@ -228,7 +224,6 @@ namespace Telerik.Web.UI
             base.OnDataBinding(e);
             if (DataSource == null) return;
             Appointments.Clear();
-            var attributeNames = (CustomAttributeNames ?? string.Empty).Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries).Select(n => n.Trim());
             foreach (var item in (IEnumerable)DataSource)
             {
                 var appointment = new Appointment(
@@ -236,7 +231,6 @@ namespace Telerik.Web.UI
                     Convert.ToDateTime(DataBinder.GetPropertyValue(item, DataStartField)),
                     Convert.ToDateTime(DataBinder.GetPropertyValue(item, DataEndField)),
                     Convert.ToString(DataBinder.GetPropertyValue(item, DataSubjectField))) { DataItem = item };
-                foreach (var name in attributeNames) appointment.Attributes[name] = Convert.ToString(DataBinder.GetPropertyValue(item, name));
                 Appointments.Add(appointment);
                 AppointmentDataBound?.Invoke(this, new SchedulerEventArgs(appointment));
             }
