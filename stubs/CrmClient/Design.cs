@@ -11,7 +11,6 @@ namespace braraVio.Interop.Data
     using System;
     using System.Collections.Generic;
     using System.Linq;
-    using System.Text;
     using System.Xml.Linq;
     using braraVio.Interop.DbServer;
 
@@ -30,7 +29,7 @@ namespace braraVio.Interop.Data
             => varItem is int i ? (i >= 0 && i < items.Count ? items[i] : null)
                 : items.FirstOrDefault(x => string.Equals(name(x), Convert.ToString(varItem), StringComparison.OrdinalIgnoreCase));
 
-        internal static string RawOid(XElement e) => Guid.TryParse((string)e.Attribute("oid"), out var oid) ? Encoding.Unicode.GetString(oid.ToByteArray()) : null;
+        internal static string RawOid(XElement e) => braraVio.Interop.DbServer.SchemaOid.Raw((string)e.Attribute("oid"));
 
         internal ParserRequest Request(XElement e, string attribute)
             => (string)e.Attribute(attribute) == null ? null

@@ -1,7 +1,9 @@
 // Stand-in for the OrgDb parser's expressions beyond one literal or field reference, as the Outlook
 // sync's record filters and mail templates write them: comparisons (=, <>, <, >, <=, >=, Like),
 // AND, OR, NOT, parentheses, + and & on text and numbers, and the functions StringToDate,
-// DateToDouble, Iif, LCase, UCase, Trim, Now and Date. Each operand that is a literal or a field
+// DateToDouble, Iif, LCase, UCase, Trim, Now, Date, Len, Translation("id", "param"), Marked("Table"),
+// EMail() and EMailPerson() (the EMail field of Adressen or Ansprechpartner); a function that the
+// file defines (or another call that the stand-in's parser reads) may be an operand. Each operand that is a literal or a field
 // reference is resolved as the rest of the stand-in resolves it (Items.cs), on the record the
 // request is evaluated for. A GetValues condition may also be given as text. Tables may be
 // written, and have masters when a relation names them as detail.
@@ -15,7 +17,7 @@ namespace braraVio.Interop.DbServer
 {
     internal sealed class OrgDbExpression
     {
-        private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE" };
+        private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON" };
         private readonly ParserRequestImpl _request;
         private readonly List<string> _tokens;
         private int _position;
@@ -35,7 +37,8 @@ namespace braraVio.Interop.DbServer
             value = null;
             var parser = new OrgDbExpression(request, expression);
             if (parser._tokens.Count < 2) return false;
-            if (char.IsLetter(parser._tokens[0][0]) && parser._tokens[1] == "(" && !Functions.Contains(parser._tokens[0].ToUpperInvariant())) return false;
+            // One call of a function that is no core function is left to the caller (Items.cs).
+            if (char.IsLetter(parser._tokens[0][0]) && parser._tokens[1] == "(" && !Functions.Contains(parser._tokens[0].ToUpperInvariant()) && parser.CallEnd(1) == parser._tokens.Count - 1) return false;
             value = parser.Or();
             if (parser._position != parser._tokens.Count) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser cannot read '" + expression + "'");
             return true;
@@ -107,6 +110,7 @@ namespace braraVio.Interop.DbServer
                 if (!Accept(")")) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "A parenthesis is not closed.");
                 return inner;
             }
+            var start = _position;
             var token = Next();
             if (Accept("("))
             {
@@ -116,14 +120,27 @@ namespace braraVio.Interop.DbServer
                     do arguments.Add(Or()); while (Accept(","));
                     if (!Accept(")")) throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "A function call is not closed.");
                 }
-                return Call(token, arguments);
+                // A function of the file or another of the stand-in's parser: the call resolved as it stands.
+                return Functions.Contains(token.ToUpperInvariant()) ? Call(token, arguments)
+                    : Resolve(string.Concat(_tokens.Skip(start).Take(_position - start)));
             }
             // A literal or a field reference: resolved by the stand-in's parser on the same record.
-            return new ParserRequestImpl((ParserImpl)_request.Parent, token) { Table = _request.Table }.Resolve();
+            return Resolve(token);
         }
 
-        private static object Call(string name, IList<object> arguments)
+        private object Resolve(string expression) => new ParserRequestImpl((ParserImpl)_request.Parent, expression) { Table = _request.Table }.Resolve();
+
+        // The token that closes the parenthesis opened at the given token.
+        private int CallEnd(int open)
         {
+            for (int i = open, depth = 0; i < _tokens.Count; i++)
+                if ((depth += _tokens[i] == "(" ? 1 : _tokens[i] == ")" ? -1 : 0) == 0) return i;
+            return -1;
+        }
+
+        private object Call(string name, IList<object> arguments)
+        {
+            var db = ((ParserImpl)_request.Parent).Db;
             switch (name.ToUpperInvariant())
             {
                 case "STRINGTODATE":
@@ -145,10 +162,27 @@ namespace braraVio.Interop.DbServer
                     return DateTime.Now;
                 case "DATE":
                     return DateTime.Today;
+                case "LEN":
+                    return (Convert.ToString(arguments[0], CultureInfo.InvariantCulture) ?? "").Length;
+                case "TRANSLATION":
+                    // The text of <translations><translation name="id">text %1</translation></translations>, %1 the parameter; none: empty.
+                    var translation = OrgDbFile.Named(db.File.Section("translations"), "translation", Convert.ToString(arguments[0], CultureInfo.InvariantCulture));
+                    return translation == null ? "" : translation.Value.Replace("%1", arguments.Count > 1 ? Convert.ToString(arguments[1], CultureInfo.InvariantCulture) : "");
+                case "MARKED":
+                    // The current user's mark on the table's current record (the record being evaluated).
+                    return ((TableImpl)db.Tables[Convert.ToString(arguments[0], CultureInfo.InvariantCulture)]).CurrentMarked;
+                case "EMAIL":
+                    return FieldOf(db, "Adressen", "EMail");
+                case "EMAILPERSON":
+                    return FieldOf(db, "Ansprechpartner", "EMail");
                 default:
                     throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no function '" + name + "'");
             }
         }
+
+        // The e-mail address of the current address or contact person; empty where the file has no such field.
+        private static object FieldOf(DatabaseClass db, string table, string field)
+            => db.Tables.IsItem(table) && db.Tables[table].Fields.IsItem(field) ? db.Tables[table].Fields[field].Value : "";
 
         private static bool Truth(object value) => value is bool flag ? flag : value != null && Convert.ToDouble(value, CultureInfo.InvariantCulture) != 0;
 
@@ -178,6 +212,7 @@ namespace braraVio.Interop.DbServer
         // The file holds no permissions: every table may be written; it has masters when a relation names it as detail.
         bool _Table.CanWrite => true;
         bool _Table.MasterTables => MasterRelations.Count > 0;
+        internal bool CurrentMarked => Current is System.Xml.Linq.XElement record && IsMarked(record);
 
         // The record that a request is evaluated on for GetValues, per thread: the table's own cursor
         // stays where its callers put it, whichever thread reads values meanwhile.

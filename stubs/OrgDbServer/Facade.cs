@@ -9,7 +9,6 @@ using System;
 using System.Globalization;
 using System.IO;
 using System.Linq;
-using System.Text;
 using System.Xml.Linq;
 
 namespace braraVio.Interop.DbServer
@@ -68,7 +67,7 @@ namespace braraVio.Interop.DbServer
     {
         bool _PersistVar.CanWrite => true;
         int _PersistVar.ItemIndex => _e.ElementsBeforeSelf("variable").Count();
-        OrgDbPersistVarEnum _PersistVar.Options => OrgDbPersistVarEnum.ORGDB_PERSISTVAR_NORMAL;
+        OrgDbPersistVarEnum _PersistVar.Options => Value is string[] ? OrgDbPersistVarEnum.ORGDB_PERSISTVAR_ARRAY : OrgDbPersistVarEnum.ORGDB_PERSISTVAR_NORMAL;
         bool _PersistVar.UsedInIndex => false;
         // A GUID oid is handed out in the server's 16-byte form (Metadata.cs), any other as it stands.
         string _PersistVar._Oid => SchemaOid.Raw((string)_e.Attribute("oid")) ?? (string)_e.Attribute("oid") ?? Name;
@@ -95,7 +94,7 @@ namespace braraVio.Interop.DbServer
     {
         internal string Oid { get; set; }
 
-        string Document._Oid => Guid.TryParse(Oid, out var oid) ? Encoding.Unicode.GetString(oid.ToByteArray()) : null;
+        string Document._Oid => SchemaOid.Raw(Oid);
         string Document.this[OrgDbDocSaveAsEnum Options] => Path.GetExtension(Name);
         OrgDbDocTypesEnum Document.Type => OrgDbDocTypesEnum.ORGDB_DOC_PACKED;
         string Document.UserType => Path.GetExtension(Name).TrimStart('.').ToUpper(CultureInfo.InvariantCulture) + " document";

@@ -83,18 +83,33 @@ namespace braraVio.Interop.DbServer
         public PersistVarsImpl(DatabaseClass db) { _db = db; }
         private XElement Owner => _db.File.Section("variables");
         public int Count => Owner.Elements("variable").Count();
-        public IEnumerator GetEnumerator() => Owner.Elements("variable").Select(v => (PersistVar)new PersistVarClass(_db.File, v)).ToList().GetEnumerator();
+        public IEnumerator GetEnumerator() => Owner.Elements("variable").Select(v => (PersistVar)new PersistVarClass(_db, v)).ToList().GetEnumerator();
         public bool IsItem(object varItem) => OrgDbFile.Named(Owner, "variable", varItem) != null;
-        public PersistVar this[object varItem] => new PersistVarClass(_db.File, OrgDbFile.Named(Owner, "variable", varItem)
+        public PersistVar this[object varItem] => new PersistVarClass(_db, OrgDbFile.Named(Owner, "variable", varItem)
             ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "Unknown variable: " + varItem));
     }
 
     public partial class PersistVarClass : PersistVar
     {
+        private readonly DatabaseClass _db;
         private readonly OrgDbFile _file;
         private readonly XElement _e;
-        internal PersistVarClass(OrgDbFile file, XElement e) { _file = file; _e = e; }
-        public object Value { get => OrgDbFile.Read(_e); set { OrgDbFile.Write(_e, value); _file.Changed(); } }
+        internal PersistVarClass(DatabaseClass db, XElement e) { _db = db; _file = db.File; _e = e; }
+        // A list (a selection list) holds its entries as <item> elements and is read as a string array;
+        // the variable's properties are its <property> children.
+        public object Value
+        {
+            get => _e.Element("item") != null || (string)_e.Attribute("type") == "list" ? _e.Elements("item").Select(i => i.Value).ToArray()
+                : OrgDbFile.Read(new XElement(_e.Name, _e.Attributes(), _e.Nodes().OfType<XText>()));
+            set
+            {
+                var properties = _e.Elements("property").ToList();
+                if (value is Array list) { _e.RemoveNodes(); _e.SetAttributeValue("type", "list"); _e.Add(list.Cast<object>().Select(i => new XElement("item", Convert.ToString(i, CultureInfo.InvariantCulture)))); }
+                else OrgDbFile.Write(_e, value);
+                _e.Add(properties);
+                _file.Changed();
+            }
+        }
         public string Name => (string)_e.Attribute("name");
         public void Select(object varValue) => Value = varValue;
         public void Drop() { _e.Remove(); _file.Changed(); }
@@ -104,6 +119,7 @@ namespace braraVio.Interop.DbServer
     {
         private readonly DatabaseClass _db;
         public TenantsImpl(DatabaseClass db) { _db = db; }
+        internal DatabaseClass Db => _db;
         private XElement Owner => _db.File.Section("tenants");
         public int Count => Owner.Elements("tenant").Count();
         public IEnumerator GetEnumerator() => Owner.Elements("tenant").Select(t => (Tenant)new TenantImpl(this, t)).ToList().GetEnumerator();

@@ -15,7 +15,7 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class UserImpl
     {
         public AuthorizingTenants Tenants => new AuthorizingTenantsImpl(this, _db, _e);
-        public GrantedPermissions get_Permissions(OrgDbMemberPermissionsEnum Type = OrgDbMemberPermissionsEnum.ORGDB_PERM_MEMBER) => new GrantedPermissionsImpl(_e);
+        public GrantedPermissions get_Permissions(OrgDbMemberPermissionsEnum Type = OrgDbMemberPermissionsEnum.ORGDB_PERM_MEMBER) => new GrantedPermissionsImpl(_db, _e);
     }
 
     internal sealed class AuthorizingTenantsImpl : AuthorizingTenants
@@ -35,9 +35,10 @@ namespace braraVio.Interop.DbServer
 
     internal sealed class GrantedPermissionsImpl : GrantedPermissions
     {
+        private readonly DatabaseClass _db;
         private readonly XElement _user;
-        public GrantedPermissionsImpl(XElement user) { _user = user; }
-        private List<Permission> Items => _user.Elements("permission").Select(p => (Permission)new PermissionImpl((string)p.Attribute("name"))).ToList();
+        public GrantedPermissionsImpl(DatabaseClass db, XElement user) { _db = db; _user = user; }
+        private List<Permission> Items => _user.Elements("permission").Select(p => PermissionImpl.Named(_db, (string)p.Attribute("name"))).ToList();
         public int Count => Items.Count;
         public IEnumerator GetEnumerator() => Items.GetEnumerator();
         public void Refresh() { }
@@ -68,14 +69,12 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class PermissionImpl
     {
-        string Permission._Oid => throw NotSupported();
         Permissions Permission.Parent => throw NotSupported();
         void Permission.Drop() => throw NotSupported();
         PermittedUsers Permission.Users1 => throw NotSupported();
         string Permission.WindowsSD { get => throw NotSupported(); set => throw NotSupported(); }
         bool Permission.this[object varUser] => throw NotSupported();
         MemberPermissions Permission.get_Permissions(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
-        Properties Permission.Properties => throw NotSupported();
         string Permission.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         int Permission.ItemIndex => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");

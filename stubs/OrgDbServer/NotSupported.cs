@@ -15,7 +15,6 @@ namespace braraVio.Interop.DbServer
         void _Database.Analyse(string bstrRootPath) => throw NotSupported();
         void _Database.BeginRead() => throw NotSupported();
         void _Database.BeginTransaction1() => throw NotSupported();
-        BinaryObjects _Database.BinaryObjects { get => throw NotSupported(); }
         void _Database.ClearErrorLog() => throw NotSupported();
         void _Database.Commit1() => throw NotSupported();
         void _Database.Compact(bool bReindexAllTables) => throw NotSupported();
@@ -27,9 +26,7 @@ namespace braraVio.Interop.DbServer
         void _Database.EndRead() => throw NotSupported();
         Permission _Database.get_DefaultReadPermission() => throw NotSupported();
         Permission _Database.get_DefaultWritePermission() => throw NotSupported();
-        Permission _Database.get_ReadPermission() => throw NotSupported();
         ParserRequest _Database.get_TitlePrq() => throw NotSupported();
-        Permission _Database.get_WritePermission() => throw NotSupported();
         void _Database.GetJournalOptions(out string pbstrJournalPath, out int plJournalSize) => throw NotSupported();
         bool _Database.IsPermitted(object varPermission) => throw NotSupported();
         global::System.DateTime _Database.LatestAccessTime { get => throw NotSupported(); }
@@ -137,14 +134,58 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
+    internal sealed partial class CustomFunctionImpl
+    {
+        string CustomFunction.Comment { get => throw NotSupported(); set => throw NotSupported(); }
+        void CustomFunction.Drop() => throw NotSupported();
+        int CustomFunction.ErrorNumber { get => throw NotSupported(); }
+        int CustomFunction.ErrorPosition { get => throw NotSupported(); }
+        string CustomFunction.SourceCode { get => SourceCode; set => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class CustomFunctionsImpl
+    {
+        CustomFunction CustomFunctions.Create(string bstrSourceCode) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class EmptyItemsImpl
+    {
+        OrgDbUserActivityEnum ActiveLicenses.Activity { get => throw NotSupported(); }
+        void ActiveLicenses.Add(object varLicense) => throw NotSupported();
+        bool ActiveLicenses.IsMember(object varLicense) => throw NotSupported();
+        User ActiveLicenses.Parent { get => throw NotSupported(); }
+        void ActiveLicenses.Remove(object varLicense) => throw NotSupported();
+        License ActiveLicenses.this[object varItem] { get => throw NotSupported(); }
+        BinaryObject BinaryObjects.Create(string bstrName) => throw NotSupported();
+        Database BinaryObjects.Parent { get => throw NotSupported(); }
+        BinaryObject BinaryObjects.this[object varItem] { get => throw NotSupported(); }
+        SumExpression SumExpressions.Append(string bstrTitle, object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
+        SumExpression SumExpressions.Append1(string bstrTitle, ParserRequest pPrqSum, ParserRequest pPrqGroupBy, ParserRequest pPrqCondition, OrgDbSumEnum Options) => throw NotSupported();
+        SumExpression SumExpressions.Create(int lIndex, string bstrTitle, object varParserRequestSum, object varParserRequestGroupBy, object varParserRequestCondition, OrgDbSumEnum Options) => throw NotSupported();
+        SumExpression SumExpressions.Create1(int lIndex, string bstrTitle, ParserRequest pPrqSum, ParserRequest pPrqGroupBy, ParserRequest pPrqCondition, OrgDbSumEnum Options) => throw NotSupported();
+        Table SumExpressions.Parent { get => throw NotSupported(); }
+        void SumExpressions.SetOrder(ref global::System.Array ppsaIndexes) => throw NotSupported();
+        SumExpression SumExpressions.this[object varItem] { get => throw NotSupported(); }
+        UserMarkExpression UserMarkExpressions.Append(string bstrTitle, object varParserRequest, Table pMarkingTable) => throw NotSupported();
+        UserMarkExpression UserMarkExpressions.Append1(string bstrTitle, ParserRequest pParserRequest, Table pMarkingTable) => throw NotSupported();
+        UserMarkExpression UserMarkExpressions.Create(int lIndex, string bstrTitle, object varParserRequest, Table pMarkingTable) => throw NotSupported();
+        UserMarkExpression UserMarkExpressions.Create1(int lIndex, string bstrTitle, ParserRequest pParserRequest, Table pMarkingTable) => throw NotSupported();
+        Table UserMarkExpressions.Parent { get => throw NotSupported(); }
+        void UserMarkExpressions.SetOrder(ref global::System.Array ppsaIndexes) => throw NotSupported();
+        UserMarkExpression UserMarkExpressions.this[object varItem] { get => throw NotSupported(); }
+        UserMark UserMarks.Create(string bstrTitle, OrgDbUserMarksEnum Options) => throw NotSupported();
+        Table UserMarks.Parent { get => throw NotSupported(); }
+        UserMark UserMarks.this[object varItem] { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
     internal sealed partial class FieldImpl
     {
         string Field.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         ParserRequest Field.DefaultValuePrq1 { set => throw NotSupported(); }
-        void Field.Drop() => throw NotSupported();
-        Permission Field.get_ReadPermission() => throw NotSupported();
         Document Field.get_SpecialValueAsDocument(OrgDbFieldEvalModesEnum Mode) => throw NotSupported();
-        Permission Field.get_WritePermission() => throw NotSupported();
         object Field.LookupValueList { get => throw NotSupported(); }
         void Field.Modify(string bstrName, OrgDbFieldTypesEnum Type, int lStringLength) => throw NotSupported();
         ParserRequest Field.SaveCheckErrorMessagePrq1 { set => throw NotSupported(); }
@@ -178,22 +219,6 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
-    internal sealed partial class IndexImpl
-    {
-        bool Index.AutoCount { get => throw NotSupported(); }
-        void Index.CreateIsamTree() => throw NotSupported();
-        void Index.Drop() => throw NotSupported();
-        object Index.FindDuplicates() => throw NotSupported();
-        int Index.ItemIndex { get => throw NotSupported(); }
-        OrgDbValTypesEnum Index.KeyValType { get => throw NotSupported(); }
-        Properties Index.Properties { get => throw NotSupported(); }
-        string Index.SqlExpression { get => throw NotSupported(); }
-        string Index.StaticTitle { get => throw NotSupported(); }
-        int Index.StringLength { get => throw NotSupported(); }
-        bool Index.Unique { get => throw NotSupported(); }
-        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
-    }
-
     internal sealed partial class LicensesImpl
     {
         License Licenses.Create(string bstrLicenseKey) => throw NotSupported();
@@ -208,7 +233,6 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class ParserImpl
     {
         ParserRequest _Parser.CreateRequest1(string bstrExpr) => throw NotSupported();
-        CustomFunctions _Parser.CustomFunctions { get => throw NotSupported(); }
         event ParserEventsDisp_ClientTextEventHandler ParserEventsDisp_Event.ClientText { add => throw NotSupported(); remove => throw NotSupported(); }
         event ParserEventsDisp_MsgBoxEventHandler ParserEventsDisp_Event.MsgBox { add => throw NotSupported(); remove => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -234,11 +258,7 @@ namespace braraVio.Interop.DbServer
 
     public partial class PersistVarClass
     {
-        ParserRequest _PersistVar.get_ParserRequest() => throw NotSupported();
-        Properties _PersistVar.Properties { get => throw NotSupported(); }
-        void _PersistVar.SelectIndex(int lIndex) => throw NotSupported();
         void _PersistVar.set_ParserRequest(object ppParserRequest) => throw NotSupported();
-        Table _PersistVar.Table { get => throw NotSupported(); }
         void PersistVarEventsDisp_Event.add_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         void PersistVarEventsDisp_Event.remove_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -279,13 +299,9 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class RelationImpl
     {
-        string Relation._Oid { get => throw NotSupported(); }
         string Relation.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         void Relation.Drop() => throw NotSupported();
-        int Relation.ItemIndex { get => throw NotSupported(); }
         Relations Relation.Parent { get => throw NotSupported(); }
-        bool Relation.Primary { get => throw NotSupported(); set => throw NotSupported(); }
-        Properties Relation.Properties { get => throw NotSupported(); }
         string Relation.SqlExpression { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
@@ -314,11 +330,8 @@ namespace braraVio.Interop.DbServer
         bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
         bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
         int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
-        SumExpressions _Table.SumExpressions { get => throw NotSupported(); }
         PermittedTenants _Table.Tenants { get => throw NotSupported(); }
         void _Table.UnmarkAll() => throw NotSupported();
-        UserMarkExpressions _Table.UserMarkExpressions { get => throw NotSupported(); }
-        UserMarks _Table.UserMarks { get => throw NotSupported(); }
         int _Table.VisibleRecCount { get => throw NotSupported(); }
         event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
@@ -344,16 +357,10 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class TenantImpl
     {
-        string Tenant._Oid { get => throw NotSupported(); }
         string Tenant.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         void Tenant.Drop() => throw NotSupported();
-        Permission Tenant.get_Permission() => throw NotSupported();
-        ParserRequest Tenant.get_TitlePrq() => throw NotSupported();
-        int Tenant.ItemIndex { get => throw NotSupported(); }
-        Properties Tenant.Properties { get => throw NotSupported(); }
         void Tenant.set_Permission(object ppPermission) => throw NotSupported();
         void Tenant.set_TitlePrq(object ppTitlePrq) => throw NotSupported();
-        string Tenant.StaticTitle { get => throw NotSupported(); set => throw NotSupported(); }
         AuthorizedUsers Tenant.Users { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
@@ -376,21 +383,16 @@ namespace braraVio.Interop.DbServer
         string User._Oid { get => throw NotSupported(); }
         bool User.Active { get => throw NotSupported(); set => throw NotSupported(); }
         OrgDbUserActivityEnum User.Activity1 { get => throw NotSupported(); set => throw NotSupported(); }
-        OrgDbAdminRightsEnum User.AdminRights { get => throw NotSupported(); set => throw NotSupported(); }
         string User.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         string User.DisplayName1 { get => throw NotSupported(); }
         void User.Drop() => throw NotSupported();
         bool User.get_IsPermitted(object varPermission) => throw NotSupported();
-        ActiveLicenses User.get_Licenses(OrgDbUserActivityEnum Activity) => throw NotSupported();
         bool User.IsCurrentUser { get => throw NotSupported(); }
         int User.ItemIndex { get => throw NotSupported(); }
         Users User.Parent { get => throw NotSupported(); }
         int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
         GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
         PermittedTenants User.Tenants1 { get => throw NotSupported(); }
-        OrgDbUserActivityEnum User.this[object varLicense] { get => throw NotSupported(); set => throw NotSupported(); }
-        string User.WindowsName { get => throw NotSupported(); set => throw NotSupported(); }
-        string User.WindowsSID { get => throw NotSupported(); set => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 

@@ -6,7 +6,8 @@
 //   The detail then shows only the records whose detail index field holds the key of the master's
 //   current record; finding a detail record outside them moves the master to its record (the
 //   server "fixes the relations"); a new detail record takes the master's key.
-//   A field with counter="true" gets the next number on Insert when it is empty.
+//   A field with counter="true" gets the next number on Insert when it is empty: one above the
+//   highest number ever handed out, which the field keeps (last="7"), or held by a record.
 //   A record marked by users lists them: <record oid="..." marks="ADMIN">.
 using System;
 using System.Collections.Generic;
@@ -113,7 +114,8 @@ namespace braraVio.Interop.DbServer
             {
                 var name = (string)counter.Attribute("name");
                 if (!string.IsNullOrEmpty(Convert.ToString(ValueOf(record, name), CultureInfo.InvariantCulture))) continue;
-                int next = Element.Elements("record").Select(r => int.TryParse(Convert.ToString(ValueOf(r, name), CultureInfo.InvariantCulture), out var n) ? n : 0).DefaultIfEmpty(0).Max() + 1;
+                int next = Math.Max((int?)counter.Attribute("last") ?? 0, Element.Elements("record").Select(r => int.TryParse(Convert.ToString(ValueOf(r, name), CultureInfo.InvariantCulture), out var n) ? n : 0).DefaultIfEmpty(0).Max()) + 1;
+                counter.SetAttributeValue("last", next);   // a deleted number is not handed out again
                 SetCell(record, name, (string)counter.Attribute("type") == "LONG" ? (object)next : next.ToString(CultureInfo.InvariantCulture));
             }
             FillGuids(record);   // guid="true" fields (TaskManager.cs)

@@ -61,6 +61,7 @@ namespace braraVio.Interop.DbServer
 
         // The users who list the permission; every kind of membership answers with them.
         PermittedUsers Permission.get_Users(OrgDbMemberPermissionsEnum Type) => new PermittedUsersImpl(Db, Name);
+        public PermittedUsers Users(OrgDbMemberPermissionsEnum Type = OrgDbMemberPermissionsEnum.ORGDB_PERM_MEMBER) => new PermittedUsersImpl(Db, Name);   // late bound (Visual Basic)
     }
 
     internal sealed class PermittedUsersImpl : PermittedUsers

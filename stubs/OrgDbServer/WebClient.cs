@@ -16,6 +16,8 @@ namespace braraVio.Interop.DbServer
         public object SpecialValue(OrgDbFieldEvalModesEnum Mode = OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ) => ((Field)this).get_SpecialValue(Mode);
 
         public ParserRequest DefaultValuePrq => ((Field)this).get_DefaultValuePrq();
+
+        public PersistVar LookupValues => ((Field)this).get_LookupValues();
     }
 
     public partial class DatabaseClass

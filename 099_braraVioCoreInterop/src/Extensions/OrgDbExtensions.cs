@@ -1,5 +1,5 @@
 using System;
-using System.Text;
+using System.Linq;
 using braraVio.Interop.DbServer;
 
 namespace braraVio.Core.Interop.Extensions
@@ -35,7 +35,8 @@ namespace braraVio.Core.Interop.Extensions
         // A user's id in its text form (Oid), as the user exporter (065) reads it.
         public static Guid ObjectId(this User self) => Guid.Parse(self.Oid);
 
-        internal static Guid ToObjectId(string oid) => string.IsNullOrEmpty(oid) ? Guid.Empty : new Guid(Encoding.Unicode.GetBytes(oid));
+        // Each 16-bit unit of the BSTR holds two of the bytes, low byte first.
+        internal static Guid ToObjectId(string oid) => string.IsNullOrEmpty(oid) ? Guid.Empty : new Guid(oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray());
 
         // The expression text of a parser request; none when the item has no request.
         internal static string ExpressionOf(ParserRequest request) => request?.Expression;
