@@ -44,6 +44,20 @@ Public Class RepositoryTests
     End Sub
 
     <Fact>
+    Public Sub GroupTask_IsReadBackWithTheGroupsMembers_AndTheCategoriesComeFromTheListVariable()
+        Dim db As Database = OpenCopy()
+        Dim users As New DbUserRepository(db)
+        Dim admin As Model.User = users.GetCurrentUser()
+        Dim task As New Task(admin, admin) With {.Subject = "Messe vorbereiten", .ResponsibleGroup = users.GetGroupByName("Vertrieb")}
+        Call New DbServerTaskRepository(db).Insert(task)
+
+        Dim read As ITask = New DbServerTaskRepository(db.NewSession()).GetById(task.Id)
+        Assert.Equal("Vertrieb", read.ResponsibleGroup.Name)
+        Assert.Equal(New String() {"ADMIN", "MEIER"}, read.ResponsibleGroup.Users.Select(Function(u) u.Name).ToArray())
+        Assert.Equal(New String() {"Vertrieb", "Service"}, task.GetCategoryList(New DbPersistVarRepository(db)).Select(Function(c) c.Name).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub RecurringTask_GetsOneOpenOccurrence_AndTheNextOneWhenItIsDone()
         Dim db As Database = OpenCopy()
         Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()

@@ -127,6 +127,20 @@ public sealed class AttributesTests : IDisposable
     }
 
     [Fact]
+    public void UpdatesAnAttributeSetAndReadsEachValueBackOnce()
+    {
+        var repository = Repository();
+        var set = repository.AddAttributeSet("Messe", null, null, new List<AttributeValue> { Value(repository, "Interessen", "Produkte", "CRM") });
+
+        // The update deletes the set and inserts it anew: the new set must not take the old one's number.
+        repository.UpdateAttributeSet(set, null, new DateTime(2099, 12, 31));
+
+        var read = Assert.Single(repository.GetAttributeSetList());
+        Assert.Equal(new DateTime(2099, 12, 31), read.ValidTo);
+        Assert.Equal(new[] { "CRM" }, read.AttributeValues.Select(v => v.Name));
+    }
+
+    [Fact]
     public void KeepsUserAndDateValuesOfASetThroughTheirSerialisation()
     {
         var repository = Repository();

@@ -52,6 +52,8 @@ Public Class PhoneTests
         Assert.Equal("Meyer Haustechnik GmbH", oSearch.Search("004930123456712", False))
         ' A contact person's number, after the company's numbers did not match.
         Assert.Equal("Anna Meyer", oSearch.Search("0049301234568", False))
+        ' A mobile number: the rule's display expression calls the database's function NamePerson().
+        Assert.Equal("Jan Schulz (mobil)", oSearch.Search("00491761234567", False))
         Assert.Equal("", oSearch.Search("0049301111111", False))
     End Sub
 
