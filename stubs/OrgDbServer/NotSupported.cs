@@ -15,7 +15,6 @@ namespace braraVio.Interop.DbServer
         void _Database.Analyse(string bstrRootPath) => throw NotSupported();
         void _Database.BeginRead() => throw NotSupported();
         void _Database.BeginTransaction1() => throw NotSupported();
-        void _Database.ClearErrorLog() => throw NotSupported();
         void _Database.Commit1() => throw NotSupported();
         void _Database.Compact(bool bReindexAllTables) => throw NotSupported();
         void _Database.ConvertToKeyStorage() => throw NotSupported();
@@ -29,18 +28,11 @@ namespace braraVio.Interop.DbServer
         ParserRequest _Database.get_TitlePrq() => throw NotSupported();
         void _Database.GetJournalOptions(out string pbstrJournalPath, out int plJournalSize) => throw NotSupported();
         bool _Database.IsPermitted(object varPermission) => throw NotSupported();
-        global::System.DateTime _Database.LatestAccessTime { get => throw NotSupported(); }
-        string _Database.License { get => throw NotSupported(); }
         void _Database.MakeSqlStructureConsistent(OrgDbMakeConsistentOptionsEnum Options) => throw NotSupported();
         void _Database.MakeSqlStructureConsistent1() => throw NotSupported();
-        int _Database.MinPasswordLength { get => throw NotSupported(); set => throw NotSupported(); }
         Database _Database.NewSession1() => throw NotSupported();
-        string _Database.Oid { get => throw NotSupported(); }
         void _Database.Reconnect(OrgDbReconnectTypesEnum Type) => throw NotSupported();
-        string _Database.ReplicaId { get => throw NotSupported(); }
-        void _Database.ResetFieldSqlNames() => throw NotSupported();
         void _Database.Rollback1() => throw NotSupported();
-        Database _Database.SaveAs(string bstrPath, OrgDbSaveAsEnum Options, string bstrNewAdminUserName, object varsaTablesToSave) => throw NotSupported();
         void _Database.set_DefaultReadPermission(object ppDefaultReadPermission) => throw NotSupported();
         void _Database.set_DefaultWritePermission(object ppDefaultWritePermission) => throw NotSupported();
         void _Database.set_ReadPermission(object ppPermission) => throw NotSupported();
@@ -48,7 +40,6 @@ namespace braraVio.Interop.DbServer
         void _Database.set_WritePermission(object ppPermission) => throw NotSupported();
         void _Database.SetJournalOptions(string bstrJournalPath, int lJournalSize) => throw NotSupported();
         void _Database.Shutdown(global::System.DateTime Timeout, bool bRetainThisSession) => throw NotSupported();
-        string _Database.Title { get => throw NotSupported(); set => throw NotSupported(); }
         void DatabaseEventsDisp_Event.add_Aborting(DatabaseEventsDisp_AbortingEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentClosed(DatabaseEventsDisp_DocumentClosedEventHandler A_1) => throw NotSupported();
         void DatabaseEventsDisp_Event.add_DocumentCreated(DatabaseEventsDisp_DocumentCreatedEventHandler A_1) => throw NotSupported();
@@ -86,25 +77,19 @@ namespace braraVio.Interop.DbServer
         void Document.Close1() => throw NotSupported();
         bool Document.Dirty { get => throw NotSupported(); }
         void Document.DoVerb1(OrgDbStdVerbsEnum VerbId) => throw NotSupported();
-        void Document.DoVerb2(OrgDbStdVerbsEnum VerbId, OrgDbDoVerbEnum Options) => throw NotSupported();
         User Document.get_Owner() => throw NotSupported();
         Permission Document.get_ReadPermission() => throw NotSupported();
         Permission Document.get_WritePermission() => throw NotSupported();
         string Document.HostAppName { set => throw NotSupported(); }
-        bool Document.IsOpenInOtherSession { get => throw NotSupported(); }
         object Document.OleObject { get => throw NotSupported(); }
-        string Document.PackedFileName { get => throw NotSupported(); }
         Documents Document.Parent { get => throw NotSupported(); }
         object Document.Picture { get => throw NotSupported(); }
         string Document.ProgId { get => throw NotSupported(); }
-        global::System.Array Document.ReadHeader() => throw NotSupported();
-        string Document.RecordOid { get => throw NotSupported(); }
         void Document.Refresh() => throw NotSupported();
         void Document.Save() => throw NotSupported();
         void Document.set_Owner(object ppOwner) => throw NotSupported();
         void Document.set_ReadPermission(object ppPermission) => throw NotSupported();
         void Document.set_WritePermission(object ppPermission) => throw NotSupported();
-        string Document.Text { get => throw NotSupported(); }
         string Document.UserClassId { get => throw NotSupported(); }
         Verbs Document.Verbs { get => throw NotSupported(); }
         bool Document.Visible { get => throw NotSupported(); }
@@ -124,8 +109,6 @@ namespace braraVio.Interop.DbServer
         void Documents.Refresh() => throw NotSupported();
         void Documents.SaveAll(string bstrDestFolder) => throw NotSupported();
         Document Documents.this[object varItem] { get => throw NotSupported(); }
-        void Documents.UpdateDocExtension() => throw NotSupported();
-        void Documents.UpdateDocText() => throw NotSupported();
         int OrgCollection.Count { get => throw NotSupported(); }
         global::System.Collections.IEnumerator OrgCollection.GetEnumerator() => throw NotSupported();
         int OrgDbCollection.Count { get => throw NotSupported(); }
@@ -246,13 +229,9 @@ namespace braraVio.Interop.DbServer
         bool ParserRequest.get_UsesCoreFunction(object varCoreFunction) => throw NotSupported();
         bool ParserRequest.get_UsesCustomFunction(object varCustomFunction) => throw NotSupported();
         bool ParserRequest.get_UsesPersistVar(object varPersistVar) => throw NotSupported();
-        bool ParserRequest.OneField { get => throw NotSupported(); }
-        bool ParserRequest.this[object varField] { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedCoreFunctions { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedCustomFunctions { get => throw NotSupported(); }
-        global::System.Array ParserRequest.UsedFields { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedPersistVars { get => throw NotSupported(); }
-        bool ParserRequest.UsesAnyField { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -261,6 +240,14 @@ namespace braraVio.Interop.DbServer
         void _PersistVar.set_ParserRequest(object ppParserRequest) => throw NotSupported();
         void PersistVarEventsDisp_Event.add_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
         void PersistVarEventsDisp_Event.remove_Changed(PersistVarEventsDisp_ChangedEventHandler A_1) => throw NotSupported();
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
+    internal sealed partial class PermittedTenantsImpl
+    {
+        void PermittedTenants.Add(object varTenant) => throw NotSupported();
+        void PermittedTenants.Remove(object varTenant) => throw NotSupported();
+        bool PermittedTenants.IncludeNew { get => throw NotSupported(); set => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -318,20 +305,12 @@ namespace braraVio.Interop.DbServer
 
     internal sealed partial class TableImpl
     {
-        string _Table._RecordOid { get => throw NotSupported(); }
         bool _Table.CanDelete { get => throw NotSupported(); }
         global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
-        void _Table.MarkCondition(ParserRequest pParserRequest, ref int plMarkedCount) => throw NotSupported();
         int _Table.RelatedRecCount { get => throw NotSupported(); }
-        void _Table.RepairMarkedRecCount() => throw NotSupported();
         void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
         void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
         void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
-        bool _Table.ShowMarked { get => throw NotSupported(); set => throw NotSupported(); }
-        bool _Table.ShowNotMarked { get => throw NotSupported(); set => throw NotSupported(); }
-        int _Table.SqlUserMarksCookie { get => throw NotSupported(); }
-        PermittedTenants _Table.Tenants { get => throw NotSupported(); }
-        void _Table.UnmarkAll() => throw NotSupported();
         int _Table.VisibleRecCount { get => throw NotSupported(); }
         event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
@@ -381,15 +360,12 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class UserImpl
     {
         string User._Oid { get => throw NotSupported(); }
-        bool User.Active { get => throw NotSupported(); set => throw NotSupported(); }
         OrgDbUserActivityEnum User.Activity1 { get => throw NotSupported(); set => throw NotSupported(); }
         string User.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         string User.DisplayName1 { get => throw NotSupported(); }
         void User.Drop() => throw NotSupported();
-        bool User.get_IsPermitted(object varPermission) => throw NotSupported();
         bool User.IsCurrentUser { get => throw NotSupported(); }
         int User.ItemIndex { get => throw NotSupported(); }
-        Users User.Parent { get => throw NotSupported(); }
         int User.PasswordCode { get => throw NotSupported(); set => throw NotSupported(); }
         GrantedPermissions User.Permissions1 { get => throw NotSupported(); }
         PermittedTenants User.Tenants1 { get => throw NotSupported(); }

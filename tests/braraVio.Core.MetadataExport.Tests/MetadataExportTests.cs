@@ -73,6 +73,8 @@ public class MetadataExportTests
         Assert.Equal(new Guid("0E984725-C51C-4BF4-9960-E1C80E27ABA0"), name.LookupObjectId);   // the lookup variable's id
 
         var zip = (FieldDescriptor)ksTable.Fields["Zip"].FromOdb(table.ObjectId);
+        // Its id holds the unit 0xDD8D (a lone surrogate), which must come back unchanged.
+        Assert.Equal(new Guid("A1B2C3D4-1111-4222-8DDD-944455556666"), zip.ObjectId);
         Assert.Equal("ZIPCODE", zip.SqlName);
         Assert.Equal(PropertyType.Long, zip.ValueType);
         Assert.NotEqual(10, zip.StringLength);   // only text fields take their length

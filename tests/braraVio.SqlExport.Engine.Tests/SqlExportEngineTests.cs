@@ -90,6 +90,8 @@ public class SqlExportEngineTests
         Assert.Contains("braraVio Version 5.2.0", messages);
         Assert.Contains("Benutzername: ADMIN", messages);
         Assert.Contains("Erkannte Option: NESTED_READ_PERMISSION_TRIGGERS", messages);
+        // The indexes are rebuilt and the unique one checked before the connection.
+        Assert.Contains("Tabelle Order, Index Customer", messages);
         Assert.Contains("Stelle Verbindung zum SQL-Server her.", messages);
         Assert.Contains("Beim Export ist ein Fehler aufgetreten.", messages);
         Assert.False(engine.Success);
