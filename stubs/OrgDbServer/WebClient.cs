@@ -16,6 +16,8 @@ namespace braraVio.Interop.DbServer
         public object SpecialValue(OrgDbFieldEvalModesEnum Mode = OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ) => ((Field)this).get_SpecialValue(Mode);
 
         public ParserRequest DefaultValuePrq => ((Field)this).get_DefaultValuePrq();
+
+        public PersistVar LookupValues => ((Field)this).get_LookupValues();
     }
 
     public partial class DatabaseClass
@@ -41,10 +43,8 @@ namespace braraVio.Interop.DbServer
 
         public bool CanMark => true;
 
-        // The navigation bar's buttons: which records are shown, and whether one may be deleted.
-        bool _Table.ShowMarked { get => _showMarked; set => SetShowMarked(value); }
-        bool _Table.ShowNotMarked { get => _showNotMarked; set => SetShowNotMarked(value); }
-        bool _Table.CanDelete => true;
+        // The navigation bar's delete button: whether the current record may be deleted.
+        bool _Table.CanDelete => !Eof;
 
         private bool FindNext(object varKey)
         {
