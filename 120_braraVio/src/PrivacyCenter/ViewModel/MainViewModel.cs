@@ -187,6 +187,7 @@ namespace braraVio.PrivacyCenter.ViewModel
             _orgDatabaseFolderPath = System.IO.Path.GetDirectoryName(orgDatabase.FileName);
             _orgDatabaseConnectionString = GetSqlConnectionString(orgDatabase.ConnectionString);
             ReadSettings();
+            CanExecute = true;
         }
         #endregion
 
