@@ -71,5 +71,11 @@ namespace braraVio.PortalConnector
 			}
 			Close();
 		}
+
+		// A PasswordBox's password cannot be bound, so it is handed to the view model here.
+		private void PasswordBox_OnPasswordChanged(object sender, RoutedEventArgs e)
+		{
+			ViewModel.Password = PasswordBox.Password;
+		}
 	}
 }

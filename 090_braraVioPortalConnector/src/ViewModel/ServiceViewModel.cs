@@ -39,7 +39,7 @@ namespace braraVio.PortalConnector.ViewModel
         }
         #endregion
 
-        public static string ServiceName = "braraVioPortalService";
+        public static string ServiceName = "PortalConnectorService";
 
         /// <summary>
         /// Queried on every read; any failure, such as the service not being installed, reports
