@@ -2,9 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Reflection;
 using System.Xml.Linq;
 using braraVio.CRM.Attributes.DataAccess;
 using braraVio.CRM.Attributes.DataModel;
+using braraVio.CRM.Attributes.Gui;
 using braraVio.CRM.Model;
 using braraVio.Interop.Data;
 using Xunit;
@@ -45,6 +47,33 @@ public sealed class AttributesTests : IDisposable
         => XDocument.Load(_dbFile).Root.Descendants("record")
             .Where(r => (string)r.Parent.Attribute("name") == "Adressmerkmale" && r.Elements("value").Any(v => (string)v.Attribute("field") == "AdresseID" && v.Value == addressId))
             .Select(r => r.Elements("value").Single(v => (string)v.Attribute("field") == "Wert").Value).ToArray();
+
+    // 052's ManagedWindows.Initialize, which the client calls before it opens a window: the snapshot
+    // of what the client shows and the window's own session on the client's tenant, from which the
+    // window builds its repository (AttributesWindow's constructor).
+    [Fact]
+    public void ManagedWindowsInitialize_HandsTheWindowTheClientsRecordInItsOwnSession()
+    {
+        var addresses = _app.Database.Tables["Adressen"];
+        addresses.Indexes.SetActiveIndex("ID");
+        addresses.Find("1");
+        _app.ActiveTable = _app.Database.Tables["Adressmerkmale"];
+        _app.Database.Tables.ShowRecordsForAllTenants = true;
+        var windows = new ManagedWindows();
+
+        windows.Initialize(_app);
+
+        object Field(string name) => typeof(ManagedWindows).GetField(name, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(windows);
+        var session = (braraVio.Interop.DbServer.Database)Field("_dbNewSession");
+        var state = (InitialState)Field("_initialState");
+        Assert.NotSame(_app.Database, session);
+        Assert.True(session.Tables.ShowRecordsForAllTenants);
+        Assert.Same(_app.ActiveTable, state.ActiveTable);
+        Assert.Equal(addresses.RecordOid, state.ActiveTableParentOid);
+        var repository = new DbRepository(_app, session, state);
+        Assert.Equal("Müller GmbH", repository.ParentRecordInfo);
+        Assert.Equal(new[] { "CRM" }, repository.GetCurrentAttributeValues().Select(v => v.Name));
+    }
 
     [Fact]
     public void ReadsTheGroupAttributeValueTreeAndTheRecordsValues()
