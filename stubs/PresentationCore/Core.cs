@@ -38,6 +38,7 @@ namespace System.Windows
     {
         public UIPropertyMetadata() { }
         public UIPropertyMetadata(object defaultValue) : base(defaultValue) { }
+        public UIPropertyMetadata(PropertyChangedCallback propertyChangedCallback) : base(propertyChangedCallback) { }
         public UIPropertyMetadata(object defaultValue, PropertyChangedCallback propertyChangedCallback) : base(defaultValue, propertyChangedCallback) { }
     }
 

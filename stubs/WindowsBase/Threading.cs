@@ -27,6 +27,8 @@ namespace System.Windows.Threading
 
         public void Invoke(Action callback) => callback();
 
+        public TResult Invoke<TResult>(Func<TResult> callback, DispatcherPriority priority) => callback();
+
         public TResult Invoke<TResult>(Func<TResult> callback) => callback();
 
         public object Invoke(Delegate method, params object[] args) => method.DynamicInvoke(args);
