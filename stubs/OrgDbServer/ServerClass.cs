@@ -14,8 +14,9 @@ namespace braraVio.Interop.DbServer
         public Database NewDatabaseSession(Database pDatabase, OrgDbNewSessionEnum Options = OrgDbNewSessionEnum.ORGDB_NEWSESSION_NORMAL) => pDatabase.NewSession(Options);
 
         // The version in the server's own form (major.minor.build), as the callers read it. It is
-        // fixed: no setting changes which of the callers' version-dependent licence rules apply.
-        public string Version => "5.2.0";
+        // fixed at 4.0, where every version-dependent licence rule of the callers still asks for its
+        // licence (101 up to 4.0, 084 below 5.2, 079 below 7.0); no setting changes it.
+        public string Version => "4.0.0";
     }
 
     public partial class VersionIndependentServerClass : VersionIndependentServer

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Reflection
 Imports System.Threading
 Imports braraVio.Interop.DbServer
 Imports braraVio.Phone
@@ -8,7 +9,8 @@ Imports Xunit
 ''' <summary>
 ''' The telephony client as the CRM starts it: one Application (the first one becomes the program's
 ''' myApp) on a copy of the stand-in database crm-phone.odb, its window shown, which opens the line
-''' of the user's settings.
+''' of the user's settings. UseDatabase first asks the licence (IsDbVersionOK: a server of version
+''' 4.0 needs the feature OP41, and the licence server refuses); the fixture begins behind it.
 ''' Windows Forms draws on the X display in DISPLAY, else on an Xvfb that the fixture starts and
 ''' that ends after this process.
 ''' </summary>
@@ -35,8 +37,18 @@ Public NotInheritable Class PhoneFixture
         ' user's line "SolsaNor line 1" and the location, country 49 and area 89.
         Registry.CurrentUser.CreateSubKey(clsRegistry.PHONE_REG_KEY_D).SetValue("PELDEVEX_UserSettings.PELDEVEX_SaveInDBFlag", "1")
         App = New Application()
-        App.UseDatabase(Db)
+        UseDatabase(App, Db)
         App.Visible = True
+    End Sub
+
+    ''' <summary>
+    ''' What Application.UseDatabase does behind its licence check (clsDbSql.InitDB after IsDbVersionOK):
+    ''' the CRM's session is the data session, and the phone opens a session of its own on it.
+    ''' </summary>
+    Friend Shared Sub UseDatabase(ByVal oApp As Application, ByVal oDb As Database)
+        Dim nFlags As BindingFlags = BindingFlags.NonPublic Or BindingFlags.Instance
+        GetType(clsDbSql).GetProperty("mDatabaseOrgDataSession", nFlags).SetValue(oApp.oDatabase, oDb)
+        GetType(clsDbSql).GetProperty("mDatabase", nFlags).SetValue(oApp.oDatabase, New Server().NewDatabaseSession(oDb, OrgDbNewSessionEnum.ORGDBNEWSESSION_NONE))
     End Sub
 
     ''' <summary>The journal entry of the last call, once the caller search has named it (or after 10 s).</summary>

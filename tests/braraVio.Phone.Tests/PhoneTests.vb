@@ -107,7 +107,7 @@ Public Class PhoneTests
             oFlag.DeleteValue("TMC_Use_braraVio")
             oFlag.Close()
         End Try
-        oSymeMex.UseDatabase(f.Db)
+        PhoneFixture.UseDatabase(oSymeMex, f.Db)
 
         Dim oReplies As New BlockingCollection(Of String)
         Dim oClient As New AppConnector.clsMain

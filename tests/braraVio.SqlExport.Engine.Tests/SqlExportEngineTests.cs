@@ -87,7 +87,7 @@ public class SqlExportEngineTests
 
         await Assert.ThrowsAsync<SqlException>(() => engine.RunAsync());
 
-        Assert.Contains("braraVio Version 5.2.0", messages);
+        Assert.Contains("braraVio Version 4.0.0", messages);
         Assert.Contains("Benutzername: ADMIN", messages);
         Assert.Contains("Erkannte Option: NESTED_READ_PERMISSION_TRIGGERS", messages);
         Assert.Contains("Stelle Verbindung zum SQL-Server her.", messages);
