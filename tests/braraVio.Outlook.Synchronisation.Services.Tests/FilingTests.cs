@@ -64,5 +64,21 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             Assert.Contains("Subject: Ihr Angebot", stored);
             Assert.Contains("X-Attachment: angebot.txt", stored);
         }
+
+        /// <summary>
+        /// Each sync and filing call first sets the background session on the user's tenant
+        /// (MatchActiveTenant); on a database without tenants (crm.xml) both stand on its one tenant.
+        /// </summary>
+        [Fact]
+        public void A_sync_call_on_a_database_without_tenants_matches_the_sessions_tenant()
+        {
+            using var engine = new Engine("crm.xml");
+            var context = engine.Factory.Create<IFilingContext<SearchCategory, SearchConfiguration, ImportConfiguration, GroupInfo, ItemCollectionChangedEventArgs>>();
+
+            context.MatchActiveTenant(true);
+
+            Assert.Equal("", context.ActiveTenant);
+            Assert.False(context.ShowActiveTenant);
+        }
     }
 }
