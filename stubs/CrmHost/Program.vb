@@ -9,7 +9,7 @@ Imports System.Reflection
 
         Public Function Main(args As String()) As Integer
             If args.Length < 5 Then
-                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user, @field:Table.Field = a field; + @press <name> presses a button of the add-on's window)")
+                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user, @field:Table.Field = a field; + @press <name> presses a button of the add-on's window; + @show <table> <oid> puts the client on a table and record)")
                 Return 1
             End If
             ' The add-on assemblies beside the host are loaded first, so CreateObject finds their classes.
@@ -40,6 +40,12 @@ Imports System.Reflection
                 ' "@press <name>": a user's click on the named button of the add-on's window, once it is there and enabled.
                 If [call](0) = "@press" Then
                     UserPresses([call].Skip(1))
+                    Continue For
+                End If
+                ' "@show <table> <oid>": the user opens the table in the client and stands on that record.
+                If [call](0) = "@show" Then
+                    app.ShowTable(app.Database.Tables([call](1)))
+                    If Not app.ActiveTable.FindOid([call](2)) Then Console.Error.WriteLine("No record '{0}' in table '{1}'.", [call](2), [call](1)) : Return 4
                     Continue For
                 End If
                 Dim exitCode As Integer = Invoke(addOn, args(3), [call](0), [call].Skip(1).ToArray(), app)
