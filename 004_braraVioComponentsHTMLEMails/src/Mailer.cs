@@ -622,7 +622,7 @@ namespace braraVio.Components.HTMLEMails
                     table.Fields["Erfolgreich"].Value = ErrorDescription.Length == 0;
                     table.Fields["SendeDatum"].Value = DateTime.Now;
                     table.Fields["Benutzer"].Value = _user.Name;
-                    table.Fields["Inhalt"].Value = mail.LimiMail.Text;
+                    table.Fields["Inhalt"].Value = mail.LimiMail?.Text;
                     table.Fields["Fehlerbeschreibung"].Value = ErrorDescription;
                     table.Fields["Adresse"].Value = cpnAddress;
                     table.Fields["Ansprechpartner"].Value = cpnContact;

@@ -76,6 +76,30 @@ public sealed class HtmlEMailsTests : IDisposable
     }
 
     [Fact]
+    public void Mailer_AFailedSend_WritesTheSendEntryWithItsOwnError()
+    {
+        using var smtp = new SmtpServer();
+        SetAccount("OSFM_Port", smtp.Port);
+        var db = Open();
+        var mailer = new Mailer();
+        mailer.Init(db, db.Users.CurrentUser);
+        mailer.OpenSmtpConnection("SMTP", db.Users.CurrentUser);
+        mailer.CreateNewMail();
+
+        mailer.SendWordHTML("kunde@example.test", "Angebot 4711", Path.Combine(_dir, "Angebot.htm"));
+        mailer.CloseSmtpConnection();
+
+        Assert.Contains("Angebot.htm' konnte nicht gefunden werden", mailer.ErrorDescription);
+        Assert.Empty(smtp.Received);
+        var sent = db.Tables["OSFM_GesendeteEmails"];
+        sent.GoTop();
+        Assert.Equal(1, sent.RecCount);
+        Assert.Equal("Angebot 4711", sent.Fields["Betreff"].Value);
+        Assert.Equal(false, sent.Fields["Erfolgreich"].Value);
+        Assert.Equal(mailer.ErrorDescription, sent.Fields["Fehlerbeschreibung"].Value);
+    }
+
+    [Fact]
     public void Mailer_LogsIn_AndSendsAnHtmlMailWithAnAttachment()
     {
         using var smtp = new SmtpServer("crm", "geheim");
