@@ -21,7 +21,7 @@ class Handler:
 
 
 def authenticate(server, session, envelope, mechanism, auth_data):
-    return AuthResult(success=(auth_data.login.decode(), auth_data.password.decode()) == credentials)
+    return AuthResult(success=(auth_data.login.decode(), auth_data.password.decode()) == credentials, handled=False)
 
 
 controller = Controller(Handler(), hostname="127.0.0.1", port=port,
