@@ -1,8 +1,9 @@
 // Stand-in for the SolsaNor call coclasses TAPICallClass and TAPICallsClass: a call of a line of the
 // device. Answer, Hold, UnHold, SwapHold and Drop change its state; each change is raised as the
 // TAPI event LineCallState, and a dropped call goes disconnected, then idle, and is removed
-// (CallRemoved). What the device does not offer (transfer, redirect, conference) it refuses with
-// LINEERR_OPERATIONUNAVAIL.
+// (CallRemoved). On a line whose provider allows transfer (and conference) a connected call is held
+// while a consultation call is placed, then handed over to it or joined with it; an offered call is
+// redirected. What the line does not offer it refuses with LINEERR_OPERATIONUNAVAIL.
 namespace SolsaNor
 {
     using System.Collections;
@@ -123,12 +124,48 @@ namespace SolsaNor
         public bool LineGenerateDigits(string Digits, eTAPILineDigitMode DigitMode = eTAPILineDigitMode.LINEDIGITMODE_DTMF, int Duration = 0) =>
             CallState == eTAPILineCallStates.LINECALLSTATE_CONNECTED || line.Tapi.Fail(eTAPIErrors.LINEERR_INVALCALLSTATE, "lineGenerateDigits");
 
-        public bool LineRedirect(ref string DestAddress, ref int DestCountryCode) => line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineRedirect");
+        /// <summary>The offered call is sent on to DestAddress unanswered: it leaves this line.</summary>
+        public bool LineRedirect(ref string DestAddress, ref int DestCountryCode)
+        {
+            if (!line.Provider.get_EnableTransfer()) return line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineRedirect");
+            if (CallState != eTAPILineCallStates.LINECALLSTATE_OFFERING && CallState != eTAPILineCallStates.LINECALLSTATE_ACCEPTED)
+                return line.Tapi.Fail(eTAPIErrors.LINEERR_INVALCALLSTATE, "lineRedirect");
+            if (!TAPILineClass.IsDialable(DestAddress)) return line.Tapi.Fail(eTAPIErrors.LINEERR_INVALADDRESS, "lineRedirect");
+            return Drop();
+        }
 
-        public bool LineStartTransfer(ref string DestAddress, ref int DestCountryCode) => line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineSetupTransfer");
+        /// <summary>This connected call is held pending the transfer, and a consultation call to DestAddress is placed.</summary>
+        public bool LineStartTransfer(ref string DestAddress, ref int DestCountryCode)
+        {
+            if (!line.Provider.get_EnableTransfer()) return line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineSetupTransfer");
+            if (CallState != eTAPILineCallStates.LINECALLSTATE_CONNECTED) return line.Tapi.Fail(eTAPIErrors.LINEERR_INVALCALLSTATE, "lineSetupTransfer");
+            SetState(eTAPILineCallStates.LINECALLSTATE_ONHOLDPENDTRANSFER);
+            bool localCall = false;
+            if (line.LineMakeCall(ref DestAddress, ref DestCountryCode, ref localCall)) return true;
+            SetState(eTAPILineCallStates.LINECALLSTATE_CONNECTED);
+            return false;
+        }
 
-        public bool LineCompleteTransfer(TAPICall ActiveCall = null, eTAPILineTransferMode TransferMode = eTAPILineTransferMode.LINETRANSFERMODE_TRANSFER) =>
-            line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineCompleteTransfer");
+        /// <summary>
+        /// This held call and the consultation call (ActiveCall, else the line's connected or ringing-back
+        /// call): a transfer connects the two parties with each other, and both calls leave this line; a
+        /// conference joins them, both conferenced.
+        /// </summary>
+        public bool LineCompleteTransfer(TAPICall ActiveCall = null, eTAPILineTransferMode TransferMode = eTAPILineTransferMode.LINETRANSFERMODE_TRANSFER)
+        {
+            bool conference = TransferMode == eTAPILineTransferMode.LINETRANSFERMODE_CONFERENCE;
+            if (!line.Provider.get_EnableTransfer() || (conference && !line.Provider.get_EnableConference()))
+                return line.Tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "lineCompleteTransfer");
+            var consultation = (TAPICallClass)(ActiveCall ?? line.Calls.Cast<TAPICall>().FirstOrDefault(c => c != this
+                && (c.CallState == eTAPILineCallStates.LINECALLSTATE_CONNECTED || c.CallState == eTAPILineCallStates.LINECALLSTATE_RINGBACK)));
+            const eTAPILineCallStates held = eTAPILineCallStates.LINECALLSTATE_ONHOLD | eTAPILineCallStates.LINECALLSTATE_ONHOLDPENDTRANSFER | eTAPILineCallStates.LINECALLSTATE_ONHOLDPENDCONF;
+            if ((CallState & held) == 0 || consultation == null)
+                return line.Tapi.Fail(eTAPIErrors.LINEERR_INVALCALLSTATE, "lineCompleteTransfer");
+            if (!conference) return consultation.Drop() && Drop();
+            SetState(eTAPILineCallStates.LINECALLSTATE_CONFERENCED);
+            consultation.SetState(eTAPILineCallStates.LINECALLSTATE_CONFERENCED);
+            return true;
+        }
 
         internal void SetState(eTAPILineCallStates state)
         {

@@ -77,8 +77,7 @@ namespace SolsaNor
         public bool LineMakeCall(ref string DestAddress, ref int DestCountryCode, ref bool LocalCall)
         {
             if (hLine == 0) return tapi.Fail(eTAPIErrors.LINEERR_INVALLINEHANDLE, "lineMakeCall");
-            if (string.IsNullOrWhiteSpace(DestAddress) || DestAddress.Any(c => DialableCharacters.IndexOf(c) < 0))
-                return tapi.Fail(eTAPIErrors.LINEERR_INVALADDRESS, "lineMakeCall");
+            if (!IsDialable(DestAddress)) return tapi.Fail(eTAPIErrors.LINEERR_INVALADDRESS, "lineMakeCall");
             if (calls.Any(c => c.CallState == eTAPILineCallStates.LINECALLSTATE_CONNECTED))
                 return tapi.Fail(eTAPIErrors.LINEERR_CALLUNAVAIL, "lineMakeCall");
             var call = new TAPICallClass(this, eTAPILineCallOrigin.LINECALLORIGIN_OUTBOUND, number, DestAddress, eTAPILineCallStates.LINECALLSTATE_DIALING);
@@ -88,6 +87,8 @@ namespace SolsaNor
             call.SetState(eTAPILineCallStates.LINECALLSTATE_CONNECTED);
             return true;
         }
+
+        internal static bool IsDialable(string address) => !string.IsNullOrWhiteSpace(address) && address.All(c => DialableCharacters.IndexOf(c) >= 0);
 
         public bool LinePickUp(ref string DestAddress) => tapi.Fail(eTAPIErrors.LINEERR_OPERATIONUNAVAIL, "linePickup");
 

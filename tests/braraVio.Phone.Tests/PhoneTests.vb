@@ -133,6 +133,36 @@ Public Class PhoneTests
     End Sub
 
     <Fact>
+    Public Sub Forward_OnATransferLine_HandsTheConnectedCallOverToTheNumberGiven()
+        ' What the window's Forward does for a connected call, after the number dialog: a call to the
+        ' number given (the device holds the first one for the transfer), then the transfer.
+        Dim oPhone As clsPhoneFunctions = f.App.oPhoneFunctions
+        Dim oAdded As New List(Of clsPhoneFunctions.sCall)
+        Dim oRemoved As New List(Of String)
+        Dim oAdd As clsPhoneFunctions.CallAddEventHandler = Sub(c) oAdded.Add(c)
+        Dim oRemove As clsPhoneFunctions.CallRemovedEventHandler = Sub(c) oRemoved.Add(c.sId)
+        AddHandler oPhone.CallAdd, oAdd
+        AddHandler oPhone.CallRemoved, oRemove
+        Assert.True(oPhone.CloseLine())
+        Try
+            Assert.True(oPhone.Line_Open_And_Properties_Read("SolsaNor line 3"))
+            Assert.True(oPhone.LineMakeCall("0301234567", "0301234567"))
+            Assert.True(oPhone.LineMakeCall("0301234599", "0301234599"))
+            Assert.True(f.App.oActiveCalls.IsTransferPossible)
+            Assert.True(oPhone.LineTransferCall(oAdded(0).sId))
+        Finally
+            RemoveHandler oPhone.CallAdd, oAdd
+            RemoveHandler oPhone.CallRemoved, oRemove
+            oPhone.CloseLine()
+            oPhone.Line_Open_And_Properties_Read("SolsaNor line 1")
+        End Try
+
+        Assert.Equal({"0301234567", "0301234599"}, oAdded.Select(Function(c) c.sCalledPhoneNum))
+        ' Both calls have left the line: the caller now speaks with the number given.
+        Assert.Equal(oAdded.Select(Function(c) c.sId).OrderBy(Function(k) k), oRemoved.OrderBy(Function(k) k))
+    End Sub
+
+    <Fact>
     Public Sub MakeCall_IsRefused_WithoutAnOpenLine_AndForANumberWithLetters()
         ' The number's letters are dropped: nothing is left to dial, and the device refuses it.
         Dim nCalls As Integer = f.App.Calls.Count
