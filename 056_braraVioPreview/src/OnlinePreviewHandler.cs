@@ -63,10 +63,11 @@ namespace braraVio.Preview
             }
 
             Uri address;
-            // Only absolute http or https addresses are loaded; anything else, including text that
-            // fails to parse, shows a blank page instead of reaching the browser.
+            // Only absolute http, https or file addresses (059 hands a local XML file over as its
+            // file:// address) are loaded; anything else, including text that fails to parse, shows
+            // a blank page instead of reaching the browser.
             if (!Uri.TryCreate(_url.Trim(), UriKind.Absolute, out address)
-                || (address.Scheme != Uri.UriSchemeHttp && address.Scheme != Uri.UriSchemeHttps))
+                || (address.Scheme != Uri.UriSchemeHttp && address.Scheme != Uri.UriSchemeHttps && !address.IsFile))
             {
                 ContentNavigator.Navigate("about:blank");
                 return;
