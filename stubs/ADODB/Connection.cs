@@ -122,7 +122,7 @@ namespace ADODB
             }
             catch (SqlException ex)
             {
-                foreach (SqlError error in ex.Errors) Errors.Add(new Error(error.Message, error.Number));
+                foreach (SqlError error in ex.Errors) Errors.Add(new Error(error.Message));
                 throw;
             }
         }
@@ -145,14 +145,11 @@ namespace ADODB
 
     public class Error
     {
-        internal Error(string description, int nativeError)
+        internal Error(string description)
         {
             Description = description;
-            NativeError = nativeError;
         }
 
         public string Description { get; }
-
-        public int NativeError { get; }
     }
 }

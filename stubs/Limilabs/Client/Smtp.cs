@@ -2,13 +2,12 @@
 // and Limilabs.Client.Authentication (commercial library, not served): an SMTP client handed on to
 // MailKit. Connect is a plain connection, ConnectSSL an implicit TLS one, StartTLS upgrades with the
 // STARTTLS command; the logins use the SASL mechanism named; SendMessage sends a built message and
-// reports the server's responses and the recipients that were refused.
+// reports the server's responses and whether recipients were refused.
 using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Net;
 using System.Net.Security;
-using System.Security.Cryptography.X509Certificates;
 using System.Text;
 using Limilabs.Client.Authentication;
 using Limilabs.Mail;
@@ -21,14 +20,12 @@ namespace Limilabs.Client
 {
     public class ServerCertificateValidateEventArgs : EventArgs
     {
-        internal ServerCertificateValidateEventArgs(X509Certificate certificate, SslPolicyErrors errors)
+        internal ServerCertificateValidateEventArgs(SslPolicyErrors errors)
         {
-            Certificate = certificate;
             SslPolicyErrors = errors;
             IsValid = errors == SslPolicyErrors.None;
         }
 
-        public X509Certificate Certificate { get; }
         public SslPolicyErrors SslPolicyErrors { get; }
         public bool IsValid { get; set; }
     }
@@ -38,9 +35,7 @@ namespace Limilabs.Client.Authentication
 {
     public enum SSPIMechanism
     {
-        NTLM,
-        Kerberos,
-        Negotiate
+        NTLM
     }
 }
 
@@ -65,7 +60,6 @@ namespace Limilabs.Client.SMTP
     {
         SendMessageStatus Status { get; }
         List<SmtpResponse> AllResponses { get; }
-        List<string> RejectedRecipients { get; }
     }
 
     public class SmtpResponseException : Exception
@@ -73,7 +67,7 @@ namespace Limilabs.Client.SMTP
         public SmtpResponseException(string message, Exception inner) : base(message, inner) { }
     }
 
-    public class Smtp : IDisposable
+    public class Smtp
     {
         private readonly ResponseLog _log = new ResponseLog();
         private readonly Client _client;
@@ -87,7 +81,7 @@ namespace Limilabs.Client.SMTP
             _client = new Client(_log);
             _client.ServerCertificateValidationCallback = (sender, certificate, chain, errors) =>
             {
-                var e = new ServerCertificateValidateEventArgs(certificate, errors);
+                var e = new ServerCertificateValidateEventArgs(errors);
                 ServerCertificateValidate?.Invoke(this, e);
                 return e.IsValid;
             };
@@ -133,8 +127,7 @@ namespace Limilabs.Client.SMTP
             {
                 Status = _client.Rejected.Count == 0 ? SendMessageStatus.Success
                     : _client.Rejected.Count < recipients ? SendMessageStatus.PartialSuccess : SendMessageStatus.Failure,
-                AllResponses = _log.Responses.Select(r => new SmtpResponse(r)).ToList(),
-                RejectedRecipients = _client.Rejected.ToList()
+                AllResponses = _log.Responses.Select(r => new SmtpResponse(r)).ToList()
             };
         }
 
@@ -143,8 +136,6 @@ namespace Limilabs.Client.SMTP
             if (_client.IsConnected)
                 _client.Disconnect(true);
         }
-
-        public void Dispose() => _client.Dispose();
 
         private void Open(string host, int port, SecureSocketOptions options)
         {
@@ -170,7 +161,6 @@ namespace Limilabs.Client.SMTP
         {
             public SendMessageStatus Status { get; set; }
             public List<SmtpResponse> AllResponses { get; set; }
-            public List<string> RejectedRecipients { get; set; }
         }
 
         // A refused recipient is noted instead of failing the message, so the result tells a partial success.

@@ -16,7 +16,6 @@ namespace Limilabs.Mail
         Headers.MailBox Sender { get; }
         string Subject { get; }
         string Text { get; }
-        string Html { get; }
         void Save(string fileName);
     }
 
@@ -107,7 +106,6 @@ namespace Limilabs.Mail
         public Headers.MailBox Sender => Message.From.Mailboxes.Select(m => new Headers.MailBox(m.Address, m.Name)).FirstOrDefault();
         public string Subject => Message.Subject;
         public string Text => Message.TextBody;
-        public string Html => Message.HtmlBody;
         public void Save(string fileName) => Message.WriteTo(fileName);
     }
 }
