@@ -126,7 +126,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string DisplayName { get; }
         public string StoreID { get; }
         public OlExchangeStoreType ExchangeStoreType => OlExchangeStoreType.olNotExchange;
-        public MAPIFolder GetRootFolder() => Root;
         public MAPIFolder GetDefaultFolder(OlDefaultFolders FolderType)
             => _defaults.TryGetValue(FolderType, out var folder) ? folder : throw new COMException("The default folder " + FolderType + " does not exist.");
 

@@ -1,5 +1,5 @@
 // Stand-in for Outlook's folders (MAPIFolder, Folder, Folders), their item collections (Items) and
-// the table view of a folder (Table, Columns, Row): all answer from the items held in memory.
+// the table view of a folder (Table, Columns): all answer from the items held in memory.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -27,7 +27,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string StoreID => Store.StoreID;
         public OlItemType DefaultItemType { get; }
         public dynamic Parent => (object)ParentFolder ?? Store.Session;
-        public string FolderPath => ParentFolder == null ? "\\\\" + Name : ParentFolder.FolderPath + "\\" + Name;
         public Items Items { get; }
         public Folders Folders { get; }
         public UserDefinedProperties UserDefinedProperties { get; } = new UserDefinedProperties();
@@ -110,11 +109,7 @@ namespace Microsoft.Office.Interop.Outlook
         }
 
         public Columns Columns { get; }
-        public bool EndOfTable => _position >= _rows.Count;
         public int GetRowCount() => _rows.Count;
-        public void MoveToStart() => _position = 0;
-
-        public Row GetNextRow() => EndOfTable ? null : new Row(Columns.Names.Select(c => _rows[_position].GetValueByName(c)).ToArray(), _rows[_position++]);
 
         /// <summary>Up to MaxRows rows from the current position, one column per table column.</summary>
         public dynamic GetArray(int MaxRows)
@@ -129,14 +124,6 @@ namespace Microsoft.Office.Interop.Outlook
         }
 
         public Table Restrict(string Filter) => new Table(_rows.Where(ItemFilter.Parse(Filter)).ToList());
-    }
-
-    public class Row
-    {
-        private readonly object[] _values;
-        internal Row(object[] values, OutlookItem item) { _values = values; }
-        public dynamic this[object Index] => _values[Convert.ToInt32(Index) - 1];
-        public object GetValues() => _values.ToArray();
     }
 
     public class Columns : IEnumerable

@@ -180,7 +180,6 @@ namespace Microsoft.Office.Interop.Outlook
         public OlBodyFormat BodyFormat { get => Get<OlBodyFormat>(nameof(BodyFormat)); set => Set(nameof(BodyFormat), value); }
         public string SenderEmailAddress { get => Get<string>(nameof(SenderEmailAddress)); set => Set(nameof(SenderEmailAddress), value); }
         public string SenderName { get => Get<string>(nameof(SenderName)); set => Set(nameof(SenderName), value); }
-        public string SenderEmailType => "SMTP";
         public AddressEntry Sender => string.IsNullOrEmpty(SenderEmailAddress) ? null : new AddressEntry(SenderName, SenderEmailAddress);
         public DateTime SentOn { get => Get<DateTime>(nameof(SentOn)); set => Set(nameof(SentOn), value); }
         public DateTime ReceivedTime { get => Get<DateTime>(nameof(ReceivedTime)); set => Set(nameof(ReceivedTime), value); }
@@ -225,7 +224,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string MobileTelephoneNumber { get => Get<string>(nameof(MobileTelephoneNumber)); set => Set(nameof(MobileTelephoneNumber), value); }
         public string HomeTelephoneNumber { get => Get<string>(nameof(HomeTelephoneNumber)); set => Set(nameof(HomeTelephoneNumber), value); }
         public string Email1Address { get => Get<string>(nameof(Email1Address)); set => Set(nameof(Email1Address), value); }
-        public string Email1DisplayName => string.IsNullOrEmpty(Email1Address) ? "" : $"{FullName} ({Email1Address})";
         public DateTime Birthday { get => Get<DateTime>(nameof(Birthday)); set => Set(nameof(Birthday), value); }
     }
 

@@ -26,7 +26,6 @@ namespace Microsoft.Office.Interop.Outlook
             return recipient;
         }
 
-        public bool ResolveAll() => _recipients.Select(r => r.Resolve()).ToList().All(r => r);
 
         public void Remove(int Index) => _recipients.RemoveAt(Index - 1);
 
