@@ -47,6 +47,9 @@ namespace Microsoft.Office.Tools
                 Title = title;
                 Window = window;
                 Width = control.Width;
+                // Office puts the control into the pane's window when the pane is added, hidden or not:
+                // its handle (and its children's) exist from then on, on the thread that added it.
+                control.CreateControl();
             }
 
             public bool Visible { get; set; }
