@@ -17,6 +17,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
     internal sealed class FocusRecordCommand : IFocusRecordCommand
     {
         private IFocusable _focusableObject;
+        private IFilingContext<SearchCategory, SearchConfiguration, ImportConfiguration, GroupInfo, ItemCollectionChangedEventArgs> _subscribedContext;
         private readonly IInstanceFactory _factory;
 
 
@@ -70,7 +71,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
 
         public void Detach()
         {
-            FilingContext.ConnectionStateChanged -= OnConnectionStateChanged;
+            _subscribedContext.ConnectionStateChanged -= OnConnectionStateChanged;
             FocusableObject.CanFocusChanged -= OnCanFocusChanged;
         }
         #endregion ICommand implementation
@@ -91,7 +92,8 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
                 // Each assignment adds handlers without removing those of the previous object, so
                 // setting it twice subscribes twice; Detach removes only one pair.
                 _focusableObject.CanFocusChanged += OnCanFocusChanged;
-                FilingContext.ConnectionStateChanged += OnConnectionStateChanged;
+                _subscribedContext = FilingContext;
+                _subscribedContext.ConnectionStateChanged += OnConnectionStateChanged;
             }
         }
         #endregion IFocusRecordCommand implementation
@@ -104,8 +106,8 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
         {
             get
             {
-                // A filing context is requested from the factory on every access, so subscribing
-                // and unsubscribing must resolve to the same instance for Detach to work.
+                // A filing context is requested from the factory on every access; Detach uses the
+                // one that the setter subscribed to.
                 return _factory.Create<IFilingContext<SearchCategory, SearchConfiguration, ImportConfiguration, GroupInfo, ItemCollectionChangedEventArgs>>();
             }
         }

@@ -208,9 +208,10 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
                     blueprint.Table = _table;
                     if (toUpdateDatabase)
                     {
-                        /* just update database */
-                        blueprint.Position = API.Enums.BraraVio.CursorPosition.BeforeFirst;
-                        blueprint.RecordOid = string.Empty;
+                        /* just update database: the record that the user's table stands on (the filing writes with the background session) */
+                        using var pool = _factory.Create<API.Interfaces.Managers.Interops.IComReleasePool>();
+                        blueprint.RecordOid = pool.Infuse(pool.Infuse(SessionProvider.Session.Tables)[_table.Name]).RecordOid ?? string.Empty;
+                        blueprint.Position = blueprint.RecordOid.Length == 0 ? API.Enums.BraraVio.CursorPosition.BeforeFirst : API.Enums.BraraVio.CursorPosition.OnRootLevel;
                     }
                     else
                     {
