@@ -1,12 +1,18 @@
-// Stand-in for Outlook as the host of its VSTO add-in: it starts the Outlook stand-in (the contacts
-// folder filled from a file, if one is given), creates the add-in of its folder as Office does (the
-// class marked as the start object, with the runtime's factory and Outlook's application), starts
-// it, asks it for its ribbon and its automation object, and prints the ribbon's tab. As the CRM
-// client's macro does, it opens the CRM client on a database and registers it with the automation
-// object, then calls the automation object's methods (SynchronizeContacts shows its messages;
-// SynchronizeContact takes a table of the database). At the end it lists the contacts folder and
-// quits Outlook, which shuts the add-in down.
-//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>[:<record OID>]]]...
+// Stand-in for Outlook as the host of its VSTO add-in: it starts the Outlook stand-in (the add-in's
+// contacts folder, the "braraVio" subfolder of the contacts, and the inbox filled from files, if
+// given), creates the add-in of its folder as Office does (the class marked as the start object, with
+// the runtime's factory and Outlook's application), starts it, asks it for its ribbon and its
+// automation object, and prints the ribbon's tab. As the CRM client's macro does, it opens the CRM
+// client on a database and registers it with the automation object, then runs the steps: a named
+// method of the automation object (SynchronizeContacts shows its messages; SynchronizeContact takes
+// a table of the database), a selection of mails of the inbox (@select <n>, by position), or a press
+// of a named button of the ribbon (@press <id>; a toggle button changes its state, <id>:on or
+// <id>:off presses it only when it is not so). Mono has no WPF:
+// where WPF would show a filing step in the pane, the host loads that step's template as the pane's
+// view does (the view hands its storyboard to the filing context). At the end it lists the contacts
+// folder, the calendar and the inbox and quits Outlook, which shuts the add-in down.
+//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>]
+//               [<method> [<table>[:<record OID>]] | @select <n>[,<n>]... | @press <ribbon control id>[:on|:off]]...
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -27,18 +33,22 @@ namespace OutlookHost
         {
             if (args.Length < 3)
             {
-                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [<method> [<table>[:<record OID>]]]...");
+                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [<method> [<table>[:<record OID>]] | @select <n>[,<n>]... | @press <ribbon control id>[:on|:off]]...");
                 return 1;
             }
             var calls = args.Skip(3).ToList();
 
             var outlook = new Application();
-            var contacts = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts);
-            if (calls.Count >= 2 && calls[0] == "--contacts")
+            // The add-in syncs the "braraVio" subfolder of the contacts (054 OlApplication.GetOutlookFolder).
+            var contactsRoot = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts);
+            var contacts = contactsRoot.Folders["braraVio"] ?? contactsRoot.Folders.Add("braraVio", OlDefaultFolders.olFolderContacts);
+            var inbox = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox);
+            while (calls.Count >= 2 && (calls[0] == "--contacts" || calls[0] == "--inbox"))
             {
-                StoreFile.Load(contacts, calls[1]);
+                StoreFile.Load(calls[0] == "--contacts" ? contacts : inbox, calls[1]);
                 calls = calls.Skip(2).ToList();
             }
+            outlook.ActiveExplorer().CurrentFolder = inbox;
 
             var addIn = LoadAddIn(outlook);
             Console.WriteLine("Add-in {0}: started", addIn.GetType().FullName);
@@ -62,9 +72,24 @@ namespace OutlookHost
             Console.WriteLine("CRM client registered: {0}; connectionstate: {1}", args[0],
                 ribbon.GetType().GetMethod("GetLabel").Invoke(ribbon, new object[] { new Control("connectionstate") }));
 
+            var xml = XDocument.Parse(ribbon.GetCustomUI("Microsoft.Outlook.Explorer"));
             for (var i = 0; i < calls.Count; i++)
             {
                 var method = calls[i];
+                if (method == "@select")
+                {
+                    var mails = calls[++i].Split(',').Select(n => (object)inbox.Items[int.Parse(n)]).ToArray();
+                    outlook.ActiveExplorer().Select(mails);
+                    foreach (MailItem mail in mails) Console.WriteLine("Selected: '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
+                    continue;
+                }
+                if (method == "@press")
+                {
+                    Press(ribbon, xml, calls[++i]);
+                    Settle(context, filing);
+                    PrintPane(context, crm);
+                    continue;
+                }
                 object argument = true;
                 if (method == "SynchronizeContact" || method == "SynchronizeAppointment")
                 {
@@ -92,9 +117,15 @@ namespace OutlookHost
             }
             foreach (var pane in panes) Console.WriteLine("Task pane '{0}' shows: {1}", pane.Title, pane.Control.Controls.Cast<System.Windows.Forms.Control>().FirstOrDefault()?.GetType().Name);
 
-            Console.WriteLine("Contacts folder:");
+            Console.WriteLine("Contacts folder {0}:", contacts.Name);
             foreach (ContactItem contact in contacts.Items)
                 Console.WriteLine("  {0} ({1}) orgID={2}", contact.FullName, contact.CompanyName, contact.UserProperties.Find("orgID")?.Value);
+            Console.WriteLine("Calendar:");
+            foreach (AppointmentItem appointment in outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderCalendar).Items)
+                Console.WriteLine("  {0} {1:yyyy-MM-dd HH:mm} ({2}) orgID={3}", appointment.Subject, appointment.Start, appointment.Location, appointment.UserProperties.Find("orgID")?.Value);
+            Console.WriteLine("Inbox:");
+            foreach (MailItem mail in inbox.Items)
+                Console.WriteLine("  '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
 
             outlook.Quit();
             addIn.OnShutdown();
@@ -108,6 +139,99 @@ namespace OutlookHost
             System.Windows.Forms.Application.DoEvents();
             System.Threading.Thread.Sleep(20);
         }
+
+        /// <summary>
+        /// A click on the ribbon's control: Office calls its onAction callback, a toggle button's
+        /// with its new state; a disabled control can't be clicked.
+        /// </summary>
+        private static void Press(IRibbonExtensibility ribbon, XDocument xml, string id)
+        {
+            // <toggle id>:on|off: the user turns the option on or off (a press only if it isn't so).
+            var wanted = id.Contains(":") ? id.Substring(id.IndexOf(':') + 1) : null;
+            id = id.Split(':')[0];
+            var element = xml.Descendants().Single(e => (string)e.Attribute("id") == id);
+            var control = new Control(id);
+            var enabled = (string)element.Attribute("getEnabled");
+            if (enabled != null && !(bool)ribbon.GetType().GetMethod(enabled).Invoke(ribbon, new object[] { control }))
+            {
+                Console.WriteLine("Pressed {0}: the button is disabled", id);
+                return;
+            }
+            var action = ribbon.GetType().GetMethod((string)element.Attribute("onAction"));
+            if (element.Name.LocalName == "toggleButton")
+            {
+                var pressed = !(bool)ribbon.GetType().GetMethod((string)element.Attribute("getPressed")).Invoke(ribbon, new object[] { control });
+                if (wanted != null && pressed != (wanted == "on"))
+                {
+                    Console.WriteLine("{0} is {1}", id, wanted);
+                    return;
+                }
+                action.Invoke(ribbon, new object[] { control, pressed });
+                Console.WriteLine("Pressed {0}: {1}", id, pressed ? "on" : "off");
+            }
+            else
+            {
+                action.Invoke(ribbon, new object[] { control });
+                Console.WriteLine("Pressed {0}", id);
+            }
+        }
+
+        /// <summary>
+        /// Outlook runs its message loop while the add-in works. WPF shows each new step of the filing
+        /// context in the pane; a filing step's template loads and its view hands the storyboard to the
+        /// context (FilingView.DockPanel_Loaded), which starts a direct filing: the host does that
+        /// for the step that WPF would show. It waits until no filing runs and the search is done.
+        /// </summary>
+        private static void Settle(object context, object pane)
+        {
+            if (context == null) return;
+            var view = pane.GetType().GetField("_filingView", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(pane);
+            var loaded = new HashSet<object>();
+            var until = DateTime.Now.AddSeconds(30);
+            var quiet = DateTime.Now.AddSeconds(1);
+            while (DateTime.Now < until)
+            {
+                Pump();
+                var steps = ((System.Collections.IEnumerable)Get(context, "Steps")).Cast<object>().ToList();
+                foreach (var step in steps.Where(s => s.GetType().Name == "FilingFinalizer" && loaded.Add(s)))
+                {
+                    var panel = Activator.CreateInstance(Type.GetType("System.Windows.Controls.DockPanel, PresentationFramework"));
+                    var resources = (System.Collections.IDictionary)Get(panel, "Resources");
+                    resources["ControlSwapStoryboard"] = Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"));
+                    view.GetType().GetMethod("DockPanel_Loaded", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new[] { panel, null });
+                    quiet = DateTime.Now.AddSeconds(1);
+                }
+                var filing = steps.Any(s => s.GetType().Name == "FilingFinalizer" && !(bool)Get(s, "CanArchive") && !(bool)Get(s, "IsCompleted"));
+                if (filing || Get(context, "ActivityState").ToString() == "PreSearch") quiet = DateTime.Now.AddSeconds(1);
+                else if (DateTime.Now > quiet) break;
+            }
+        }
+
+        /// <summary>What the pane shows: the state, the search values and matches, the filing steps with their items, the errors.</summary>
+        private static void PrintPane(object context, braraVio.Interop.Data.Application crm)
+        {
+            if (crm.ActiveTable != null) Console.WriteLine("  CRM client shows: {0} {1}", crm.ActiveTable.Name, crm.ActiveTable.RecordOid);
+            if (context == null) return;
+            Console.WriteLine("  Pane: {0}, mode {1}", Get(context, "ActivityState"), Get(context, "Mode"));
+            var values = ((System.Collections.IEnumerable)Get(context, "CurrentSearchValues")).Cast<object>().ToList();
+            if (values.Count > 0) Console.WriteLine("  Searched for: {0}", string.Join(", ", values));
+            foreach (var match in (System.Collections.IEnumerable)Get(context, "CurrentSearchResults"))
+                Console.WriteLine("  Match: {0} {1} ({2} {3})", Get(match, "ItemName"), Get(match, "ItemExpression"), Get(match, "TableName"), Get(match, "RecordOid"));
+            foreach (var step in (System.Collections.IEnumerable)Get(context, "Steps"))
+            {
+                if (step.GetType().Name != "FilingFinalizer") { Console.WriteLine("  Step: {0}", step.GetType().Name); continue; }
+                var master = Get(step, "MasterRecord");
+                Console.WriteLine("  Filing into {0} {1} ({2} {3}): {4}", Get(master, "ItemName"), Get(master, "ItemExpression"), Get(master, "TableName"), Get(master, "RecordOid"), Get(step, "StateDescription"));
+                foreach (var observer in (System.Collections.IEnumerable)Get(step, "Observers"))
+                    Console.WriteLine("    {0}: {1} {2} {3} {4}", Get(observer, "Text"), Get(observer, "State"), Get(observer, "DestinationTable"), Get(observer, "RecordOid"),
+                        string.Join("; ", ((System.Collections.IEnumerable)Get(observer, "Errors")).Cast<object>().Select(e => Get(e, "Message"))));
+            }
+            foreach (var error in (System.Collections.IEnumerable)Get(context, "Errors"))
+                Console.WriteLine("  Error: {0}", Get(Get(error, "Exception"), "Message"));
+        }
+
+        private static object Get(object target, string property)
+            => target?.GetType().GetProperty(property, BindingFlags.Public | BindingFlags.NonPublic | BindingFlags.Instance)?.GetValue(target);
 
         /// <summary>As Office does: the add-in's start object, created with the runtime's factory and the host's objects.</summary>
         private static IOfficeAddIn LoadAddIn(Application outlook)

@@ -9,7 +9,9 @@ using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
+using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
 using Microsoft.Extensions.DependencyInjection;
 using Xunit;
 using Ol = Microsoft.Office.Interop.Outlook;
@@ -95,6 +97,46 @@ namespace braraVio.Outlook.Connector.Tests
             WaitUntil(() => _office.AddIn.CustomTaskPanes.Single().Control.Controls.Cast<System.Windows.Forms.Control>().Single().GetType().Name == "MissingLicenceControl");
             Assert.Equal("Neu AG", _contacts.Items.Cast<Ol.ContactItem>().Single(c => c.LastName == "Alt").CompanyName);
             Assert.DoesNotContain(_contacts.Items.Cast<Ol.ContactItem>(), c => c.LastName == "Dorn");
+        }
+
+        /// <summary>
+        /// Direct filing as the user does it: with "select first match" on, the search for the
+        /// selected mail's sender positions the CRM client on the sender's address; "Direktablage"
+        /// files the mail into that record once the pane shows the filing step (WPF loads its
+        /// template, whose view hands the storyboard to the context): the subject, the constant and
+        /// the mail as .msg document, and no other record is touched.
+        /// </summary>
+        [Fact]
+        public void Direct_filing_files_the_selected_mail_into_the_record_that_the_search_for_its_sender_found()
+        {
+            Register();
+            var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
+            Ol.StoreFile.Load(inbox, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "inbox.xml"));
+            var ribbon = (Ribbon)_office.Ribbon;
+            _office.Run(() =>
+            {
+                _office.Outlook.ActiveExplorer().Select(inbox.Items[1]);
+                ribbon.OnPositionFirstElementButtonClicked(new Control("positionfirstelementbutton"), true);
+                ribbon.OnSearchButtonClicked(new Control("searchsenderbutton"));
+            });
+            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+
+            _office.Run(() => ribbon.OnDirectFillingClicked(new Control("directfilling")));
+            var context = ThisAddIn.FilingContext;
+            var step = context.Steps.OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().Single();
+            _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
+            WaitUntil(() => step.IsCompleted);
+
+            Assert.Equal("Speichervorgang abgeschlossen.", step.StateDescription);
+            var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
+            Assert.True(addresses.FindOid("a2"));
+            Assert.Equal("Angebot Kran 40 t", addresses.Fields["Betreff"].Value);
+            Assert.Equal("E-Mail", addresses.Fields["Art"].Value);
+            var stored = System.Text.Encoding.UTF8.GetString((byte[])addresses.Fields["Dokument"].Document.ReadData(0, 100000));
+            Assert.Contains("X-Message-Class: IPM.Note", stored);
+            Assert.Contains("SenderEmailAddress: bernd@berg.example", stored);
+            Assert.True(addresses.FindOid("a1"));
+            Assert.Equal("", Convert.ToString(addresses.Fields["Betreff"].Value));
         }
 
         /// <summary>As the CRM's macro: registers the client; the add-in is connected once its filing context is.</summary>
