@@ -42,6 +42,8 @@ namespace System.Windows
             Name = name;
             PropertyType = propertyType;
             DefaultMetadata = metadata ?? new PropertyMetadata();
+            // As in WPF, a property registered without a default holds its type's default (false, 0).
+            if (DefaultMetadata.DefaultValue == null && propertyType.IsValueType) DefaultMetadata.DefaultValue = Activator.CreateInstance(propertyType);
         }
 
         public string Name { get; }
