@@ -7,7 +7,7 @@
 //   current record; finding a detail record outside them moves the master to its record (the
 //   server "fixes the relations"); a new detail record takes the master's key.
 //   A field with counter="true" gets the next number on Insert when it is empty: one above the
-//   highest number ever handed out, which the field keeps (last="7"), or held by a record.
+//   highest number ever handed out or deleted, which the field keeps (last="7"), or held by a record.
 //   A record marked by users lists them: <record oid="..." marks="ADMIN">.
 using System;
 using System.Collections.Generic;
@@ -126,6 +126,14 @@ namespace braraVio.Interop.DbServer
             Element.Add(record);
             Db.File.Changed();
             FindOid((string)record.Attribute("oid"));
+        }
+
+        // A deleted record's counter numbers stay handed out (last), so Insert does not give them again.
+        private void KeepCounters(XElement record)
+        {
+            foreach (var counter in Element.Elements("field").Where(f => (bool?)f.Attribute("counter") == true))
+                if (int.TryParse(Convert.ToString(ValueOf(record, (string)counter.Attribute("name")), CultureInfo.InvariantCulture), out var n) && n > ((int?)counter.Attribute("last") ?? 0))
+                    counter.SetAttributeValue("last", n);
         }
 
         private static void SetCell(XElement record, string field, object value)

@@ -114,6 +114,7 @@ namespace braraVio.Interop.DbServer
             if (Buffer != null && _bufferIsNew) { Buffer = null; return; }
             Buffer = null;
             if (Eof) return;
+            KeepCounters(Current);
             Current.Remove();
             Db.File.Changed();
         }
