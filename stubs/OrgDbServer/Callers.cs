@@ -10,7 +10,10 @@
 //   - a user's activity as a flag, its permissions by name, its collection;
 //   - a table's record oid in 16-byte form, its mark filters, marks set by a condition or cleared,
 //     the user's number for the SQL marks (the user's place among the users), the tenants of the
-//     current record (<record tenants="Nord Sued">; without: every tenant of the file);
+//     current record (<record tenants="Nord Sued">; without: every tenant of the file), added and
+//     removed; the visible and related records counted, the marks set to a list of records;
+//   - a permission's users (IsPermitted) and Windows descriptor, a relation's SQL join, a new
+//     persisted variable;
 //   - a packed document's file name, record, text (none), header (none: the stand-in packs no OLE
 //     header); it is open in no other session, and a verb shows nothing (no window here).
 using System;
@@ -81,7 +84,6 @@ namespace braraVio.Interop.DbServer
         }
 
         Array ParserRequest.UsedFields => Fields().ToArray();
-        bool ParserRequest.UsesAnyField => Fields().Any();
         bool ParserRequest.OneField => Fields().Count() == 1 && !OrgDbExpression.TryEvaluate(this, Expression, out _);
         bool ParserRequest.this[object varField] => Fields().Any(f => varField is Field field ? f.Name == field.Name && f.Parent.Parent.Name == field.Parent.Parent.Name : string.Equals(f.Name, Convert.ToString(varField, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
     }
@@ -121,20 +123,76 @@ namespace braraVio.Interop.DbServer
             Db.File.Changed();
         }
 
-        PermittedTenants _Table.Tenants => new PermittedTenantsImpl(this, Eof || (string)Current.Attribute("tenants") == null
-            ? Db.Tenants.Cast<Tenant>().ToList()
-            : ((string)Current.Attribute("tenants")).Split(' ').Where(Db.Tenants.IsItem).Select(t => Db.Tenants[t]).ToList());
+        PermittedTenants _Table.Tenants => new PermittedTenantsImpl(this, Eof ? null : Current);
+        int _Table.VisibleRecCount => Element.Elements("record").Count(IsVisible);
+        int _Table.RelatedRecCount => Element.Elements("record").Count(IsRelated);
+
+        // The user's marks become the records named (NORMAL: exactly these), as SetMarkedRecords hands them.
+        void _Table.SetMarkedRecords(ref Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav)
+        {
+            var oids = ppsaMarkedRecords.Cast<object>().Select(o => Convert.ToString(o, CultureInfo.InvariantCulture)).ToList();
+            foreach (var record in Element.Elements("record").ToList())
+            {
+                var users = MarkedBy(record).Where(u => !string.Equals(u, Db.UserName, StringComparison.OrdinalIgnoreCase)).ToList();
+                if (oids.Any(oid => SameOid((string)record.Attribute("oid"), oid))) users.Add(Db.UserName);
+                record.SetAttributeValue("marks", users.Count == 0 ? null : string.Join(" ", users));
+            }
+            Db.File.Changed();
+        }
     }
 
+    // The tenants of a record (<record tenants="Nord Sued" includeNewTenants="false">; without: every
+    // tenant of the file, and tenants made later too).
     internal sealed partial class PermittedTenantsImpl : PermittedTenants
     {
-        private readonly List<Tenant> _tenants;
-        public PermittedTenantsImpl(Table parent, List<Tenant> tenants) { Parent = parent; _tenants = tenants; }
-        public int Count => _tenants.Count;
-        public IEnumerator GetEnumerator() => _tenants.GetEnumerator();
+        private readonly TableImpl _table;
+        private readonly XElement _record;
+        public PermittedTenantsImpl(TableImpl table, XElement record) { _table = table; _record = record; }
+        private List<Tenant> Items => (string)_record?.Attribute("tenants") == null ? _table.Db.Tenants.Cast<Tenant>().ToList()
+            : ((string)_record.Attribute("tenants")).Split(' ').Where(_table.Db.Tenants.IsItem).Select(t => _table.Db.Tenants[t]).ToList();
+        private string NameOf(object varTenant) => varTenant is Tenant tenant ? tenant.Name : _table.Db.Tenants[varTenant].Name;
+        private void Keep(IEnumerable<string> names) { _record.SetAttributeValue("tenants", string.Join(" ", names)); _table.Db.File.Changed(); }
+        public int Count => Items.Count;
+        public IEnumerator GetEnumerator() => Items.GetEnumerator();
         public void Refresh() { }
-        public Table Parent { get; }
-        public Tenant this[object varItem] => varItem is int i ? _tenants[i] : _tenants.First(t => string.Equals(t.Name, Convert.ToString(varItem, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
-        public bool IsMember(object varTenant) => _tenants.Any(t => string.Equals(t.Name, varTenant is Tenant tenant ? tenant.Name : Convert.ToString(varTenant, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
+        public Table Parent => _table;
+        public Tenant this[object varItem] => varItem is int i ? Items[i] : Items.First(t => string.Equals(t.Name, Convert.ToString(varItem, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
+        public bool IsMember(object varTenant) => Items.Any(t => string.Equals(t.Name, NameOf(varTenant), StringComparison.OrdinalIgnoreCase));
+        public void Add(object varTenant) { if (!IsMember(varTenant)) Keep(Items.Select(t => t.Name).Concat(new[] { NameOf(varTenant) })); }
+        public void Remove(object varTenant) => Keep(Items.Select(t => t.Name).Where(n => !string.Equals(n, NameOf(varTenant), StringComparison.OrdinalIgnoreCase)));
+        public bool IncludeNew { get => (bool?)_record?.Attribute("includeNewTenants") ?? true; set { _record.SetAttributeValue("includeNewTenants", value); _table.Db.File.Changed(); } }
+    }
+
+    // A user is permitted who lists the permission; the permission's Windows security descriptor is its windowsSD="...".
+    internal sealed partial class PermissionImpl
+    {
+        bool Permission.this[object varUser] => new PermittedUsersImpl(Db, Name).IsMember(varUser);
+        string Permission.WindowsSD { get => (string)Element?.Attribute("windowsSD") ?? ""; set => throw new NotSupportedException("Not part of the OrgDb stand-in."); }
+    }
+
+    // A relation's SQL form joins the key fields of its indexes, table names in double quotes.
+    internal sealed partial class RelationImpl
+    {
+        string Relation.SqlExpression => string.Format(CultureInfo.InvariantCulture, "\"{0}\".\"{1}\" = \"{2}\".\"{3}\"", MasterTable.Name,
+            ((TableImpl)MasterTable).IndexExpression((string)_e.Attribute("masterIndex")), DetailTable.Name, ((TableImpl)DetailTable).IndexExpression((string)_e.Attribute("detailIndex")));
+    }
+
+    // A new persisted variable (120 saves its settings so); Users.Refresh has nothing to reread.
+    internal sealed partial class PersistVarsImpl
+    {
+        PersistVar PersistVars.Create(string bstrName, object varValue, Table pTable, object varParserRequest)
+        {
+            var variable = new XElement("variable", new XAttribute("name", bstrName), pTable == null ? null : new XAttribute("table", pTable.Name),
+                varParserRequest is ParserRequest request ? new XAttribute("expression", request.Expression) : varParserRequest is string expression ? new XAttribute("expression", expression) : null);
+            Owner.Add(variable);
+            var created = new PersistVarClass(_db, variable);
+            created.Value = varValue is System.Reflection.Missing ? "" : varValue;
+            return created;
+        }
+    }
+
+    internal sealed partial class UsersImpl
+    {
+        void Users.Refresh() { }
     }
 }

@@ -72,8 +72,6 @@ namespace braraVio.Interop.DbServer
         Permissions Permission.Parent => throw NotSupported();
         void Permission.Drop() => throw NotSupported();
         PermittedUsers Permission.Users1 => throw NotSupported();
-        string Permission.WindowsSD { get => throw NotSupported(); set => throw NotSupported(); }
-        bool Permission.this[object varUser] => throw NotSupported();
         MemberPermissions Permission.get_Permissions(OrgDbMemberPermissionsEnum Type) => throw NotSupported();
         string Permission.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         int Permission.ItemIndex => throw NotSupported();

@@ -191,6 +191,7 @@ namespace braraVio.Interop.DbServer
         public void Refresh() { }
         public bool IsItem(object varItem) => false;
         public int IndexOfItem(object varItem) => -1;
+        UserMarkExpression UserMarkExpressions.this[object varItem] => throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "Unknown mark expression: " + varItem);
     }
 
     internal sealed partial class ParserImpl

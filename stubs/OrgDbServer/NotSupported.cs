@@ -157,7 +157,6 @@ namespace braraVio.Interop.DbServer
         UserMarkExpression UserMarkExpressions.Create1(int lIndex, string bstrTitle, ParserRequest pParserRequest, Table pMarkingTable) => throw NotSupported();
         Table UserMarkExpressions.Parent { get => throw NotSupported(); }
         void UserMarkExpressions.SetOrder(ref global::System.Array ppsaIndexes) => throw NotSupported();
-        UserMarkExpression UserMarkExpressions.this[object varItem] { get => throw NotSupported(); }
         UserMark UserMarks.Create(string bstrTitle, OrgDbUserMarksEnum Options) => throw NotSupported();
         Table UserMarks.Parent { get => throw NotSupported(); }
         UserMark UserMarks.this[object varItem] { get => throw NotSupported(); }
@@ -230,6 +229,7 @@ namespace braraVio.Interop.DbServer
         bool ParserRequest.get_UsesCustomFunction(object varCustomFunction) => throw NotSupported();
         bool ParserRequest.get_UsesPersistVar(object varPersistVar) => throw NotSupported();
         global::System.Array ParserRequest.UsedCoreFunctions { get => throw NotSupported(); }
+        bool ParserRequest.UsesAnyField { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedCustomFunctions { get => throw NotSupported(); }
         global::System.Array ParserRequest.UsedPersistVars { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
@@ -243,18 +243,9 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
-    internal sealed partial class PermittedTenantsImpl
-    {
-        void PermittedTenants.Add(object varTenant) => throw NotSupported();
-        void PermittedTenants.Remove(object varTenant) => throw NotSupported();
-        bool PermittedTenants.IncludeNew { get => throw NotSupported(); set => throw NotSupported(); }
-        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
-    }
-
     internal sealed partial class PersistVarsImpl
     {
         void OrgDbCollection.Refresh() => throw NotSupported();
-        PersistVar PersistVars.Create(string bstrName, object varValue, Table pTable, object varParserRequest) => throw NotSupported();
         PersistVar PersistVars.Create1(string bstrName, object varValue) => throw NotSupported();
         PersistVar PersistVars.Create2(string bstrName, object varValue, Table pTable, ParserRequest pParserRequest) => throw NotSupported();
         int PersistVars.IndexOfItem(object varItem) => throw NotSupported();
@@ -289,7 +280,6 @@ namespace braraVio.Interop.DbServer
         string Relation.Comment { get => throw NotSupported(); set => throw NotSupported(); }
         void Relation.Drop() => throw NotSupported();
         Relations Relation.Parent { get => throw NotSupported(); }
-        string Relation.SqlExpression { get => throw NotSupported(); }
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
@@ -306,11 +296,8 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class TableImpl
     {
         global::System.Array _Table.GetValues3(ref global::System.Array ppsaFieldsAndPrqs, int lRecCount, OrgDbGetValuesEnum Options) => throw NotSupported();
-        int _Table.RelatedRecCount { get => throw NotSupported(); }
         void _Table.set_FilterPrq(object ppParserRequest) => throw NotSupported();
         void _Table.SetFilterPrq(object varParserRequest, OrgDbNavEnum Nav) => throw NotSupported();
-        void _Table.SetMarkedRecords(ref global::System.Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav) => throw NotSupported();
-        int _Table.VisibleRecCount { get => throw NotSupported(); }
         event TableEventsDisp_BeforeDeleteEventHandler TableEventsDisp_Event.BeforeDelete { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeInsertEventHandler TableEventsDisp_Event.BeforeInsert { add => throw NotSupported(); remove => throw NotSupported(); }
         event TableEventsDisp_BeforeWriteEventHandler TableEventsDisp_Event.BeforeWrite { add => throw NotSupported(); remove => throw NotSupported(); }
@@ -377,7 +364,6 @@ namespace braraVio.Interop.DbServer
         User Users.Create(string bstrName, OrgDbUserActivityEnum Activity) => throw NotSupported();
         User Users.Create1(string bstrName, bool bActive) => throw NotSupported();
         int Users.IndexOfItem(object varItem) => throw NotSupported();
-        void Users.Refresh() => throw NotSupported();
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 }
