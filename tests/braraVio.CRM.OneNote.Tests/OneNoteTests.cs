@@ -50,6 +50,7 @@ namespace braraVio.CRM.OneNote.Tests
             var options = Field<RecordCardOptions>(repository, "_rcOptions");
             options.CurrentOneNoteSection = Cards;
             Assert.True(options.ProcessList.Single().IsSelected);
+            Assert.Equal(new[] { "Telefonat", "Besuch" }, options.ActivityTypes.Select(t => t.Name));   // the list variable lt_AktivitaetenTyp
 
             Call(repository, "GetRecords", crm.Database.Tables["Adressen"].RecordOid);
             Assert.Contains(">Muster GmbH</a>", Field<string>(repository, "_onAddress"));
