@@ -62,7 +62,6 @@ namespace Microsoft.Office.Interop.Outlook
 
         public Accounts Accounts { get; }
         internal Inspector ActiveInspector { get; set; }
-        public Stores Stores => new Stores { DefaultStore };
         public Folders Folders => new Folders(null, new List<Folder> { DefaultStore.Root });
         public Recipient CurrentUser => new Recipient(this, Accounts.First().SmtpAddress);
         public Application Application => new ApplicationClass();
@@ -89,7 +88,6 @@ namespace Microsoft.Office.Interop.Outlook
         internal Account(string smtpAddress, Store store) { SmtpAddress = smtpAddress; DisplayName = smtpAddress; DeliveryStore = store; }
         public string DisplayName { get; }
         public string SmtpAddress { get; }
-        public string UserName => SmtpAddress;
         public OlAccountType AccountType => OlAccountType.olPop3;
         public Store DeliveryStore { get; }
     }
@@ -125,7 +123,6 @@ namespace Microsoft.Office.Interop.Outlook
         internal Folder Root { get; }
         public string DisplayName { get; }
         public string StoreID { get; }
-        public OlExchangeStoreType ExchangeStoreType => OlExchangeStoreType.olNotExchange;
         public MAPIFolder GetDefaultFolder(OlDefaultFolders FolderType)
             => _defaults.TryGetValue(FolderType, out var folder) ? folder : throw new COMException("The default folder " + FolderType + " does not exist.");
 
@@ -142,19 +139,13 @@ namespace Microsoft.Office.Interop.Outlook
         }
     }
 
-    public class Stores : List<Store>
-    {
-        public new Store this[int index] => base[index - 1];
-    }
-
-    /// <summary>The active explorer: its current folder and the items a user (here: the host or a test) selected.</summary>
+    /// <summary>The active explorer: the items a user (here: the host or a test) selected.</summary>
     public class Explorer
     {
         private readonly NameSpace _session;
         internal Explorer(NameSpace session) { _session = session; }
         public Selection Selection { get; } = new Selection();
         public AttachmentSelection AttachmentSelection { get; } = new AttachmentSelection();
-        public MAPIFolder CurrentFolder { get; set; }
         public string Caption => "Outlook";
         public void ClearSelection() => Selection.Clear();
         /// <summary>The reading pane is shown, the other panes as Outlook starts.</summary>

@@ -15,8 +15,6 @@ namespace Microsoft.Office.Interop.Outlook
     public enum OlInspectorClose { olSave = 0, olDiscard = 1, olPromptForSave = 2 }
     public enum OlPane { olOutlookBar = 1, olFolderList = 2, olPreview = 3, olNavigationPane = 4, olToDoBar = 5 }
     public enum OlAddressEntryUserType { olExchangeUserAddressEntry, olExchangeDistributionListAddressEntry, olExchangeRemoteUserAddressEntry, olSmtpAddressEntry, olOtherAddressEntry }
-    public enum OlExchangeStoreType { olPrimaryExchangeMailbox, olExchangeMailbox, olExchangePublicFolder, olNotExchange }
-    public enum OlObjectClass { olMail, olContact, olAppointment, olMeeting, olReport, olTask }
 
     internal static class OlItemTypes
     {

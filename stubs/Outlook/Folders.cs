@@ -60,8 +60,6 @@ namespace Microsoft.Office.Interop.Outlook
             _folders.Add(folder);
             return folder;
         }
-
-        public void Remove(int Index) => _folders.RemoveAt(Index - 1);
     }
 
     /// <summary>The saved items of a folder.</summary>
@@ -90,9 +88,6 @@ namespace Microsoft.Office.Interop.Outlook
 
         public dynamic FindNext() => _found != null && _found.MoveNext() ? _found.Current : null;
 
-        public Items Restrict(string Filter) => new Items(_folder, _items.Where(ItemFilter.Parse(Filter)).ToList());
-
-        public void Remove(int Index) => _items.RemoveAt(Index - 1);
     }
 
     /// <summary>A table view of items: the columns are item properties (built-in, user or DASL names).</summary>
@@ -122,8 +117,6 @@ namespace Microsoft.Office.Interop.Outlook
                     array[r, c] = _rows[_position].GetValueByName(names[c]);
             return array;
         }
-
-        public Table Restrict(string Filter) => new Table(_rows.Where(ItemFilter.Parse(Filter)).ToList());
     }
 
     public class Columns : IEnumerable
@@ -132,7 +125,6 @@ namespace Microsoft.Office.Interop.Outlook
         public int Count => Names.Count;
         public Column Add(string Name) { Names.Add(Name); return new Column(Name); }
         public void RemoveAll() => Names.Clear();
-        public void Remove(object Index) => Names.RemoveAt(Index is int i ? i - 1 : Names.IndexOf(Convert.ToString(Index)));
         public Column this[object Index] => new Column(Index is int i ? Names[i - 1] : Convert.ToString(Index));
         public IEnumerator GetEnumerator() => Names.Select(n => new Column(n)).ToList().GetEnumerator();
     }

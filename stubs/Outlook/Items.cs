@@ -66,7 +66,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string MessageClass { get => Get<string>(nameof(MessageClass)); set => Set(nameof(MessageClass), value); }
         public string Subject { get => Get<string>(nameof(Subject)); set => Set(nameof(Subject), value); }
         public string Body { get => Get<string>(nameof(Body)); set => Set(nameof(Body), value); }
-        public string Categories { get => Get<string>(nameof(Categories)); set => Set(nameof(Categories), value); }
         public DateTime CreationTime { get; internal set; }
         public DateTime LastModificationTime { get; internal set; } = NoDate;
         public bool Saved { get; internal set; }
@@ -77,8 +76,6 @@ namespace Microsoft.Office.Interop.Outlook
         public Conflicts Conflicts { get; } = new Conflicts();
         public Links Links { get; } = new Links();
         public Inspector GetInspector => new Inspector(this);
-        public int Size => Body.Length + Subject.Length;
-        public OlObjectClass Class => (OlObjectClass)Enum.Parse(typeof(OlObjectClass), "ol" + GetType().Name.Replace("Item", ""));
 
         private ItemEvents_10_CloseEventHandler _close;
         internal ItemEvents_10_SendEventHandler SendHandlers;
@@ -183,7 +180,6 @@ namespace Microsoft.Office.Interop.Outlook
         public AddressEntry Sender => string.IsNullOrEmpty(SenderEmailAddress) ? null : new AddressEntry(SenderName, SenderEmailAddress);
         public DateTime SentOn { get => Get<DateTime>(nameof(SentOn)); set => Set(nameof(SentOn), value); }
         public DateTime ReceivedTime { get => Get<DateTime>(nameof(ReceivedTime)); set => Set(nameof(ReceivedTime), value); }
-        public bool Sent { get; private set; }
         /// <summary>Where the mail goes when it is sent: the sent items.</summary>
         public MAPIFolder SaveSentMessageFolder => (Folder?.Session ?? new ApplicationClass().Session).GetDefaultFolder(OlDefaultFolders.olFolderSentMail);
 
@@ -197,7 +193,6 @@ namespace Microsoft.Office.Interop.Outlook
             var account = session.Accounts.First();
             if (string.IsNullOrEmpty(SenderEmailAddress)) { SenderEmailAddress = account.SmtpAddress; SenderName = account.DisplayName; }
             SentOn = DateTime.Now;
-            Sent = true;
             Folder?.Items.All.Remove(this);
             Folder = session.GetDefaultFolder(OlDefaultFolders.olFolderSentMail) as Folder;
             Save();
@@ -245,8 +240,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string Location { get => Get<string>(nameof(Location)); set => Set(nameof(Location), value); }
         public string Organizer { get => Get<string>(nameof(Organizer)); set => Set(nameof(Organizer), value); }
         public string RequiredAttendees { get => Recipients.Line(OlMailRecipientType.olTo); set => Recipients.SetLine(OlMailRecipientType.olTo, value); }
-        public string OptionalAttendees { get => Recipients.Line(OlMailRecipientType.olCC); set => Recipients.SetLine(OlMailRecipientType.olCC, value); }
-        public bool AllDayEvent { get => Get<bool>(nameof(AllDayEvent)); set => Set(nameof(AllDayEvent), value); }
         public bool IsRecurring { get => Get<bool>(nameof(IsRecurring)); set => Set(nameof(IsRecurring), value); }
     }
 
@@ -265,7 +258,6 @@ namespace Microsoft.Office.Interop.Outlook
     public class TaskItem : OutlookItem
     {
         internal TaskItem(Folder folder) : base(folder) { MessageClass = "IPM.Task"; }
-        public DateTime DueDate { get => Get<DateTime>(nameof(DueDate)); set => Set(nameof(DueDate), value); }
     }
 
     public class UserProperties : IEnumerable
@@ -290,8 +282,6 @@ namespace Microsoft.Office.Interop.Outlook
         }
 
         public UserProperty Find(string Name, object Custom = null) => _properties.FirstOrDefault(p => string.Equals(p.Name, Name, StringComparison.OrdinalIgnoreCase));
-
-        public void Remove(int Index) => _properties.RemoveAt(Index - 1);
     }
 
     public class UserProperty
@@ -302,7 +292,6 @@ namespace Microsoft.Office.Interop.Outlook
         public string Name { get; }
         public OlUserPropertyType Type { get; }
         public dynamic Value { get => _value; set { _value = value; _item.Saved = false; } }
-        public void Delete() => _item.UserProperties.Remove(_item.UserProperties.Cast<UserProperty>().ToList().IndexOf(this) + 1);
     }
 
     /// <summary>All properties of an item by name: its built-in properties and its user properties.</summary>

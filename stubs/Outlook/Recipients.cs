@@ -26,9 +26,6 @@ namespace Microsoft.Office.Interop.Outlook
             return recipient;
         }
 
-
-        public void Remove(int Index) => _recipients.RemoveAt(Index - 1);
-
         internal string Line(OlMailRecipientType type) => string.Join("; ", _recipients.Where(r => r.Type == (int)type).Select(r => r.Name));
 
         internal void SetLine(OlMailRecipientType type, string line)
@@ -112,14 +109,11 @@ namespace Microsoft.Office.Interop.Outlook
             var attachment = new Attachment(Path.GetFileName(path), File.ReadAllBytes(path), Type is OlAttachmentType t ? t : OlAttachmentType.olByValue)
             {
                 Parent = _owner,
-                DisplayName = DisplayName as string ?? Path.GetFileName(path),
-                Position = Position is int p ? p : 0
+                DisplayName = DisplayName as string ?? Path.GetFileName(path)
             };
             _attachments.Add(attachment);
             return attachment;
         }
-
-        public void Remove(int Index) => _attachments.RemoveAt(Index - 1);
     }
 
     public class Attachment
@@ -130,12 +124,8 @@ namespace Microsoft.Office.Interop.Outlook
         public dynamic Parent { get; internal set; }
         public string FileName { get; }
         public string DisplayName { get; set; }
-        public string PathName => "";
-        public int Position { get; set; }
-        public int Size => Content.Length;
         public OlAttachmentType Type { get; }
         public PropertyAccessor PropertyAccessor { get; } = new PropertyAccessor();
         public void SaveAsFile(string Path) => File.WriteAllBytes(Path, Content);
-        public void Delete() { }
     }
 }
