@@ -5,14 +5,14 @@
 // automation object, and prints the ribbon's tab. As the CRM client's macro does, it opens the CRM
 // client on a database and registers it with the automation object, then runs the steps: a named
 // method of the automation object (SynchronizeContacts shows its messages; SynchronizeContact takes
-// a table of the database), a selection of mails of the inbox (@select <n>, by position), or a press
+// a table of the database), the selection of a mail of the inbox (@select <n>, by position), or a press
 // of a named button of the ribbon (@press <id>; a toggle button changes its state, <id>:on or
 // <id>:off presses it only when it is not so). Mono has no WPF:
 // where WPF would show a filing step in the pane, the host loads that step's template as the pane's
 // view does (the view hands its storyboard to the filing context). At the end it lists the contacts
-// folder, the calendar and the inbox and quits Outlook, which shuts the add-in down.
+// folder and the calendar and quits Outlook, which shuts the add-in down.
 //   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>]
-//               [<method> [<table>[:<record OID>]] | @select <n>[,<n>]... | @press <ribbon control id>[:on|:off]]...
+//               [<method> [<table>[:<record OID>]] | @select <n> | @press <ribbon control id>[:on|:off]]...
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -33,7 +33,7 @@ namespace OutlookHost
         {
             if (args.Length < 3)
             {
-                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [<method> [<table>[:<record OID>]] | @select <n>[,<n>]... | @press <ribbon control id>[:on|:off]]...");
+                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [<method> [<table>[:<record OID>]] | @select <n> | @press <ribbon control id>[:on|:off]]...");
                 return 1;
             }
             var calls = args.Skip(3).ToList();
@@ -48,7 +48,6 @@ namespace OutlookHost
                 StoreFile.Load(calls[0] == "--contacts" ? contacts : inbox, calls[1]);
                 calls = calls.Skip(2).ToList();
             }
-            outlook.ActiveExplorer().CurrentFolder = inbox;
 
             var addIn = LoadAddIn(outlook);
             Console.WriteLine("Add-in {0}: started", addIn.GetType().FullName);
@@ -78,9 +77,9 @@ namespace OutlookHost
                 var method = calls[i];
                 if (method == "@select")
                 {
-                    var mails = calls[++i].Split(',').Select(n => (object)inbox.Items[int.Parse(n)]).ToArray();
-                    outlook.ActiveExplorer().Select(mails);
-                    foreach (MailItem mail in mails) Console.WriteLine("Selected: '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
+                    MailItem mail = inbox.Items[int.Parse(calls[++i])];
+                    outlook.ActiveExplorer().Select(mail);
+                    Console.WriteLine("Selected: '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
                     continue;
                 }
                 if (method == "@press")
@@ -123,9 +122,6 @@ namespace OutlookHost
             Console.WriteLine("Calendar:");
             foreach (AppointmentItem appointment in outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderCalendar).Items)
                 Console.WriteLine("  {0} {1:yyyy-MM-dd HH:mm} ({2}) orgID={3}", appointment.Subject, appointment.Start, appointment.Location, appointment.UserProperties.Find("orgID")?.Value);
-            Console.WriteLine("Inbox:");
-            foreach (MailItem mail in inbox.Items)
-                Console.WriteLine("  '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
 
             outlook.Quit();
             addIn.OnShutdown();
