@@ -3,7 +3,6 @@ using braraVio.OrgDataFacade.Public.ComponentModel;
 
 namespace braraVio.OrgDataFacade.ComponentModel
 {
-	[System.Serializable]
 	public class DataOperationError : IDataOperationError
 	{
 		#region Implementation of IDataOperationError
