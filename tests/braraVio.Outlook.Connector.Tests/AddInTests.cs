@@ -5,6 +5,7 @@ using System.Threading;
 using System.Xml.Linq;
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Connector.Composition.DI;
+using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
 using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
@@ -125,7 +126,8 @@ namespace braraVio.Outlook.Connector.Tests
             var context = ThisAddIn.FilingContext;
             var step = context.Steps.OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().Single();
             _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
-            WaitUntil(() => step.IsCompleted);
+            // The step reports the end of the filing before each item's own write is done, as its pane shows.
+            WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
 
             Assert.Equal("Speichervorgang abgeschlossen.", step.StateDescription);
             var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
