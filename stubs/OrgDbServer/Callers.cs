@@ -105,11 +105,7 @@ namespace braraVio.Interop.DbServer
 
         void _Table.UnmarkAll()
         {
-            foreach (var record in Element.Elements("record").Where(IsMarked).ToList())
-            {
-                var users = MarkedBy(record).Where(u => !string.Equals(u, Db.UserName, StringComparison.OrdinalIgnoreCase)).ToList();
-                record.SetAttributeValue("marks", users.Count == 0 ? null : string.Join(" ", users));
-            }
+            foreach (var record in Element.Elements("record").Where(IsMarked).ToList()) SetMark(record, false);
             Db.File.Changed();
         }
 
@@ -117,7 +113,7 @@ namespace braraVio.Interop.DbServer
         {
             foreach (var record in Element.Elements("record").Where(r => !IsMarked(r) && Meets(ConditionRequest(pParserRequest.Expression), r)).ToList())
             {
-                record.SetAttributeValue("marks", string.Join(" ", MarkedBy(record).Concat(new[] { Db.UserName })));
+                SetMark(record, true);
                 plMarkedCount++;
             }
             Db.File.Changed();
@@ -131,12 +127,7 @@ namespace braraVio.Interop.DbServer
         void _Table.SetMarkedRecords(ref Array ppsaMarkedRecords, OrgDbUserMarksEnum Options, OrgDbNavEnum Nav)
         {
             var oids = ppsaMarkedRecords.Cast<object>().Select(o => Convert.ToString(o, CultureInfo.InvariantCulture)).ToList();
-            foreach (var record in Element.Elements("record").ToList())
-            {
-                var users = MarkedBy(record).Where(u => !string.Equals(u, Db.UserName, StringComparison.OrdinalIgnoreCase)).ToList();
-                if (oids.Any(oid => SameOid((string)record.Attribute("oid"), oid))) users.Add(Db.UserName);
-                record.SetAttributeValue("marks", users.Count == 0 ? null : string.Join(" ", users));
-            }
+            foreach (var record in Element.Elements("record").ToList()) SetMark(record, oids.Any(oid => SameOid((string)record.Attribute("oid"), oid)));
             Db.File.Changed();
         }
     }

@@ -25,10 +25,7 @@ namespace braraVio.Interop.DbServer
             get => StoredCurrent is XElement record && MarkedBy(record).Contains(Db.Users.CurrentUser.Name, StringComparer.OrdinalIgnoreCase);
             set
             {
-                var record = StoredCurrent ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "No current record in table " + Name);
-                var users = MarkedBy(record).Where(u => !string.Equals(u, Db.Users.CurrentUser.Name, StringComparison.OrdinalIgnoreCase)).ToList();
-                if (value) users.Add(Db.Users.CurrentUser.Name);
-                record.SetAttributeValue("marks", users.Count == 0 ? null : string.Join(" ", users));
+                SetMark(StoredCurrent ?? throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "No current record in table " + Name), value);
                 Db.File.Changed();
             }
         }
@@ -36,6 +33,14 @@ namespace braraVio.Interop.DbServer
         public void ToggleMark() => Marked = !Marked;
 
         private static string[] MarkedBy(XElement record) => ((string)record.Attribute("marks") ?? "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
+
+        // The current user's mark on the record set or cleared; the other users' marks stay.
+        private void SetMark(XElement record, bool value)
+        {
+            var users = MarkedBy(record).Where(u => !string.Equals(u, Db.UserName, StringComparison.OrdinalIgnoreCase)).ToList();
+            if (value) users.Add(Db.UserName);
+            record.SetAttributeValue("marks", users.Count == 0 ? null : string.Join(" ", users));
+        }
     }
 
     internal sealed partial class TableImpl
