@@ -197,7 +197,9 @@ namespace OutlookHost
                     view.GetType().GetMethod("DockPanel_Loaded", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(view, new[] { panel, null });
                     quiet = DateTime.Now.AddSeconds(1);
                 }
-                var filing = steps.Any(s => s.GetType().Name == "FilingFinalizer" && !(bool)Get(s, "CanArchive") && !(bool)Get(s, "IsCompleted"));
+                // The step reports its end before each item's own write is done (an item still Pending or Running).
+                var filing = steps.Any(s => s.GetType().Name == "FilingFinalizer" && (!(bool)Get(s, "CanArchive") && !(bool)Get(s, "IsCompleted")
+                    || ((System.Collections.IEnumerable)Get(s, "Observers")).Cast<object>().Any(o => Convert.ToInt32(Get(o, "State")) <= 1)));
                 if (filing || Get(context, "ActivityState").ToString() == "PreSearch") quiet = DateTime.Now.AddSeconds(1);
                 else if (DateTime.Now > quiet) break;
             }
