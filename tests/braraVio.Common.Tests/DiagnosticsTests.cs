@@ -4,10 +4,6 @@ using braraVio.Common.Diagnostics;
 
 using Xunit;
 
-// Mono 6.8 now and then crashes the test host when test methods of several classes start at once,
-// so the tests run one after another.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace braraVio.Common.Tests;
 
 public class DiagnosticsTests

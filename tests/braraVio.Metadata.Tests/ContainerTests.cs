@@ -7,10 +7,6 @@ using braraVio.Metadata.Contracts;
 using braraVio.Metadata.Shared;
 using Xunit;
 
-// Mono 6.8 now and then crashes the test host (SIGSEGV) when test methods of several classes start at once,
-// as in braraVio.Common.Tests, so the tests run one after another.
-[assembly: CollectionBehavior(DisableTestParallelization = true)]
-
 namespace braraVio.Metadata.Tests
 {
     /// <summary>
