@@ -17,6 +17,7 @@ using braraVio.Search.Application.Properties;
 using System.ComponentModel;
 using ComboBox = System.Windows.Controls.ComboBox;
 using ListBoxItem = System.Windows.Controls.ListBoxItem;
+using ColumnModel = braraVio.Search.Model.ColumnModel;
 
 namespace braraVio.Search.Application
 {
