@@ -54,10 +54,7 @@ namespace braraVio.Core.Interop
                 if (activeTable == null)
                     return Guid.Empty;
 
-                // Guid(byte[]) needs exactly 16 bytes. UTF-16 gives two bytes per character, so
-                // _Oid must be 8 characters long, for example 8 chars → 16 bytes; any other length
-                // throws ArgumentException.
-                return new Guid(System.Text.Encoding.Unicode.GetBytes(activeTable._Oid));
+                return activeTable.ObjectId();
             }
         }
 
@@ -89,9 +86,7 @@ namespace braraVio.Core.Interop
                 if (activeTable == null)
                     return Guid.Empty;
 
-                // Same conversion as ActiveTableRecordObjectId: an 8-character _Oid gives the 16
-                // bytes the Guid constructor needs.
-                return new Guid(System.Text.Encoding.Unicode.GetBytes(activeTable._Oid));
+                return activeTable.ObjectId();
             }
         }
 
@@ -123,9 +118,7 @@ namespace braraVio.Core.Interop
                 if (tableLayout == null)
                     return Guid.Empty;
 
-                // _Oid must be 8 characters, which UTF-16 turns into 16 bytes; any other length
-                // throws.
-                return new Guid(System.Text.Encoding.Unicode.GetBytes(tableLayout._Oid));
+                return tableLayout.ObjectId();
             }
         }
 
@@ -157,9 +150,7 @@ namespace braraVio.Core.Interop
                 if (workspaces == null)
                     return Guid.Empty;
 
-                // _Oid must be 8 characters so that UTF-16 gives the 16 bytes the Guid constructor
-                // requires.
-                return new Guid(System.Text.Encoding.Unicode.GetBytes(workspaces._Oid));
+                return workspaces.ObjectId();
             }
         }
 

@@ -108,6 +108,17 @@ public sealed class OrgDataProviderTests : IDisposable
     }
 
     [Fact]
+    public void GetDocument_FindsADocumentWhoseIdHoldsASurrogateUnit()
+    {
+        Assert.True(_provider.TryOpen("ADMIN", "secret"));
+
+        // The id's first 16-bit unit is 0xD800, which a text decoding would turn into 0xFFFD.
+        var document = _provider.GetDocument<IOrgDataActivity>(Guid.Empty, Guid.Parse("0000d800-0000-0000-0000-00000000dc01"));
+
+        Assert.Equal("Angebot", System.Text.Encoding.ASCII.GetString(document.DocData));
+    }
+
+    [Fact]
     public void Entry_MapsAReferenceAndAParserReference()
     {
         Assert.True(_provider.TryOpen("ADMIN", "secret"));

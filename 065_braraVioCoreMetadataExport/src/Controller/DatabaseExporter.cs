@@ -141,10 +141,7 @@ namespace braraVio.Core.MetadataExport.Controller
 
       if (readPermission != null)
       {
-        // Guid(byte[]) needs exactly 16 bytes. The UTF-16 encoding of _Oid therefore must be 8
-        // characters long, or this throws ArgumentException. Unlike the shared case above, this id
-        // is built from _Oid and not from ObjectId().
-        var objectId = new Guid(Encoding.Unicode.GetBytes(readPermission._Oid));
+        var objectId = readPermission.ObjectId();
         // An accessor already referencing this object is reused so its other flags stay as they
         // are. Only IsCanRead is switched on here.
         var tgAccessVector = MetadataFacade.ReferencingAccessors.FirstOrDefault(p => p.OwnerObjectId == objectId) ??
@@ -162,7 +159,7 @@ namespace braraVio.Core.MetadataExport.Controller
       }
       if (writePermission != null)
       {
-        var objectId = new Guid(Encoding.Unicode.GetBytes(writePermission._Oid));
+        var objectId = writePermission.ObjectId();
         // A vector found here may be the one just saved for read protection, if the two object ids
         // match. In that case, IsCanUpdate is added to it and it is saved again.
         var tgAccessVector = MetadataFacade.ReferencingAccessors.FirstOrDefault(p => p.OwnerObjectId == objectId) ??

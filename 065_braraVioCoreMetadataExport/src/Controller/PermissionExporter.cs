@@ -8,6 +8,7 @@ using log4net;
 using braraVio.Common.ComponentModel;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
+using braraVio.Core.Interop.Extensions;
 using braraVio.Core.MetadataExport.DataExtensions;
 using braraVio.Core.MetadataExport.Diagnostics;
 using braraVio.Core.MetadataExport.Properties;
@@ -83,11 +84,8 @@ public class PermissionExporter : ExporterBase2
             {
                 string name = jsPermission.Name;
                 OnNotifyEntryExecuting(typeof(IPermission2), name, 0);
-                // The id is built from the UTF-16 bytes of _Oid, so the same string always yields
-                // the same Guid and a rerun finds the permission saved before. The Guid
-                // constructor needs exactly 16 bytes, so _Oid must be 8 UTF-16 code units long or
-                // this throws.
-                Guid id = new Guid(Encoding.Unicode.GetBytes(jsPermission._Oid));
+                // The id is the permission's own object id, so a rerun finds the permission saved before.
+                Guid id = jsPermission.ObjectId();
                 // An existing permission is reused so that repeated exports update it; a new one
                 // is created only when none is stored under this id.
                 IPermission permission = await SecurityFacade.GetPermissionAsync(id, true) ?? jsPermission.FromKeyStorage(false);
@@ -152,7 +150,7 @@ public class PermissionExporter : ExporterBase2
             // only enumerated to count the entries.
             foreach (Permission jsPermission in permissions.Cast<Permission>().Where((Permission p) => p.get_Permissions(UserMemberPermissions).Count > 0))
             {
-                Guid id = new Guid(Encoding.Unicode.GetBytes(jsPermission._Oid));
+                Guid id = jsPermission.ObjectId();
                 IPermission permission = await SecurityFacade.GetPermissionAsync(id, true);
                 if (permission == null)
                 {
@@ -168,7 +166,7 @@ public class PermissionExporter : ExporterBase2
                 foreach (Permission subPerm in memberPermissions.Cast<Permission>())
                 {
                     string subPermName = subPerm.Name;
-                    Guid subPermId = new Guid(Encoding.Unicode.GetBytes(subPerm._Oid));
+                    Guid subPermId = subPerm.ObjectId();
                     OnNotifyEntryExecuting(typeof(PermissionsMap), permission.Name + " -> " + subPermName, 0);
                     IPermission subPermission = await SecurityFacade.GetPermissionAsync(subPermId, true);
                     // A missing sub-permission is reported and skipped, so the parent is still

@@ -157,10 +157,7 @@ namespace braraVio.Core.MetadataExport.Controller
                     foreach (DbServer.Permission ksPermission in ksPermissions.OfType<DbServer.Permission>())
                     {
                         OnNotifyEntryExecuting(typeof(IUserPermissions), ksPermission.Name, 0);
-                        // The permission key is built from the UTF-16 bytes of the source _Oid.
-                        // The Guid constructor needs exactly 16 bytes, so _Oid must be 8
-                        // characters long, or the constructor throws and the whole pass fails.
-                        Guid permissionObjectId = new Guid(Encoding.Unicode.GetBytes(ksPermission._Oid));
+                        Guid permissionObjectId = ksPermission.ObjectId();
 
                         IPermission permission = await ((ISharedSecurityContext)SecurityInstance).GetPermissionAsync(permissionObjectId, false);
                         if (permission == null)

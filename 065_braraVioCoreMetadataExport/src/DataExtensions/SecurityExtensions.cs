@@ -1,6 +1,7 @@
 using System;
 using System.Diagnostics.CodeAnalysis;
 using System.Text;
+using braraVio.Core.Interop.Extensions;
 using braraVio.Data.Contracts;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Interop.DbServer;
@@ -29,9 +30,7 @@ namespace braraVio.Core.MetadataExport.DataExtensions
 
         public static IPermission FromKeyStorage(this braraVio.Interop.DbServer.Permission ksPermission, bool isBuiltIn = false)
         {
-            // The Guid is built from the UTF-16 bytes of _Oid. These bytes must total exactly 16,
-            // which means 8 characters, or the Guid constructor throws an ArgumentException.
-            return new braraVio.Security.Data.Permission(new Guid(Encoding.Unicode.GetBytes(ksPermission._Oid)), ksPermission.Name, isBuiltIn);
+            return new braraVio.Security.Data.Permission(ksPermission.ObjectId(), ksPermission.Name, isBuiltIn);
         }
     }
 }

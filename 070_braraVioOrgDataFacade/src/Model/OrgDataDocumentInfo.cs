@@ -1,5 +1,5 @@
 using System;
-using System.Text;
+using System.Linq;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Interop;
 using braraVio.Interop.DbServer;
@@ -67,7 +67,7 @@ namespace braraVio.OrgDataFacade.Model
 					return;
 				}
 
-				byte[] raw = Encoding.Unicode.GetBytes(doc._Oid);
+				byte[] raw = doc._Oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray();
 
 				if (raw.Length == 16)DocId = new Guid(raw);
 

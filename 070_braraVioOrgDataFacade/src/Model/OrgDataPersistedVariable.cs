@@ -286,9 +286,9 @@ namespace braraVio.OrgDataFacade.Model
             UsedInIndex = pvar.UsedInIndex;
             Value = pvar.Value;
 
-            // Oid is read as UTF-16. Exactly 16 bytes (8 chars) is taken as a raw GUID and
+            // Each unit of Oid holds two bytes, low byte first. Exactly 16 bytes (8 chars) is taken as a raw GUID and
             // formatted; any other length keeps the original string.
-            var oidByte = Encoding.Unicode.GetBytes(pvar._Oid);
+            var oidByte = pvar._Oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray();
             Oid = oidByte.Length == 16 ? new Guid(oidByte).ToStringWithoutBraces() : pvar._Oid;
 
             // The cast goes through int, so the numeric values of both enums must stay aligned.

@@ -266,11 +266,9 @@ public class TableLayoutExporter : ExporterBase2
             string caption = ksLayout.DisplayName;
             OnSubProgressControl(ProgressControlAction.Start, caption);
 
-            // The Guid constructor needs exactly 16 bytes. _Oid is encoded as UTF-16 at two bytes
-            // per character, so it must be exactly 8 characters long, or an ArgumentException is
-            // thrown. The same legacy id always yields the same Guid, so a rerun finds the rows
-            // written earlier.
-            Guid objectId = new Guid(Encoding.Unicode.GetBytes(ksLayout._Oid));
+            // _Oid must be 8 units (two bytes each), or an ArgumentException is thrown. The same
+            // legacy id always yields the same Guid, so a rerun finds the rows written earlier.
+            Guid objectId = new Guid(ksLayout._Oid.OidBytes());
 
             // FindAsync looks in the tracked entities first and then in the database.
             if (await context.Frames.FindAsync(objectId) != null)
@@ -487,7 +485,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseActionButton(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -876,7 +874,7 @@ public class TableLayoutExporter : ExporterBase2
     private LayoutElement ParseActiveXElement(
         Guid parentObjectId,FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -923,7 +921,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseBorder(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -961,7 +959,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseCheckbox(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1048,7 +1046,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseDateTimeControl(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1106,7 +1104,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseDocument(Guid parentObjectId, FormControl formControl,
         DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1215,7 +1213,7 @@ public class TableLayoutExporter : ExporterBase2
             default:
                 // The id is derived only for the log message, with the same 8-character rule for
                 // _Oid.
-                Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+                Guid objectId = new Guid(formControl._Oid.OidBytes());
                 _logger.Warn($"FormControl '{objectId.ToStringWithoutBraces()}' " +
                     $"[{formControl.Name};{formControl.Type}] not processed!");
                 return null;
@@ -1231,7 +1229,7 @@ public class TableLayoutExporter : ExporterBase2
         Guid parentObjectId, FormControl formControl,
         DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1320,7 +1318,7 @@ public class TableLayoutExporter : ExporterBase2
     private LayoutElement ParseLookupList(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1538,7 +1536,7 @@ public class TableLayoutExporter : ExporterBase2
     private LayoutElement ParseOptionsSelector(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1622,7 +1620,7 @@ public class TableLayoutExporter : ExporterBase2
             // An unnamed control falls back to its derived id as the symbol name.
             if (string.IsNullOrEmpty(orgImage.Name))
             {
-                Guid buttonObjectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+                Guid buttonObjectId = new Guid(formControl._Oid.OidBytes());
                 orgImage.Name = buttonObjectId.ToStringWithoutBraces();
             }
 
@@ -1695,7 +1693,7 @@ public class TableLayoutExporter : ExporterBase2
     public async Task<ILayoutElement> ParseTabItem(
         Guid parentObjectId, SubForm subForm, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(subForm._Oid));
+        Guid objectId = new Guid(subForm._Oid.OidBytes());
         string caption = subForm.Name;
         int total = subForm.FormControls.Count;
         int count = 0;
@@ -1773,7 +1771,7 @@ public class TableLayoutExporter : ExporterBase2
     public async Task<LayoutElement> ParseTabStrip(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
 
         try
         {
@@ -1846,7 +1844,7 @@ public class TableLayoutExporter : ExporterBase2
     public LayoutElement ParseTextbox(
         Guid parentObjectId, FormControl formControl, DesignDataContext context)
     {
-        Guid objectId = new Guid(Encoding.Unicode.GetBytes(formControl._Oid));
+        Guid objectId = new Guid(formControl._Oid.OidBytes());
         OrgDataControlTypesEnum type = formControl.Type;
 
         try

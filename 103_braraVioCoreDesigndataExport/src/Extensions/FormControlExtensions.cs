@@ -1,4 +1,5 @@
 using System;
+using System.Linq;
 using System.Text;
 
 using OrgDataInterop = braraVio.Interop.Data;
@@ -13,6 +14,9 @@ namespace braraVio.Core.DesigndataExport.Extensions
     /// </summary>
     public static class FormControlExtensions
     {
+        // A legacy object id (_Oid) holds the Guid's 16 bytes, two in each 16-bit unit, low byte first.
+        internal static byte[] OidBytes(this string oid) => oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray();
+
         public static Int32 DecimalDigits(this OrgDataInterop.FormControl formControl)
         {
             return ((OrgDataInterop._FormControl)formControl).Decimals;
@@ -22,9 +26,9 @@ namespace braraVio.Core.DesigndataExport.Extensions
         {
             if (((OrgDataInterop._FormControl)formControl).Field != null)
             {
-                // The legacy object id is a string; its UTF-16 bytes form the Guid, so it must
-                // encode to exactly 16 bytes or the constructor throws.
-                return new Guid(Encoding.Unicode.GetBytes(((OrgDataInterop._FormControl)formControl).Field._Oid));
+                // The legacy object id is a string of 8 units holding the Guid's bytes; any other
+                // length throws in the constructor.
+                return new Guid(((OrgDataInterop._FormControl)formControl).Field._Oid.OidBytes());
             }
             // No bound field gives null rather than an empty Guid.
             return null;
@@ -43,7 +47,7 @@ namespace braraVio.Core.DesigndataExport.Extensions
                 return null;
             }
             // Same string-to-Guid conversion as for the field id.
-            return new Guid(Encoding.Unicode.GetBytes(((OrgInterop.DbServer._PersistVar)lookupValues)._Oid));
+            return new Guid(((OrgInterop.DbServer._PersistVar)lookupValues)._Oid.OidBytes());
         }
 
         public static String ParserExpression(this OrgDataInterop.FormControl formControl)

@@ -54,9 +54,9 @@ namespace braraVio.Core.DesigndataExport.Extensions
         {
             Guard.ArgumentNotNull(scope, "LifetimeScope");
 
-            // The frame id is taken from the UTF-16 bytes of the legacy id, so it stays the same
+            // The frame id is taken from the bytes of the legacy id, so it stays the same
             // across repeated exports.
-            Guid oid = new Guid(Encoding.Unicode.GetBytes(tableLayout._Oid));
+            Guid oid = new Guid(tableLayout._Oid.OidBytes());
             var layoutFrame = scope.Resolve<ILayoutFrame>(new TypedParameter(typeof(Guid), oid)) as LayoutFrame;
             // The contract is resolved as an interface but the concrete LayoutFrame is required by
             // callers.
