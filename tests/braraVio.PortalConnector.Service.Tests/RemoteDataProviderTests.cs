@@ -105,6 +105,22 @@ public sealed class RemoteDataProviderTests : IDisposable
         Assert.Equal(3, ((IListQueryResult)result.Result).CountRecords);
     }
 
+    [Theory, InlineData(FormatterMode.JSON), InlineData(FormatterMode.Binary)]
+    public void GetDocument_AnswersTheDocumentsFirstBlock(FormatterMode mode)
+    {
+        using var service = new PortalConnectorService();
+        using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
+        var request = new RemoteDocumentRequest { DocumentOid = Guid.Parse("7d1e2f30-a4b5-4c6d-8e9f-00112233d001") };
+        MessageFormatter.CurrentFormat = mode;
+        try
+        {
+            var response = Connect(provider).GetDocument(MessageFormatter.CreateMessage(MessageVersion.Default, "Request", request, mode));
+
+            Assert.Equal("Angebot", System.Text.Encoding.ASCII.GetString(MessageFormatter.CreateFromMessage<RemoteDocumentResponse>(response).DocData));
+        }
+        finally { MessageFormatter.CurrentFormat = FormatterMode.JSON; }
+    }
+
     [Fact]
     public void RemoteDataProvider_AnswersAListRequestThroughTheOrgDataProvider()
     {

@@ -2,6 +2,7 @@ using System;
 
 namespace braraVio.DataConnect.Model
 {
+   [Serializable]
    public class RemoteDocumentRequest : Common.ServiceModel.MessageBodyBase<RemoteDocumentRequest>
    {
       public int BlockSize { get; set; }
