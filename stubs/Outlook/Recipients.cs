@@ -1,6 +1,7 @@
 // Stand-in for Outlook's recipients, address entries, Exchange users and attachments. A recipient
 // resolves by address: an SMTP address resolves to itself, a name to the e-mail address of the
-// contact of that name in the session's folders.
+// contact of that name in the session's folders. A recipient of an address line (To, CC, BCC, as a
+// mail read from a file has them) that is an SMTP address has that address, as a received mail's do.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -32,7 +33,11 @@ namespace Microsoft.Office.Interop.Outlook
         {
             _recipients.RemoveAll(r => r.Type == (int)type);
             foreach (var name in (line ?? "").Split(';').Select(n => n.Trim()).Where(n => n.Length > 0))
-                Add(name).Type = (int)type;
+            {
+                var recipient = Add(name);
+                recipient.Type = (int)type;
+                if (Recipient.IsSmtpAddress(name)) recipient.Address = name;
+            }
         }
     }
 
@@ -42,7 +47,7 @@ namespace Microsoft.Office.Interop.Outlook
         internal Recipient(NameSpace session, string name) { _session = session; Name = name; Type = (int)OlMailRecipientType.olTo; }
 
         public string Name { get; private set; }
-        public string Address { get; private set; }
+        public string Address { get; internal set; }
         public int Type { get; set; }
         public bool Resolved { get; private set; }
         public AddressEntry AddressEntry => Resolved ? new AddressEntry(Name, Address) : null;

@@ -141,6 +141,26 @@ namespace braraVio.Outlook.Connector.Tests
             Assert.Equal("", Convert.ToString(addresses.Fields["Betreff"].Value));
         }
 
+        /// <summary>
+        /// The search for a received mail's recipients (their SMTP addresses) positions the client
+        /// on the address of a recipient, the mail's sender being unknown.
+        /// </summary>
+        [Fact]
+        public void The_search_for_a_received_mails_recipients_finds_the_recipients_record()
+        {
+            Register();
+            var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
+            Ol.StoreFile.Load(inbox, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "inbox.xml"));
+            var ribbon = (Ribbon)_office.Ribbon;
+            _office.Run(() =>
+            {
+                _office.Outlook.ActiveExplorer().Select(inbox.Items[3]);
+                ribbon.OnPositionFirstElementButtonClicked(new Control("positionfirstelementbutton"), true);
+                ribbon.OnSearchButtonClicked(new Control("searchrecipientbutton"));
+            });
+            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+        }
+
         /// <summary>As the CRM's macro: registers the client; the add-in is connected once its filing context is.</summary>
         private void Register()
         {
