@@ -6,13 +6,13 @@
 <telerik:RadAjaxLoadingPanel ID="loadingPanel1" runat="server" />
 <asp:Panel ID="pnlGroup" runat="server" />
 <asp:Label ID="lblGroup" runat="server" />
-<telerik:RadComboBox ID="cboGroup" runat="server" />
+<telerik:RadComboBox ID="cboGroup" runat="server" DataTextField="Group" DataValueField="RecordOID" />
 <asp:Panel ID="pnlAttributes" runat="server" />
 <asp:Label ID="lblAttributes" runat="server" />
-<telerik:RadListBox ID="lstAttributes" runat="server" />
+<telerik:RadListBox ID="lstAttributes" runat="server" DataTextField="Attribute" DataValueField="RecordOID" />
 <asp:Panel ID="pnlValue" runat="server" />
 <asp:Label ID="lblValue" runat="server" />
-<telerik:RadListBox ID="lstValue" runat="server" />
+<telerik:RadListBox ID="lstValue" runat="server" DataTextField="Value" DataValueField="ID" />
 <asp:Panel ID="pnlRange" runat="server" />
 <asp:Label ID="lblFrom" runat="server" />
 <telerik:RadDatePicker ID="dtStart" runat="server" />

@@ -1,7 +1,8 @@
 // Stand-in for Telerik RadControls' list controls (Telerik.Web.UI RadComboBox, RadListBox and their
 // items): plain WebControls. The items are kept in the view state; the combo box renders an HTML
 // select (an input with a datalist when it takes custom text), the list box a select or check boxes;
-// a posted value selects its item and raises SelectedIndexChanged.
+// a posted value selects its item and raises SelectedIndexChanged. Binding again keeps the selected
+// index while the new items reach it.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -125,6 +126,7 @@ namespace Telerik.Web.UI
         {
             base.OnDataBinding(e);
             if (DataSource == null) return;
+            var selected = SelectedIndex;
             _items.Clear();
             foreach (var row in DataRows(DataSource))
             {
@@ -132,6 +134,7 @@ namespace Telerik.Web.UI
                 var value = string.IsNullOrEmpty(DataValueField) ? text : Convert.ToString(DataBinder.GetPropertyValue(row, DataValueField));
                 _items.Add(new TItem { Text = text, Value = value, DataKey = string.IsNullOrEmpty(DataKeyField) ? null : DataBinder.GetPropertyValue(row, DataKeyField) });
             }
+            if (selected < _items.Count) SelectedIndex = selected;
             DataBound?.Invoke(this, EventArgs.Empty);
         }
 
