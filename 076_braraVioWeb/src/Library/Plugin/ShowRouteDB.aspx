@@ -5,6 +5,7 @@
 <head runat="server"><title>braraVio Web</title></head>
 <body>
 <form id="form1" runat="server">
+<asp:ScriptManager ID="ScriptManager1" runat="server" />
 <uc:ctl_ShowRouteDB ID="db1" runat="server" />
 </form>
 </body>
