@@ -12,7 +12,9 @@
 <asp:RadioButton ID="rdbNewWorkflowActivity" runat="server" />
 <asp:RadioButton ID="rdbAddWorkflowToActivity" runat="server" />
 <asp:Label ID="lblSelectWorkflowDefintion" runat="server" />
-<telerik:RadGrid ID="gridWorkflows" runat="server" />
+<telerik:RadGrid ID="gridWorkflows" runat="server">
+  <MasterTableView DataKeyNames="RecordOID" />
+</telerik:RadGrid>
 <asp:Panel ID="pnlResponsibilities" runat="server" />
 <asp:RadioButton ID="rdbResUse" runat="server" />
 <asp:RadioButton ID="rdbResCreate" runat="server" />

@@ -5,7 +5,7 @@
 <head runat="server"><title>braraVio Web</title></head>
 <body>
 <form id="form1" runat="server">
-<uc:ctl_SendMailAdressen ID="sendMail1" runat="server" />
+<uc:ctl_SendMailAdressen ID="sendMail1" runat="server" Table="Adressen" />
 </form>
 </body>
 </html>
