@@ -84,7 +84,7 @@ namespace braraVio.Interop.DbServer
         }
 
         Array ParserRequest.UsedFields => Fields().ToArray();
-        bool ParserRequest.OneField => Fields().Count() == 1 && !OrgDbExpression.TryEvaluate(this, Expression, out _);
+        bool ParserRequest.OneField => Fields().Count() == 1 && !OrgDbExpression.TryEvaluate(this, Expression.Replace("->", "."), out _);
         bool ParserRequest.this[object varField] => Fields().Any(f => varField is Field field ? f.Name == field.Name && f.Parent.Parent.Name == field.Parent.Parent.Name : string.Equals(f.Name, Convert.ToString(varField, CultureInfo.InvariantCulture), StringComparison.OrdinalIgnoreCase));
     }
 

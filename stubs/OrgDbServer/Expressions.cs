@@ -15,7 +15,7 @@ using System.Text.RegularExpressions;
 
 namespace braraVio.Interop.DbServer
 {
-    internal sealed class OrgDbExpression
+    internal sealed partial class OrgDbExpression
     {
         private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON" };
         private readonly ParserRequestImpl _request;

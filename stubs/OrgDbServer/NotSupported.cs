@@ -127,6 +127,15 @@ namespace braraVio.Interop.DbServer
         private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
     }
 
+    internal sealed partial class CoreFunctionImpl
+    {
+        string CoreFunction._Oid { get => throw NotSupported(); }
+        CoreFunctions CoreFunction.Parent { get => throw NotSupported(); }
+        global::System.Array CoreFunction.ArgumentNames { get => throw NotSupported(); }
+        int CoreFunction.ItemIndex { get => throw NotSupported(); }
+        private static NotSupportedException NotSupported() => new NotSupportedException("Not part of the OrgDb stand-in.");
+    }
+
     internal sealed partial class CustomFunctionsImpl
     {
         CustomFunction CustomFunctions.Create(string bstrSourceCode) => throw NotSupported();

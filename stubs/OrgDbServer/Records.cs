@@ -41,9 +41,9 @@ namespace braraVio.Interop.DbServer
     {
         // A database without tenants still stands on one, its own (no name, SQL cookie 0): the
         // callers read the active tenant's name and cookie unchecked and count one tenant as none.
-        public Tenant get_ActiveTenant() => _db.ActiveTenant ?? _db.Tenants.Cast<Tenant>().FirstOrDefault()
+        Tenant Tables.get_ActiveTenant() => _db.ActiveTenant ?? _db.Tenants.Cast<Tenant>().FirstOrDefault()
             ?? new TenantImpl(_db.Tenants, new XElement("tenants", new XElement("tenant", new XAttribute("name", ""))).Element("tenant"));
-        public void set_ActiveTenant(object ppTenant) => _db.ActiveTenant = (Tenant)ppTenant;
+        void Tables.set_ActiveTenant(object ppTenant) => _db.ActiveTenant = (Tenant)ppTenant;
         public bool ShowRecordsForAllTenants { get => _db.ShowRecordsForAllTenants; set => _db.ShowRecordsForAllTenants = value; }
     }
 

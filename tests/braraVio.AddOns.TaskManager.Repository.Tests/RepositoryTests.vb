@@ -103,4 +103,17 @@ Public Class RepositoryTests
         Assert.Equal("Termine", mine.LinkedRecord.TableName)
     End Sub
 
+    <Fact>
+    Public Sub Alarm_IsCompleted()
+        Dim db As Database = OpenCopy()
+        Dim alarms As New DbAlarmRepository(db, Nothing)
+        Dim alarm As IAlarm = alarms.GetAll().Single(Function(a) a.Subject = "Messe vorbereiten")
+        alarm.DoneInPercent = 100
+        alarms.Update(alarm)
+
+        Dim termine As Table = db.NewSession().Tables("Termine")
+        Assert.True(termine.FindOid("0a1b2c3d4e5f4a6b7c8d9e0f1a2b3c4d"))
+        Assert.True(termine.Fields("Erledigt").Value)
+    End Sub
+
 End Class
