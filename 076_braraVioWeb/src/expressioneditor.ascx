@@ -16,15 +16,15 @@
       <asp:Button ID="btnInsert" runat="server" Text="Einfügen" />
     </telerik:RadPageView>
     <telerik:RadPageView ID="pvCoreFunctions" runat="server">
-      <telerik:RadListBox ID="lbCoreFunctions" runat="server" />
+      <telerik:RadListBox ID="lbCoreFunctions" runat="server" DataTextField="Title" DataValueField="Value" />
       <asp:Button ID="Button1" runat="server" Text="Einfügen" />
     </telerik:RadPageView>
     <telerik:RadPageView ID="pvCustomFunctions" runat="server">
-      <telerik:RadListBox ID="lbCustomFunctions" runat="server" />
+      <telerik:RadListBox ID="lbCustomFunctions" runat="server" DataTextField="Title" DataValueField="Value" />
       <asp:Button ID="Button2" runat="server" Text="Einfügen" />
     </telerik:RadPageView>
     <telerik:RadPageView ID="pvPersisVars" runat="server">
-      <telerik:RadListBox ID="lbPersistVars" runat="server" />
+      <telerik:RadListBox ID="lbPersistVars" runat="server" DataTextField="Title" DataValueField="Value" />
       <asp:Button ID="Button3" runat="server" Text="Einfügen" />
     </telerik:RadPageView>
   </telerik:RadMultiPage>
