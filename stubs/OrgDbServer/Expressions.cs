@@ -1,9 +1,11 @@
 // Stand-in for the OrgDb parser's expressions beyond one literal or field reference, as the Outlook
 // sync's record filters and mail templates write them: comparisons (=, <>, <, >, <=, >=, Like),
 // AND, OR, NOT, parentheses, + and & on text and numbers, and the functions StringToDate,
-// DateToDouble, Iif, LCase, UCase, Trim, Now, Date, Len, Translation("id", "param"), Marked("Table"),
-// EMail() and EMailPerson() (the EMail field of Adressen or Ansprechpartner); a function that the
-// file defines (or another call that the stand-in's parser reads) may be an operand. Each operand that is a literal or a field
+// DateToDouble, DoubleToDate, DateTimeSerial(y, m, d, h, min, s), Iif, LCase, UCase, Trim, Now, Date,
+// Len, Translation("id", "param"), Marked("Table"), EMail() and EMailPerson() (the EMail field of
+// Adressen or Ansprechpartner), DocCreationTime/DocModificationTime("Table", "Field") and
+// FormatDatumZeitStandard; a function that the file defines (or another call that the stand-in's
+// parser reads) may be an operand. Each operand that is a literal or a field
 // reference is resolved as the rest of the stand-in resolves it (Items.cs), on the record the
 // request is evaluated for. A GetValues condition may also be given as text. Tables may be
 // written, and have masters when a relation names them as detail.
@@ -17,7 +19,8 @@ namespace braraVio.Interop.DbServer
 {
     internal sealed class OrgDbExpression
     {
-        private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON" };
+        private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON",
+            "DATETIMESERIAL", "DOUBLETODATE", "FORMATDATUMZEITSTANDARD", "DOCMODIFICATIONTIME", "DOCCREATIONTIME" };
         private readonly ParserRequestImpl _request;
         private readonly List<string> _tokens;
         private int _position;
@@ -128,7 +131,7 @@ namespace braraVio.Interop.DbServer
             return Resolve(token);
         }
 
-        private object Resolve(string expression) => new ParserRequestImpl((ParserImpl)_request.Parent, expression) { Table = _request.Table }.Resolve();
+        private object Resolve(string expression) => new ParserRequestImpl((ParserImpl)_request.Parent, expression) { Table = _request.Table, Checking = _request.Checking }.Resolve();
 
         // The token that closes the parenthesis opened at the given token.
         private int CallEnd(int open)
@@ -175,6 +178,19 @@ namespace braraVio.Interop.DbServer
                     return FieldOf(db, "Adressen", "EMail");
                 case "EMAILPERSON":
                     return FieldOf(db, "Ansprechpartner", "EMail");
+                case "DATETIMESERIAL":
+                    return new DateTime(Convert.ToInt32(arguments[0], CultureInfo.InvariantCulture), Convert.ToInt32(arguments[1], CultureInfo.InvariantCulture), Convert.ToInt32(arguments[2], CultureInfo.InvariantCulture),
+                        Convert.ToInt32(arguments[3], CultureInfo.InvariantCulture), Convert.ToInt32(arguments[4], CultureInfo.InvariantCulture), Convert.ToInt32(arguments[5], CultureInfo.InvariantCulture));
+                case "DOUBLETODATE":
+                    return DateTime.FromOADate(Number(arguments[0]));
+                case "FORMATDATUMZEITSTANDARD":
+                    // Date and time in the standard (ISO) form, as 076's technical info compares it: 1601-01-01 01:00:00.
+                    return arguments[0] is DateTime time ? time.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture) : "";
+                case "DOCMODIFICATIONTIME":
+                case "DOCCREATIONTIME":
+                    // The dates of the document in a field ("Table", "Field") of the table's current record.
+                    var document = (Document)db.Tables[Convert.ToString(arguments[0], CultureInfo.InvariantCulture)].Fields[Convert.ToString(arguments[1], CultureInfo.InvariantCulture)].Document;
+                    return document == null ? null : (object)(name.ToUpperInvariant() == "DOCCREATIONTIME" ? document.CreationTime : document.ModificationTime);
                 default:
                     throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no function '" + name + "'");
             }

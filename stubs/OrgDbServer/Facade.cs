@@ -2,8 +2,8 @@
 // document objects that the org data facade (070) reads and writes: record permissions (the file
 // holds no permissions, so every record may be read, written, inserted and deleted), the default
 // record as an indexer, a field's empty value, string length and save check,
-// an index's title and key request, a persisted variable's type and place, and the facts of a
-// document packed in a record.
+// an index's title and key request, the check of a new request, a persisted variable's type and
+// place, and the facts of a document packed in a record.
 // (The new record, Insert and the table objects are in Records.cs.)
 using System;
 using System.Globalization;
@@ -61,6 +61,11 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class ParserRequestImpl
     {
         internal TableImpl Table;   // the table whose current record a bare field name reads
+
+        // A new request is checked by evaluating it; a condition is evaluated on the table it is
+        // applied to, so without a table the check lets a bare field name of any table pass.
+        internal bool Checking;
+        internal void Check() { Checking = true; try { Resolve(); } finally { Checking = false; } }
     }
 
     public partial class PersistVarClass
@@ -89,14 +94,14 @@ namespace braraVio.Interop.DbServer
     }
 
     // A packed document: its oid (the record value's oid attribute, as the server's 16-byte raw
-    // form), its extension and size; the stand-in holds no document permissions and no links.
+    // form), its extension and size, linked when it is a link; the stand-in holds no document permissions.
     internal sealed partial class DocumentImpl
     {
         internal string Oid { get; set; }
 
         string Document._Oid => SchemaOid.Raw(Oid);
         string Document.this[OrgDbDocSaveAsEnum Options] => Path.GetExtension(Name);
-        OrgDbDocTypesEnum Document.Type => OrgDbDocTypesEnum.ORGDB_DOC_PACKED;
+        OrgDbDocTypesEnum Document.Type => IsLink ? OrgDbDocTypesEnum.ORGDB_DOC_LINKED : OrgDbDocTypesEnum.ORGDB_DOC_PACKED;
         string Document.UserType => Path.GetExtension(Name).TrimStart('.').ToUpper(CultureInfo.InvariantCulture) + " document";
         bool Document.CanRead => true;
         bool Document.CanWrite => true;

@@ -205,7 +205,7 @@ namespace braraVio.Interop.DbServer
         public ParserRequest CreateRequest(string bstrExpr, OrgDbCreateRequestEnum Options = OrgDbCreateRequestEnum.ORGDB_CREATEREQUEST_NORMAL)
         {
             var request = new ParserRequestImpl(this, bstrExpr);
-            if (Options != OrgDbCreateRequestEnum.ORGDB_CREATEREQUEST_NOCHECK) request.Resolve();
+            if (Options != OrgDbCreateRequestEnum.ORGDB_CREATEREQUEST_NOCHECK) request.Check();
             return request;
         }
         public int CheckExpression(string bstrExpr, out int plErrorNumber)
@@ -243,9 +243,10 @@ namespace braraVio.Interop.DbServer
             // A bare field name of the request's table, or a function that the file defines:
             // <functions><function name="TelefonPerson">Ansprechpartner.Telefon</function></functions>.
             if (Table != null && Table.Fields.IsItem(e)) return Table.Fields[e].Value;
+            if (Table == null && Checking && _parser.Db.Tables.Cast<Table>().Any(t => t.Fields.IsItem(e))) return null;   // read where the condition is applied
             var functions = _parser.Db.File.Root.Element("functions");
             var function = functions == null || !e.EndsWith("()") ? null : OrgDbFile.Named(functions, "function", e.Substring(0, e.Length - 2));
-            if (function != null) return new ParserRequestImpl(_parser, function.Value) { Table = Table }.Resolve();
+            if (function != null) return new ParserRequestImpl(_parser, function.Value) { Table = Table, Checking = Checking }.Resolve();
             if (OrgDbExpression.TryEvaluate(this, e, out var evaluated)) return evaluated;   // operators and functions (Expressions.cs)
             if (TryResolveMore(e, out var more)) return more;   // ActiveTenant(), a=b (HtmlEMails.cs)
             if (TryResolveTaskManager(e, out var oid)) return oid;   // RecordOid("Table") (TaskManager.cs)

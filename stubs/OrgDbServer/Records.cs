@@ -144,8 +144,9 @@ namespace braraVio.Interop.DbServer
             OrgDbFile.Write(cell, value);
         }
 
-        // The default record: each field's empty value, in the order of the fields.
-        public Array DefaultRecord => Element.Elements("field").Select(f => FieldImpl.Empty(f)).ToArray();
+        // The default record: each field's empty value, in the order of the fields; a counter field
+        // has none (not yet numbered), so Insert numbers it whatever its type.
+        public Array DefaultRecord => Element.Elements("field").Select(f => (bool?)f.Attribute("counter") == true ? null : FieldImpl.Empty(f)).ToArray();
         public Array get_DefaultRecord(bool bStrict = false) => DefaultRecord;
 
         // Setting the record opens a new edit buffer with these values, which Insert stores.
@@ -193,9 +194,10 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class FieldImpl
     {
         // A stored value without a type, or no value, is read as the field's declared type says;
-        // an empty date is the OLE zero date, as the server returns it.
+        // an empty date is the OLE zero date, as the server returns it; a document is the document.
         internal object CellValue(XElement record)
         {
+            if (DocumentIn(record) is DocumentImpl document) return document;
             var value = TableImpl.ValueOf(record, Name);
             var type = (string)_element.Attribute("type");
             if (value == null || (value is string blank && blank.Length == 0 && type != null && type.ToUpperInvariant() != "BSTR")) return Empty(_element);

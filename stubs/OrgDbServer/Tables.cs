@@ -162,13 +162,12 @@ namespace braraVio.Interop.DbServer
         }
 
         // A document field holds its document packed in the record: name and base64 content.
-        public Document Document
+        public Document Document => DocumentIn(_parent.Table.Current);
+
+        internal DocumentImpl DocumentIn(XElement record)
         {
-            get
-            {
-                var cell = _parent.Table.Current?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
-                return cell == null || (string)cell.Attribute("type") != "document" ? null : new DocumentImpl((string)cell.Attribute("name"), Convert.FromBase64String(cell.Value)) { Oid = (string)cell.Attribute("oid"), Owner = this, Cell = cell };
-            }
+            var cell = record?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
+            return cell == null || (string)cell.Attribute("type") != "document" ? null : new DocumentImpl((string)cell.Attribute("name"), Convert.FromBase64String(cell.Value)) { Oid = (string)cell.Attribute("oid"), Owner = this, Cell = cell };
         }
     }
 

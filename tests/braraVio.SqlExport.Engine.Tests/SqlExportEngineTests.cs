@@ -101,4 +101,31 @@ public class SqlExportEngineTests
         Assert.Equal(new[] { odb }, Directory.GetFiles(folder));
         Directory.Delete(folder, true);
     }
+
+    [Fact]
+    public async Task Duplicates_in_a_unique_index_are_marked_and_end_the_export()
+    {
+        string odb = Path.Combine(Path.GetTempPath(), "SqlExportDuplicates" + Guid.NewGuid().ToString("N") + ".odb");
+        File.WriteAllText(odb, @"<orgdb><users><user name=""ADMIN"" password=""secret""/></users><tables><table name=""Kunden"">
+  <field name=""Nummer"" type=""BSTR""/><index name=""Nummer"" field=""Nummer"" unique=""true""/>
+  <record oid=""{5B0D2F44-1C4A-4B7E-9A51-3C1F2E6D7A11}""><value field=""Nummer"">K1</value></record>
+  <record oid=""{5B0D2F44-1C4A-4B7E-9A51-3C1F2E6D7A12}""><value field=""Nummer"">K2</value></record>
+  <record oid=""{5B0D2F44-1C4A-4B7E-9A51-3C1F2E6D7A13}""><value field=""Nummer"">k2</value></record></table></tables></orgdb>");
+
+        var messages = new List<string>();
+        using var engine = NewEngine(messages);
+        engine.DatabasePath = odb;
+        engine.UserName = "ADMIN";
+        engine.Password = "secret";
+        engine.ConnectionString = NoSqlServer("crm");
+        engine.Options = ExportOptionsEnum.OSE_EXPORT_FROM_ODB;
+
+        await engine.RunAsync();
+
+        Assert.Contains("Bitte entfernen Sie die überflüssigen Duplikate.", messages);
+        Assert.False(engine.Success);
+        var marked = System.Xml.Linq.XDocument.Load(odb).Descendants("record").Where(r => (string)r.Attribute("marks") == "ADMIN");
+        Assert.Equal(new[] { "K2", "k2" }, marked.Select(r => r.Value));
+        File.Delete(odb);
+    }
 }
