@@ -1,7 +1,7 @@
 // Stand-in for the OrgDb item objects: properties (of the database, tables, fields and users),
 // users with their private properties, persisted variables, tenants, relations, licences (none),
-// documents held in document fields, and the parser, which evaluates field references
-// (Table.Field or Field of the parser's table) and literals only.
+// documents held in document fields, and the parser, which resolves literals and field references
+// (Table.Field or Field of the parser's table) and hands longer expressions to Expressions.cs.
 using System;
 using System.Collections;
 using System.Collections.Generic;
