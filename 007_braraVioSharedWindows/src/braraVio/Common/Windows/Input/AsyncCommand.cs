@@ -19,7 +19,15 @@ namespace braraVio.Common.Windows.Input
             _canExecute = canExecute;
         }
 
-        public event EventHandler CanExecuteChanged;
+        private EventHandler _canExecuteChanged;
+
+        // Raised by OnCanExecuteChanged and, for the owners that call CommandManager.InvalidateRequerySuggested,
+        // on the CommandManager's requery as well.
+        public event EventHandler CanExecuteChanged
+        {
+            add { _canExecuteChanged += value; CommandManager.RequerySuggested += value; }
+            remove { _canExecuteChanged -= value; CommandManager.RequerySuggested -= value; }
+        }
 
         public bool CanExecute(object parameter) => !_isExecuting && (_canExecute?.Invoke(parameter) ?? true);
 
@@ -40,6 +48,6 @@ namespace braraVio.Common.Windows.Input
             }
         }
 
-        public void OnCanExecuteChanged() => CanExecuteChanged?.Invoke(this, EventArgs.Empty);
+        public void OnCanExecuteChanged() => _canExecuteChanged?.Invoke(this, EventArgs.Empty);
     }
 }

@@ -4,8 +4,8 @@ using System.Windows.Input;
 namespace braraVio.Common.Windows.Input
 {
     /// <summary>
-    /// A command that hands Execute and CanExecute to delegates. CanExecuteChanged is raised only
-    /// through <see cref="OnCanExecuteChanged"/>: the owner calls it when the condition may change.
+    /// A command that hands Execute and CanExecute to delegates. CanExecuteChanged is raised
+    /// through <see cref="OnCanExecuteChanged"/> and on the CommandManager's requery.
     /// </summary>
     public class RelayCommand : ICommand
     {
@@ -18,12 +18,18 @@ namespace braraVio.Common.Windows.Input
             _canExecute = canExecute;
         }
 
-        public event EventHandler CanExecuteChanged;
+        private EventHandler _canExecuteChanged;
+
+        public event EventHandler CanExecuteChanged
+        {
+            add { _canExecuteChanged += value; CommandManager.RequerySuggested += value; }
+            remove { _canExecuteChanged -= value; CommandManager.RequerySuggested -= value; }
+        }
 
         public bool CanExecute(object parameter) => _canExecute?.Invoke(parameter) ?? true;
 
         public void Execute(object parameter) => _execute(parameter);
 
-        public void OnCanExecuteChanged() => CanExecuteChanged?.Invoke(this, EventArgs.Empty);
+        public void OnCanExecuteChanged() => _canExecuteChanged?.Invoke(this, EventArgs.Empty);
     }
 }
