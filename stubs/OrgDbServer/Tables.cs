@@ -156,9 +156,17 @@ namespace braraVio.Interop.DbServer
                 var record = _parent.Table.Edit();
                 var cell = record.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
                 if (cell == null) record.Add(cell = new XElement("value", new XAttribute("field", Name)));
-                if (value is DocumentImpl doc) { cell.SetAttributeValue("type", "document"); cell.SetAttributeValue("name", doc.Name); cell.SetAttributeValue("link", doc.IsLink ? "true" : null); cell.Value = Convert.ToBase64String(doc.Data); }
+                if (value is DocumentImpl doc) { cell.SetAttributeValue("type", "document"); cell.SetAttributeValue("name", doc.Name); cell.SetAttributeValue("link", doc.IsLink ? "true" : null); cell.Value = Convert.ToBase64String(doc.Data); Stamp(cell); }
                 else OrgDbFile.Write(cell, value);
             }
+        }
+
+        // A document stored now is created now (unless the cell held one already) and modified now (TableEvents.cs reads the dates).
+        private static void Stamp(XElement cell)
+        {
+            var now = DateTime.Now.ToString("s", CultureInfo.InvariantCulture);
+            cell.SetAttributeValue("created", (string)cell.Attribute("created") ?? now);
+            cell.SetAttributeValue("modified", now);
         }
 
         // A document field holds its document packed in the record: name and base64 content.

@@ -8,14 +8,6 @@ Public Class CounterTests
     Public Sub NextActivity_IsNumberedByTheCounter()
         Using site As New TestSite(withTemplates:=False)
             Dim file As String = Path.Combine(site.Root, "App_Data", "crm.odb")
-            Dim database As XDocument = XDocument.Load(file)
-            Dim activities As XElement = database...<table>.Single(Function(t) t.@name = "Aktivitaeten")
-            For Each field As XElement In activities.<field>.Where(Function(f) {"Typ", "Prioritaet"}.Contains(f.@name))
-                field.@lookupValues = field.@name
-            Next
-            database.Root.Add(<variables><variable name="Typ"><item>Telefonat</item></variable><variable name="Prioritaet"><item>Hoch</item></variable></variables>)
-            database.Save(file)
-
             Dim client As HttpClient = site.LoggedInClient()
             Const url As String = "Library/Plugin/CreateNextActivity.aspx?table=Aktivitaeten&recordoid=%7B2c3d4e5f-6071-4829-93a4-b5c6d7e8f901%7D"
             For Each subject As String In {"Angebot senden", "Angebot nachfassen"}
