@@ -1,6 +1,7 @@
 // Stand-in for the OrgDb parser's expressions beyond one literal or field reference, as the Outlook
 // sync's record filters and mail templates write them: comparisons (=, <>, <, >, <=, >=, Like),
-// AND, OR, NOT, parentheses, + and & on text and numbers, and the functions StringToDate,
+// AND, OR, NOT, parentheses, + and & on text and numbers, - and * on numbers and dates (a date counts
+// as its OLE day number), and the functions StringToDate,
 // DateToDouble, DoubleToDate, DateTimeSerial(y, m, d, h, min, s), Iif, LCase, UCase, Trim, Now, Date,
 // Len, Translation("id", "param"), Marked("Table"), EMail() and EMailPerson() (the EMail field of
 // Adressen or Ansprechpartner), DocCreationTime/DocModificationTime("Table", "Field") and
@@ -28,7 +29,7 @@ namespace braraVio.Interop.DbServer
         private OrgDbExpression(ParserRequestImpl request, string expression)
         {
             _request = request;
-            _tokens = Regex.Matches(expression, @"""[^""]*""|'[^']*'|<>|<=|>=|[=<>()+&,-]|[^\s=<>()+&,""'-]+")
+            _tokens = Regex.Matches(expression, @"""[^""]*""|'[^']*'|<>|<=|>=|[=<>()+&,*-]|[^\s=<>()+&,*""'-]+")
                 .Cast<Match>().Select(m => m.Value).ToList();
         }
 
@@ -91,15 +92,22 @@ namespace braraVio.Interop.DbServer
 
         private object Sum()
         {
-            var left = Unary();
+            var left = Product();
             while (Peek == "+" || Peek == "&" || Peek == "-")
             {
                 var op = Next();
-                var right = Unary();
+                var right = Product();
                 left = op != "&" && IsNumber(left) && IsNumber(right)
                     ? (object)(op == "+" ? Number(left) + Number(right) : Number(left) - Number(right))
                     : Convert.ToString(left, CultureInfo.InvariantCulture) + Convert.ToString(right, CultureInfo.InvariantCulture);
             }
+            return left;
+        }
+
+        private object Product()
+        {
+            var left = Unary();
+            while (Accept("*")) left = Number(left) * Number(Unary());
             return left;
         }
 
@@ -202,9 +210,9 @@ namespace braraVio.Interop.DbServer
 
         private static bool Truth(object value) => value is bool flag ? flag : value != null && Convert.ToDouble(value, CultureInfo.InvariantCulture) != 0;
 
-        private static bool IsNumber(object value) => value is int || value is long || value is double || value is decimal || value is float;
+        private static bool IsNumber(object value) => value is int || value is long || value is double || value is decimal || value is float || value is DateTime;
 
-        private static double Number(object value) => value == null ? 0 : Convert.ToDouble(value, CultureInfo.InvariantCulture);
+        private static double Number(object value) => value is DateTime date ? date.ToOADate() : value == null ? 0 : Convert.ToDouble(value, CultureInfo.InvariantCulture);
 
         private static int Compare(object left, object right)
         {

@@ -104,6 +104,27 @@ Public Class RepositoryTests
     End Sub
 
     <Fact>
+    Public Sub Reminder_ListsTheAlarmWhoseWarningTimeHasJustCome()
+        ' Due in 14 minutes with a 15-minute warning: the warning came a minute ago, inside the 3-minute check period
+        ' (the file defines no MinutesToTime, so 100 counts a minute as 0.00069 days).
+        Dim db As Database = OpenCopy()
+        Dim termine As Table = db.Tables("Termine")
+        termine.FindOid("0a1b2c3d4e5f4a6b7c8d9e0f1a2b3c4d")
+        termine.Fields("Datum").Value = Date.Now.AddMinutes(14)
+        termine.Write()
+
+        Dim alarms As New DbAlarmRepository(db, Nothing)
+        Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()
+        Dim due As IAlarm = Assert.Single(alarms.GetAlarms(New Filter With {.ShowForResponsibleUser = admin, .ShowRemindTasksOnly = True}))
+        Assert.Equal("Messe vorbereiten", due.Subject)
+
+        ' Due in 30 minutes: its warning is still to come.
+        termine.Fields("Datum").Value = Date.Now.AddMinutes(30)
+        termine.Write()
+        Assert.Empty(alarms.GetAlarms(New Filter With {.ShowForResponsibleUser = admin, .ShowRemindTasksOnly = True}))
+    End Sub
+
+    <Fact>
     Public Sub Alarm_IsCompleted()
         Dim db As Database = OpenCopy()
         Dim alarms As New DbAlarmRepository(db, Nothing)
