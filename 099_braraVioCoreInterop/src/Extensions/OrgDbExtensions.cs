@@ -35,8 +35,10 @@ namespace braraVio.Core.Interop.Extensions
         // A user's id in its text form (Oid), as the user exporter (065) reads it.
         public static Guid ObjectId(this User self) => Guid.Parse(self.Oid);
 
-        // Each 16-bit unit of the BSTR holds two of the bytes, low byte first.
-        internal static Guid ToObjectId(string oid) => string.IsNullOrEmpty(oid) ? Guid.Empty : new Guid(oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray());
+        internal static Guid ToObjectId(string oid) => string.IsNullOrEmpty(oid) ? Guid.Empty : new Guid(oid.OidBytes());
+
+        /// <summary>The bytes of an object id's BSTR (_Oid): each 16-bit unit holds two of them, low byte first.</summary>
+        public static byte[] OidBytes(this string oid) => oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray();
 
         // The expression text of a parser request; none when the item has no request.
         internal static string ExpressionOf(ParserRequest request) => request?.Expression;

@@ -1,6 +1,6 @@
 using System;
-using System.Linq;
 using System.Text;
+using braraVio.Core.Interop.Extensions;
 
 using OrgDataInterop = braraVio.Interop.Data;
 using OrgInterop = braraVio.Interop;
@@ -14,9 +14,6 @@ namespace braraVio.Core.DesigndataExport.Extensions
     /// </summary>
     public static class FormControlExtensions
     {
-        // A legacy object id (_Oid) holds the Guid's 16 bytes, two in each 16-bit unit, low byte first.
-        internal static byte[] OidBytes(this string oid) => oid.SelectMany(c => new[] { (byte)c, (byte)(c >> 8) }).ToArray();
-
         public static Int32 DecimalDigits(this OrgDataInterop.FormControl formControl)
         {
             return ((OrgDataInterop._FormControl)formControl).Decimals;
