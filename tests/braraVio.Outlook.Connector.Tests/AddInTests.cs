@@ -110,16 +110,7 @@ namespace braraVio.Outlook.Connector.Tests
         [Fact]
         public void Direct_filing_files_the_selected_mail_into_the_record_that_the_search_for_its_sender_found()
         {
-            Register();
-            var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
-            Ol.StoreFile.Load(inbox, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "inbox.xml"));
-            var ribbon = (Ribbon)_office.Ribbon;
-            _office.Run(() =>
-            {
-                _office.Outlook.ActiveExplorer().Select(inbox.Items[1]);
-                ribbon.OnPositionFirstElementButtonClicked(new Control("positionfirstelementbutton"), true);
-                ribbon.OnSearchButtonClicked(new Control("searchsenderbutton"));
-            });
+            var ribbon = Search(1, "searchsenderbutton");
             WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
 
             _office.Run(() => ribbon.OnDirectFillingClicked(new Control("directfilling")));
@@ -148,17 +139,27 @@ namespace braraVio.Outlook.Connector.Tests
         [Fact]
         public void The_search_for_a_received_mails_recipients_finds_the_recipients_record()
         {
+            Search(3, "searchrecipientbutton");
+            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+        }
+
+        /// <summary>
+        /// Registers the client, selects the mail at the given place of the inbox file and, with
+        /// "select first match" on, presses the given search button.
+        /// </summary>
+        private Ribbon Search(int item, string button)
+        {
             Register();
             var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
             Ol.StoreFile.Load(inbox, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "inbox.xml"));
             var ribbon = (Ribbon)_office.Ribbon;
             _office.Run(() =>
             {
-                _office.Outlook.ActiveExplorer().Select(inbox.Items[3]);
+                _office.Outlook.ActiveExplorer().Select(inbox.Items[item]);
                 ribbon.OnPositionFirstElementButtonClicked(new Control("positionfirstelementbutton"), true);
-                ribbon.OnSearchButtonClicked(new Control("searchrecipientbutton"));
+                ribbon.OnSearchButtonClicked(new Control(button));
             });
-            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+            return ribbon;
         }
 
         /// <summary>As the CRM's macro: registers the client; the add-in is connected once its filing context is.</summary>

@@ -1,8 +1,6 @@
 Imports System.Diagnostics
 Imports System.IO
-Imports System.Net
 Imports System.Net.Http
-Imports System.Net.Sockets
 
 ''' <summary>
 ''' SendMailAdressen (the page names the control's address table): the mail goes to the current address
@@ -27,47 +25,29 @@ Public Class SendMailTests
 
     <Fact>
     Public Sub SendMailAdressen_MailsTheAddressThroughTheSmtpServer()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        Dim port As Integer = TestSite.FreePort()
         Dim config As String = Path.Combine(_site.Root, "Templates", "CRM", "config.xml")
         File.WriteAllText(config, File.ReadAllText(config).Replace("<MailPort>25<", "<MailPort>" & port & "<"))
         Dim received As New Text.StringBuilder
-        Dim smtp As Process = Process.Start(New ProcessStartInfo("/usr/bin/python3", "-u -m aiosmtpd -n -l 127.0.0.1:" & port) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim smtp As Process = _site.Start(New ProcessStartInfo("/usr/bin/python3", "-u -m aiosmtpd -n -l 127.0.0.1:" & port), port)
         AddHandler smtp.OutputDataReceived, Sub(sender, e)
                                                 SyncLock received
                                                     received.AppendLine(e.Data)
                                                 End SyncLock
                                             End Sub
-        smtp.BeginOutputReadLine()
-        Try
-            For attempt As Integer = 1 To 100
-                Try
-                    Using probe As New TcpClient("127.0.0.1", port)
-                    End Using
-                    Exit For
-                Catch ex As SocketException
-                    Threading.Thread.Sleep(100)
-                End Try
-            Next
 
-            Assert.Contains("window.close();", Send(_site.LoggedInClient(), "Ihr Angebot"))
+        Assert.Contains("window.close();", Send(_site.LoggedInClient(), "Ihr Angebot"))
 
-            For attempt As Integer = 1 To 50
-                SyncLock received
-                    If received.ToString().Contains("END MESSAGE") Then Exit For
-                End SyncLock
-                Threading.Thread.Sleep(100)
-            Next
-            Dim mail As String = received.ToString()
-            Assert.Contains("From: vertrieb@example.test", mail)
-            Assert.Contains("To: peter.schmidt@example.test", mail)
-            Assert.Contains("Subject: Ihr Angebot", mail)
-        Finally
-            smtp.Kill()
-            smtp.WaitForExit()
-        End Try
+        For attempt As Integer = 1 To 50
+            SyncLock received
+                If received.ToString().Contains("END MESSAGE") Then Exit For
+            End SyncLock
+            Threading.Thread.Sleep(100)
+        Next
+        Dim mail As String = received.ToString()
+        Assert.Contains("From: vertrieb@example.test", mail)
+        Assert.Contains("To: peter.schmidt@example.test", mail)
+        Assert.Contains("Subject: Ihr Angebot", mail)
     End Sub
 
     <Fact>

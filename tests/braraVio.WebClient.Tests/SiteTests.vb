@@ -5,8 +5,8 @@ Imports System.Text.RegularExpressions
 ''' <summary>
 ''' The web client's jobs through the served site: the login and its licence check, then, behind the
 ''' check, the frameset, a form page of the address layout, and the dialogs opened from the links of the
-''' pages: the calendar on 066, the alarm list, SendSms on the Confidence Center stand-in, TechInfo and
-''' the country choice.
+''' pages: the calendar on 066, the alarm list, SendSms on the Confidence Center stand-in, TechInfo,
+''' the country choice, and the attributes dialog on address attributes added to the served copy's database.
 ''' </summary>
 <Collection("site")>
 Public Class SiteTests
@@ -155,6 +155,25 @@ Public Class SiteTests
 
         Dim record As XElement = XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb")).Descendants("record").First(Function(r) CStr(r.Attribute("oid")) = "{6f1c2b3a-0d4e-4f5a-9b6c-7d8e9f0a1b2c}")
         Assert.Equal("CH", record.Elements("value").Single(Function(v) CStr(v.Attribute("field")) = "Land").Value)
+    End Sub
+
+    <Fact>
+    Public Sub Merkmale_ListsTheValuesByTheirTextWithTheFirstSelected()
+        Dim file As String = Path.Combine(_site.Root, "App_Data", "crm.odb")
+        Dim database As XDocument = XDocument.Load(file)
+        database.Root.Element("tables").Add(
+            <table name="Adressmerkmale"/>,
+            <table name="MerkmalgruppeAdressen"><field name="Gruppe" type="BSTR"/></table>,
+            <table name="MerkmallisteAdressen"><field name="Merkmal" type="BSTR"/><index name="Merkmal" field="Merkmal"/>
+                <record oid="l1"><value field="Merkmal">Bonität</value></record></table>,
+            <table name="WerteMerkmalAdressen"><field name="ID" type="BSTR"/><field name="Wert" type="BSTR"/>
+                <record oid="w1"><value field="ID">B1</value><value field="Wert">gut</value></record>
+                <record oid="w2"><value field="ID">B2</value><value field="Wert">mittel</value></record></table>)
+        database.Save(file)
+
+        Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "Library/Plugin/Merkmale.aspx?table=Adressmerkmale")
+
+        Assert.Matches("<select name=""merkmal1\$lstValue""[^>]*>\s*<option value=""B1"" selected=""selected"">\s*gut\s*</option><option value=""B2"">\s*mittel\s*</option>", page)
     End Sub
 
 End Class

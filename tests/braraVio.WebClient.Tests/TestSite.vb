@@ -102,8 +102,16 @@ Public Class TestSite
     End Function
 
     Private Sub Start(program As String, arguments As String, port As Integer)
-        Dim info As New ProcessStartInfo("mono", """" & program & """ " & arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
+        Dim info As New ProcessStartInfo("mono", """" & program & """ " & arguments)
         info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Start(info, port)
+    End Sub
+
+    ''' <summary>Starts a server that ends with the site and waits until it listens on the port.</summary>
+    Friend Function Start(info As ProcessStartInfo, port As Integer) As Process
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.RedirectStandardError = True
         Dim started As Process = Process.Start(info)
         started.BeginOutputReadLine()
         started.BeginErrorReadLine()
@@ -111,16 +119,16 @@ Public Class TestSite
         For attempt As Integer = 1 To 200
             Try
                 Using connection As New TcpClient("127.0.0.1", port)
-                    Return
+                    Return started
                 End Using
             Catch ex As SocketException
                 Threading.Thread.Sleep(100)
             End Try
         Next
-        Throw New TimeoutException(program & " does not listen on " & port)
-    End Sub
+        Throw New TimeoutException(info.FileName & " " & info.Arguments & " does not listen on " & port)
+    End Function
 
-    Private Shared Function FreePort() As Integer
+    Friend Shared Function FreePort() As Integer
         Dim listener As New TcpListener(IPAddress.Loopback, 0)
         listener.Start()
         Dim port As Integer = CType(listener.LocalEndpoint, IPEndPoint).Port
