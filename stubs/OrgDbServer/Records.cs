@@ -139,7 +139,7 @@ namespace braraVio.Interop.DbServer
         private static void SetCell(XElement record, string field, object value)
         {
             if (field == null) return;
-            var cell = record.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), field, StringComparison.OrdinalIgnoreCase));
+            var cell = CellOf(record, field);
             if (cell == null) record.Add(cell = new XElement("value", new XAttribute("field", field)));
             OrgDbFile.Write(cell, value);
         }

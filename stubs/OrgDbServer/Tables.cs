@@ -46,7 +46,8 @@ namespace braraVio.Interop.DbServer
         }
 
         internal string IndexField(string index) => index == null ? null : (string)OrgDbFile.Named(Element, "index", index)?.Attribute("field");
-        internal static object ValueOf(XElement record, string field) => OrgDbFile.Read(record?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), field, StringComparison.OrdinalIgnoreCase)));
+        internal static object ValueOf(XElement record, string field) => OrgDbFile.Read(CellOf(record, field));
+        internal static XElement CellOf(XElement record, string field) => record?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), field, StringComparison.OrdinalIgnoreCase));
         internal XElement Current => Evaluated ?? Buffer ?? Records.ElementAtOrDefault(_position);
 
         public Tables Parent => _parent;
@@ -154,7 +155,7 @@ namespace braraVio.Interop.DbServer
             set
             {
                 var record = _parent.Table.Edit();
-                var cell = record.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
+                var cell = TableImpl.CellOf(record, Name);
                 if (cell == null) record.Add(cell = new XElement("value", new XAttribute("field", Name)));
                 if (value is DocumentImpl doc) { cell.SetAttributeValue("type", "document"); cell.SetAttributeValue("name", doc.Name); cell.SetAttributeValue("link", doc.IsLink ? "true" : null); cell.Value = Convert.ToBase64String(doc.Data); Stamp(cell); }
                 else OrgDbFile.Write(cell, value);
@@ -174,7 +175,7 @@ namespace braraVio.Interop.DbServer
 
         internal DocumentImpl DocumentIn(XElement record)
         {
-            var cell = record?.Elements("value").FirstOrDefault(v => string.Equals((string)v.Attribute("field"), Name, StringComparison.OrdinalIgnoreCase));
+            var cell = TableImpl.CellOf(record, Name);
             return cell == null || (string)cell.Attribute("type") != "document" ? null : new DocumentImpl((string)cell.Attribute("name"), Convert.FromBase64String(cell.Value)) { Oid = (string)cell.Attribute("oid"), Owner = this, Cell = cell };
         }
     }
