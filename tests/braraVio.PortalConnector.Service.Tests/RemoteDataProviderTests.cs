@@ -39,16 +39,21 @@ public sealed class RemoteDataProviderTests : IDisposable
     }
 
     // The request goes in the given format; the service answers in its configured one (MessageFormatter.CurrentFormat).
-    private static RemoteOperationResult Ask<T>(Func<Message, Message> job, MessageBodyBase<T> request, FormatterMode mode) where T : class
+    private static TResponse Send<TResponse, T>(Func<Message, Message> job, MessageBodyBase<T> request, FormatterMode mode) where TResponse : class where T : class
     {
         MessageFormatter.CurrentFormat = mode;
         try
         {
-            var result = MessageFormatter.CreateFromMessage<RemoteOperationResult>(job(MessageFormatter.CreateMessage(MessageVersion.Default, "Request", request, mode)));
-            Assert.True(result.Success, string.Join("; ", result.Errors.Select(e => e.Message + " " + e.ExceptionTypename)));
-            return result;
+            return MessageFormatter.CreateFromMessage<TResponse>(job(MessageFormatter.CreateMessage(MessageVersion.Default, "Request", request, mode)));
         }
         finally { MessageFormatter.CurrentFormat = FormatterMode.JSON; }
+    }
+
+    private static RemoteOperationResult Ask<T>(Func<Message, Message> job, MessageBodyBase<T> request, FormatterMode mode) where T : class
+    {
+        var result = Send<RemoteOperationResult, T>(job, request, mode);
+        Assert.True(result.Success, string.Join("; ", result.Errors.Select(e => e.Message + " " + e.ExceptionTypename)));
+        return result;
     }
 
     private static string[] Names(RemoteOperationResult result) => ((IListQueryResult)result.Result).List.Cast<OrgDataShortAddress>().Select(a => a.Name).ToArray();
@@ -111,14 +116,10 @@ public sealed class RemoteDataProviderTests : IDisposable
         using var service = new PortalConnectorService();
         using var provider = ProviderFactory.CreateProvider("Demo", Path.Combine(_dir, "portal.odb"), "7");
         var request = new RemoteDocumentRequest { DocumentOid = Guid.Parse("7d1e2f30-a4b5-4c6d-8e9f-00112233d001") };
-        MessageFormatter.CurrentFormat = mode;
-        try
-        {
-            var response = Connect(provider).GetDocument(MessageFormatter.CreateMessage(MessageVersion.Default, "Request", request, mode));
 
-            Assert.Equal("Angebot", System.Text.Encoding.ASCII.GetString(MessageFormatter.CreateFromMessage<RemoteDocumentResponse>(response).DocData));
-        }
-        finally { MessageFormatter.CurrentFormat = FormatterMode.JSON; }
+        var response = Send<RemoteDocumentResponse, RemoteDocumentRequest>(Connect(provider).GetDocument, request, mode);
+
+        Assert.Equal("Angebot", System.Text.Encoding.ASCII.GetString(response.DocData));
     }
 
     [Fact]
