@@ -38,7 +38,9 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
         {
             var owner = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f != this && f.IsHandleCreated);
             if (owner == null || !owner.InvokeRequired) return base.ShowDialog();
-            return (DialogResult)owner.Invoke(new Func<DialogResult>(() => base.ShowDialog(owner)));
+            // A save that ends the application closes the owner before the dialog's turn comes: then no dialog.
+            try { return (DialogResult)owner.Invoke(new Func<DialogResult>(() => owner.IsDisposed ? DialogResult.None : base.ShowDialog(owner))); }
+            catch (InvalidOperationException) { return DialogResult.None; }
         }
 
         private void Timer_Tick(object sender, EventArgs e)

@@ -9,7 +9,7 @@ Imports System.Reflection
 
         Public Function Main(args As String()) As Integer
             If args.Length < 5 Then
-                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user, @field:Table.Field = a field; + @press <name> presses a button of the add-on's window; + @show <table> <oid> puts the client on a table and record)")
+                Console.Error.WriteLine("Usage: CrmHost <database file> <user> <password> <ProgId> <method> [arguments] [+ <method> [arguments]]... (@db = the open Database, @app = the client Application, @user = the current user, @field:Table.Field = a field; + @press <name> presses a button of the add-on's window; + @idle <seconds> runs the message loop on after the windows closed; + @show <table> <oid> puts the client on a table and record)")
                 Return 1
             End If
             ' The add-on assemblies beside the host are loaded first, so CreateObject finds their classes.
@@ -42,6 +42,11 @@ Imports System.Reflection
                     UserPresses([call].Skip(1))
                     Continue For
                 End If
+                ' "@idle <seconds>": after the windows have closed, the client goes on running its message loop that long.
+                If [call](0) = "@idle" Then
+                    _idle = TimeSpan.FromSeconds(CDbl([call](1)))
+                    Continue For
+                End If
                 ' "@show <table> <oid>": the user opens the table in the client and stands on that record.
                 If [call](0) = "@show" Then
                     app.ShowTable(app.Database.Tables([call](1)))
@@ -53,6 +58,11 @@ Imports System.Reflection
             Next
             ' As in the client, the add-on's windows live on while the user works in them.
             If _presses IsNot Nothing Then WaitForWindows()
+            Dim idleUntil As DateTime = DateTime.Now + _idle
+            Do While DateTime.Now < idleUntil
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
             app.Quit()
             Return 0
         End Function
@@ -96,6 +106,7 @@ Imports System.Reflection
         End Function
 
         Private _presses As Queue(Of String)
+        Private _idle As TimeSpan
 
         Private Sub UserPresses(names As IEnumerable(Of String))
             If _presses Is Nothing Then

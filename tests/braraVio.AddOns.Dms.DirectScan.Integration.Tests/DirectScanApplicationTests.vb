@@ -1,3 +1,4 @@
+Imports System.Diagnostics
 Imports System.Drawing
 Imports System.IO
 Imports System.Reflection
@@ -90,6 +91,24 @@ Public Class DirectScanApplicationTests
                        Assert.StartsWith("%PDF", File.ReadAllText(copy).Substring(0, 4))
                        db.Close()
                    End Sub)
+        Directory.Delete(_folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub FilingAndEndingLeavesTheClientRunning()
+        OpenDatabase().Close()
+        PageInScanner("Invoice 4711")
+        ' The CRM client's part: the host runs the add-on and, once its window has closed, goes on with its message loop.
+        Dim host As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CrmHost.exe")
+        Dim start As New ProcessStartInfo("mono", String.Format("""{0}"" ""{1}"" ADMIN secret braraVio.AddOns.Dms.DirectScan.Integration.DirectScanApplication ScanDocumentAndSaveToDatabase """" @field:Address.Scan + @press btnScan + @press bildPDFToolStripMenuItem + @press btnAblageSplit + @idle 5", host, Path.Combine(_folder, "crm.odb"))) With {.UseShellExecute = False, .RedirectStandardError = True}
+        Using client As Process = Process.Start(start)
+            Dim errors As String = client.StandardError.ReadToEnd()
+            client.WaitForExit()
+            Assert.True(client.ExitCode = 0, errors)
+        End Using
+        Dim db As Database = New ServerClass().Open(Path.Combine(_folder, "crm.odb"), "ADMIN", "secret")
+        Assert.NotNull(db.Tables("Address").Fields("Scan").Document)
+        db.Close()
         Directory.Delete(_folder, True)
     End Sub
 
