@@ -136,14 +136,14 @@ public sealed class Site : IDisposable
     /// Signs the user in as the login does, but opens the database without a licence type: the
     /// tests of the data begin behind the licence check.
     /// </summary>
-    public static IProviderAdapter SignInBehindTheLicenceCheck(string user)
+    public static IProviderAdapter SignInBehindTheLicenceCheck(string user, string provider = "crm")
     {
         NewRequest(user);
         var domain = (ProviderPoolItem)DependencyResolver.Current.GetService<IProviderPool>().Get("local");
         var session = WebApiApplication.Scope.Resolve<IBraraVioWebSession>();
         session.Username = user;
         session.DomainInstance = domain;
-        var adapter = domain.GetAdapter(session, "crm");
+        var adapter = domain.GetAdapter(session, provider);
         Assert.True(adapter.Provider.TryOpen("ADMIN", "secret"));
         Cache.Put(session, user);
         return adapter;

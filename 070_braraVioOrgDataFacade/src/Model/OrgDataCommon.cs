@@ -6,7 +6,6 @@ using System.Reflection;
 using System.Runtime.Serialization;
 using Autofac;
 using log4net;
-using Microsoft.Practices.ServiceLocation;
 using Newtonsoft.Json;
 using braraVio.Common.Diagnostics;
 using braraVio.Common.Extensions;
@@ -731,7 +730,7 @@ namespace braraVio.OrgDataFacade.Model
                     // A StringLength of 0 means the field has no length limit.
                     if (l != 0 && l < s.Length)
                     {
-                        var error = ServiceLocator.Current.GetInstance<IDataOperationError>();
+                        var error = new DataOperationError();
                         error.Fieldname = name;
                         error.Tablename = table.Name;
                         error.Message = $"Feld darf nur {l} Zeichen lang sein";

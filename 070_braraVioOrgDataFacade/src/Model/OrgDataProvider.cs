@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Concurrent;
 using System.Collections.Generic;
+using System.ComponentModel.DataAnnotations.Schema;
 using System.Globalization;
 using System.Linq;
 using System.Reflection;
@@ -22,7 +23,7 @@ namespace braraVio.OrgDataFacade.Model
 {
     /// <summary>
     /// The org data provider over one OrgDb database file: a session opened as a user (Open), the
-    /// records of the entity types' tables (OrgDataTable) read into and saved from 070's entities,
+    /// records of the entity types' tables (OrgDataTable, else Entity Framework's Table) read into and saved from 070's entities,
     /// the database's persisted variables and the validators built from field properties. The
     /// countries come from the database's SQL Server tables (OrgDataContext).
     /// </summary>
@@ -305,7 +306,7 @@ namespace braraVio.OrgDataFacade.Model
         }
 
         /// <summary>
-        /// The document docId in a document field of the entry (of any entry when entryId is empty), with its data.
+        /// The document docId in a document field of the entry (of any entry when entryId is empty), with its data and file name.
         /// </summary>
         public IOrgDataDocumentInfo GetDocument<T>(Guid entryId, Guid docId, bool keepLocalCopy = false) where T : class, IOrgDataWithDocuments
         {
@@ -324,6 +325,7 @@ namespace braraVio.OrgDataFacade.Model
                         continue;
 
                     info.DocData = field.Document.ReadData(0, (int)info.DocSize) as byte[];
+                    info.DownloadName = field.Document.PackedFileName;
                     return info;
                 }
 
@@ -476,7 +478,7 @@ namespace braraVio.OrgDataFacade.Model
         }
 
         private static string TableName(Type type)
-            => EntityType(type).GetCustomAttribute<OrgDataTableAttribute>(true)?.Name ?? throw new UnknownTableException(type.Name, $"'{type.FullName}' names no table.");
+            => EntityType(type).GetCustomAttribute<OrgDataTableAttribute>(true)?.Name ?? EntityType(type).GetCustomAttribute<TableAttribute>(true)?.Name ?? throw new UnknownTableException(type.Name, $"'{type.FullName}' names no table.");
 
         private Table OpenTable(Type type)
         {

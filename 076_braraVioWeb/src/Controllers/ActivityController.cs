@@ -348,12 +348,11 @@ namespace braraVio.Web.Controllers
     }
 
     /// <summary>
-    /// Liefert einen neuen, leereren Datensatz vom Typ Adresse
+    /// Liefert einen neuen, leeren Datensatz vom Typ Aktivitaet
     /// </summary>
     public ActionResult GetNewRecord()
     {
-      // A new record is created from the contact type but filled with the activity columns.
-      return GetNewRecord<IOrgDataContact>(_activityFieldNames);
+      return GetNewRecord<IOrgDataActivity>(_activityFieldNames);
     }
 
     /// <summary>

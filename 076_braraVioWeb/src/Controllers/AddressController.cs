@@ -277,8 +277,8 @@ namespace braraVio.Web.Controllers
 
         public ActionResult GetNewRecord()
         {
-            // New records are created as IOrgDataContact, using the full address field list.
-            return GetNewRecord<IOrgDataContact>(_addressFieldNames);
+            // A new, empty address with the full address field list.
+            return GetNewRecord<IOrgDataAddress>(_addressFieldNames);
         }
 
         [HttpGet]

@@ -175,7 +175,7 @@ namespace braraVio.Web.Controllers {
 
       try {
 
-       result.Relations = CurrentProvider.GetCurrentRelationsResolved<IOrgDataContact>(relations);
+       result.Relations = provider.GetCurrentRelationsResolved<IOrgDataContact>(relations);
 
       }
       catch (Exception error) {
@@ -313,7 +313,7 @@ namespace braraVio.Web.Controllers {
 
   public ActionResult GetNewRecord() {
 
-   return this.GetNewRecord<IOrgDataContact>(_processFieldNames);
+   return this.GetNewRecord<IOrgDataProcess>(_processFieldNames);
 
   }
 
