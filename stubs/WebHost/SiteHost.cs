@@ -1,5 +1,6 @@
 // Part of the xsp4 stand-in: lives in the site's ASP.NET application domain, takes the requests of
-// an HttpListener and hands each to the ASP.NET runtime.
+// an HttpListener and hands each to the ASP.NET runtime, which gives each request the synchronization
+// context of RequestSynchronizationModule, as IIS's ASP.NET does.
 using System;
 using System.Net;
 using System.Threading;
@@ -13,6 +14,7 @@ namespace WebHost
 
         public void Start(string prefix)
         {
+            HttpApplication.RegisterModule(typeof(RequestSynchronizationModule));
             _listener = new HttpListener();
             _listener.Prefixes.Add(prefix);
             _listener.Start();

@@ -58,7 +58,7 @@ namespace braraVio.Web.Controllers
 		[HttpGet]
 		public override ActionResult IsAlive()
 		{
-			return Json(new AjaxQueryResult(IsSessionAlive()));
+			return Json(new AjaxQueryResult(IsSessionAlive()), JsonRequestBehavior.AllowGet);
 		}
 
 		/// <summary>
@@ -469,6 +469,7 @@ namespace braraVio.Web.Controllers
 
 			var model = new UserLogonModel
 				            {
+					            Domain = serviceType == "local" ? "local" : domain,
 					            Providers = providers.Count == 0 ? null : providers,
 					            SelectedProvider = serviceType == "local" ? domain : provider
 				            };
@@ -516,7 +517,7 @@ namespace braraVio.Web.Controllers
 			cache.Put(agentModel, tempKey);
 			Response.Cookies.Add(new HttpCookie(BraraVioWebTags.braraVioAgentCaps.ToString(), tempKey) { Path = "/" });
 
-			return Redirect("/Account/Login/crm2012r2");
+			return Redirect("/Account/Login/" + GetSection().OrgDataProviderInstances.DefaultProvider);
 		}
 
 		/// <summary>
