@@ -423,9 +423,8 @@ Partial Public Class generateFramePage
                 ' AddUserFontForFormControl.
                 AddDefaultFont(ctrl)
 
-                ' Only the first matching Case runs. RadioButton derives from CheckBox, so the
-                ' CheckBox case is reached first for it; reordering these cases changes which fill
-                ' method runs.
+                ' Only the first matching Case runs. RadioButton derives from CheckBox, so it is
+                ' tested before CheckBox; reordering these cases changes which fill method runs.
                 Select Case True
                     Case TypeOf ctrl Is Panel
                         FillControlPanel(CType(ctrl, Panel))
@@ -437,10 +436,10 @@ Partial Public Class generateFramePage
                         FillControlTextbox(CType(ctrl, TextBox), override, evalMode, objectWithControls)
                     Case TypeOf ctrl Is DropDownList
                         FillControlDropDownList(CType(ctrl, DropDownList), override, evalMode, objectWithControls)
-                    Case TypeOf ctrl Is CheckBox
-                        FillControlCheckbox(CType(ctrl, CheckBox), override, evalMode, objectWithControls)
                     Case TypeOf ctrl Is RadioButton
                         FillControlRadioButton(CType(ctrl, RadioButton), override, evalMode, objectWithControls)
+                    Case TypeOf ctrl Is CheckBox
+                        FillControlCheckbox(CType(ctrl, CheckBox), override, evalMode, objectWithControls)
                     Case TypeOf ctrl Is RadioButtonList
                         FillControlRadioButtonList(CType(ctrl, RadioButtonList), override, evalMode, objectWithControls)
                     Case TypeOf ctrl Is Button

@@ -2,8 +2,8 @@
 // member that the interop interface lacks through the server's IDispatch): the field's value in an
 // evaluation mode (the indexed property Field.SpecialValue(Mode)) and its default-value request, the
 // database's transaction access and licence features (none), a table's Read (the current record
-// read again), its detail state, mark and delete permission, an index's key on the current record
-// and its request; and a Find that is not to fail
+// read again), its detail state and a detail's release from its master, mark and delete permission,
+// an index's key on the current record and its request; and a Find that is not to fail
 // (ORGDB_NAV_NOEOF), as the alarm list seeks a user's alarm keys: it stops on the first key that
 // sorts after the one sought. The file grants what the stand-in grants elsewhere: every permission.
 using System;
@@ -40,6 +40,17 @@ namespace braraVio.Interop.DbServer
         public bool DetailRecords => ActiveMaster != null;
 
         public bool CanDeleteDetail => DetailRecords;
+
+        // "Detaildatensatz löschen": the current record stops being a detail of the master's current
+        // record (its detail key is removed) and leaves the shown records; unlike Delete it stays in
+        // the table (076's caller reads RecordOid after the call, where it takes it before a Delete).
+        public void DeleteDetail()
+        {
+            Buffer = null;
+            if (Eof || KeyedMasterRelation == null) return;
+            CellOf(Current, IndexField((string)KeyedMasterRelation.Attribute("detailIndex")))?.Remove();
+            Db.File.Changed();
+        }
 
         public bool CanMark => true;
 

@@ -87,6 +87,14 @@ namespace Telerik.Web.UI
 
         public TimeView TimeView { get; } = new TimeView();
 
+        public DateTime MinDate { get; set; }
+
+        public DateTime MaxDate { get; set; }
+
+        public string Skin { get; set; }
+
+        public bool EnableEmbeddedSkins { get; set; }
+
         protected virtual string DefaultFormat => "dd.MM.yyyy";
 
         private string Format => string.IsNullOrEmpty(DateInput.DisplayDateFormat) ? DefaultFormat : DateInput.DisplayDateFormat;

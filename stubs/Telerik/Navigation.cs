@@ -39,9 +39,13 @@ namespace Telerik.Web.UI
         }
     }
 
+    /// <summary>
+    /// An item keeps no view state: 076 builds some menus anew on each request (the document
+    /// button's), and Mono would load the attributes of the request before over the new ones.
+    /// </summary>
     public class RadMenuItem : WebControl
     {
-        public RadMenuItem() : base(HtmlTextWriterTag.Li) { }
+        public RadMenuItem() : base(HtmlTextWriterTag.Li) { EnableViewState = false; }
 
         public RadMenuItem(string text) : this() { Text = text; }
 
