@@ -153,12 +153,21 @@ namespace Microsoft.Office.Interop.Outlook
         public event ExplorerEvents_10_SelectionChangeEventHandler SelectionChange;
         public event ExplorerEvents_10_AttachmentSelectionChangeEventHandler AttachmentSelectionChange;
 
-        /// <summary>Selects items as a user does and raises SelectionChange.</summary>
+        /// <summary>Selects items as a user does and raises SelectionChange; the attachments selected before are no longer.</summary>
         public void Select(params object[] items)
         {
+            AttachmentSelection.Clear();
             Selection.Clear();
             Selection.AddRange(items);
             SelectionChange?.Invoke();
+        }
+
+        /// <summary>Selects attachments of the mail in the reading pane as a user clicks them, and raises AttachmentSelectionChange.</summary>
+        public void SelectAttachments(params Attachment[] attachments)
+        {
+            AttachmentSelection.Clear();
+            AttachmentSelection.AddRange(attachments);
+            AttachmentSelectionChange?.Invoke();
         }
     }
 

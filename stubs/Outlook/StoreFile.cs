@@ -1,5 +1,5 @@
 // Stand-in for Outlook's store on disk: a host (or a test) fills a folder from a small XML file,
-// one element per item (<contact>, <appointment>, <mail>, <task>) whose attributes are the item's
+// one element per item (<contact>, <appointment>, <mail>, <report>, <task>) whose attributes are the item's
 // properties (names Outlook does not know become user properties, e.g. orgID and orgTable), with
 // <attachment name="a.pdf">base64</attachment> children for mails. Items written with SaveAs are a
 // plain header block and the body; a .vcf is read as a vCard (OpenSharedItem).
@@ -24,7 +24,7 @@ namespace Microsoft.Office.Interop.Outlook
                 var type = element.Name.LocalName == "contact" ? OlItemType.olContactItem
                          : element.Name.LocalName == "appointment" ? OlItemType.olAppointmentItem
                          : element.Name.LocalName == "task" ? OlItemType.olTaskItem : OlItemType.olMailItem;
-                var item = OutlookItem.Create(type, target);
+                var item = element.Name.LocalName == "report" ? new ReportItem(target) : OutlookItem.Create(type, target);
                 DateTime? modified = null;
                 foreach (var attribute in element.Attributes())
                 {

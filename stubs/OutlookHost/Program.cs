@@ -1,18 +1,20 @@
 // Stand-in for Outlook as the host of its VSTO add-in: it starts the Outlook stand-in (the add-in's
-// contacts folder, the "braraVio" subfolder of the contacts, and the inbox filled from files, if
-// given), creates the add-in of its folder as Office does (the class marked as the start object, with
-// the runtime's factory and Outlook's application), starts it, asks it for its ribbon and its
+// contacts folder, the "braraVio" subfolder of the contacts, the inbox and the calendar filled from
+// files, if given), creates the add-in of its folder as Office does (the class marked as the start
+// object, with the runtime's factory and Outlook's application), starts it, asks it for its ribbon and its
 // automation object, and prints the ribbon's tab. As the CRM client's macro does, it opens the CRM
 // client on a database and registers it with the automation object, then runs the steps: a named
-// method of the automation object (SynchronizeContacts shows its messages; SynchronizeContact takes
-// a table of the database), the selection of a mail of the inbox (@select <n>, by position), or a press
-// of a named button of the ribbon (@press <id>; a toggle button changes its state, <id>:on or
-// <id>:off presses it only when it is not so). Mono has no WPF:
+// method of the automation object, called as the CRM's macro calls it (SynchronizeContacts shows its
+// messages; SynchronizeContact takes a table of the database; Drop the client; IsBusy is read), the
+// selection of an item of the inbox or of the named folder (@select [contacts:|calendar:]<n>, by
+// position), the selection of the n-th attachment of the selected mail in the reading pane
+// (@attachment <n>), or a press of a named button of the ribbon (@press <id>; a toggle button
+// changes its state, <id>:on or <id>:off presses it only when it is not so). Mono has no WPF:
 // where WPF would show a filing step in the pane, the host loads that step's template as the pane's
 // view does (the view hands its storyboard to the filing context). At the end it lists the contacts
-// folder and the calendar and quits Outlook, which shuts the add-in down.
-//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>]
-//               [<method> [<table>[:<record OID>]] | @select <n> | @press <ribbon control id>[:on|:off]]...
+// folder, the calendar and the inbox and quits Outlook, which shuts the add-in down.
+//   OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [--calendar <appointments.xml>]
+//               [<method> [<table>[:<record OID>]] | @select [contacts:|calendar:]<n> | @attachment <n> | @press <ribbon control id>[:on|:off]]...
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -33,7 +35,7 @@ namespace OutlookHost
         {
             if (args.Length < 3)
             {
-                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [<method> [<table>[:<record OID>]] | @select <n> | @press <ribbon control id>[:on|:off]]...");
+                Console.Error.WriteLine("Usage: OutlookHost <database file> <user> <password> [--contacts <contacts.xml>] [--inbox <mails.xml>] [--calendar <appointments.xml>] [<method> [<table>[:<record OID>]] | @select [contacts:|calendar:]<n> | @attachment <n> | @press <ribbon control id>[:on|:off]]...");
                 return 1;
             }
             var calls = args.Skip(3).ToList();
@@ -43,9 +45,10 @@ namespace OutlookHost
             var contactsRoot = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderContacts);
             var contacts = contactsRoot.Folders["braraVio"] ?? contactsRoot.Folders.Add("braraVio", OlDefaultFolders.olFolderContacts);
             var inbox = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderInbox);
-            while (calls.Count >= 2 && (calls[0] == "--contacts" || calls[0] == "--inbox"))
+            var calendar = outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderCalendar);
+            while (calls.Count >= 2 && (calls[0] == "--contacts" || calls[0] == "--inbox" || calls[0] == "--calendar"))
             {
-                StoreFile.Load(calls[0] == "--contacts" ? contacts : inbox, calls[1]);
+                StoreFile.Load(calls[0] == "--contacts" ? contacts : calls[0] == "--inbox" ? inbox : calendar, calls[1]);
                 calls = calls.Skip(2).ToList();
             }
 
@@ -77,19 +80,38 @@ namespace OutlookHost
                 var method = calls[i];
                 if (method == "@select")
                 {
-                    MailItem mail = inbox.Items[int.Parse(calls[++i])];
-                    outlook.ActiveExplorer().Select(mail);
-                    Console.WriteLine("Selected: '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
+                    // [contacts:|calendar:]<n>: the n-th item of the inbox or of the named folder.
+                    var place = calls[++i].Split(':');
+                    var folder = place.Length == 1 ? inbox : place[0] == "contacts" ? contacts : calendar;
+                    OutlookItem item = folder.Items[int.Parse(place.Last())];
+                    outlook.ActiveExplorer().Select(item);
+                    if (item is MailItem mail) Console.WriteLine("Selected: '{0}' from {1}", mail.Subject, mail.SenderEmailAddress);
+                    else Console.WriteLine("Selected: '{0}' ({1})", item is ContactItem contact ? contact.FullName : item.Subject, item.MessageClass);
+                    continue;
+                }
+                if (method == "@attachment")
+                {
+                    // The user clicks the n-th attachment of the selected mail in the reading pane.
+                    Attachment attachment = outlook.ActiveExplorer().Selection[1].Attachments[int.Parse(calls[++i])];
+                    outlook.ActiveExplorer().SelectAttachments(attachment);
+                    Console.WriteLine("Selected attachment: {0}", attachment.FileName);
                     continue;
                 }
                 if (method == "@press")
                 {
                     Press(ribbon, xml, calls[++i]);
                     Settle(context, filing);
-                    PrintPane(context, crm);
+                    PrintPane(context, crm, panes.First());
                     continue;
                 }
-                object argument = true;
+                // As the CRM's macro: IsBusy is read, Drop gets the client, CancelSynchronization nothing.
+                if (method == "IsBusy")
+                {
+                    try { Console.WriteLine("IsBusy: {0}", ((dynamic)automation).IsBusy); }
+                    catch (System.Runtime.InteropServices.COMException e) { Console.WriteLine("IsBusy: {0}", e.Message); }
+                    continue;
+                }
+                object argument = method == "Drop" ? crm : (object)true;
                 if (method == "SynchronizeContact" || method == "SynchronizeAppointment")
                 {
                     // <table>:<record OID>: the user stands on that record of the table.
@@ -98,9 +120,14 @@ namespace OutlookHost
                     if (target.Length > 1) table.FindOid(target[1]);
                     argument = table;
                 }
-                var call = (Task)automation.GetType().GetMethod(method).Invoke(automation, new[] { argument });
                 try
                 {
+                    var info = automation.GetType().GetMethod(method);
+                    if (!(info.Invoke(automation, info.GetParameters().Length == 0 ? null : new[] { argument }) is Task call))
+                    {
+                        Console.WriteLine("{0}: done; connectionstate: {1}", method, ribbon.GetType().GetMethod("GetLabel").Invoke(ribbon, new object[] { new Control("connectionstate") }));
+                        continue;
+                    }
                     while (!call.IsCompleted) Pump();
                     call.Wait();
                     // The call returns once the sync has started; the CRM's macro waits while the
@@ -109,9 +136,9 @@ namespace OutlookHost
                     while (((dynamic)automation).IsBusy && DateTime.Now < until) Pump();
                     Console.WriteLine("{0}: done", method);
                 }
-                catch (AggregateException e)
+                catch (System.Exception e) when (e is AggregateException || e is TargetInvocationException || e is System.Runtime.InteropServices.COMException)
                 {
-                    Console.WriteLine("{0}: {1}", method, e.InnerException.Message);
+                    Console.WriteLine("{0}: {1}", method, (e.InnerException ?? e).Message);
                 }
             }
             foreach (var pane in panes) Console.WriteLine("Task pane '{0}' shows: {1}", pane.Title, pane.Control.Controls.Cast<System.Windows.Forms.Control>().FirstOrDefault()?.GetType().Name);
@@ -120,8 +147,10 @@ namespace OutlookHost
             foreach (ContactItem contact in contacts.Items)
                 Console.WriteLine("  {0} ({1}) orgID={2}", contact.FullName, contact.CompanyName, contact.UserProperties.Find("orgID")?.Value);
             Console.WriteLine("Calendar:");
-            foreach (AppointmentItem appointment in outlook.Session.GetDefaultFolder(OlDefaultFolders.olFolderCalendar).Items)
+            foreach (AppointmentItem appointment in calendar.Items)
                 Console.WriteLine("  {0} {1:yyyy-MM-dd HH:mm} ({2}) orgID={3}", appointment.Subject, appointment.Start, appointment.Location, appointment.UserProperties.Find("orgID")?.Value);
+            Console.WriteLine("Inbox:");
+            foreach (OutlookItem item in inbox.Items) Console.WriteLine("  {0} ({1})", item.Subject, item.MessageClass);
 
             outlook.Quit();
             addIn.OnShutdown();
@@ -205,12 +234,12 @@ namespace OutlookHost
             }
         }
 
-        /// <summary>What the pane shows: the state, the search values and matches, the filing steps with their items, the errors.</summary>
-        private static void PrintPane(object context, braraVio.Interop.Data.Application crm)
+        /// <summary>What the pane shows (whether it is shown): the state, the search values and matches, the filing steps with their items, the errors.</summary>
+        private static void PrintPane(object context, braraVio.Interop.Data.Application crm, CustomTaskPane pane)
         {
             if (crm.ActiveTable != null) Console.WriteLine("  CRM client shows: {0} {1}", crm.ActiveTable.Name, crm.ActiveTable.RecordOid);
             if (context == null) return;
-            Console.WriteLine("  Pane: {0}, mode {1}", Get(context, "ActivityState"), Get(context, "Mode"));
+            Console.WriteLine("  Pane: {0}, mode {1}{2}", Get(context, "ActivityState"), Get(context, "Mode"), pane.Visible ? "" : " (hidden)");
             var values = ((System.Collections.IEnumerable)Get(context, "CurrentSearchValues")).Cast<object>().ToList();
             if (values.Count > 0) Console.WriteLine("  Searched for: {0}", string.Join(", ", values));
             foreach (var match in (System.Collections.IEnumerable)Get(context, "CurrentSearchResults"))
