@@ -24,7 +24,7 @@ namespace braraVio.Outlook.Connector.Tests
     /// client (the client's database, a copy of the sync tests' one, with the user's favourite
     /// addresses) and synchronises the contacts folder.
     /// </summary>
-    public sealed class AddInTests : IClassFixture<Office>, IDisposable
+    public sealed partial class AddInTests : IClassFixture<Office>, IDisposable
     {
         private readonly string _file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
         private readonly Office _office;

@@ -239,7 +239,7 @@ internal sealed class OutlookAppointment : BaseFileable, IOutlookAppointment
 
         // Releases the COM reference on both the Dispose and the finalizer paths; the flag makes
         // repeated calls do nothing.
-        if (_appointment != null) Marshal.ReleaseComObject(_appointment);
+        if (_appointment != null && Marshal.IsComObject(_appointment)) Marshal.ReleaseComObject(_appointment);
 
         _appointment = null;
         _isDisposed = true;

@@ -408,7 +408,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             {
                 return;
             }
-            if (_contact != null)
+            if (_contact != null && Marshal.IsComObject(_contact))
             {
                 Marshal.ReleaseComObject(_contact);
             }

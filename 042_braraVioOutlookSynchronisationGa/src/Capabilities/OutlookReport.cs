@@ -297,7 +297,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
                 return;
             }
 
-            if (_report is not null)
+            if (_report is not null && System.Runtime.InteropServices.Marshal.IsComObject(_report))
             {
                 System.Runtime.InteropServices.Marshal.ReleaseComObject(_report);
             }

@@ -100,7 +100,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             if (_isDisposed)
                 return;
             
-            if (_task is not null)
+            if (_task is not null && Marshal.IsComObject(_task))
                 Marshal.ReleaseComObject(_task);
 
             _task = null;

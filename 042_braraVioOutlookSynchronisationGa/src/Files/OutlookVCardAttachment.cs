@@ -223,10 +223,8 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
             string tempFileNameExt = null;
             try
             {
-                // The running Outlook instance is attached to rather than created; if Outlook is
-                // not running, this throws and is swallowed below.
-                if (!(Marshal.GetActiveObject("Outlook.Application") is Application outlookApplication))
-                    throw new NullReferenceException("Application outlook");
+                // Outlook runs once per machine: creating its application attaches to the running one.
+                Application outlookApplication = new Application();
                 // GetTempFileName creates an empty file with its own extension; the card is saved
                 // beside it under the same name with ".vcf" added, so both files must be deleted.
                 tempFileName = Path.GetTempFileName();

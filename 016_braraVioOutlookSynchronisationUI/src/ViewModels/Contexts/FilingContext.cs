@@ -24,6 +24,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
     using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
     using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Filing;
     using braraVio.Outlook.Synchronisation.API.Interfaces.Managers.Interops;
+    using braraVio.Outlook.Synchronisation.API.Interfaces.Models.Config.Settings;
     using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.BraraVio;
     using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
     using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Filing;
@@ -55,6 +56,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
         private readonly IStructuredTableProvider<SearchConfiguration, ImportConfiguration> _structuredTableProvider;
         private readonly IEnumerable<IElementSelectionSource> _selectionSources;
         private readonly ISearchMemory _searchMemory;
+        private readonly IAddInSettings _settings;
         private bool _isConnected;
         private bool _isInitialized;
         private bool _showHiddenRecords;
@@ -98,9 +100,11 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
             ISearchMemory searchMemory,
             IContextFactory<GroupInfo, SearchConfiguration, ImportConfiguration> contextFactory,
             IEnumerable<IElementSelectionSource> selectionSources,
-            IInstanceFactory factory)
+            IInstanceFactory factory,
+            IAddInSettings settings)
         {
             this.ContextFactory = contextFactory;
+            this._settings = settings;
             this._factory = factory;
             this._dispatcherService = dispatcherService;
             this._structuredTableProvider = structuredTableProvider;
@@ -243,6 +247,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
                 }
 
                 this._showHiddenRecords = value;
+                this._settings.ShowHiddenRecords = value;
                 this.OnPropertyChanged(()=> this.ShowHiddenRecords);
                 // Refreshing the expanded record step is fire-and-forget, so the new
                 // hidden-records filter applies to what is already shown. SettingsChanged is
@@ -263,6 +268,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
                 }
 
                 this._deleteAfterArchiving = value;
+                this._settings.DeleteAfterArchiving = value;
                 this.OnSettingsChanged();
                 this.OnPropertyChanged(()=> this.DeleteAfterArchiving);
             }

@@ -1,0 +1,91 @@
+using System;
+using System.IO;
+using System.Linq;
+using braraVio.Interop.DbServer;
+using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
+using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
+using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
+using Xunit;
+using Ol = Microsoft.Office.Interop.Outlook;
+
+namespace braraVio.Outlook.Connector.Tests
+{
+    /// <summary>
+    /// The filing options of the ribbon and a vCard attached to a mail, filed as the user does it
+    /// (the add-in's tests: one Outlook serves them all).
+    /// </summary>
+    public sealed partial class AddInTests
+    {
+        /// <summary>
+        /// With "Nach Ablage löschen" pressed, the mail filed with "Direktablage" is deleted from
+        /// the inbox once it is in the record.
+        /// </summary>
+        [Fact]
+        public void With_delete_after_filing_the_filed_mail_is_gone_from_the_inbox()
+        {
+            var ribbon = Search(1, "searchsenderbutton");
+            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+            _office.Run(() => ribbon.OnDeleteAfterArchivingButtonClicked(new Control("deleteafterarchivingbutton"), true));
+            try
+            {
+                FileDirectly(ribbon);
+
+                var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
+                WaitUntil(() => _office.Run(() => inbox.Items.Cast<Ol.MailItem>().All(m => m.Subject != "Angebot Kran 40 t")));
+                Assert.Equal(2, inbox.Items.Count);
+            }
+            finally
+            {
+                _office.Run(() => ribbon.OnDeleteAfterArchivingButtonClicked(new Control("deleteafterarchivingbutton"), false));
+            }
+        }
+
+        /// <summary>
+        /// A vCard attachment selected in the reading pane is read as a contact through Outlook and
+        /// filed with "Direktablage": its names and company go into the record that the client
+        /// shows; releasing the card's contact does not fail.
+        /// </summary>
+        [Fact]
+        public void A_selected_vcard_attachment_is_filed_with_the_fields_of_the_card()
+        {
+            var ribbon = Search(1, "searchsenderbutton");
+            WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+            var card = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".vcf");
+            File.WriteAllText(card, "BEGIN:VCARD\r\nVERSION:3.0\r\nN:Bergmann;Berta\r\nFN:Berta Bergmann\r\nORG:Bergmann Kran GmbH\r\nEND:VCARD\r\n");
+            var explorer = _office.Outlook.ActiveExplorer();
+            _office.Run(() => explorer.AttachmentSelection.Add(((Ol.MailItem)explorer.Selection[1]).Attachments.Add(card)));
+            File.Delete(card);
+            try
+            {
+                var step = FileDirectly(ribbon);
+
+                Assert.Equal("Speichervorgang abgeschlossen.", step.StateDescription);
+                var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
+                Assert.True(addresses.FindOid("a2"));
+                Assert.Equal("Berta", addresses.Fields["Vorname"].Value);
+                Assert.Equal("Bergmann", addresses.Fields["Name"].Value);
+                Assert.Equal("Bergmann Kran GmbH", addresses.Fields["Firma"].Value);
+                // The card and its contact are released as when Outlook shuts down (their finalizers).
+                _office.Run(() => ((IDisposable)step.Observers.Single().Fileable).Dispose());
+            }
+            finally
+            {
+                _office.Run(() => explorer.AttachmentSelection.Clear());
+            }
+        }
+
+        /// <summary>
+        /// "Direktablage", once the pane shows the filing step (WPF loads its template, whose view
+        /// hands the storyboard to the context); returns the step when each item's write is done.
+        /// </summary>
+        private IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration> FileDirectly(Ribbon ribbon)
+        {
+            _office.Run(() => ribbon.OnDirectFillingClicked(new Control("directfilling")));
+            var context = ThisAddIn.FilingContext;
+            var step = context.Steps.OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().Single();
+            _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
+            WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
+            return step;
+        }
+    }
+}
