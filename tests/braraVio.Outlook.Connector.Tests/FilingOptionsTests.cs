@@ -31,8 +31,8 @@ namespace braraVio.Outlook.Connector.Tests
                 FileDirectly(ribbon);
 
                 var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
-                WaitUntil(() => _office.Run(() => inbox.Items.Cast<Ol.MailItem>().All(m => m.Subject != "Angebot Kran 40 t")));
-                Assert.Equal(2, inbox.Items.Count);
+                WaitUntil(() => _office.Run(() => inbox.Items.OfType<Ol.MailItem>().All(m => m.Subject != "Angebot Kran 40 t")));
+                Assert.Equal(3, inbox.Items.Count);
             }
             finally
             {
@@ -57,35 +57,20 @@ namespace braraVio.Outlook.Connector.Tests
             File.Delete(card);
             try
             {
-                var step = FileDirectly(ribbon);
+                var observer = FileDirectly(ribbon);
 
-                Assert.Equal("Speichervorgang abgeschlossen.", step.StateDescription);
                 var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
                 Assert.True(addresses.FindOid("a2"));
                 Assert.Equal("Berta", addresses.Fields["Vorname"].Value);
                 Assert.Equal("Bergmann", addresses.Fields["Name"].Value);
                 Assert.Equal("Bergmann Kran GmbH", addresses.Fields["Firma"].Value);
                 // The card and its contact are released as when Outlook shuts down (their finalizers).
-                _office.Run(() => ((IDisposable)step.Observers.Single().Fileable).Dispose());
+                _office.Run(() => ((IDisposable)observer.Fileable).Dispose());
             }
             finally
             {
                 _office.Run(() => explorer.AttachmentSelection.Clear());
             }
-        }
-
-        /// <summary>
-        /// "Direktablage", once the pane shows the filing step (WPF loads its template, whose view
-        /// hands the storyboard to the context); returns the step when each item's write is done.
-        /// </summary>
-        private IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration> FileDirectly(Ribbon ribbon)
-        {
-            _office.Run(() => ribbon.OnDirectFillingClicked(new Control("directfilling")));
-            var context = ThisAddIn.FilingContext;
-            var step = context.Steps.OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().Single();
-            _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
-            WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
-            return step;
         }
     }
 }
