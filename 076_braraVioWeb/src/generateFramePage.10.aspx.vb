@@ -100,6 +100,7 @@ Partial Public Class generateFramePage
                 'Änderungenk acknowledgen
                 WriteSession("NewValues", Nothing)
                 ViewState("isNew") = "False"
+                ViewState("isDuplicate") = Nothing
                 ViewState("TabStripButtonId") = Nothing
 
                 'Workspace wurde gewechselt

@@ -400,7 +400,7 @@ Partial Public Class generateFramePage
             ' raised.
             Dim control = DirectCast(webControl, Panel)
 
-            FillControlsWithData(control, False)
+            FillControlsWithData(control, _override)
 
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while filling panel with data", ex)
@@ -418,7 +418,7 @@ Partial Public Class generateFramePage
 
             ' Every page view is filled, including tabs that are not selected.
             For Each rPV As RadPageView In control.PageViews
-                FillControlsWithData(rPV, False)
+                FillControlsWithData(rPV, _override)
             Next
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while filling telerik multipage with data", ex)

@@ -266,6 +266,7 @@ Partial Public Class generateFramePage
                 _table.Marked = True
                 If _logger.IsDebugEnabled Then _logger.DebugFormat("record marked => {0}", _table.RecordOid)
             End If
+            _override = True
             radList.Rebind()
 
         Catch ex As ApplicationException

@@ -51,7 +51,9 @@
     <telerik:RadMenuItem IsSeparator="true" />
     <telerik:RadMenuItem Text="Löschen" Value="delete" />
     <telerik:RadMenuItem Text="Detaildatensatz löschen" Value="deletedetail" />
+    <telerik:RadMenuItem Text="Wiederherstellen" Value="undelete" Visible="false" />
     <telerik:RadMenuItem Text="Markieren" Value="mark" />
+    <telerik:RadMenuItem Text="Aufgabe erstellen" Value="createtask" />
   </Items>
 </telerik:RadContextMenu>
 <telerik:RadContextMenu ID="menuNewDocument" runat="server" />

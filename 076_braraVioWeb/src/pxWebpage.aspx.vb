@@ -354,7 +354,7 @@ Partial Public Class generateFramePage
                 If .CanRead Then
                     ' An Eof cursor is moved to the first record before the fields are read.
                     If .Eof Then .GoTop()
-                    FillControlsWithData(pnlPage)
+                    FillControlsWithData(pnlPage, _override)
                 Else
                     ' Without read permission both panels are emptied, so no field of the table is
                     ' rendered.

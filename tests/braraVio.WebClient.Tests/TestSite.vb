@@ -6,7 +6,7 @@ Imports System.Net.Sockets
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' A copy of the VB site (markup, bin, web.config, global resources) with its template CRM and
+''' A copy of the VB site (markup, bin, web.config, global resources, Cache) with its template CRM and
 ''' stand-in database, served by the xsp4 stand-in (stubs/WebHost) on a free port of 127.0.0.1; SendSms
 ''' reaches the Confidence Center stand-in, which runs on another free port. Each client holds its
 ''' own session.
@@ -35,7 +35,7 @@ Public Class TestSite
                 IO.File.Copy(file, Path.Combine(Root, Path.GetFileName(file)))
             Next
         Next
-        Dim folders As New List(Of String) From {"bin", "App_GlobalResources", "App_Data", "Library"}
+        Dim folders As New List(Of String) From {"bin", "App_GlobalResources", "App_Data", "Library", "Cache"}
         If withTemplates Then folders.Add("Templates")
         For Each folder As String In folders
             CopyFolder(Path.Combine(site, folder), Path.Combine(Root, folder))
