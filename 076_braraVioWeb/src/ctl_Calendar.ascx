@@ -44,8 +44,28 @@
       <telerik:RadPane ID="radpane1" runat="server">
         <telerik:RadContextMenu ID="contextEdit" runat="server" />
         <telerik:RadContextMenu ID="contextNew" runat="server" />
-        <telerik:RadScheduler ID="schedule" runat="server" SelectedView="WeekView"
-            DataKeyField="RecordOid" DataSubjectField="Subject" DataStartField="StartDate" DataEndField="EndDate" />
+        <telerik:RadScheduler ID="schedule" runat="server" SelectedView="WeekView" OnClientAppointmentClick="ShowAppointmentDetails"
+            DataKeyField="RecordOid" DataSubjectField="Subject" DataStartField="StartDate" DataEndField="EndDate">
+          <AdvancedEditTemplate>
+            <asp:Panel ID="pnlNotice" runat="server" Visible="false"><asp:Label ID="lblNotice" runat="server" /></asp:Panel>
+            <asp:RadioButton ID="rdbAppointment1" runat="server" GroupName="appointmentKind" Text="Termin" Checked="true" />
+            <asp:RadioButton ID="rdbAppointment2" runat="server" GroupName="appointmentKind" Text="Frei" />
+            <table>
+              <tr><td>Betreff</td><td><asp:TextBox ID="txtSubject" runat="server" Text='<%# Eval("Subject") %>' /></td></tr>
+              <tr><td>Beginn</td><td><telerik:RadDateTimePicker ID="dtStart" runat="server" SelectedDate='<%# Eval("Start") %>' /></td></tr>
+              <tr><td>Ende</td><td><telerik:RadDateTimePicker ID="dtEnd" runat="server" SelectedDate='<%# Eval("End") %>' /></td></tr>
+              <tr><td>Art</td><td><telerik:RadComboBox ID="cboType" runat="server" /></td></tr>
+              <tr><td>Verantwortlich</td><td><telerik:RadComboBox ID="cboResponsible" runat="server" /></td></tr>
+              <tr><td>Absender</td><td><telerik:RadComboBox ID="cboCreator" runat="server" /></td></tr>
+              <tr><td>Notiz</td><td><asp:TextBox ID="txtMemo" runat="server" TextMode="MultiLine" /></td></tr>
+              <tr><td>Info</td><td><asp:TextBox ID="txtInfo" runat="server" TextMode="MultiLine" ReadOnly="true" /></td></tr>
+            </table>
+            <asp:CheckBox ID="chkDone" runat="server" Text="Erledigt" />
+            <asp:CheckBox ID="chkInbound" runat="server" Text="Eingang" />
+            <asp:CheckBox ID="chkConfidential" runat="server" Text="Vertraulich" />
+            <asp:Button ID="btnUpdate" runat="server" CommandName="Update" Text="Speichern" />
+          </AdvancedEditTemplate>
+        </telerik:RadScheduler>
       </telerik:RadPane>
       <telerik:RadSplitBar ID="radsplittbar1" runat="server" />
       <telerik:RadPane ID="ranpane2" runat="server">

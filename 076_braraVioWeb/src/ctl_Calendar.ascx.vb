@@ -450,8 +450,8 @@ Partial Class ctl_Calendar
     End Sub
 
     ''' <summary>
-    ''' This handles inline moves and resizes. It saves time, subject and table name, without memo,
-    ''' type or people.
+    ''' This handles inline moves and resizes. It saves time, subject and table name and gives the memo
+    ''' back as it stands (UpdateEntry writes the memo too), without type or people.
     ''' </summary>
     Private Sub schedule_AppointmentUpdate(ByVal sender As Object, ByVal e As AppointmentUpdateEventArgs) Handles schedule.AppointmentUpdate
         Try
@@ -461,7 +461,7 @@ Partial Class ctl_Calendar
 
             ' The advanced form's Update command has already written the full entry in
             ' schedule_AppointmentCommand during this postback. Returning here stops a second
-            ' write from an entry that carries only start, end, subject, table name and the
+            ' write from an entry that carries only start, end, subject, memo, table name and the
             ' Associated flag.
             If (_advanceUpdate) Then
                 Return
@@ -474,6 +474,7 @@ Partial Class ctl_Calendar
             appEntry.EndDate = e.ModifiedAppointment.End
             appEntry.Subject = e.ModifiedAppointment.Subject
             appEntry.TableName = e.ModifiedAppointment.Attributes("TableName")
+            appEntry.Memo = e.ModifiedAppointment.Attributes("Memo")
 
             appEntry.Associated = CType(e.ModifiedAppointment.Attributes("Associated"), Boolean)
 

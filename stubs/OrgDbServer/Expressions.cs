@@ -4,12 +4,12 @@
 // as its OLE day number), and the functions StringToDate,
 // DateToDouble, DoubleToDate, DateTimeSerial(y, m, d, h, min, s), Iif, LCase, UCase, Trim, Now, Date,
 // Len, Translation("id", "param"), Marked("Table"), EMail() and EMailPerson() (the EMail field of
-// Adressen or Ansprechpartner), DocCreationTime/DocModificationTime("Table", "Field") and
-// FormatDatumZeitStandard; a function that the file defines (or another call that the stand-in's
-// parser reads) may be an operand. Each operand that is a literal or a field
-// reference is resolved as the rest of the stand-in resolves it (Items.cs), on the record the
-// request is evaluated for. A GetValues condition may also be given as text. Tables may be
-// written, and have masters when a relation names them as detail.
+// Adressen or Ansprechpartner), DocCreationTime/DocModificationTime("Table", "Field"),
+// FormatDatumZeitStandard and FormatPostAdresse (the current address's postal lines); a function
+// that the file defines (or another call that the stand-in's parser reads) may be an operand. Each
+// operand that is a literal or a field reference is resolved as the rest of the stand-in resolves it
+// (Items.cs), on the record the request is evaluated for. A GetValues condition may also be given as
+// text. Tables may be written, and have masters when a relation names them as detail.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -21,7 +21,7 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class OrgDbExpression
     {
         private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON",
-            "DATETIMESERIAL", "DOUBLETODATE", "FORMATDATUMZEITSTANDARD", "DOCMODIFICATIONTIME", "DOCCREATIONTIME" };
+            "DATETIMESERIAL", "DOUBLETODATE", "FORMATDATUMZEITSTANDARD", "DOCMODIFICATIONTIME", "DOCCREATIONTIME", "FORMATPOSTADRESSE" };
         private readonly ParserRequestImpl _request;
         private readonly List<string> _tokens;
         private int _position;
@@ -199,6 +199,12 @@ namespace braraVio.Interop.DbServer
                     // The dates of the document in a field ("Table", "Field") of the table's current record.
                     var document = (Document)db.Tables[Convert.ToString(arguments[0], CultureInfo.InvariantCulture)].Fields[Convert.ToString(arguments[1], CultureInfo.InvariantCulture)].Document;
                     return document == null ? null : (object)(name.ToUpperInvariant() == "DOCCREATIONTIME" ? document.CreationTime : document.ModificationTime);
+                case "FORMATPOSTADRESSE":
+                    // The postal lines of the current address, one a line: name, street, postcode and town, from the
+                    // fields that Adressen has; asked as 076's calendar form asks: FormatPostAdresse(0, False).
+                    return string.Join("\r\n", new[] { new[] { "Vorname", "Name" }, new[] { "Strasse" }, new[] { "PLZ", "Ort" } }
+                        .Select(line => string.Join(" ", line.Select(field => Convert.ToString(FieldOf(db, "Adressen", field), CultureInfo.InvariantCulture)).Where(v => !string.IsNullOrEmpty(v))))
+                        .Where(line => line != ""));
                 default:
                     throw OrgDbFile.Error(OrgDbErrorEnum.ORGDB_E_KEYNOTFOUND, "The stand-in's parser knows no function '" + name + "'");
             }

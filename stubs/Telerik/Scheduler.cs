@@ -3,13 +3,21 @@
 // It binds its data source (a list of objects) to appointments through the Data...Field names,
 // raising AppointmentDataBound for each. The appointments and the selected date are kept in the
 // view state; the previous and next links move the selected date by one view and raise
-// NavigationCommand and NavigationComplete. The list offers no edit form, so the form and update events are never raised.
+// NavigationCommand and NavigationComplete. A click on an appointment calls the client handler that
+// OnClientAppointmentClick names with the appointment's id. Its edit link opens the AdvancedEditTemplate
+// for it in place of the list: a SchedulerAppointmentContainer in AdvancedEdit mode, bound to the
+// appointment, FormCreated raised; the form is created again on each postback while it is open (a
+// change of the week leaves it open). A command of the form raises AppointmentCommand with the
+// container; its Update then raises AppointmentUpdate and closes the form. A posted move (event
+// argument "Move;id;start;end", the dates in ISO form, as a drag in the browser posts it) raises
+// AppointmentUpdate with the moved appointment.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Globalization;
 using System.Linq;
+using System.Web;
 using System.Web.UI;
 using System.Web.UI.WebControls;
 
@@ -85,7 +93,7 @@ namespace Telerik.Web.UI
         IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
     }
 
-    public class SchedulerAppointmentContainer : Control, INamingContainer
+    public class SchedulerAppointmentContainer : Control, INamingContainer, IDataItemContainer
     {
         public SchedulerAppointmentContainer(Appointment appointment, SchedulerFormMode mode)
         {
@@ -96,6 +104,12 @@ namespace Telerik.Web.UI
         public Appointment Appointment { get; }
 
         public SchedulerFormMode Mode { get; }
+
+        object IDataItemContainer.DataItem => Appointment;
+
+        int IDataItemContainer.DataItemIndex => 0;
+
+        int IDataItemContainer.DisplayIndex => 0;
     }
 
     public class SchedulerEventArgs : EventArgs
@@ -165,7 +179,16 @@ namespace Telerik.Web.UI
 
     public class RadScheduler : WebControl, IPostBackEventHandler
     {
+        private SchedulerAppointmentContainer _form;
+
         public RadScheduler() : base(HtmlTextWriterTag.Div) { }
+
+        /// <summary>The client function that a click on an appointment calls with the appointment's id.</summary>
+        public string OnClientAppointmentClick { get; set; }
+
+        [PersistenceMode(PersistenceMode.InnerProperty)]
+        [TemplateContainer(typeof(SchedulerAppointmentContainer))]
+        public ITemplate AdvancedEditTemplate { get; set; }
 
         public object DataSource { get; set; }
 
@@ -238,15 +261,7 @@ namespace Telerik.Web.UI
 
         protected override object SaveViewState()
         {
-            return new object[]
-            {
-                base.SaveViewState(),
-                Appointments.Select(a => new object[]
-                {
-                    Convert.ToString(a.ID), a.Subject, a.Start, a.End, a.ForeColor.ToArgb(),
-                    a.Attributes.Keys.Cast<string>().Select(k => new Pair(k, a.Attributes[k])).ToArray()
-                }).ToArray()
-            };
+            return new object[] { base.SaveViewState(), Appointments.Select(Save).ToArray(), _form == null ? null : Save(_form.Appointment) };
         }
 
         protected override void LoadViewState(object savedState)
@@ -254,16 +269,69 @@ namespace Telerik.Web.UI
             var state = (object[])savedState;
             base.LoadViewState(state[0]);
             Appointments.Clear();
-            foreach (object[] saved in (object[])state[1])
+            foreach (object[] saved in (object[])state[1]) Appointments.Add(Load(saved));
+            ShowForm(state[2] == null ? null : Load((object[])state[2]));
+        }
+
+        private static object[] Save(Appointment a) => new object[]
+        {
+            Convert.ToString(a.ID), a.Subject, a.Start, a.End, a.ForeColor.ToArgb(),
+            a.Attributes.Keys.Cast<string>().Select(k => new Pair(k, a.Attributes[k])).ToArray()
+        };
+
+        private static Appointment Load(object[] saved)
+        {
+            var appointment = new Appointment(saved[0], (DateTime)saved[2], (DateTime)saved[3], (string)saved[1]) { ForeColor = Color.FromArgb((int)saved[4]) };
+            foreach (Pair attribute in (Pair[])saved[5]) appointment.Attributes[(string)attribute.First] = (string)attribute.Second;
+            return appointment;
+        }
+
+        /// <summary>Shows the advanced edit form of an appointment in place of the list (none: the list).</summary>
+        private void ShowForm(Appointment appointment)
+        {
+            Controls.Clear();
+            _form = null;
+            if (appointment == null) return;
+            _form = new SchedulerAppointmentContainer(appointment, SchedulerFormMode.AdvancedEdit) { ID = "Form" };
+            AdvancedEditTemplate?.InstantiateIn(_form);
+            Controls.Add(_form);
+        }
+
+        protected override bool OnBubbleEvent(object source, EventArgs args)
+        {
+            if (_form == null || !(args is CommandEventArgs command)) return false;
+            AppointmentCommand?.Invoke(this, new AppointmentCommandEventArgs(_form, command.CommandName));
+            if (command.CommandName == "Update")
             {
-                var appointment = new Appointment(saved[0], (DateTime)saved[2], (DateTime)saved[3], (string)saved[1]) { ForeColor = Color.FromArgb((int)saved[4]) };
-                foreach (Pair attribute in (Pair[])saved[5]) appointment.Attributes[(string)attribute.First] = (string)attribute.Second;
-                Appointments.Add(appointment);
+                AppointmentUpdate?.Invoke(this, new AppointmentUpdateEventArgs(_form.Appointment, Load(Save(_form.Appointment))));
+                ShowForm(null);
             }
+            return true;
         }
 
         public void RaisePostBackEvent(string eventArgument)
         {
+            var parts = eventArgument.Split(';');
+            if (parts[0] == "Edit")
+            {
+                ShowForm(Appointments.FindByID(parts[1]));
+                if (_form == null) return;
+                _form.DataBind();
+                FormCreated?.Invoke(this, new SchedulerFormCreatedEventArgs(_form));
+                return;
+            }
+            if (parts[0] == "Move")
+            {
+                var appointment = Appointments.FindByID(parts[1]);
+                if (appointment == null) return;
+                var moved = Load(Save(appointment));
+                moved.Start = DateTime.Parse(parts[2], CultureInfo.InvariantCulture);
+                moved.End = DateTime.Parse(parts[3], CultureInfo.InvariantCulture);
+                AppointmentUpdate?.Invoke(this, new AppointmentUpdateEventArgs(appointment, moved));
+                appointment.Start = moved.Start;
+                appointment.End = moved.End;
+                return;
+            }
             var command = eventArgument == "next" ? SchedulerNavigationCommand.NavigateToNextPeriod : SchedulerNavigationCommand.NavigateToPreviousPeriod;
             var sign = command == SchedulerNavigationCommand.NavigateToNextPeriod ? 1 : -1;
             var target = SelectedView == SchedulerViewType.MonthView ? SelectedDate.AddMonths(sign) : SelectedDate.AddDays(sign * (SelectedView == SchedulerViewType.WeekView ? 7 : 1));
@@ -285,13 +353,25 @@ namespace Telerik.Web.UI
             writer.RenderBeginTag(HtmlTextWriterTag.A);
             writer.Write("&gt;");
             writer.RenderEndTag();
+            if (_form != null)
+            {
+                _form.RenderControl(writer);
+                return;
+            }
             writer.RenderBeginTag(HtmlTextWriterTag.Ul);
             foreach (var appointment in Appointments.OrderBy(a => a.Start))
             {
                 writer.AddAttribute("data-id", Convert.ToString(appointment.ID));
                 if (!appointment.ForeColor.IsEmpty && appointment.ForeColor.ToArgb() != 0) writer.AddStyleAttribute(HtmlTextWriterStyle.Color, ColorTranslator.ToHtml(appointment.ForeColor));
                 writer.RenderBeginTag(HtmlTextWriterTag.Li);
+                if (!string.IsNullOrEmpty(OnClientAppointmentClick)) writer.AddAttribute(HtmlTextWriterAttribute.Onclick, OnClientAppointmentClick + "('" + HttpUtility.JavaScriptStringEncode(Convert.ToString(appointment.ID)) + "')");
+                writer.RenderBeginTag(HtmlTextWriterTag.Span);
                 writer.WriteEncodedText(string.Format(Culture, "{0:g} - {1:g} {2}", appointment.Start, appointment.End, appointment.Subject));
+                writer.RenderEndTag();
+                writer.AddAttribute(HtmlTextWriterAttribute.Href, Page.ClientScript.GetPostBackClientHyperlink(this, "Edit;" + appointment.ID));
+                writer.RenderBeginTag(HtmlTextWriterTag.A);
+                writer.Write("Bearbeiten");
+                writer.RenderEndTag();
                 writer.RenderEndTag();
             }
             writer.RenderEndTag();

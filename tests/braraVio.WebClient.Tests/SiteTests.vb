@@ -90,7 +90,7 @@ Public Class SiteTests
     Public Sub Calendar_ListsTheWeeksEntriesOf066InTheUsersColours()
         Dim page As String = TestSite.OpenFromNavibar(_site.LoggedInClient(), "Kalender")
 
-        Dim entries As String() = Regex.Matches(page, "<li data-id=""[^""]+"" style=""color:([^;]+);"">([^<]+)</li>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value & " " & Net.WebUtility.HtmlDecode(m.Groups(2).Value)).ToArray()
+        Dim entries As String() = Regex.Matches(page, "<li data-id=""[^""]+"" style=""color:([^;]+);""><span[^>]*>([^<]+)</span>").Cast(Of Match)().Select(Function(m) m.Groups(1).Value & " " & Net.WebUtility.HtmlDecode(m.Groups(2).Value)).ToArray()
         Assert.Equal(2, entries.Length)
         Assert.EndsWith("Besprechung Schmidt", entries(0))
         Assert.StartsWith("#FF0000", entries(0))
