@@ -134,13 +134,13 @@ Partial Public Class login
         If _database Is Nothing = False Then
             _database.Close()
         End If
-        If _database Is Nothing = False Then
+        If _database Is Nothing = False AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_database) Then
             ' ReleaseComObject returns the remaining reference count; looping until zero drops
             ' every reference the runtime wrapper holds.
             While (System.Runtime.InteropServices.Marshal.ReleaseComObject(CObj(_database)) <> 0)
             End While
         End If
-        If _server Is Nothing = False Then
+        If _server Is Nothing = False AndAlso System.Runtime.InteropServices.Marshal.IsComObject(_server) Then
             While (System.Runtime.InteropServices.Marshal.ReleaseComObject(CObj(_server)) <> 0)
             End While
         End If

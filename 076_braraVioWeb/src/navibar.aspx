@@ -8,7 +8,12 @@
 <telerik:RadAjaxLoadingPanel ID="RadAjaxLoadingPanel1" runat="server" />
 <telerik:RadAjaxManager ID="RadAjaxManager1" runat="server" />
 <telerik:RadPanelBar ID="radPanel1" runat="server" />
-<telerik:RadContextMenu ID="radContext1" runat="server" />
+<telerik:RadContextMenu ID="radContext1" runat="server">
+  <Items>
+    <telerik:RadMenuItem Text="Große Symbole" Value="big" />
+    <telerik:RadMenuItem Text="Kleine Symbole" Value="small" />
+  </Items>
+</telerik:RadContextMenu>
 </form>
 </body>
 </html>

@@ -4,7 +4,9 @@
 // generates a bound column per data column (raising ColumnCreated) unless columns are declared,
 // makes one item per row (raising ItemDataBound) and keeps the items' data keys, texts and the
 // selection in the view state. A click on a row posts it back: the row is selected and
-// ItemCommand ("RowClick") and SelectedIndexChanged are raised.
+// ItemCommand ("RowClick") and SelectedIndexChanged are raised. A button column's link in a row
+// posts its command name back, which raises ItemCommand with that name for the row. Declared
+// columns come before the generated ones.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -43,6 +45,20 @@ namespace Telerik.Web.UI
         public GridTableItemStyle ItemStyle { get; } = new GridTableItemStyle();
 
         internal virtual string Text(object dataItem) => string.Empty;
+
+        internal virtual string Cell(RadGrid grid, int itemIndex, object dataItem) => Text(dataItem);
+    }
+
+    public class GridButtonColumn : GridColumn
+    {
+        public string CommandName { get; set; }
+
+        public new string Text { get; set; }
+
+        /// <summary>A link that posts the command back for its row (and not the row click as well).</summary>
+        internal override string Cell(RadGrid grid, int itemIndex, object dataItem) =>
+            "<a href=\"#\" onclick=\"" + System.Web.HttpUtility.HtmlAttributeEncode(grid.Page.ClientScript.GetPostBackEventReference(grid, CommandName + "$" + itemIndex))
+            + "; event.stopPropagation(); return false;\">" + System.Web.HttpUtility.HtmlEncode(Text) + "</a>";
     }
 
     public class GridBoundColumn : GridColumn
@@ -222,12 +238,12 @@ namespace Telerik.Web.UI
             Items.Clear();
             if (DataSource == null) return;
             var rows = Rows().ToList();
-            _columns = MasterTableView.AutoGenerateColumns ? GenerateColumns(rows) : MasterTableView.Columns;
+            _columns = MasterTableView.AutoGenerateColumns ? MasterTableView.Columns.Concat(GenerateColumns(rows)).ToList() : MasterTableView.Columns;
             for (var i = 0; i < rows.Count; i++)
             {
                 var item = new GridDataItem(this, i, i % 2 == 0 ? GridItemType.Item : GridItemType.AlternatingItem) { DataItem = rows[i] };
                 foreach (var key in MasterTableView.DataKeyNames) item.DataKeyValues[key] = DataBinder.GetPropertyValue(rows[i], key);
-                foreach (var column in _columns) item.Cells.Add(new TableCell { Text = column.Text(rows[i]), Visible = column.Visible });
+                foreach (var column in _columns) item.Cells.Add(new TableCell { Text = column.Cell(this, i, rows[i]), Visible = column.Visible });
                 Items.Add(item);
                 ItemDataBound?.Invoke(this, new GridItemEventArgs(item));
             }
@@ -309,10 +325,18 @@ namespace Telerik.Web.UI
             }
         }
 
+        /// <summary>The posted "command$index" names the command and the row (RowClick, or a button column's command name).</summary>
         public void RaisePostBackEvent(string eventArgument)
         {
-            if (!eventArgument.StartsWith("RowClick$")) return;
-            var item = Items[int.Parse(eventArgument.Substring("RowClick$".Length))];
+            var separator = eventArgument.LastIndexOf('$');
+            if (separator < 0) return;
+            var command = eventArgument.Substring(0, separator);
+            var item = Items[int.Parse(eventArgument.Substring(separator + 1))];
+            if (command != "RowClick")
+            {
+                ItemCommand?.Invoke(this, new GridCommandEventArgs(item, command, string.Empty));
+                return;
+            }
             item.Selected = true;
             ItemCommand?.Invoke(this, new GridCommandEventArgs(item, "RowClick", item.ItemIndex));
             SelectedIndexChanged?.Invoke(this, EventArgs.Empty);

@@ -11,7 +11,12 @@
      <asp:Label ID="lblAlarmsCount" runat="server" />
      <asp:Button ID="btnUpdate" runat="server" Text="Aktualisieren" /></p>
   <telerik:RadGrid ID="radAlarm" runat="server">
-    <MasterTableView DataKeyNames="RecordOID,Exceeded,TableName" />
+    <MasterTableView DataKeyNames="RecordOID,Exceeded,TableName">
+      <Columns>
+        <telerik:GridButtonColumn CommandName="mark" Text="Erledigt" />
+        <telerik:GridButtonColumn CommandName="show" Text="Anzeigen" />
+      </Columns>
+    </MasterTableView>
   </telerik:RadGrid>
 </telerik:RadAjaxPanel>
 </form>
