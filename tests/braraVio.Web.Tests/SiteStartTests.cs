@@ -58,7 +58,7 @@ public sealed class SiteStartTests : IClassFixture<SiteStartTests.HostedSite>
         var browser = _site.Browser();
         PostDeviceCaps(browser);
 
-        var page = Get(browser, "Account/Select");
+        var page = Get(browser, "Account/Select?domain=crm");
         Assert.Contains("<option selected=\"selected\">crm</option>", page);
         var answer = Submit(browser, page, ("SelectedProvider", "crm"), ("LoginName", "ADMIN"), ("Password", "secret"));
 
