@@ -1,10 +1,5 @@
 using System;
-using System.IO;
 using System.Linq;
-using braraVio.Interop.DbServer;
-using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
-using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
-using braraVio.Outlook.Synchronisation.Models.DTO.Serialization;
 using Xunit;
 using Ol = Microsoft.Office.Interop.Outlook;
 
@@ -50,27 +45,17 @@ namespace braraVio.Outlook.Connector.Tests
         {
             var ribbon = Search(1, "searchsenderbutton");
             WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
-            var card = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".vcf");
-            File.WriteAllText(card, "BEGIN:VCARD\r\nVERSION:3.0\r\nN:Bergmann;Berta\r\nFN:Berta Bergmann\r\nORG:Bergmann Kran GmbH\r\nEND:VCARD\r\n");
             var explorer = _office.Outlook.ActiveExplorer();
-            _office.Run(() => explorer.AttachmentSelection.Add(((Ol.MailItem)explorer.Selection[1]).Attachments.Add(card)));
-            File.Delete(card);
-            try
-            {
-                var observer = FileDirectly(ribbon);
+            _office.Run(() => explorer.SelectAttachments((Ol.Attachment)explorer.Selection[1].Attachments[2]));
 
-                var addresses = new ServerClass().Open(_file, "ADMIN", "secret").Tables["Adressen"];
-                Assert.True(addresses.FindOid("a2"));
-                Assert.Equal("Berta", addresses.Fields["Vorname"].Value);
-                Assert.Equal("Bergmann", addresses.Fields["Name"].Value);
-                Assert.Equal("Bergmann Kran GmbH", addresses.Fields["Firma"].Value);
-                // The card and its contact are released as when Outlook shuts down (their finalizers).
-                _office.Run(() => ((IDisposable)observer.Fileable).Dispose());
-            }
-            finally
-            {
-                _office.Run(() => explorer.AttachmentSelection.Clear());
-            }
+            var observer = FileDirectly(ribbon);
+
+            var addresses = Open("Adressen", "a2");
+            Assert.Equal("Berta", addresses.Fields["Vorname"].Value);
+            Assert.Equal("Bergmann", addresses.Fields["Name"].Value);
+            Assert.Equal("Bergmann Kran GmbH", addresses.Fields["Firma"].Value);
+            // The card and its contact are released as when Outlook shuts down (their finalizers).
+            _office.Run(() => ((IDisposable)observer.Fileable).Dispose());
         }
     }
 }
