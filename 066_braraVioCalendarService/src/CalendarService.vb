@@ -339,6 +339,9 @@ Public Class CalendarService
                     .Fields("Datum").Value = entry.StartDate
                     .Fields("DatumBis").Value = entry.EndDate
                     .Fields("Memo").Value = entry.Memo
+                    .Fields("Typ").Value = entry.Type
+                    .Fields("Erledigt").Value = entry.Done
+                    .Fields("Verantwortlich").Value = entry.Responsible
 
                     .Write(DbServer.OrgDbNavEnum.orgDbNavCurRecs)
                 End With

@@ -450,8 +450,8 @@ Partial Class ctl_Calendar
     End Sub
 
     ''' <summary>
-    ''' This handles inline moves and resizes. It saves time, subject and table name and gives the memo
-    ''' back as it stands (UpdateEntry writes the memo too), without type or people.
+    ''' This handles inline moves and resizes. It saves time, subject and table name and gives memo,
+    ''' type, responsible and done back as they stand (UpdateEntry writes them too).
     ''' </summary>
     Private Sub schedule_AppointmentUpdate(ByVal sender As Object, ByVal e As AppointmentUpdateEventArgs) Handles schedule.AppointmentUpdate
         Try
@@ -461,8 +461,8 @@ Partial Class ctl_Calendar
 
             ' The advanced form's Update command has already written the full entry in
             ' schedule_AppointmentCommand during this postback. Returning here stops a second
-            ' write from an entry that carries only start, end, subject, memo, table name and the
-            ' Associated flag.
+            ' write from an entry that carries only start, end, subject, memo, type, responsible,
+            ' done, table name and the Associated flag.
             If (_advanceUpdate) Then
                 Return
             End If
@@ -475,6 +475,9 @@ Partial Class ctl_Calendar
             appEntry.Subject = e.ModifiedAppointment.Subject
             appEntry.TableName = e.ModifiedAppointment.Attributes("TableName")
             appEntry.Memo = e.ModifiedAppointment.Attributes("Memo")
+            appEntry.Type = e.ModifiedAppointment.Attributes("Type")
+            appEntry.Responsible = e.ModifiedAppointment.Attributes("Responsible")
+            appEntry.Done = CType(e.ModifiedAppointment.Attributes("Done"), Boolean)
 
             appEntry.Associated = CType(e.ModifiedAppointment.Attributes("Associated"), Boolean)
 

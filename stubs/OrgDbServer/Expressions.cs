@@ -210,7 +210,7 @@ namespace braraVio.Interop.DbServer
             }
         }
 
-        // The e-mail address of the current address or contact person; empty where the file has no such field.
+        // A field (the e-mail address, the postal lines) of the current address or contact person; empty where the file has no such field.
         private static object FieldOf(DatabaseClass db, string table, string field)
             => db.Tables.IsItem(table) && db.Tables[table].Fields.IsItem(field) ? db.Tables[table].Fields[field].Value : "";
 

@@ -62,9 +62,10 @@ Public Class CalendarTests
 
     <Fact>
     Public Sub EditForm_ShowsTheStoredValuesAndItsUpdateWritesTheRecord()
-        ' The appointment table's types, as the template's activities have them.
+        ' The appointment table's types, as the template's activities have them; not yet done (the move test sets it).
         Dim database As XDocument = XDocument.Load(_file)
         database...<table>.Single(Function(t) t.@name = "calA_Termine").<field>.Single(Function(f) f.@name = "Typ").@lookupValues = "Typ"
+        database...<record>.Single(Function(r) r.@oid = Termin).<value>.Single(Function(v) v.@field = "Erledigt").Value = "False"
         database.Save(_file)
         Dim client As HttpClient = _site.LoggedInClient()
 
@@ -84,12 +85,16 @@ Public Class CalendarTests
             {"orgCalA$Form$chkDone", "on"}, {"orgCalA$Form$btnUpdate", "Speichern"}})
 
         Assert.Equal({"Besprechung Schmidt und Weber", "Besuch", "MUELLER", "Muster mitnehmen"}, {"Subject", "Type", "Responsible", "Memo"}.Select(Function(label) Detail(saved, label)).ToArray())
-        Assert.Equal({"Besprechung Schmidt und Weber", "Muster mitnehmen", Date.Today.ToString("yyyy-MM-dd") & "T12:00:00"},
-                     {Value(Termin, "Betreff"), Value(Termin, "Memo"), Value(Termin, "Datum").Substring(0, 19)})
+        Assert.Equal({"Besprechung Schmidt und Weber", "Besuch", "True", "MUELLER", "Muster mitnehmen", Date.Today.ToString("yyyy-MM-dd") & "T12:00:00"},
+                     {Value(Termin, "Betreff"), Value(Termin, "Typ"), Value(Termin, "Erledigt"), Value(Termin, "Verantwortlich"), Value(Termin, "Memo"), Value(Termin, "Datum").Substring(0, 19)})
     End Sub
 
     <Fact>
     Public Sub Move_ChangesOnlyStartAndEnd()
+        ' Done, as the stand-in writes a boolean, so that a move which drops it shows.
+        Dim database As XDocument = XDocument.Load(_file)
+        database...<record>.Single(Function(r) r.@oid = Termin).<value>.Single(Function(v) v.@field = "Erledigt").Value = "True"
+        database.Save(_file)
         Dim before As XElement = Record(Termin)
         Dim client As HttpClient = _site.LoggedInClient()
         Dim day As String = Date.Today.ToString("yyyy-MM-dd")
