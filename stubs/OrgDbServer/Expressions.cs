@@ -5,7 +5,8 @@
 // DateToDouble, DoubleToDate, DateTimeSerial(y, m, d, h, min, s), Iif, LCase, UCase, Trim, Now, Date,
 // Len, Translation("id", "param"), Marked("Table"), EMail() and EMailPerson() (the EMail field of
 // Adressen or Ansprechpartner), DocCreationTime/DocModificationTime("Table", "Field"),
-// FormatDatumZeitStandard and FormatPostAdresse (the current address's postal lines); a function
+// FormatDatumZeitStandard, FormatPostAdresse (the current address's postal lines) and AlarmKey (the
+// key of an alarm index, which holds the done flag, so a done record leaves the user's alarms); a function
 // that the file defines (or another call that the stand-in's parser reads) may be an operand. Each
 // operand that is a literal or a field reference is resolved as the rest of the stand-in resolves it
 // (Items.cs), on the record the request is evaluated for. A GetValues condition may also be given as
@@ -21,7 +22,7 @@ namespace braraVio.Interop.DbServer
     internal sealed partial class OrgDbExpression
     {
         private static readonly string[] Functions = { "STRINGTODATE", "DATETODOUBLE", "IIF", "LCASE", "UCASE", "TRIM", "NOW", "DATE", "LEN", "TRANSLATION", "MARKED", "EMAIL", "EMAILPERSON",
-            "DATETIMESERIAL", "DOUBLETODATE", "FORMATDATUMZEITSTANDARD", "DOCMODIFICATIONTIME", "DOCCREATIONTIME", "FORMATPOSTADRESSE" };
+            "DATETIMESERIAL", "DOUBLETODATE", "FORMATDATUMZEITSTANDARD", "DOCMODIFICATIONTIME", "DOCCREATIONTIME", "FORMATPOSTADRESSE", "ALARMKEY" };
         private readonly ParserRequestImpl _request;
         private readonly List<string> _tokens;
         private int _position;
@@ -175,6 +176,12 @@ namespace braraVio.Interop.DbServer
                     return DateTime.Today;
                 case "LEN":
                     return (Convert.ToString(arguments[0], CultureInfo.InvariantCulture) ?? "").Length;
+                case "ALARMKEY":
+                    // AlarmKey(user, done, date, warning minutes), as 076's alarm list builds the key it seeks: the user in 30
+                    // upper-case characters, 1 when done else 0, the alarm time (the date less the warning) as yyyyMMddHHmm, the warning in 5 digits.
+                    var warning = (int)Number(arguments[3]);
+                    return (Convert.ToString(arguments[0], CultureInfo.InvariantCulture) ?? "").ToUpperInvariant().PadRight(30).Substring(0, 30) + (Truth(arguments[1]) ? "1" : "0")
+                        + (Date(arguments[2])?.AddMinutes(-warning).ToString("yyyyMMddHHmm", CultureInfo.InvariantCulture) ?? new string('0', 12)) + warning.ToString("00000", CultureInfo.InvariantCulture);
                 case "TRANSLATION":
                     // The text of <translations><translation name="id">text %1</translation></translations>, %1 the parameter; none: empty.
                     var translation = OrgDbFile.Named(db.File.Section("translations"), "translation", Convert.ToString(arguments[0], CultureInfo.InvariantCulture));

@@ -42,8 +42,7 @@ End Class
 
 ''' <summary>
 ''' The served site on a template of the tests' own: a workspace with a layout of the activities, a second due alarm of
-''' ADMIN and a table of alarms without an Erledigt field; the activities' alarm index leaves out an activity that is done,
-''' as the server's alarm key (user, done flag, time) does.
+''' ADMIN and a table of alarms without an Erledigt field.
 ''' </summary>
 Public Class AlarmSite
     Inherits TestSite
@@ -52,9 +51,8 @@ Public Class AlarmSite
         Dim file As String = Path.Combine(Root, "App_Data", "crm.odb")
         Dim database As XDocument = XDocument.Load(file)
         Dim activities As XElement = database...<table>.Single(Function(t) t.@name = "Aktivitaeten")
-        activities.<index>.Single(Function(i) i.@name = "Alarm").ReplaceAttributes(New XAttribute("name", "Alarm"), New XAttribute("expression", "IIF(Aktivitaeten->Erledigt, """", Aktivitaeten->Alarm)"))
         activities.Add(<record oid="{7a1b2c3d-4e5f-4061-8293-a4b5c6d7e8f9}"><value field="Id">3</value><value field="Betreff">Vertrag senden</value><value field="Verantwortlich">ADMIN</value>
-                           <value field="Erledigt">false</value><value field="Alarm">ADMIN                         020241218090000000</value></record>)
+                           <value field="Erledigt">false</value><value field="Datum">2024-12-18T09:00:00</value></record>)
         database.Root.Element("tables").Add(
             <table name="Wiedervorlagen"><properties><property name="alarm_1">Alarm&#9;Wiedervorlagen->Betreff&#9;False</property></properties>
                 <field name="Betreff" type="BSTR"/><field name="Alarm" type="BSTR"/><index name="Alarm" field="Alarm"/>
