@@ -483,6 +483,8 @@ Partial Class generateFramePage
             Dim indexId As String = control.Attributes.Item("indexId")
             Dim noButtonText As String = control.Attributes.Item("noButtonText")
 
+            ' Filled from the record, only the record's button stays checked (not the one posted).
+            If override Then control.Checked = False
             If (Me.Page.IsPostBack = False Or override) _
                AndAlso String.IsNullOrEmpty(fieldId) = False AndAlso currentTable.Fields(fieldId).SpecialValue(valueMode) = CStr(control.Text) Then
                 control.Checked = True

@@ -1,6 +1,7 @@
 // Part of the xsp4 stand-in: lives in the site's ASP.NET application domain, takes the requests of
 // an HttpListener and hands each to the ASP.NET runtime, which gives each request the synchronization
-// context of RequestSynchronizationModule, as IIS's ASP.NET does.
+// context of RequestSynchronizationModule and takes a radio group that posts nothing (RadioGroupModule),
+// as IIS's ASP.NET does.
 using System;
 using System.Net;
 using System.Threading;
@@ -15,6 +16,7 @@ namespace WebHost
         public void Start(string prefix)
         {
             HttpApplication.RegisterModule(typeof(RequestSynchronizationModule));
+            HttpApplication.RegisterModule(typeof(RadioGroupModule));
             _listener = new HttpListener();
             _listener.Prefixes.Add(prefix);
             _listener.Start();
