@@ -30,7 +30,9 @@ namespace WebHost
             while (_listener.IsListening)
             {
                 var context = _listener.GetContext();
-                ThreadPool.QueueUserWorkItem(_ => HttpRuntime.ProcessRequest(new ListenerWorkerRequest(context)));
+                // A thread of its own: a thread abort that the site's code caught and Mono kept pending (Response.Redirect
+                // under On Error Resume Next) ends with its request instead of breaking the next one.
+                new Thread(() => HttpRuntime.ProcessRequest(new ListenerWorkerRequest(context))) { IsBackground = true }.Start();
             }
         }
     }
