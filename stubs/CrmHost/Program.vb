@@ -58,11 +58,7 @@ Imports System.Reflection
             Next
             ' As in the client, the add-on's windows live on while the user works in them.
             If _presses IsNot Nothing Then WaitForWindows()
-            Dim idleUntil As DateTime = DateTime.Now + _idle
-            Do While DateTime.Now < idleUntil
-                Windows.Forms.Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Loop
+            RunMessageLoop(DateTime.Now + _idle, Function() True)
             app.Quit()
             Return 0
         End Function
@@ -164,8 +160,12 @@ Imports System.Reflection
         End Function
 
         Private Sub WaitForWindows()
-            Dim until As DateTime = DateTime.Now.AddMinutes(5)
-            Do While (_presses.Count > 0 OrElse Windows.Forms.Application.OpenForms.Count > 0) AndAlso DateTime.Now < until
+            RunMessageLoop(DateTime.Now.AddMinutes(5), Function() _presses.Count > 0 OrElse Windows.Forms.Application.OpenForms.Count > 0)
+        End Sub
+
+        ' The message loop of the client's windows, while the condition holds and until the time.
+        Private Sub RunMessageLoop(until As DateTime, condition As Func(Of Boolean))
+            Do While condition() AndAlso DateTime.Now < until
                 Windows.Forms.Application.DoEvents()
                 Threading.Thread.Sleep(20)
             Loop
