@@ -1,7 +1,10 @@
 <%@ Page Language="C#" AutoEventWireup="false" Inherits="braraVio.Web.generateFramePage" %>
 <!DOCTYPE html>
 <html id="htmler" runat="server">
-<head runat="server"><title>braraVio Web</title></head>
+<head runat="server"><title>braraVio Web</title>
+<script type="text/javascript" src="Library/Scripts/jquery-1.10.2.min.js"></script>
+<script type="text/javascript" src="Library/Scripts/braraVioWeb.js"></script>
+</head>
 <body id="bodyElement" runat="server">
 <form id="form1" runat="server">
 <telerik:RadScriptManager ID="myScriptManager" runat="server" />
