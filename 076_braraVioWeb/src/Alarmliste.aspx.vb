@@ -189,7 +189,7 @@ Partial Public Class Alarmliste
     End Function
 
     Public Function StrZero(ByVal pNum As Integer, ByVal pLength As Integer, Optional ByVal pNullChar As String = "0") As String
-        StrZero = Right$(LTrim$(Str$(pNum)), pLength)
+        StrZero = Right$(StrDup(pLength, pNullChar) & LTrim$(Str$(pNum)), pLength)
     End Function
 
     Private Sub AddAlarmMessage(ByVal pAlarmDef As AlarmDefinition)
