@@ -9,6 +9,7 @@
 <telerik:RadAjaxManager ID="RadAjaxManager1" runat="server" />
 <telerik:RadPanelBar ID="radPanel1" runat="server" />
 <telerik:RadContextMenu ID="radContext1" runat="server">
+  <Targets><telerik:ContextMenuControlTarget ControlID="radPanel1" /></Targets>
   <Items>
     <telerik:RadMenuItem Text="Große Symbole" Value="big" />
     <telerik:RadMenuItem Text="Kleine Symbole" Value="small" />

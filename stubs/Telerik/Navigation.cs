@@ -1,7 +1,8 @@
 // Stand-in for Telerik RadControls' navigation controls (Telerik.Web.UI RadMenu, RadContextMenu,
 // RadToolBar, RadTabStrip, RadMultiPage, RadPageView, RadPanelBar, RadTreeView and their items):
 // plain WebControls. Menus, tool bars and panel bars render lists of links that post their item
-// back to raise the click event; a context menu renders hidden, with the ids of its targets; tabs
+// back to raise the click event; a context menu renders hidden, with the client ids of its targets,
+// and a script of the page shows it at the pointer on a right-click of a target until the next click; tabs
 // switch their page views in the browser; the tree view renders its bound rows as nested lists.
 using System;
 using System.Collections;
@@ -129,14 +130,28 @@ namespace Telerik.Web.UI
         }
     }
 
+    /// <summary>One script of the page shows and hides every context menu (data-targets: its targets' client ids).</summary>
     public class RadContextMenu : RadMenu
     {
+        [PersistenceMode(PersistenceMode.InnerProperty)]
         public List<ContextMenuControlTarget> Targets { get; } = new List<ContextMenuControlTarget>();
+
+        protected override void OnPreRender(EventArgs e)
+        {
+            base.OnPreRender(e);
+            Page.ClientScript.RegisterStartupScript(typeof(RadContextMenu), "show",
+                "document.addEventListener('click',function(){document.querySelectorAll('ul[data-targets]').forEach(function(m){m.style.display='none';});},true);" +
+                "document.addEventListener('contextmenu',function(e){document.querySelectorAll('ul[data-targets]').forEach(function(m){" +
+                "var on=m.getAttribute('data-targets').split(' ').some(function(id){var t=id&&document.getElementById(id);return t&&t.contains(e.target);});" +
+                "if(on){e.preventDefault();m.style.left=e.clientX+'px';m.style.top=e.clientY+'px';}m.style.display=on?'block':'none';});});", true);
+        }
 
         protected override void AddAttributesToRender(HtmlTextWriter writer)
         {
             writer.AddStyleAttribute(HtmlTextWriterStyle.Display, "none");
-            writer.AddAttribute("data-targets", string.Join(" ", Targets.Select(t => t.ControlID)));
+            writer.AddStyleAttribute(HtmlTextWriterStyle.Position, "fixed");
+            writer.AddStyleAttribute(HtmlTextWriterStyle.BackgroundColor, "#fff");
+            writer.AddAttribute("data-targets", string.Join(" ", Targets.Select(t => NamingContainer.FindControl(t.ControlID)?.ClientID ?? t.ControlID)));
             base.AddAttributesToRender(writer);
         }
     }
