@@ -6,7 +6,7 @@
 <script type="text/javascript" src="Library/Scripts/braraVioWeb.js"></script>
 </head>
 <body id="bodyElement" runat="server">
-<form id="form1" runat="server">
+<form id="FormPage" runat="server">
 <telerik:RadScriptManager ID="myScriptManager" runat="server" />
 <telerik:RadStyleSheetManager ID="cssManager" runat="server" />
 <telerik:RadAjaxManager ID="RadAjaxManager1" runat="server" />

@@ -1,2 +1,53 @@
 // The web client's own client functions, which the code-behind writes calls of into the pages
 // (generateFramePage and its partial files); loaded by generateFramePage.aspx after jQuery.
+
+// show_calendar (DateTime boxes) and show_calendar2 (Date boxes), called by the form page's date boxes with
+// 'document.FormPage.<id>' and the box's text: a month below the box (< and > turn it); the day picked is written
+// into the box as dd.MM.yyyy (show_calendar keeps the box's time, HH:mm:ss) and the box's onchange runs.
+function show_calendar(fieldRef, value) { pickDay(fieldRef, value, true); }
+
+function show_calendar2(fieldRef, value) { pickDay(fieldRef, value, false); }
+
+function pickDay(fieldRef, value, keepTime) {
+    var field = document.forms.FormPage.elements[fieldRef.split('.').pop()];
+    var shown = /^(\d\d)\.(\d\d)\.(\d{4})/.exec(value), month = shown ? new Date(shown[3], shown[2] - 1, 1) : new Date();
+    var two = function (n) { return (n < 10 ? '0' : '') + n; };
+    month.setDate(1);
+    $('#braraVioCalendar').remove();
+    var box = $('<div id="braraVioCalendar" style="position:absolute;z-index:1000;background:#fff;border:1px solid #999"></div>')
+        .css({ left: $(field).offset().left, top: $(field).offset().top + $(field).outerHeight() }).appendTo(document.body);
+    var draw = function () {
+        var first = (month.getDay() + 6) % 7, days = new Date(month.getFullYear(), month.getMonth() + 1, 0).getDate();
+        var html = '<a href="#" data-step="-1">&lt;</a> ' + two(month.getMonth() + 1) + '.' + month.getFullYear() + ' <a href="#" data-step="1">&gt;</a>' +
+            '<table><tr><th>Mo</th><th>Di</th><th>Mi</th><th>Do</th><th>Fr</th><th>Sa</th><th>So</th></tr><tr>' + new Array(first + 1).join('<td></td>');
+        for (var day = 1; day <= days; day++) html += '<td><a href="#" data-day="' + day + '">' + day + '</a></td>' + ((first + day) % 7 ? '' : '</tr><tr>');
+        box.html(html + '</tr></table>');
+    };
+    box.on('click', 'a', function () {
+        if ($(this).data('step')) {
+            month.setMonth(month.getMonth() + $(this).data('step'));
+            draw();
+            return false;
+        }
+        var date = two($(this).data('day')) + '.' + two(month.getMonth() + 1) + '.' + month.getFullYear();
+        field.value = keepTime ? date + (value.length > 10 ? value.substring(10) : ' 00:00:00') : date;
+        box.remove();
+        if (field.onchange) field.onchange();
+        return false;
+    });
+    draw();
+}
+
+// ToggleEveryCheckbox, the onclick of the form page's check boxes: every check box of the control (its input's
+// groupName) takes the clicked box's state.
+function ToggleEveryCheckbox(box, control) {
+    $('input[groupName="' + control + '"]').prop('checked', box.checked);
+}
+
+// SelectTab, the onclick of a radio list that changes the tab page (ChangeRegister_): the page view of that index is
+// shown by a click on its tab (the tabs name their page views' container in their onclick), and that tab is selected.
+function SelectTab(multiPage, tabStrip, index) {
+    var tab = $('a[onclick*="getElementById(\'' + multiPage + '\')"]').eq(+index);
+    tab[0].click();
+    tab.parent().addClass('selected').siblings().removeClass('selected');
+}
