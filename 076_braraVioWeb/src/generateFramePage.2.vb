@@ -132,7 +132,7 @@ Partial Class generateFramePage
                 If fieldExists Then
                     If currentRowDoc.IsUrl Then
                         Dim cMenuItem1 As Telerik.Web.UI.RadMenuItem = New Telerik.Web.UI.RadMenuItem("Verknüpfung löschen")
-                        cMenuItem1.Attributes.Add("onclick", "jsdelDocument('" & fieldId & "');")
+                        cMenuItem1.Attributes.Add("onclick", "jsdelDocument('" & fieldId & "'); return false;")
 
 
                         Dim cMenuItem2a As Telerik.Web.UI.RadMenuItem = New Telerik.Web.UI.RadMenuItem("Öffnen")
@@ -146,7 +146,7 @@ Partial Class generateFramePage
                         cmenu.Items.Add(cMenuItem1)
                     Else
                         Dim cMenuItem1 As Telerik.Web.UI.RadMenuItem = New Telerik.Web.UI.RadMenuItem("Löschen")
-                        cMenuItem1.Attributes.Add("onclick", "jsdelDocument('" & fieldId & "');")
+                        cMenuItem1.Attributes.Add("onclick", "jsdelDocument('" & fieldId & "'); return false;")
 
                         Dim cMenuItem2c As Telerik.Web.UI.RadMenuItem = New Telerik.Web.UI.RadMenuItem("Speichern unter...")
                         cMenuItem2c.ImageUrl = "Library/Images/braraVio/saveas.png"
