@@ -101,6 +101,10 @@ namespace WebHost
                 case HeaderTransferEncoding:
                 case HeaderConnection:
                     break;
+                case HeaderContentType when value.StartsWith("text/") && !value.Contains("charset="):
+                    // Mono leaves out the charset that ASP.NET on IIS names (web.config's responseEncoding): a browser read the pages as windows-1252.
+                    _response.Headers.Add("Content-Type", value + "; charset=" + HttpContext.Current.Response.Charset);
+                    break;
                 default:
                     _response.Headers.Add(GetKnownResponseHeaderName(index), value);
                     break;

@@ -129,7 +129,7 @@ Public Class FormPageTests
         Dim names As List(Of String) = list()
         Assert.True(names.IndexOf("Schmidt") >= 0 AndAlso names.IndexOf("Schmidt") < names.IndexOf("Weber"))
         Const bar As String = "tablenavibar.aspx?activeTable=Adressen"
-        ' What the form page's SetCurrentTable('Adressen') asks of the bar: the table's indexes in the index box.
+        ' The bar's btnUpdateIndex: the table's indexes in the index box.
         Dim page As String = TestSite.PostBack(client, bar, TestSite.GetPage(client, bar), New Dictionary(Of String, String) From {{"selectedTable", "Adressen"}, {"btnUpdateIndex", "Index"}})
         Dim index As String = Regex.Match(page, "<select name=""([^""]+\$cboIndex)""").Groups(1).Value
 
