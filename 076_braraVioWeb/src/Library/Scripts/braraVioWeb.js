@@ -2,23 +2,25 @@
 // (generateFramePage and its partial files); loaded by generateFramePage.aspx after jQuery.
 
 // The table bar: its frame __OSWEBCL_TableNavibar (generateFrames) takes the table in its hidden field selectedTable
-// and posts btnUpdateButtons. A page shown without the frameset (no bar) leaves it.
-function tableNavibarField() {
+// and posts one of its buttons (the bar's buttons follow selectedTable on any post). A page shown without the
+// frameset (no bar) leaves it.
+function postTableNavibar(table, button, always) {
     var bar = top.frames['__OSWEBCL_TableNavibar'];
-    return bar ? bar.document.getElementById('selectedTable') : null;
-}
-
-function UpdateCurrentTable(table) {
-    var field = tableNavibarField();
-    if (!field) return;
+    var field = bar ? bar.document.getElementById('selectedTable') : null;
+    if (!field || (!always && field.value === table)) return;
     field.value = table;
-    field.ownerDocument.getElementById('btnUpdateButtons').click();
+    bar.document.getElementById(button).click();
 }
 
-// Only when the bar stands on another table: a click in the page calls it from each of its panels.
+// After the page reloaded its table (ReloadTableNavibar): btnUpdateButtons.
+function UpdateCurrentTable(table) {
+    postTableNavibar(table, 'btnUpdateButtons', true);
+}
+
+// A click in the page, and one second after it is ready, only when the bar stands on another table: btnUpdateIndex,
+// which fills the bar's index box with that table's indexes (nothing else fills it).
 function SetCurrentTable(table) {
-    var field = tableNavibarField();
-    if (field && field.value !== table) UpdateCurrentTable(table);
+    postTableNavibar(table, 'btnUpdateIndex', false);
 }
 
 // The document menu's delete: the page's hidden field documentField takes the field, and delDocument posts.
