@@ -71,10 +71,15 @@ namespace Microsoft.Office.Interop.Outlook
 
         internal Items(Folder folder, List<OutlookItem> items = null) { _folder = folder; _items = items ?? new List<OutlookItem>(); }
 
-        internal List<OutlookItem> All => _items;
-        public int Count => _items.Count;
-        public dynamic this[object Index] => Index is int i ? _items[i - 1] : _items.FirstOrDefault(x => string.Equals(x.Subject, Convert.ToString(Index), StringComparison.OrdinalIgnoreCase));
-        public IEnumerator GetEnumerator() => _items.ToList().GetEnumerator();
+        /// <summary>
+        /// Outlook takes calls one after the other, from whichever thread: each read (a copy) and each
+        /// change of the item list is done under the list's lock.
+        /// </summary>
+        internal List<OutlookItem> All { get { lock (_items) return _items.ToList(); } }
+        internal void Change(Action<List<OutlookItem>> change) { lock (_items) change(_items); }
+        public int Count { get { lock (_items) return _items.Count; } }
+        public dynamic this[object Index] { get { lock (_items) return Index is int i ? _items[i - 1] : _items.FirstOrDefault(x => string.Equals(x.Subject, Convert.ToString(Index), StringComparison.OrdinalIgnoreCase)); } }
+        public IEnumerator GetEnumerator() => All.GetEnumerator();
 
         /// <summary>A new item of the folder: it belongs to the folder once it is saved.</summary>
         public dynamic Add(object Type = null)
@@ -82,11 +87,14 @@ namespace Microsoft.Office.Interop.Outlook
 
         public dynamic Find(string Filter)
         {
-            _found = _items.Where(ItemFilter.Parse(Filter)).ToList().GetEnumerator();
-            return FindNext();
+            lock (_items)
+            {
+                _found = _items.Where(ItemFilter.Parse(Filter)).ToList().GetEnumerator();
+                return FindNext();
+            }
         }
 
-        public dynamic FindNext() => _found != null && _found.MoveNext() ? _found.Current : null;
+        public dynamic FindNext() { lock (_items) return _found != null && _found.MoveNext() ? _found.Current : null; }
 
     }
 

@@ -86,7 +86,7 @@ namespace Microsoft.Office.Interop.Outlook
         public virtual void Save()
         {
             if (EntryID == null) EntryID = Guid.NewGuid().ToString("N").ToUpperInvariant() + Guid.NewGuid().ToString("N").ToUpperInvariant();
-            if (Folder != null && !Folder.Items.All.Contains(this)) Folder.Items.All.Add(this);
+            Folder?.Items.Change(items => { if (!items.Contains(this)) items.Add(this); });
             // Outlook keeps modification times to the second.
             var now = DateTime.Now;
             LastModificationTime = new DateTime(now.Year, now.Month, now.Day, now.Hour, now.Minute, now.Second);
@@ -95,7 +95,7 @@ namespace Microsoft.Office.Interop.Outlook
 
         public void Delete()
         {
-            Folder?.Items.All.Remove(this);
+            Folder?.Items.Change(items => items.Remove(this));
             Folder = null;
         }
 
@@ -193,7 +193,7 @@ namespace Microsoft.Office.Interop.Outlook
             var account = session.Accounts.First();
             if (string.IsNullOrEmpty(SenderEmailAddress)) { SenderEmailAddress = account.SmtpAddress; SenderName = account.DisplayName; }
             SentOn = DateTime.Now;
-            Folder?.Items.All.Remove(this);
+            Folder?.Items.Change(items => items.Remove(this));
             Folder = session.GetDefaultFolder(OlDefaultFolders.olFolderSentMail) as Folder;
             Save();
         }

@@ -18,7 +18,7 @@ namespace Microsoft.Office.Interop.Outlook
         public static int Load(MAPIFolder folder, string path)
         {
             var target = (Folder)folder;
-            target.Items.All.Clear();
+            target.Items.Change(items => items.Clear());
             foreach (var element in XDocument.Load(path).Root.Elements())
             {
                 var type = element.Name.LocalName == "contact" ? OlItemType.olContactItem

@@ -34,6 +34,15 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             presenter.Reset();
             var folder = engine.Outlook.GetOutlookFolder(OlDefaultFolders.olFolderContacts, null);
             StoreFile.Load(folder, DataFile("contacts.xml"));
+            // Forty more linked contacts whose records are no favourites: the sync deletes them side by side.
+            for (var i = 0; i < 40; i++)
+            {
+                var gone = (ContactItem)folder.Items.Add(OlItemType.olContactItem);
+                gone.LastName = "Weg" + i;
+                gone.UserProperties.Add("orgID", OlUserPropertyType.olText).Value = (100 + i).ToString();
+                gone.UserProperties.Add("orgTable", OlUserPropertyType.olText).Value = "Adressen";
+                gone.Save();
+            }
             engine.Factory.Create<IOutlookBaseRepository>().OlFolderData.ContactsTarget = folder;
             var gateway = engine.Factory.Create<IOlContactItem>();
             gateway.SynchronizationType = SyncingType.Bulk;
@@ -47,6 +56,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             Assert.Equal("Cord DB", contacts["Cord"].CompanyName);        // same time: the database wins
             Assert.Equal("4", (string)contacts["Dorn"].UserProperties["orgID"].Value);   // new favourite: created in Outlook
             Assert.False(contacts.ContainsKey("Fuchs"));                  // no longer a favourite: deleted in Outlook
+            Assert.DoesNotContain(contacts.Keys, name => name.StartsWith("Weg"));
             Assert.False(contacts.ContainsKey("Ernst"));                  // contact deleted in Outlook: not created again
             Assert.True(contacts.ContainsKey("Gans"));                    // not linked: left alone
 
