@@ -34,7 +34,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             presenter.Reset();
             var folder = engine.Outlook.GetOutlookFolder(OlDefaultFolders.olFolderContacts, null);
             StoreFile.Load(folder, DataFile("contacts.xml"));
-            // Forty more linked contacts whose records are no favourites: the sync deletes them side by side.
+            // Forty more contacts linked to addresses (100-139) that are no favourites: the sync deletes them side by side.
             for (var i = 0; i < 40; i++)
             {
                 var gone = (ContactItem)folder.Items.Add(OlItemType.olContactItem);
