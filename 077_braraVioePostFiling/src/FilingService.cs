@@ -94,7 +94,7 @@ namespace braraVio.ePost.Filing
             var last = array.LastOrDefault() as IFocusable;
 
 
-            await _queue.EnqueueTask(
+            await await _queue.EnqueueTask(
                 async () =>
                 {
                     foreach (IFilingObserver observer in array)

@@ -117,7 +117,7 @@ namespace braraVio.Outlook.Connector.Tests
             var context = ThisAddIn.FilingContext;
             var step = context.Steps.OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().Single();
             _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
-            // The step reports the end of the filing before each item's own write is done, as its pane shows.
+            // The step reports the end of the filing once each item's write is done.
             WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
 
             Assert.Equal("Speichervorgang abgeschlossen.", step.StateDescription);

@@ -76,6 +76,30 @@ namespace braraVio.Outlook.Connector.Tests
             Assert.Equal(created.Fields["ID"].Value, unlinked.UserProperties["orgID"].Value);
         }
 
+        /// <summary>
+        /// Contacts selected together are filed one after the other, each with its own record (the
+        /// newer address updates its contact), before their step tells that it is done.
+        /// </summary>
+        [Fact]
+        public void Contacts_selected_together_are_all_filed_before_their_step_is_done()
+        {
+            Register();
+            var contacts = _contacts.Folders["braraVio"] ?? _contacts.Folders.Add("braraVio", Ol.OlDefaultFolders.olFolderContacts);
+            Ol.StoreFile.Load(contacts, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "contacts.xml"));
+            Ol.ContactItem berg = contacts.Items[2];
+            _office.Run(() => _office.Outlook.ActiveExplorer().Select((object)contacts.Items[1], berg, (object)contacts.Items[5]));
+
+            ArchivingState[] statesWhenDone = null;
+            PressDirectFiling((Ribbon)_office.Ribbon, step => step.PropertyChanged += (_, e) =>
+            {
+                if (e.PropertyName == nameof(step.StateDescription)) statesWhenDone = step.Observers.Select(o => o.State).ToArray();
+            });
+            WaitUntil(() => statesWhenDone != null);
+
+            Assert.Equal(new[] { ArchivingState.Completed, ArchivingState.Completed, ArchivingState.Completed }, statesWhenDone);
+            Assert.Equal("Berg KG", berg.CompanyName);
+        }
+
         /// <summary>An appointment of the calendar linked to its activity (and changed since) updates the activity.</summary>
         [Fact]
         public void A_linked_appointment_updates_its_activity()
@@ -110,14 +134,25 @@ namespace braraVio.Outlook.Connector.Tests
         /// </summary>
         private IFilingObserver FileDirectly(Ribbon ribbon)
         {
+            var step = PressDirectFiling(ribbon);
+            WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
+            return step.Observers.Single();
+        }
+
+        /// <summary>
+        /// Presses "Direktablage" on the selection and hands on the new filing step, started as the pane
+        /// starts it; <paramref name="beforeStart"/> sees the step on Outlook's thread before it starts.
+        /// </summary>
+        private IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration> PressDirectFiling(Ribbon ribbon, Action<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>> beforeStart = null)
+        {
             var context = ThisAddIn.FilingContext;
             var earlier = _office.Run(() => context.Steps.ToList());
             _office.Run(() => ribbon.OnDirectFillingClicked(new Control("directfilling")));
             IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration> step = null;
             WaitUntil(() => (step = _office.Run(() => context.Steps.Except(earlier).OfType<IFilingFinalizer<GroupInfo, SearchConfiguration, ImportConfiguration>>().LastOrDefault())) != null);
+            if (beforeStart != null) _office.Run(() => beforeStart(step));
             _office.Run(() => context.GetType().GetProperty("FillingStoryBoard").SetValue(context, Activator.CreateInstance(Type.GetType("System.Windows.Media.Animation.Storyboard, PresentationFramework"))));
-            WaitUntil(() => _office.Run(() => step.IsCompleted && step.Observers.Count == 1 && step.Observers.All(o => o.State > ArchivingState.Running)));
-            return step.Observers.Single();
+            return step;
         }
 
         /// <summary>The table of the client's database file, on the record.</summary>

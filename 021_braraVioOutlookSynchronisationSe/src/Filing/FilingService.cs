@@ -85,7 +85,9 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
             // The last observer is remembered so only its result can trigger focusing the record.
             var last = observersArr.LastOrDefault() as IFocusable;
 
-            await _queue.EnqueueTask(async () =>
+            // The queue hands back the task of the async job: it is awaited too, so the caller
+            // (the filing step's "Speichervorgang abgeschlossen.") waits until every observer is done.
+            await await _queue.EnqueueTask(async () =>
             {
                 foreach (var observer in observersArr)
                 {
@@ -115,7 +117,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
                         }
                         // Synchronisation runs on the WPF application dispatcher, and the loop
                         // awaits it before moving to the next observer.
-                        await Application.Current.Dispatcher.InvokeAsync(async () =>
+                        await await Application.Current.Dispatcher.InvokeAsync(async () =>
                         {
                             await OrgProcessData(observer, blueprint, last);
                         });
@@ -179,7 +181,6 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
 
             using (var pool = _factory.Create<IComReleasePool>())
             {
-                var fieldMappings = await CollectFieldMappings(blueprint, observer.Fileable, finalResult);
                 var db = _sessionProvider.BackgroundSession;
                 var tables = pool.Infuse(db.Tables);
                 var table = pool.Infuse(tables[blueprint.Table.Name]);
@@ -188,6 +189,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
 
                 try
                 {
+                    var fieldMappings = await CollectFieldMappings(blueprint, observer.Fileable, finalResult);
                     // With a parent table and OnRootLevelBase, the parent record must exist before
                     // a child is created under it. With OnRootLevel, the record itself must exist.
                     // A missing Oid becomes an InvalidOperationException, which the general catch
@@ -496,14 +498,15 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
                 finalResult.State = ArchivingState.Error;
             }
 
-            // The state is recomputed from the collected messages: any message gives Warning, none
-            // gives Successful.
-            finalResult.State = finalResult.ErrorsAndWarnings.Any() ? ArchivingState.Warning : ArchivingState.Successful;
+            // Unless an error was caught, the state is recomputed from the collected messages: any
+            // message gives Warning, none gives Successful.
+            if (finalResult.State != ArchivingState.Error)
+                finalResult.State = finalResult.ErrorsAndWarnings.Any() ? ArchivingState.Warning : ArchivingState.Successful;
             finalResult.DestinationTable = table?.Name;
             finalResult.AssignedRecordOid = table?.RecordOid;
 
-            // Deletion after archiving runs on this path whether or not synchronisation succeeded.
-            if (_settingsProvider.DeleteAfterArchiving)
+            // Deletion after archiving runs on this path only when synchronisation did not fail.
+            if (_settingsProvider.DeleteAfterArchiving && finalResult.State != ArchivingState.Error)
             {
                 var fileable = observer.Fileable;
 
