@@ -67,11 +67,13 @@ namespace braraVio.DMS_DirectScanWPF.Commands
                 {
                     if (dlg.FileName != "")
                     {
-                        // A different typed extension switches the output format; Enum.Parse
-                        // throws if the extension names no output format.
+                        // A different typed extension that names an output format is set as the
+                        // format; one that names none is left alone.
                         if (dlg.DefaultExt != System.IO.Path.GetExtension(dlg.FileName).ToUpper().Replace(".", string.Empty))
                         {
-                            viewModel.ICImgEdit.SaveImageFormat = (ImageComponents.WPF.ImgEdit.ICImageOutputFormat)Enum.Parse(typeof(ImageComponents.WPF.ImgEdit.ICImageOutputFormat), System.IO.Path.GetExtension(dlg.FileName).ToUpper().Replace(".", string.Empty), true);
+                            ImageComponents.WPF.ImgEdit.ICImageOutputFormat tmpTypedFormat;
+                            if (Enum.TryParse(System.IO.Path.GetExtension(dlg.FileName).ToUpper().Replace(".", string.Empty), true, out tmpTypedFormat))
+                                viewModel.ICImgEdit.SaveImageFormat = tmpTypedFormat;
                         }
                         Properties.Settings.Default.Save();
                     }
