@@ -272,11 +272,11 @@ public static class OlContact
                         {
                             case OrgDbFieldTypesEnum.orgFieldDate:
                             {
-                                // If the value is null, ToString throws here, so database date
-                                // fields mapped to custom properties need a value. When parsing
-                                // fails, dtResult keeps whatever TryGetDateTime leaves in it, and
-                                // that is written.
-                                result.ToString().TryGetDateTime("query", out var dtResult);
+                                // A null value is passed on as a null string: for it, as for an
+                                // empty one, TryGetDateTime gives the placeholder date
+                                // Boundaries.DefaultOlDateTime, and that is written. A text that
+                                // is no date throws.
+                                ((string)result?.ToString()).TryGetDateTime("query", out var dtResult);
                                 await contacItem.WriteValue(field, dtResult, token);
                                 break;
                             }

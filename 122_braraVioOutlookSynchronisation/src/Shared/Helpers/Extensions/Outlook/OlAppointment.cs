@@ -231,9 +231,10 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook
                         switch (type)
                         {
                             case OrgDbFieldTypesEnum.dbfDateTime:
-                                var dateTimeStr = obj.ToString();
-                                // A failed parse leaves dateTimeResult at DateTime.MinValue, and
-                                // that value is still written.
+                                var dateTimeStr = obj?.ToString();
+                                // A null or empty value gives the placeholder date
+                                // Boundaries.DefaultOlDateTime, and that value is written; a text
+                                // that is no date throws.
                                 dateTimeStr.TryGetDateTime(nameof(query), out var dateTimeResult);
                                 await appointmentItem.WriteValue(query, dateTimeResult, token);
                                 break;
