@@ -12,6 +12,6 @@ namespace braraVio.Metadata.Public.Model
 		Delete = 8,
 		Execute = 16,
 		Modify = Read | Update,
-		All = Read | Update | Delete | Execute,
+		All = Read | Update | Create | Delete | Execute,
 	}
 }
