@@ -70,8 +70,8 @@ namespace SolsaNor
 		/// </summary>
 		private void Init()
 		{
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmp0 = null;
-            System.Guid tmp1 = new System.Guid(new byte[]{
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmpConnectionPoint = null;
+            System.Guid tmpGuid = new System.Guid(new byte[]{
                         120, 
                         238, 
                         58, 
@@ -88,8 +88,8 @@ namespace SolsaNor
                         39, 
                         130, 
                         67});
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp1, out tmp0);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp0));
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmpConnectionPoint);
+            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmpConnectionPoint));
             // A fresh list is created together with the connection point, so the two are either
             // both null or both set.
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
@@ -107,11 +107,11 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPIProviders_SinkHelper sh = new __TAPIProviders_SinkHelper();
-                int tmp2 = 0;
+                int dwCookie = 0;
 				// Advise happens before the helper is stored. If Advise throws, the list is left
 				// unchanged and the lock is still released by finally.
-				m_ConnectionPoint.Advise(sh, out tmp2);
-                sh.m_dwCookie = tmp2;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_AddedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -180,9 +180,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPIProviders_SinkHelper sh = new __TAPIProviders_SinkHelper();
-                int tmp3 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp3);
-                sh.m_dwCookie = tmp3;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_RemovedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -288,8 +288,8 @@ namespace SolsaNor
 		/// </summary>
 		private void Init()
 		{
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmp4 = null;
-            System.Guid tmp5 = new System.Guid(new byte[]{
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmpConnectionPoint = null;
+            System.Guid tmpGuid = new System.Guid(new byte[]{
                         131, 
                         126, 
                         51, 
@@ -306,8 +306,8 @@ namespace SolsaNor
                         157, 
                         128, 
                         112});
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp5, out tmp4);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp4));
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmpConnectionPoint);
+            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmpConnectionPoint));
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 		
@@ -325,9 +325,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__APITimer_SinkHelper sh = new __APITimer_SinkHelper();
-                int tmp6 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp6);
-                sh.m_dwCookie = tmp6;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_TimeOutDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -435,8 +435,8 @@ namespace SolsaNor
 		/// </summary>
 		private void Init()
 		{
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmp7 = null;
-            System.Guid tmp8 = new System.Guid(new byte[]{
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmpConnectionPoint = null;
+            System.Guid tmpGuid = new System.Guid(new byte[]{
                         21, 
                         255, 
                         49, 
@@ -453,8 +453,8 @@ namespace SolsaNor
                         40, 
                         156, 
                         168});
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp8, out tmp7);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp7));
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmpConnectionPoint);
+            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmpConnectionPoint));
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 		
@@ -468,9 +468,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPILines_SinkHelper sh = new __TAPILines_SinkHelper();
-                int tmp9 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp9);
-                sh.m_dwCookie = tmp9;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_AddedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -524,9 +524,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPILines_SinkHelper sh = new __TAPILines_SinkHelper();
-                int tmp10 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp10);
-                sh.m_dwCookie = tmp10;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_RemovedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -627,8 +627,8 @@ namespace SolsaNor
         
 		private void Init()
 		{
-            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmp11 = null;
-            System.Guid tmp12 = new System.Guid(new byte[]{
+            System.Runtime.InteropServices.ComTypes.IConnectionPoint tmpConnectionPoint = null;
+            System.Guid tmpGuid = new System.Guid(new byte[]{
                         59, 
                         241, 
                         3, 
@@ -645,8 +645,8 @@ namespace SolsaNor
                         120, 
                         138, 
                         108});
-            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmp12, out tmp11);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmp11));
+            this.m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmpConnectionPoint);
+            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(tmpConnectionPoint));
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
 		}
 		
@@ -660,9 +660,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPICalls_SinkHelper sh = new __TAPICalls_SinkHelper();
-                int tmp13 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp13);
-                sh.m_dwCookie = tmp13;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_AddedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
@@ -716,9 +716,9 @@ namespace SolsaNor
 					this.Init();
 				}
 				__TAPICalls_SinkHelper sh = new __TAPICalls_SinkHelper();
-                int tmp14 = 0;
-				m_ConnectionPoint.Advise(sh, out tmp14);
-                sh.m_dwCookie = tmp14;
+                int dwCookie = 0;
+				m_ConnectionPoint.Advise(sh, out dwCookie);
+                sh.m_dwCookie = dwCookie;
 				sh.m_RemovedDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sh);
 			}
