@@ -61,7 +61,7 @@ namespace SolsaNor {
             // list below is never created, m_ConnectionPoint stays null, and the next add_ call
             // tries Init again.
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out tmpConnectionPoint);
-            m_ConnectionPoint = ((IConnectionPoint)(tmpConnectionPoint));
+            m_ConnectionPoint = tmpConnectionPoint;
             // The list is created only here, so it and m_ConnectionPoint become non-null together.
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
