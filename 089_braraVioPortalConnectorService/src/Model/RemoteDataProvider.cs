@@ -53,15 +53,15 @@ namespace braraVio.PortalConnector.Service.Model {
             var result = new RemoteOperationResult();
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteChangeIndexRequest>(requestMessage);
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("ChangeIndex", new[] { typeof(string), typeof(string), typeof(int), typeof(int), typeof(IEnumerable<string>) });
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("ChangeIndex", new[] { typeof(string), typeof(string), typeof(int), typeof(int), typeof(IEnumerable<string>) });
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     result.Errors.Add(new RemoteOperationError { Message = string.Format("FAILED creating type {0}!", request.Typename) });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                result.Result = ptype.Invoke(Provider, new object[] { request.Index, request.Oid, request.Count, request.Limit, request.Fieldnames });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                result.Result = genericMethod.Invoke(Provider, new object[] { request.Index, request.Oid, request.Count, request.Limit, request.Fieldnames });
                 result.Success = true;
                 return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
             } catch (COMException cex) {
@@ -83,15 +83,15 @@ namespace braraVio.PortalConnector.Service.Model {
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteDeleteRequest>(requestMessage, false);
                 requestMessage.Close();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("Delete", new[] { typeof(string) });
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("Delete", new[] { typeof(string) });
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), request.Typename);
                 }
                 result.Typename = request.Typename;
-                MethodInfo provlvtype = provType.MakeGenericMethod(type);
-                provlvtype.Invoke(Provider, new object[] { request.Oid });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                genericMethod.Invoke(Provider, new object[] { request.Oid });
                 return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
             } catch (AccessViolationException avex) {
                 result.Success = false;
@@ -183,7 +183,7 @@ namespace braraVio.PortalConnector.Service.Model {
             var result = new RemoteRelationsResult();
             try {
                 RemoteRelationsRequest request = MessageFormatter.CreateFromMessage<RemoteRelationsRequest>(requestMessage);
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetCurrentRelationsResolved");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetCurrentRelationsResolved");
                 Type type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
@@ -191,8 +191,8 @@ namespace braraVio.PortalConnector.Service.Model {
                     result.Errors.Add(new RemoteOperationError { Message = string.Format("FAILED creating type {0} -type is unknown!", request.Typename) });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                if (!(ptype.Invoke(Provider, new object[] { request.Relations, request.Oid }) is IEnumerable<IRelationsResult> tResult)) {
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                if (!(genericMethod.Invoke(Provider, new object[] { request.Relations, request.Oid }) is IEnumerable<IRelationsResult> tResult)) {
                     _logger.Warn("FAILED retrieving relations for {0} - type is unknown!", request.Typename);
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
@@ -258,7 +258,7 @@ namespace braraVio.PortalConnector.Service.Model {
             var result = new RemoteOperationResult();
             try {
                 RemoteIndexRequest request = MessageFormatter.CreateFromMessage<RemoteIndexRequest>(requestMessage);
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetIndexesFor");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetIndexesFor");
                 Type type = Type.GetType(request.Typename);
                 if (type is null) {
                     string err = string.Format("FAILED creating type {0} - type is unknown!", request.Typename);
@@ -267,8 +267,8 @@ namespace braraVio.PortalConnector.Service.Model {
                     result.Errors.Add(new RemoteOperationError { Message = err });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                if (!(ptype.Invoke(Provider, new object[] { }) is IEnumerable<IOrgDataIndexDescriptor> indizes)) {
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                if (!(genericMethod.Invoke(Provider, new object[] { }) is IEnumerable<IOrgDataIndexDescriptor> indizes)) {
                     string err = string.Format("FAILED retrieving indexes for {0}!", request.Typename);
                     _logger.Warn(err);
                     result.Typename = request.Typename;
@@ -358,14 +358,14 @@ namespace braraVio.PortalConnector.Service.Model {
             try {
                 RemoteListShortcutsRequest request = requestMessage.GetBody<RemoteListShortcutsRequest>();
                 requestMessage.Close();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetListShortcuts");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetListShortcuts");
                 Type type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), false);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                object qResult = ptype.Invoke(Provider, new object[] { request.ShortcutColumn });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                object qResult = genericMethod.Invoke(Provider, new object[] { request.ShortcutColumn });
                 if (qResult is null) {
                     _logger.Warn("FAILED retrieving indexes for {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), false);
@@ -385,14 +385,14 @@ namespace braraVio.PortalConnector.Service.Model {
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteEntryRequest>(requestMessage, false);
                 requestMessage.Close();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetNewRecord");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetNewRecord");
                 Type type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED retrieving an new entry of type {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), false);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                object null_entry = ptype.Invoke(Provider, new object[] { request.Fieldnames });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                object null_entry = genericMethod.Invoke(Provider, new object[] { request.Fieldnames });
                 if (null_entry is null) {
                     _logger.Warn("FAILED retrieving an new entry of type {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), false);
@@ -413,7 +413,7 @@ namespace braraVio.PortalConnector.Service.Model {
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteEntryRequest>(requestMessage, false);
                 requestMessage.Close();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetSingleEntry");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetSingleEntry");
                 Type type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED retrieving an entry of type {0} - type is unknown!", request.Typename);
@@ -421,8 +421,8 @@ namespace braraVio.PortalConnector.Service.Model {
                     result.Errors.Add(new RemoteOperationError { Message = "Type is unknown" });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                object entry = ptype.Invoke(Provider, new object[] { request.Oid, request.Fieldnames });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                object entry = genericMethod.Invoke(Provider, new object[] { request.Oid, request.Fieldnames });
                 if (entry is null) {
                     _logger.Warn("FAILED retrieving an entry of type {0} - DataProvider returned null!", request.Typename);
                     result.Success = true;
@@ -445,14 +445,14 @@ namespace braraVio.PortalConnector.Service.Model {
             LastAccess = DateTime.UtcNow;
             try {
                 var typename = requestMessage.GetBody<string>();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("GetTablename");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("GetTablename");
                 Type type = Type.GetType(typename);
                 if (type is null) {
                     _logger.Error("FAILED retrieving the type fpr {0}!", typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), "");
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                object tablename = ptype.Invoke(Provider, null);
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                object tablename = genericMethod.Invoke(Provider, null);
                 return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), tablename);
             } catch (Exception ex) {
                 _logger.Error(ex, "FAILED retrieving a tablename!");
@@ -467,15 +467,15 @@ namespace braraVio.PortalConnector.Service.Model {
                     ? MessageBodyBase<RemoteTypeValidatorRequest>.CreateFrom(requestMessage.GetBody<string>())
                     : MessageBodyBase<RemoteTypeValidatorRequest>.CreateFrom(requestMessage.GetBody<byte[]>());
                 requestMessage.Close();
-                var provType = typeof(IOrgDataProvider).GetMethod("GetValidator", new[] { typeof(IEnumerable<string>), typeof(System.Globalization.CultureInfo) });
+                var providerMethod = typeof(IOrgDataProvider).GetMethod("GetValidator", new[] { typeof(IEnumerable<string>), typeof(System.Globalization.CultureInfo) });
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(OperationContext.Current.IncomingMessageVersion, MakeResponseTag(), new OrgDataTypeValidator { Typename = request.Typename });
                 }
-                var ptype = provType.MakeGenericMethod(type);
+                var genericMethod = providerMethod.MakeGenericMethod(type);
                 var culture = System.Globalization.CultureInfo.CreateSpecificCulture(request.Culture);
-                if (!(ptype.Invoke(Provider, new object[] { request.Fieldnames, culture }) is IOrgDataTypeValidator validator)) {
+                if (!(genericMethod.Invoke(Provider, new object[] { request.Fieldnames, culture }) is IOrgDataTypeValidator validator)) {
                     _logger.Warn("FAILED invoking 'GetValidator' for {0} - null returned!", type.Name);
                     return Message.CreateMessage(OperationContext.Current.IncomingMessageVersion, MakeResponseTag(), new OrgDataTypeValidator { Typename = request.Typename });
                 }
@@ -526,14 +526,14 @@ namespace braraVio.PortalConnector.Service.Model {
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteListRequest>(requestMessage, false);
                 requestMessage.Close();
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod("QuerySearchResult");
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod("QuerySearchResult");
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     throw new InvalidCastException();
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                object qResult = ptype.Invoke(Provider, new object[] { request.Index, request.Value, request.Count, request.IsMultiIndex, request.Fieldnames });
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                object qResult = genericMethod.Invoke(Provider, new object[] { request.Index, request.Value, request.Count, request.IsMultiIndex, request.Fieldnames });
                 if (qResult is null) {
                     _logger.Warn("FAILED retrieving indexes for {0} - type is unknown!", request.Typename);
                     return Message.CreateMessage(CurrentMessageVersion, MakeResponseTag(), false);
@@ -551,14 +551,14 @@ namespace braraVio.PortalConnector.Service.Model {
             var result = new RemoteOperationResult();
             try {
                 var request = MessageFormatter.CreateFromMessage<RemoteSaveRequest>(requestMessage);
-                MethodInfo provType = typeof(IOrgDataProvider).GetMethod(nameof(IOrgDataProvider.Save));
+                MethodInfo providerMethod = typeof(IOrgDataProvider).GetMethod(nameof(IOrgDataProvider.Save));
                 var type = Type.GetType(request.Typename);
                 if (type is null) {
                     _logger.Warn("FAILED creating type {0} - type is unknown!", request.Typename);
                     throw new InvalidCastException();
                 }
-                MethodInfo ptype = provType.MakeGenericMethod(type);
-                if (!(ptype.Invoke(Provider, new object[] { request.Value is JObject value ? value.ToObject(type) : request.Value }) is IDataOperationResult qResult)) {
+                MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+                if (!(genericMethod.Invoke(Provider, new object[] { request.Value is JObject value ? value.ToObject(type) : request.Value }) is IDataOperationResult qResult)) {
                     _logger.Warn($"FAILED saving a {request.Typename}! - no result was returned");
                     result.Errors.Add(new RemoteOperationError { Message = string.Format("FAILED saving type {0}!", request.Typename), ExceptionTypename = typeof(NullReferenceException).AssemblyQualifiedName });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
@@ -594,7 +594,7 @@ namespace braraVio.PortalConnector.Service.Model {
             if (args != null && args.Any()) {
                 argtypes.AddRange(args.Where(p => p != null).Select(arg => arg.GetType()));
             }
-            MethodInfo provType = argtypes.Any() && argtypes.Count == args.Length
+            MethodInfo providerMethod = argtypes.Any() && argtypes.Count == args.Length
                 ? typeof(IOrgDataProvider).GetMethod(action, argtypes.ToArray())
                 : typeof(IOrgDataProvider).GetMethod(action);
             var type = Type.GetType(typename);
@@ -602,8 +602,8 @@ namespace braraVio.PortalConnector.Service.Model {
                 _logger.Warn("FAILED creating type {0} - type is unknown!", typename);
                 throw new InvalidCastException();
             }
-            MethodInfo ptype = provType.MakeGenericMethod(type);
-            var lvresult = ptype.Invoke(Provider, args);
+            MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
+            var lvresult = genericMethod.Invoke(Provider, args);
             return (IListQueryResult)lvresult;
         }
         string MakeResponseTag([CallerMemberName] string name = null) {
