@@ -710,11 +710,11 @@ namespace braraVio.PortalConnector.Service.Model
             // Adapters are collected into a list first so that ShutDown runs only after
             // enumeration of the pool's adapter collections has ended.
             var _connected = new List<RemoteDataProviderAdapter>();
-            foreach(var _conncd in __pool.RegisteredDomains)
-              _connected.AddRange(_conncd.ActiveAdapters.Values.Where(adapter => adapter.DataSourceName == entry.Name));
+            foreach(var _poolItem in __pool.RegisteredDomains)
+              _connected.AddRange(_poolItem.ActiveAdapters.Values.Where(adapter => adapter.DataSourceName == entry.Name));
 
-            foreach(var _conncd in _connected)
-              _conncd.ShutDown();
+            foreach(var _adapter in _connected)
+              _adapter.ShutDown();
           }
         }
 
