@@ -108,7 +108,7 @@ namespace braraVio.PortalConnector.Service.Model {
                     result.Errors.Add(new RemoteOperationError { Message = iAVex.Message, ExceptionTypename = iAVex.GetType().AssemblyQualifiedName });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
-                if (ex.InnerException is COMException iCex && iCex.ErrorCode == -2147217337) {
+                if (ex.InnerException is COMException iCex && iCex.ErrorCode == (int)braraVio.Interop.DbServer.OrgDbErrorEnum.ORGDB_E_NODELETEPERMISSION) {
                     result.Errors.Add(new RemoteOperationError { Message = ex.Message, ExceptionTypename = iCex.GetType().AssemblyQualifiedName });
                     return MessageFormatter.CreateMessage(CurrentMessageVersion, MakeResponseTag(), result);
                 }
