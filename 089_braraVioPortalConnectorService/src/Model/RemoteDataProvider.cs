@@ -603,8 +603,7 @@ namespace braraVio.PortalConnector.Service.Model {
                 throw new InvalidCastException();
             }
             MethodInfo genericMethod = providerMethod.MakeGenericMethod(type);
-            var lvresult = genericMethod.Invoke(Provider, args);
-            return (IListQueryResult)lvresult;
+            return (IListQueryResult)genericMethod.Invoke(Provider, args);
         }
         string MakeResponseTag([CallerMemberName] string name = null) {
             return string.Format("{0}{1}Response", NamespacePrefix, name);

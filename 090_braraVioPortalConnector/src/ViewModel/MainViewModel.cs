@@ -1077,13 +1077,12 @@ namespace braraVio.PortalConnector.ViewModel
                 Messages = Resources.Message_SaveSettings;
                 await Task.Factory.StartNew(() =>
                 {
-                    var tmp = new ServiceProperties()
+                    var portalConnParameters = new ServiceProperties()
                               {
                                   AuthToken = AuthenticationToken,
                                   CustomerId = CustomerId
                               };
-                    tmp.IsConnectOnStart = IsConnectOnStart ?? false;
-                    var portalConnParameters = tmp;
+                    portalConnParameters.IsConnectOnStart = IsConnectOnStart ?? false;
                     var result = CurrentConnector.SetProperties(portalConnParameters);
 
                     Dispatcher.Invoke(() =>

@@ -81,8 +81,7 @@ namespace braraVio.DataConnect.Model
                                       object existingValue,
                                       JsonSerializer serializer)
       {
-         var value = serializer.Deserialize(reader);
-         return value;
+         return serializer.Deserialize(reader);
       }
 
       public override void WriteJson(JsonWriter writer,
