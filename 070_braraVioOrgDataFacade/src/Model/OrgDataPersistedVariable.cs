@@ -142,7 +142,7 @@ namespace braraVio.OrgDataFacade.Model
 
                     // XOR clears the Array flag and leaves the element type. This is only correct
                     // because the flag was tested as set just above.
-                    var typeOriginalType = result.Type ^ OrgDataValueTypes.Array; // Bug [NET-27]: Handle arrays right.
+                    var typeOriginalType = result.Type ^ OrgDataValueTypes.Array; // Handle arrays right.
 
                     switch (typeOriginalType)
                     {
@@ -219,7 +219,7 @@ namespace braraVio.OrgDataFacade.Model
                         _logger.Debug("Mapping ValueAsArray...");
 
                         // XOR clears the Array flag, as in the JSON path.
-                        var typeOriginalType = obj.Type ^ OrgDataValueTypes.Array; // Bug [NET-27]: Handle arrays right.
+                        var typeOriginalType = obj.Type ^ OrgDataValueTypes.Array; // Handle arrays right.
 
                         switch (typeOriginalType)
                         {
