@@ -261,13 +261,13 @@ namespace braraVio.OrgDataFacade.Model.Validation
 			// Precedence is a literal MOBVAL_Format, then the eval format, the eval length and the
 			// eval pattern. Without any of these the result is empty.
 			if( field.Properties.IsItem( _mobValFormat ) ) {
-				return ( string ) field.Properties[ _mobValFormat ].Value.ToString();
+				return field.Properties[ _mobValFormat ].Value.ToString();
 			} else if( field.Properties.IsItem( _mobValEvalFormat ) ) {
-				value = ( string ) field.Properties[ _mobValEvalFormat ].Value.ToString();
+				value = field.Properties[ _mobValEvalFormat ].Value.ToString();
 			} else if( field.Properties.IsItem( _mobValEvalLength ) ) {
-				value = ( string ) field.Properties[ _mobValEvalLength ].Value.ToString();
+				value = field.Properties[ _mobValEvalLength ].Value.ToString();
 			} else if( field.Properties.IsItem( _mobValEvalPattern ) ) {
-				value = ( string ) field.Properties[ _mobValEvalPattern ].Value.ToString().Trim( '^', '$' );
+				value = field.Properties[ _mobValEvalPattern ].Value.ToString().Trim( '^', '$' );
 			}
 
 			return string.IsNullOrEmpty( value ) ? string.Empty : ReplaceSymbols( value, culture );
@@ -305,7 +305,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 			if( field.Properties.IsItem( _mobValPattern ) ) {
 				return field.Properties[ _mobValPattern ].Value?.ToString();
 			} else if( field.Properties.IsItem( _mobValEvalPattern ) ) {
-				string value = ( string ) field.Properties[ _mobValEvalPattern ].Value.ToString();
+				string value = field.Properties[ _mobValEvalPattern ].Value.ToString();
 
 				return Regex.Replace(
 					value,
