@@ -178,22 +178,22 @@ namespace braraVio.Metadata.Entity
             {
                 // Fields and indexes are loaded eagerly so they are available after the context is
                 // disposed.
-                var tableDescriptor_fromDB2 = context.TableDescriptors.Where( p => p.ObjectId == objectId ).Include( i => i.FieldsCollection ).Include( i => i.IndexCollection ).FirstOrDefault();
+                var tableDescriptorFromDb = context.TableDescriptors.Where( p => p.ObjectId == objectId ).Include( i => i.FieldsCollection ).Include( i => i.IndexCollection ).FirstOrDefault();
 
-                if( tableDescriptor_fromDB2 == null )
+                if( tableDescriptorFromDb == null )
                 {
                     return false;
                 }
 
                 // The descriptor and its child fields and indexes are tied to this collection's
                 // metadata context before they are cached locally.
-                tableDescriptor_fromDB2.MetadataInstance = MetadataInstance;
-                foreach( var ff in tableDescriptor_fromDB2.FieldsCollection )
+                tableDescriptorFromDb.MetadataInstance = MetadataInstance;
+                foreach( var ff in tableDescriptorFromDb.FieldsCollection )
                 {
                     ff.MetadataInstance = MetadataInstance;
                 }
 
-                foreach( var ii in tableDescriptor_fromDB2.IndexCollection )
+                foreach( var ii in tableDescriptorFromDb.IndexCollection )
                 {
                     ii.MetadataInstance = MetadataInstance;
                 }
@@ -201,7 +201,7 @@ namespace braraVio.Metadata.Entity
 
                 // A hit from the store is cached in CurrentElements. The indexers, Find and Remove
                 // rely on this so they can read the item from CurrentElements afterwards.
-                CurrentElements.Add( tableDescriptor_fromDB2 );
+                CurrentElements.Add( tableDescriptorFromDb );
 
                 return true;
             }
@@ -220,15 +220,15 @@ namespace braraVio.Metadata.Entity
 
             using( DataContext context = CreateDataContext<DataContext>() )
             {
-                var tableDescriptor_fromDB2 = context.TableDescriptors.Where( p => p.Name == name ).Include( i => i.FieldsCollection ).Include( i => i.IndexCollection ).FirstOrDefault();
+                var tableDescriptorFromDb = context.TableDescriptors.Where( p => p.Name == name ).Include( i => i.FieldsCollection ).Include( i => i.IndexCollection ).FirstOrDefault();
 
-                if( tableDescriptor_fromDB2 == null )
+                if( tableDescriptorFromDb == null )
                 {
                     return false;
                 }
 
-                tableDescriptor_fromDB2.MetadataInstance = MetadataInstance;
-                CurrentElements.Add( tableDescriptor_fromDB2 );
+                tableDescriptorFromDb.MetadataInstance = MetadataInstance;
+                CurrentElements.Add( tableDescriptorFromDb );
 
                 return true;
             }

@@ -157,8 +157,8 @@ namespace braraVio.Metadata.Entity
             }
             // Reuse a TableDescriptor the context already tracks for this id; attaching a second
             // instance with the same key would make Entity Framework throw on attach.
-            var tmp = context.Set<TableDescriptor>().Local.FirstOrDefault(p => p.ObjectId == this.TableObjectId);
-            if (tmp == null)
+            var trackedTableDescriptor = context.Set<TableDescriptor>().Local.FirstOrDefault(p => p.ObjectId == this.TableObjectId);
+            if (trackedTableDescriptor == null)
             {
                 // Attached as Unchanged so saving this expression never inserts or updates the
                 // owning table row.
@@ -166,7 +166,7 @@ namespace braraVio.Metadata.Entity
             }
             else
             {
-                _tableEntry = tmp;
+                _tableEntry = trackedTableDescriptor;
             }
             base.Save(context);
         }

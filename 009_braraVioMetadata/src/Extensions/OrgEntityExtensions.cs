@@ -44,8 +44,8 @@ namespace braraVio.Metadata.Extensions
                 // by the entity's ObjectId and added to the context.
                 if (collection == null)
                 {
-                    var context1 = (MetadataContext)ComponentFactory.GetService<IMetadataContext>();
-                    collection = context1.Scope.Resolve<OrgDataProperties>(new TypedParameter(typeof(Guid), entity.ObjectId));
+                    var metadataContext = (MetadataContext)ComponentFactory.GetService<IMetadataContext>();
+                    collection = metadataContext.Scope.Resolve<OrgDataProperties>(new TypedParameter(typeof(Guid), entity.ObjectId));
                     // The group name is derived from the entity's runtime type, its ObjectId and
                     // the "LocalProperties" suffix.
                     collection.Name = DataProperties<braraVio.Metadata.Entity.DataContext>.CreateNameFor(entity.GetType(), entity.ObjectId, "LocalProperties");

@@ -638,9 +638,9 @@ public abstract class
         if (context != null)
         {
             var parameter = new TypedParameter(typeof(System.Data.Entity.Core.Objects.ObjectContext), context);
-            var parameter1 = new TypedParameter(typeof(braraVio.Data.Common.Entity.EntityBase), this);
+            var entityParameter = new TypedParameter(typeof(braraVio.Data.Common.Entity.EntityBase), this);
 
-            return Scope.Resolve<TContext>(parameter, parameter1);
+            return Scope.Resolve<TContext>(parameter, entityParameter);
         }
         else
         {

@@ -333,15 +333,15 @@ namespace braraVio.Desktop.Design.Data.Model {
         public Workspace(Guid objectId) : base(objectId) {}
 
         private static async Task ClearExistingWorkspaceAsync(Guid workspaceObjectId, DataContextBase context) {
-            var task = context.Database.Connection.CreateCommand();
+            var command = context.Database.Connection.CreateCommand();
             // Both statements run in one command: all columns of the workspace are deleted and the
             // workspace is stamped with the current user.
-            task.CommandText = @"DELETE FROM [org].[WorkspaceColumns] WHERE [ParentObjectId] = @p1" + Environment.NewLine +
+            command.CommandText = @"DELETE FROM [org].[WorkspaceColumns] WHERE [ParentObjectId] = @p1" + Environment.NewLine +
                                             @"UPDATE [org].[Workspaces] SET [ModifiedBy] = @p2 WHERE [ObjectId] = @p1";
-            task.CommandType = CommandType.Text;
-            task.Parameters.Add(new SqlParameter("@p1", workspaceObjectId));
-            task.Parameters.Add(new SqlParameter("@p2", context.CurrentUser.ObjectId));
-            await task.ExecuteNonQueryAsync();
+            command.CommandType = CommandType.Text;
+            command.Parameters.Add(new SqlParameter("@p1", workspaceObjectId));
+            command.Parameters.Add(new SqlParameter("@p2", context.CurrentUser.ObjectId));
+            await command.ExecuteNonQueryAsync();
         }
 
         protected override String TryEvaluateText(String expression, String fallback) {
