@@ -114,8 +114,7 @@ namespace braraVio.Metadata.Entity
 		protected override TContext CreateDataContext<TContext>()
 		{
 			var service = ComponentFactory.GetService<IMetadataContext>();
-			var value = service.Scope.Resolve<TContext>();
-			return value;
+			return service.Scope.Resolve<TContext>();
 		}
 
 		public new IBinaryObject Find(Guid objectId)

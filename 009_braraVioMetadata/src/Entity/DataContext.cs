@@ -179,8 +179,7 @@ namespace braraVio.Metadata.Entity
                         // and ToList reads every row before the reader and connection are
                         // disposed, so the caller never receives a lazy sequence over a closed
                         // reader.
-                        var x = ((IObjectContextAdapter) this).ObjectContext.Translate<OrgAccessKey>(reader).ToList();
-                        return x;
+                        return ((IObjectContextAdapter) this).ObjectContext.Translate<OrgAccessKey>(reader).ToList();
                     }
                 }
             }
@@ -209,8 +208,7 @@ namespace braraVio.Metadata.Entity
 
                     using (var reader = await command.ExecuteReaderAsync())
                     {
-                        var x = ((IObjectContextAdapter)this).ObjectContext.Translate<OrgAccessKey>(reader).ToList();
-                        return x;
+                        return ((IObjectContextAdapter)this).ObjectContext.Translate<OrgAccessKey>(reader).ToList();
                     }
                 }
                 finally
@@ -235,8 +233,7 @@ namespace braraVio.Metadata.Entity
 
                 // ToList runs the query while the connection is still open, before finally may
                 // close it.
-                var l = AccessVectors.Where(p => p.ReferenceObjectId == entityObjectId).ToList();
-                return l;
+                return AccessVectors.Where(p => p.ReferenceObjectId == entityObjectId).ToList();
 
             }
             finally
@@ -457,8 +454,7 @@ namespace braraVio.Metadata.Entity
 
                     using (var reader = await command.ExecuteReaderAsync())
                     {
-                        var y = await DbSetExtensions.FromReaderAsync<FieldDescriptor>(reader, null);
-                        return y;
+                        return await DbSetExtensions.FromReaderAsync<FieldDescriptor>(reader, null);
                     }
                 }
                 finally
@@ -491,8 +487,7 @@ namespace braraVio.Metadata.Entity
 
                     using (var reader = await command.ExecuteReaderAsync())
                     {
-                        var y = await DbSetExtensions.FromReaderAsync<IndexDescriptor>(reader, null);
-                        return y;
+                        return await DbSetExtensions.FromReaderAsync<IndexDescriptor>(reader, null);
                     }
                 }
                 finally

@@ -181,8 +181,7 @@ namespace braraVio.Metadata.Entity
                 throw new UnauthorizedAccessException(Resources.Error_PermissionCantInsert);
             // The new tenant is not added to the collection; the caller must pass it to Add for it
             // to be tracked.
-            var item = new Tenant(MetadataInstance) { Name = name };
-            return item;
+            return new Tenant(MetadataInstance) { Name = name };
         }
 
         /// <summary>Creates the data context.</summary>

@@ -77,8 +77,7 @@ namespace braraVio.Desktop.Design.Data.Model
 				// The lifetime scope comes from the metadata instance, which must implement
 				// IContextBase or the cast throws.
 				var metadataInstance = this.MetadataInstance;
-				var scope = ((IContextBase)metadataInstance).Scope;
-				return scope;
+				return ((IContextBase)metadataInstance).Scope;
 			}
 		}
 
