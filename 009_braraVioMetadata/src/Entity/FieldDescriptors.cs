@@ -375,7 +375,7 @@ namespace braraVio.Metadata.Entity
                         throw new UnauthorizedAccessException(Resources.Error_PermissionCantDelete);
 
                     foreach (var element in DeletedElements)
-                        context.Entry((FieldDescriptor) element).State = EntityState.Deleted;
+                        context.Entry(element).State = EntityState.Deleted;
                 }
 
                 // Stored fields not yet loaded or deleted are pulled in first, so that Ungap sees
@@ -424,7 +424,7 @@ namespace braraVio.Metadata.Entity
 
                 if (DeletedElements.Any())
                     foreach (var element in DeletedElements)
-                        await ((FieldDescriptor) element).RemoveAsync(candidate);
+                        await element.RemoveAsync(candidate);
 
                 // Unlike Save, this writes only fields marked as modified.
                 foreach (var element in CurrentElements)

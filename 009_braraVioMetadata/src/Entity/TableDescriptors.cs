@@ -414,12 +414,12 @@ namespace braraVio.Metadata.Entity
                 }
 
                 // Remove from the collection
-                var result = CurrentElements.Remove( item as TableDescriptor );
+                var result = CurrentElements.Remove( item );
 
                 // Only add to the collection for deletions if the entity is "persistent" You don't need to delete it if you never saved it.
                 if( item.UniqueId != 0 )
                 {
-                    DeletedElements.Add( item as TableDescriptor );
+                    DeletedElements.Add( item );
                 }
 
                 return result;
@@ -466,12 +466,12 @@ namespace braraVio.Metadata.Entity
                 }
 
                 // Remove from the collection
-                var result = CurrentElements.Remove( item as TableDescriptor );
+                var result = CurrentElements.Remove( item );
 
                 // Only add to the collection for deletions if the entity is "persistent" You don't need to delete it if you never saved it.
                 if( item.UniqueId != 0 )
                 {
-                    DeletedElements.Add( item as TableDescriptor );
+                    DeletedElements.Add( item );
                 }
 
                 return result;
