@@ -30,7 +30,7 @@ namespace braraVio.Metadata.Entity
 		private static readonly ILog _logger = typeof(CustomFunction).Logger();
 
 		private string _arguments;
-		private short _returnTypeValue = 8;
+		private short _returnTypeValue = (short)PropertyType.String;
 		/// <summary>
 		/// Cache of parsed argument types, guarded by _syncLock and reset whenever the argument
 		/// string changes.
