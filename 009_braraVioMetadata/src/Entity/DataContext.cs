@@ -312,9 +312,7 @@ namespace braraVio.Metadata.Entity
                     using (var reader = command.ExecuteReader())
                     {
                         var ctx = ((IObjectContextAdapter)this).ObjectContext;
-                        var x = ctx.Translate<AccessVector>(reader).ToList();
-
-                        return x;
+                        return ctx.Translate<AccessVector>(reader).ToList();
                     }
                 }
             }
@@ -353,9 +351,7 @@ namespace braraVio.Metadata.Entity
                     using (var reader = command.ExecuteReader())
                     {
                         var ctx = ((IObjectContextAdapter)this).ObjectContext;
-                        var x = ctx.Translate<AccessVector>(reader).ToList();
-
-                        return x;
+                        return ctx.Translate<AccessVector>(reader).ToList();
                     }
                 }
             }
@@ -392,8 +388,7 @@ namespace braraVio.Metadata.Entity
                     {
                         // The Translate result is lazy. ToList must run inside the using block,
                         // while the reader is still open.
-                        var x = ((IObjectContextAdapter)this).ObjectContext.Translate<CustomFunction>(reader);
-                        return x.ToList();
+                        return ((IObjectContextAdapter)this).ObjectContext.Translate<CustomFunction>(reader).ToList();
                     }
                 }
                 finally
