@@ -72,22 +72,22 @@ namespace braraVio.Interop.Launch
             System.Guid aguid = new System.Guid(new byte[] {
                         63, 
                         114, 
-                        (byte)58, 
-                        (byte)250, 
-                        (byte)249, 
-                        (byte)224, 
-                        (byte)116, 
-                        (byte)66, 
-                        (byte)189, 
-                        (byte)124, 
-                        (byte)46, 
-                        (byte)119, 
-                        (byte)112, 
-                        (byte)41, 
-                        (byte)12, 
-                        (byte)215});
+                        58, 
+                        250, 
+                        249, 
+                        224, 
+                        116, 
+                        66, 
+                        189, 
+                        124, 
+                        46, 
+                        119, 
+                        112, 
+                        41, 
+                        12, 
+                        215});
             ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(this.m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref aguid, out m_ConnectionPointLoc);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(m_ConnectionPointLoc));
+            this.m_ConnectionPoint = m_ConnectionPointLoc;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
             return;
         }
@@ -244,23 +244,23 @@ namespace braraVio.Interop.Launch
             // order.
             System.Guid aguid = new System.Guid(new byte[] {
                         110, 
-                        (byte)238, 
-                        (byte)169, 
-                        (byte)212, 
-                        (byte)244, 
-                        (byte)209, 
-                        (byte)89, 
-                        (byte)66, 
-                        (byte)132, 
-                        (byte)222, 
-                        (byte)49, 
-                        (byte)173, 
-                        (byte)146, 
-                        (byte)194, 
-                        (byte)22, 
-                        (byte)210});
+                        238, 
+                        169, 
+                        212, 
+                        244, 
+                        209, 
+                        89, 
+                        66, 
+                        132, 
+                        222, 
+                        49, 
+                        173, 
+                        146, 
+                        194, 
+                        22, 
+                        210});
             ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(this.m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref aguid, out m_ConnectionPointLoc);
-            this.m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(m_ConnectionPointLoc));
+            this.m_ConnectionPoint = m_ConnectionPointLoc;
             this.m_aEventSinkHelpers = new System.Collections.ArrayList();
             return;
         }

@@ -440,7 +440,7 @@ namespace braraVio.Components.HTMLEMails.Setting
                 // The result is a 2D array with the requested field in the first dimension and the
                 // matching records in the second. GetLength(1) == 0 means no tenant record
                 // matched.
-                var values = (Array)TenantTable.GetValues(ref requestFields, varPrqCondition: requestFilter);
+                var values = TenantTable.GetValues(ref requestFields, varPrqCondition: requestFilter);
 
                 if (values.GetLength(1) > 0)
                     result = values.GetValue(0, 0);

@@ -1054,19 +1054,19 @@ namespace braraVio.Components.HTMLEMails.GUI
 
             foreach (CheckBox control in FindVisualChildren<CheckBox>(this))
             {
-                _SettingControls.Add(control as Control);
+                _SettingControls.Add(control);
             }
             foreach (ComboBox control in FindVisualChildren<ComboBox>(this))
             {
-                _SettingControls.Add(control as Control);
+                _SettingControls.Add(control);
             }
             foreach (RadioButton control in FindVisualChildren<RadioButton>(this))
             {
-                _SettingControls.Add(control as Control);
+                _SettingControls.Add(control);
             }
             foreach (DateTimePicker control in FindVisualChildren<DateTimePicker>(this))
             {
-                _SettingControls.Add(control as Control);
+                _SettingControls.Add(control);
             }
         }
         private XmlDocument CreateSettingDomObject()
