@@ -439,7 +439,7 @@ namespace braraVio.CRM.Attributes.DataAccess
             {
                 // This COM error code is not raised. It is reported as a failed record named after
                 // the current parent, and the caller goes on. Every other COM error propagates.
-                if (COMex.ErrorCode == -2147217258)
+                if (COMex.ErrorCode == (int)Interop.DbServer.OrgDbErrorEnum.ORGDB_E_UNIQUEINDEX)
                 {
                     results.FailedAttributeRecords.FailedRecords.Add(this.GetActiveMasterRecordInfo());
                     return results;
@@ -496,7 +496,7 @@ namespace braraVio.CRM.Attributes.DataAccess
             }
             catch (COMException COMex)
             {
-                if (COMex.ErrorCode == -2147217258)
+                if (COMex.ErrorCode == (int)Interop.DbServer.OrgDbErrorEnum.ORGDB_E_UNIQUEINDEX)
                 {
                     results.FailedAttributeRecords.FailedRecords.Add(this.GetActiveMasterRecordInfo());
                     return results;
