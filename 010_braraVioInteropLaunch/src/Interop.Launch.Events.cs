@@ -21,9 +21,9 @@ namespace braraVio.Interop.Launch
     [ComVisible(false)]
     public interface LaunchEventsDisp_Event
     {
-        void add_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler A_1);
+        void add_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler handler);
 
-        void remove_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler A_1);
+        void remove_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler handler);
     }
 
     /// <summary>
@@ -32,9 +32,9 @@ namespace braraVio.Interop.Launch
     [ComVisible(false)]
     public interface LaunchEventsDual_Event
     {
-        void add_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler A_1);
+        void add_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler handler);
 
-        void remove_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler A_1);
+        void remove_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler handler);
     }
 }
 

@@ -27,14 +27,14 @@ namespace braraVio.Interop.Launch
         /// One sink wraps one handler; each subscription gets its own sink and its own connection
         /// cookie.
         /// </summary>
-        public void FileOpenError(string A_1, int A_2, ref bool A_3)
+        public void FileOpenError(string bstrFileName, int hResult, ref bool pbRetry)
         {
             LaunchEventsDisp_FileOpenErrorEventHandler eventMulticaster = this.m_FileOpenErrorDelegate;
             if (eventMulticaster != null)
             {
                 // The handler's out value becomes the retry answer returned to the COM caller;
                 // true asks the component to try opening the file again.
-                eventMulticaster(A_1, A_2, out A_3);
+                eventMulticaster(bstrFileName, hResult, out pbRetry);
                 return;
             }
         }
@@ -92,7 +92,7 @@ namespace braraVio.Interop.Launch
             return;
         }
 
-        public void add_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler A_1)
+        public void add_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler handler)
         {
             LaunchEventsDisp_SinkHelper sinkHelper;
             int cookie;
@@ -114,7 +114,7 @@ namespace braraVio.Interop.Launch
                 // the list and no cookie leaks; the cookie is what Unadvise needs later.
                 this.m_ConnectionPoint.Advise(sinkHelper, out cookie);
                 sinkHelper.m_dwCookie = cookie;
-                sinkHelper.m_FileOpenErrorDelegate = A_1;
+                sinkHelper.m_FileOpenErrorDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
@@ -124,7 +124,7 @@ namespace braraVio.Interop.Launch
             return;
         }
         
-        public void remove_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler A_1)
+        public void remove_FileOpenError(LaunchEventsDisp_FileOpenErrorEventHandler handler)
         {
             int aEventSinkHelpersCount;
             int i;
@@ -144,7 +144,7 @@ namespace braraVio.Interop.Launch
                         // Delegate equality compares target and method, so only a delegate equal
                         // to the one subscribed removes it; a null handler never matches because
                         // of the second test.
-                        _Res = object.Equals(sinkHelper.m_FileOpenErrorDelegate, A_1);
+                        _Res = object.Equals(sinkHelper.m_FileOpenErrorDelegate, handler);
                         if ((_Res && (sinkHelper.m_FileOpenErrorDelegate != null)))
                         {
                             // Only the first matching sink is removed per call, so a handler added
@@ -175,10 +175,10 @@ namespace braraVio.Interop.Launch
             return;
         }
 
-        public LaunchEventsDisp_EventProvider(object A_1)
+        public LaunchEventsDisp_EventProvider(object connectionPointContainer)
         {
             // The container is held weakly so subscribing does not keep the COM object alive.
-            this.m_wkConnectionPointContainer = new System.WeakReference(((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(A_1)), false);
+            this.m_wkConnectionPointContainer = new System.WeakReference(((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(connectionPointContainer)), false);
             return;
         }
         
@@ -205,12 +205,12 @@ namespace braraVio.Interop.Launch
 
         public int m_dwCookie;
         
-        public void FileOpenError(string A_1, int A_2, ref bool A_3)
+        public void FileOpenError(string bstrFileName, int hResult, ref bool pbRetry)
         {
             LaunchEventsDual_FileOpenErrorEventHandler eventMulticaster = this.m_FileOpenErrorDelegate;
             if (eventMulticaster != null)
             {
-                eventMulticaster(A_1, A_2, out A_3);
+                eventMulticaster(bstrFileName, hResult, out pbRetry);
                 return;
             }
         }
@@ -265,7 +265,7 @@ namespace braraVio.Interop.Launch
             return;
         }
 
-        public void add_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler A_1)
+        public void add_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler handler)
         {
             LaunchEventsDual_SinkHelper sinkHelper;
             int cookie;
@@ -281,7 +281,7 @@ namespace braraVio.Interop.Launch
                 cookie = 0;
                 this.m_ConnectionPoint.Advise(sinkHelper, out cookie);
                 sinkHelper.m_dwCookie = cookie;
-                sinkHelper.m_FileOpenErrorDelegate = A_1;
+                sinkHelper.m_FileOpenErrorDelegate = handler;
                 this.m_aEventSinkHelpers.Add(sinkHelper);
             }
             finally
@@ -291,7 +291,7 @@ namespace braraVio.Interop.Launch
             return;
         }
         
-        public void remove_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler A_1)
+        public void remove_FileOpenError(LaunchEventsDual_FileOpenErrorEventHandler handler)
         {
             int aEventSinkHelpersCount;
             int i;
@@ -308,7 +308,7 @@ namespace braraVio.Interop.Launch
                     {
                         sinkHelper = 
                                 ((LaunchEventsDual_SinkHelper)(this.m_aEventSinkHelpers[i]));
-                        _Res = object.Equals(sinkHelper.m_FileOpenErrorDelegate, A_1);
+                        _Res = object.Equals(sinkHelper.m_FileOpenErrorDelegate, handler);
                         if ((_Res && (sinkHelper.m_FileOpenErrorDelegate != null)))
                         {
                             this.m_aEventSinkHelpers.RemoveAt(i);
@@ -334,9 +334,9 @@ namespace braraVio.Interop.Launch
             return;
         }
 
-        public LaunchEventsDual_EventProvider(object A_1)
+        public LaunchEventsDual_EventProvider(object connectionPointContainer)
         {
-            this.m_wkConnectionPointContainer = new System.WeakReference(((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(A_1)), false);
+            this.m_wkConnectionPointContainer = new System.WeakReference(((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(connectionPointContainer)), false);
             return;
         }
         
