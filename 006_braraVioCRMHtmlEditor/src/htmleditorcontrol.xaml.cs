@@ -49,8 +49,7 @@ namespace braraVio.CRM.HtmlEditor
         {
             get
             {
-                var wpfhtmleditorBodyHtml = Wpfhtmleditor.BodyHtml;
-                return wpfhtmleditorBodyHtml;
+                return Wpfhtmleditor.BodyHtml;
             }
 
             set
@@ -63,8 +62,7 @@ namespace braraVio.CRM.HtmlEditor
         {
             get
             {
-                var wpfhtmleditorBodyHtml = Wpfhtmleditor.Content.GetFormattedPlainText();
-                return wpfhtmleditorBodyHtml;
+                return Wpfhtmleditor.Content.GetFormattedPlainText();
             }
 
             set
