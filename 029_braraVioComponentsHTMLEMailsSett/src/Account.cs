@@ -275,7 +275,7 @@ namespace braraVio.Components.HTMLEMails.Setting
             UseSsl = readMethod(@"OSFM_UseSSL") as bool? ?? false;
             IgnoreInvalidCert = readMethod(@"OSFM_IgnoreInvalidCert") as bool? ?? false;
             SmtpAuthMethod = readMethod(@"OSFM_SmtpAuthMethod") as string ?? GlobalConst.Auto;
-            Port = readMethod(@"OSFM_Port") as int? ?? 25;
+            Port = readMethod(@"OSFM_Port") as int? ?? GlobalConst.DefaultPort;
             Domain = readMethod(@"OSFM_Domain") as string ?? "";
         }
 
