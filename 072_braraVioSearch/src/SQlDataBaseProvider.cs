@@ -19,7 +19,7 @@ using System.Threading;
 using System.Threading.Tasks;
 using System.Xml;
 using System.Xml.Serialization;
-using El = braraVio.Search.Config;
+using Config = braraVio.Search.Config;
 
 namespace braraVio.Search
 {
@@ -591,7 +591,7 @@ where LinkedTable = '{tbl.Name}'
                     }
                 }
 
-                var s = new XmlSerializer(typeof(El.Profile));
+                var s = new XmlSerializer(typeof(Config.Profile));
                 using (var stringWriter = new StringWriter())
                 {
                     using (var writer = XmlWriter.Create(stringWriter))
@@ -697,19 +697,19 @@ where LinkedTable = '{tbl.Name}'
         /// <returns></returns>
         public Profile GetEmptyProfile()
         {
-            var profile = new El.Profile
+            var profile = new Config.Profile
             {
                 Name = "Leeres Profil*",
                 IsSelected = false,
             };
-            var list = new List<El.TableProfile>();
+            var list = new List<Config.TableProfile>();
             Tables.ForEach(x =>
             {
-                var t = new El.TableProfile { Name = x.Name, Search = true };
-                var cmc = new List<El.ColumnProfile>();
+                var t = new Config.TableProfile { Name = x.Name, Search = true };
+                var cmc = new List<Config.ColumnProfile>();
                 x.Columns.ForEach(c =>
                 {
-                    var cp = new El.ColumnProfile();
+                    var cp = new Config.ColumnProfile();
                     cp.Name = c.Name;
                     cp.Search = false;
                     cp.Select = false;
@@ -749,10 +749,10 @@ where LinkedTable = '{tbl.Name}'
                     {
                         var xmlString = reader[0] as string;
 
-                        var serializer = new XmlSerializer(typeof(El.Profile));
+                        var serializer = new XmlSerializer(typeof(Config.Profile));
                         using (var stringReader = new StringReader(xmlString))
                         {
-                            var p = (El.Profile)serializer.Deserialize(stringReader);
+                            var p = (Config.Profile)serializer.Deserialize(stringReader);
                             p.Owner = _orgUser;
 
                             //get shared users and groups.
@@ -1942,7 +1942,7 @@ where LinkedTable = '{tbl.Name}'
         public Profile CopyProfile(Profile profile, string name)
         {
             var xmlString = "";
-            var s = new XmlSerializer(typeof(El.Profile));
+            var s = new XmlSerializer(typeof(Config.Profile));
             using (var stringWriter = new StringWriter())
             {
                 using (var writer = XmlWriter.Create(stringWriter))
@@ -1952,15 +1952,15 @@ where LinkedTable = '{tbl.Name}'
                 xmlString = stringWriter.ToString();
             }
             Profile result = null;
-            s = new XmlSerializer(typeof(El.Profile));
+            s = new XmlSerializer(typeof(Config.Profile));
             using (var stringReader = new StringReader(xmlString))
             {
-                result = (El.Profile)s.Deserialize(stringReader);
+                result = (Config.Profile)s.Deserialize(stringReader);
                 result.Id = -1;
                 result.Owner = _orgUser;
                 result.IsShared = false;
                 result.Name = name;
-                result.Shares = new El.Share();
+                result.Shares = new Config.Share();
             }
             this.SaveProfile(result);
             return result;
