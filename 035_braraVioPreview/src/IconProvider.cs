@@ -11,7 +11,6 @@ using log4net;
 using braraVio.Interop.Data;
 using braraVio.Preview.FileOperations;
 using braraVio.Preview.ViewModels;
-using DataPackage = braraVio.Preview.Properties.Resources;
 using File = System.IO.File;
 #pragma warning disable IDE0034
 
@@ -34,7 +33,7 @@ namespace braraVio.Preview
             // is looked at.
             if (type == typeof(EmptyFieldViewModel) || type == typeof(ErrorViewModel))
             {
-                return CustomIcon(DataPackage.FileNotFound1);
+                return CustomIcon(Properties.Resources.FileNotFound1);
             }
             if (model.IsUrl)
             {
@@ -44,7 +43,7 @@ namespace braraVio.Preview
             // about a path it cannot reach.
             if ( model.IsLinkedDocument && !model.CanAccess)
             {
-                return CustomIcon(DataPackage.FileNotFound1);
+                return CustomIcon(Properties.Resources.FileNotFound1);
             }
             if (model.IsLinkedDocument)
             {
@@ -117,7 +116,7 @@ namespace braraVio.Preview
             }
             catch (Exception)
             {
-                return CustomIcon(DataPackage.FileNotFound1);
+                return CustomIcon(Properties.Resources.FileNotFound1);
             }
         }
 
@@ -141,7 +140,7 @@ namespace braraVio.Preview
             catch (Exception)
             {
                 // Fallback to missing image symbol when error occurs on extracting file icon.
-                return CustomIcon(DataPackage.FileNotFound1);
+                return CustomIcon(Properties.Resources.FileNotFound1);
             }
         }
 
