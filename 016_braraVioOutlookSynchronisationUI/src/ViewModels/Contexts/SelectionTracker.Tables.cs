@@ -8,9 +8,9 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
     /// </summary>
     internal sealed partial class SelectionTracker
     {
-        private void eb(Table table) => table.Changed += OnTrackedTableChanged;
+        private void SubscribeToTable(Table table) => table.Changed += OnTrackedTableChanged;
 
-        private void ed(Table table) => table.Changed -= OnTrackedTableChanged;
+        private void UnsubscribeFromTable(Table table) => table.Changed -= OnTrackedTableChanged;
 
         private void OnTrackedTableChanged(OrgDbTableChangedEnum changedAspect) => Reset();
     }

@@ -76,9 +76,9 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
             // Table lookups run when the step is created, not in Init, so Init must precede
             // OnCreated or no tables are tracked.
             _tables.AddRange(_tableInfos.Select(x => _pool.Infuse(_sessionProvider.Session.Tables[x.Name])));
-            // Runs eb for every tracked table before the base creation logic, so that logic sees
+            // Runs SubscribeToTable for every tracked table before the base creation logic, so that logic sees
             // the tables already prepared.
-            _tables.ForEach(eb);
+            _tables.ForEach(SubscribeToTable);
             base.OnCreated();
         }
 
@@ -152,10 +152,10 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
         /// <inheritdoc />
         protected override void DisposeManaged()
         {
-            // The base cleanup runs first, as DisposeManaged requires, then ed runs per table
+            // The base cleanup runs first, as DisposeManaged requires, then UnsubscribeFromTable runs per table
             // before the pool releases them.
             base.DisposeManaged();
-            _tables?.ForEach(ed);
+            _tables?.ForEach(UnsubscribeFromTable);
             _pool?.Dispose();
         }
 
