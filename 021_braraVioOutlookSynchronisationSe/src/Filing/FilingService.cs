@@ -451,12 +451,12 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
                     }
                     var failedFieldName = table.LastSaveErrorField.Name;
 
-                    var exx = $"{ex.Message}: '{failedFieldName}'. {failedFieldPrq}";
+                    var errorMessage = $"{ex.Message}: '{failedFieldName}'. {failedFieldPrq}";
                     var orgIEx = _factory.Create<IInvalidQueryException>();
-                    orgIEx.Init(exx, null, null);
+                    orgIEx.Init(errorMessage, null, null);
                     finalResult.ErrorsAndWarnings.Add(orgIEx);
 
-                    viewModel.BalloonTipText = $"{exx}";
+                    viewModel.BalloonTipText = $"{errorMessage}";
                 }
                 else
                 {

@@ -202,11 +202,11 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             var allToAddresses = Array.Empty<string>();
 
             // Recipients helpers
-            using (var __ =  Factory.Create<IComReleasePool>())
+            using (var pool =  Factory.Create<IComReleasePool>())
             {
                 // Recipients is registered with the release pool so the COM collection is freed
                 // when the using block ends.
-                var com_recipients = __.Infuse((Recipients)_mail.Recipients);
+                var com_recipients = pool.Infuse((Recipients)_mail.Recipients);
 
                 var recipients = com_recipients?
                     .OfType<Recipient>()
@@ -283,10 +283,10 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             
             try
             {
-                using (var __ = Factory.Create<IComReleasePool>())
+                using (var pool = Factory.Create<IComReleasePool>())
                 {
-                    var todaysOutbox = __.Infuse(_mail.SaveSentMessageFolder as MAPIFolder);
-                    var storeParent = __.Infuse(_mail.Parent) as MAPIFolder;
+                    var todaysOutbox = pool.Infuse(_mail.SaveSentMessageFolder as MAPIFolder);
+                    var storeParent = pool.Infuse(_mail.Parent) as MAPIFolder;
 
                     // The item counts as outbound only when its parent folder has the same name as
                     // the sent-items folder, compared ignoring case. A missing folder or any
