@@ -256,7 +256,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
                     // For this COM error code the table's last save-error field is read, so the
                     // message names the failing field and, if present, its evaluated check
                     // message.
-                    if (table != null && ex.ErrorCode == -2147217290)
+                    if (table != null && ex.ErrorCode == (int)OrgDbErrorEnum.ORGDB_E_ILLEGALFIELDVALUE)
                     {
                         var failedFieldPrq = string.Empty;
                         if (table.LastSaveErrorField.SaveCheckErrorMessagePrq != null)
@@ -442,7 +442,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
             }
             catch (COMException ex)
             {
-                if (table != null && ex.ErrorCode == -2147217290)
+                if (table != null && ex.ErrorCode == (int)OrgDbErrorEnum.ORGDB_E_ILLEGALFIELDVALUE)
                 {
                     var failedFieldPrq = string.Empty;
                     if (table.LastSaveErrorField.SaveCheckErrorMessagePrq != null)
