@@ -15,7 +15,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Components
       PropertyChangedEventHandler propertyChangedEvent = this.PropertyChanged;
       if (propertyChangedEvent == null)
         return;
-      propertyChangedEvent((object) this, new PropertyChangedEventArgs(propertyName));
+      propertyChangedEvent(this, new PropertyChangedEventArgs(propertyName));
     }
 
     protected void OnPropertyChanged(params string[] propertyNames)
@@ -38,7 +38,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Components
     {
       PropertyChangingEventHandler changingEventHandler = this.PropertyChanging;
       if (changingEventHandler != null)
-        changingEventHandler((object) this, new PropertyChangingEventArgs(propertyName));
+        changingEventHandler(this, new PropertyChangingEventArgs(propertyName));
     }
 
     protected void OnPropertyChanging(params string[] propertyNames)

@@ -6,7 +6,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Components
 {
   public sealed class WebBrowserSupport
   {
-    public static readonly DependencyProperty DocumentTextProperty = DependencyProperty.RegisterAttached ("DocumentText", typeof (string), typeof (WebBrowserSupport), (PropertyMetadata) new UIPropertyMetadata ((object) string.Empty, new PropertyChangedCallback (DocumentTextPropertyChanged)));
+    public static readonly DependencyProperty DocumentTextProperty = DependencyProperty.RegisterAttached ("DocumentText", typeof (string), typeof (WebBrowserSupport), new UIPropertyMetadata (string.Empty, new PropertyChangedCallback (DocumentTextPropertyChanged)));
     
     public static string GetDocumentText (DependencyObject obj)
     {
@@ -15,7 +15,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Components
 
     public static void SetDocumentText (DependencyObject obj, string value)
     {
-      obj.SetValue (WebBrowserSupport.DocumentTextProperty, (object) value);
+      obj.SetValue (WebBrowserSupport.DocumentTextProperty, value);
     }
 
     public static void DocumentTextPropertyChanged (DependencyObject o, DependencyPropertyChangedEventArgs e)

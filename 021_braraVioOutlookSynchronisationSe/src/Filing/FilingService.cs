@@ -395,9 +395,8 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
             var current = observer;
             var exDataType = SysString.GetDataTypeName(current.Fileable.DataType);
             var exMessage = String.Format(ResourcesDecoder.SynchronizationAborted, exDataType);
-            // The fileable's own table name takes precedence over the blueprint table. The cast
-            // assumes every item on this path implements ISynchronizable.
-            var fileableOrgTableName = ((ISynchronizable)current.Fileable).OrgTableName ?? blueprint.Table.Name;
+            // The fileable's own table name takes precedence over the blueprint table.
+            var fileableOrgTableName = current.Fileable.OrgTableName ?? blueprint.Table.Name;
             var viewModel = _factory.Create<INotifyIconPresenter>();
             var table = _sessionProvider.BackgroundSession.Tables[fileableOrgTableName];
             var orgEx = _factory.Create<IOrgException>();
@@ -559,7 +558,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
         {
             // Client items must be retrieved before the syncable is built, because their list is
             // copied onto it below.
-            await ((ISynchronizable)fileAble).RetrieveOlItems(fieldMappings, token);
+            await fileAble.RetrieveOlItems(fieldMappings, token);
 
             ISyncable syncable;
             switch (fileAble.DataType)
@@ -577,8 +576,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Filing
                     throw new NotImplementedException(fileAble.DataType);
             }
 
-            // The cast requires the fileable to expose its items as a List<object[]>.
-            syncable.OlItems = (List<object[]>)((ISynchronizable)fileAble).OlItems;
+            syncable.OlItems = fileAble.OlItems;
             syncable.DataType = fileAble.DataType;
             // Always Download here, so FocusOnRecord does nothing after this path.
             syncable.SynchronizationType = SyncingType.Download;

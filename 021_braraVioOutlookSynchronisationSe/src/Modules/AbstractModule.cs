@@ -28,7 +28,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Modules
             {
                 viewModel.BalloonTipText = balloonTipText + resultCounter;
                 viewModel.IsBusy = false;
-                ((TaskCompletionSource<object>)viewModel.TaskCompletionSource).SetResult(resultCounter);
+                viewModel.TaskCompletionSource.SetResult(resultCounter);
                 return;
             }
             // Initialization errors omit the counter, since nothing has been submitted yet.
@@ -39,7 +39,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Modules
 
             viewModel.BalloonTipText = $"{balloonTipText} {exMessage}";
             viewModel.IsBusy = false;
-            ((TaskCompletionSource<object>)viewModel.TaskCompletionSource).SetException(sysEx);
+            viewModel.TaskCompletionSource.SetException(sysEx);
         }
     }
 }

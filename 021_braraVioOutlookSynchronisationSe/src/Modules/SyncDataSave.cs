@@ -49,7 +49,7 @@ namespace braraVio.Outlook.Synchronisation.Services.Modules
             catch (InvalidOperationException ex)
             {
                 viewModel.IsBusy = false;
-                ((TaskCompletionSource<object>)viewModel.TaskCompletionSource).SetException(ex);
+                viewModel.TaskCompletionSource.SetException(ex);
                 throw;
             }
             catch (Exception ex)

@@ -206,7 +206,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             {
                 // Recipients is registered with the release pool so the COM collection is freed
                 // when the using block ends.
-                var com_recipients = pool.Infuse((Recipients)_mail.Recipients);
+                var com_recipients = pool.Infuse(_mail.Recipients);
 
                 var recipients = com_recipients?
                     .OfType<Recipient>()
@@ -285,7 +285,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             {
                 using (var pool = Factory.Create<IComReleasePool>())
                 {
-                    var todaysOutbox = pool.Infuse(_mail.SaveSentMessageFolder as MAPIFolder);
+                    var todaysOutbox = pool.Infuse(_mail.SaveSentMessageFolder);
                     var storeParent = pool.Infuse(_mail.Parent) as MAPIFolder;
 
                     // The item counts as outbound only when its parent folder has the same name as

@@ -75,7 +75,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
             // stays null, and queries that fall through to it fail.
             if (!(_attachment.Parent is MailItem mailItem)) return;
             var message = Factory.Create<IOutlookMessage>();
-            _mail = ((ICreator<IOutlookMessage, MailItem>)message).CreateItem(mailItem);
+            _mail = message.CreateItem(mailItem);
         }
 
 #region query overwrites

@@ -7,7 +7,6 @@ using braraVio.Outlook.Synchronisation.Common.Exceptions;
 using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using braraVio.Outlook.Synchronisation.Common.Wrappers.Localization;
 using Database = braraVio.Interop.DbServer.Database;
-using Document = braraVio.Interop.DbServer.Document;
 
 namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
 {
@@ -306,7 +305,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
 
                 // The document is created from the mail file at emailPath; info only serves the
                 // directory check above.
-                var readCurrentFile = (Document)targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
+                var readCurrentFile = targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
                 targetTable.Fields[_field].Value = readCurrentFile;
             }
             catch (Exception)
@@ -319,7 +318,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
         {
             try
             {
-                var readCurrentFile = (Document)targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
+                var readCurrentFile = targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
                 targetTable.Fields[_field].Value = readCurrentFile;
             }
             catch (Exception)

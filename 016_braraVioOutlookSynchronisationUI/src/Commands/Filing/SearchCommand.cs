@@ -432,7 +432,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
                     var baseDb = _factory.Create<ISessionProvider>().BackgroundSession;
                     var dbTables = pool.Infuse(baseDb.Tables);
                     var table = pool.Infuse(dbTables[tableInfo.Name]);
-                    var parser = ((Database)table.Parent.Parent).Parser;
+                    var parser = table.Parent.Parent.Parser;
                     // Record type and record label are requested as the first two columns, so in
                     // the returned rows they sit at indices 0 and 1.
                     var recordType = pool.Infuse(table.GetRecordTypePrq("Datensatz"));
@@ -526,7 +526,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
                                 // A COM failure for one group is recorded and only that group is
                                 // skipped; the other groups still run.
                                 values = table.GetValues(ref @params, -1,
-                                        (OrgDbGetValuesEnum)(OrgDbGetValuesEnum.ORGDB_GETVALUES_RECORD_OID | OrgDbGetValuesEnum.ORGDB_GETVALUES_ENCODE_OUTPUT),
+                                        OrgDbGetValuesEnum.ORGDB_GETVALUES_RECORD_OID | OrgDbGetValuesEnum.ORGDB_GETVALUES_ENCODE_OUTPUT,
                                         compositeExpression);
                             }
                             catch (System.Runtime.InteropServices.COMException ex)

@@ -23,9 +23,8 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Converters.Filing
                 return RegularBrush;
             }
 
-            // Assumes every root selection also implements IFocusable; otherwise the cast throws.
             // An entry with a record id is drawn regular, one without in gray.
-            if (string.IsNullOrEmpty(((IFocusable)v).RecordOid) == false)
+            if (string.IsNullOrEmpty(v.RecordOid) == false)
             {
                 return RegularBrush;
             }

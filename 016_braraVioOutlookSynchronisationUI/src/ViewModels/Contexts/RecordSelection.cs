@@ -68,11 +68,11 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
 				Table table = comReleasePool.Infuse(tables[_record.TableName]);
 				// The record is looked up again here so that a record that no longer exists gets
 				// its own message instead of a list of tenants.
-				if (!((_Table)table).FindOid(_record.RecordOid, OrgDbNavEnum.orgDbLockBehavior))
+				if (!table.FindOid(_record.RecordOid, OrgDbNavEnum.orgDbLockBehavior))
 				{
 					return "Dieser Datensatz ist nicht mehr vorhanden.";
 				}
-				PermittedTenants permittedTenants = comReleasePool.Infuse(((_Table)table).Tenants);
+				PermittedTenants permittedTenants = comReleasePool.Infuse(table.Tenants);
 				return "Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar." + Environment.NewLine + "Berechtigte Mandanten: " + permittedTenants.OfType<Tenant>().Select(delegate (Tenant x)
 				{
 					return comReleasePool.Infuse(x)[OrgDbDisplayNameEnum.orgDbDisplayName];
@@ -88,13 +88,13 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
 				Tables tables = comReleasePool.Infuse(SessionProvider.BackgroundSession.Tables);
 				Tenant tenant = comReleasePool.Infuse(tables.ActiveTenant);
 				Table table = comReleasePool.Infuse(tables[_record.TableName]);
-				if (!((_Table)table).FindOid(_record.RecordOid, OrgDbNavEnum.orgDbLockBehavior))
+				if (!table.FindOid(_record.RecordOid, OrgDbNavEnum.orgDbLockBehavior))
 				{
 					return false;
 				}
 				// If the record is not found, the result is false. This makes ToolTipText go on to
 				// explain why the record is not visible.
-				return comReleasePool.Infuse(((_Table)table).Tenants).IsMember(tenant);
+				return comReleasePool.Infuse(table.Tenants).IsMember(tenant);
 			}
 		}
 

@@ -88,7 +88,7 @@ internal class RootSelectionStep : SelectionStep, IRootSelectionStep<GroupInfo, 
 	/// <summary>
 	/// Throws when nothing is selected; callers are expected to check CanFocusCallback first.
 	/// </summary>
-	public string RecordOid => ((IFocusable) this.SelectedMatch).RecordOid;
+	public string RecordOid => this.SelectedMatch.RecordOid;
 
 	public string FocusTable => this.SelectedMatch.TableName;
 

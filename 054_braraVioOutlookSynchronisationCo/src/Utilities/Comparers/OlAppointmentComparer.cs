@@ -81,7 +81,7 @@ internal class OlAppointmentComparer : BaseObjectArrayComparer, IOlAppointmentCo
         Arguments.TryGetValue("fieldMappings", out object fieldMappings);
 
         if (fieldMappings is string[,] array)
-            return (array as object[,]).FindDuplicateIndices("Subject");
+            return array.FindDuplicateIndices("Subject");
 
         return new();
     }

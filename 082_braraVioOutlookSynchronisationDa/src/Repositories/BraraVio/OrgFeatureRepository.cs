@@ -739,12 +739,12 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                 _ = GetFeatureUserName(feature);
                 _ = GetFeatureName(feature);
 
-                if (!featureTable.Fields.IsItem((object)"Merkmal"))
+                if (!featureTable.Fields.IsItem("Merkmal"))
                 {
                     throw new InvalidOperationException("Feature update failed because field Merkmal is missing.");
                 }
 
-                Field featureValueField = featureTable.Fields[(object)"Merkmal"];
+                Field featureValueField = featureTable.Fields["Merkmal"];
 
                 if (!featureValueField.CanWrite)
                 {

@@ -54,9 +54,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio {
       // Args is checked before it is indexed, because args[0] is read even when a table is passed
       // in. An empty array still throws IndexOutOfRangeException at the name check.
       if (args == null) throw new ArgumentNullException(nameof(args));
-      // Casts the repository to IOrgBaseRepository to reach Database. The cast throws
-      // InvalidCastException if the instance does not implement that interface.
-      if (((IOrgBaseRepository)_braraVioRepository).Database == null) throw new NullReferenceException(nameof(IOrgBaseRepository.Database));
+      if (_braraVioRepository.Database == null) throw new NullReferenceException(nameof(IOrgBaseRepository.Database));
       if (string.IsNullOrEmpty(args[0])) throw new ArgumentNullException(nameof(args));
 
       IOrgRead orgRead = _container.Resolve<IOrgRead>();

@@ -36,7 +36,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.Outlook
             return await Task.Run(async () =>
             {
                 NameSpace nameSpace = Application.GetNamespace("MAPI");
-                Table itemsTable = ((MAPIFolder)transform.OlReadData.TargetFolder)
+                Table itemsTable = transform.OlReadData.TargetFolder
                     .GetTable(transform.OlReadData.Filter, transform.OlReadData.TableContents);
 
                 // The Table starts with Outlook's default columns. Removing them first makes the

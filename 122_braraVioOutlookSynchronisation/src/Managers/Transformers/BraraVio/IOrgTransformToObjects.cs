@@ -104,7 +104,7 @@ namespace braraVio.Outlook.Synchronisation.Managers.Transformers.BraraVio
                 olItem[rowCount - 2] = values[-2, column]; // EntryID object on index -2
                 // The table name fills the last slot, which the contact check later matches
                 // against "Ansprechpartner" or "Adressen".
-                olItem[rowCount - 1] = ((_Table)OrgRead.Table).Name;
+                olItem[rowCount - 1] = OrgRead.Table.Name;
                 olItems.Add(olItem);
             }
             return olItems;
