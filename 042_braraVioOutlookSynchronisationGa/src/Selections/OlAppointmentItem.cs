@@ -677,8 +677,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
                     throw new NotImplementedException(nameof(SynchronizationType));
             }
 
-            var isEqual = _comparer.Equals(master, working);
-            return isEqual;
+            return _comparer.Equals(master, working);
         }
 
         private void ApplySyncLogic(object[] primary, object[] secondary, string[,] fieldMappingsTemp,

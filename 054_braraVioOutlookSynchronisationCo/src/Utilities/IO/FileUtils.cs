@@ -114,8 +114,7 @@ public static class FileUtils
         var targetExt = fi.Extension;
         targetName += suffix;
         // The suffix goes before the extension: "C:\d\a.txt" with "(1)" becomes "C:\d\a(1).txt".
-        var result = Path.Combine(targetDirectory, targetName) + targetExt;
-        return result;
+        return Path.Combine(targetDirectory, targetName) + targetExt;
     }
 
     /// <summary>

@@ -124,8 +124,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.Outlook
                 toArray.OlReadData = olRead;
                 var excludedFieldOls = new[] { nameof(AppointmentItem.Body), nameof(AppointmentItem.RequiredAttendees) };
 
-                var results = await _outlookRepository.Read<IEnumerable<object[]>>(toArray, excludedFieldOls, token);
-                return results;
+                return await _outlookRepository.Read<IEnumerable<object[]>>(toArray, excludedFieldOls, token);
             }
             catch (OperationCanceledException)
             {

@@ -109,8 +109,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.Outlook
             toArray.OlReadData = olRead;
             var excludedFieldOls = new[] { nameof(ContactItem.Body), nameof(ContactItem.Email1Address) };
 
-            var results = await _outlookRepository.Read<IEnumerable<object[]>>(toArray, excludedFieldOls, token);
-            return results;
+            return await _outlookRepository.Read<IEnumerable<object[]>>(toArray, excludedFieldOls, token);
         }
 
         protected override async Task<object[]> GetOlItem(string[,] fieldMappings, object[] olItem, CancellationToken token)

@@ -513,8 +513,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
             Properties properties = table.Properties;
             (int daysBefore, int daysAfter) = properties.FetchDaysFromProperties();
             string[] range = DateTime.UtcNow.GetDateRangeToString(daysBefore, daysAfter);
-            string filter = string.Format("[Start] >= '{0}' AND [End] <= '{1}'", range[0], range[1]);
-            return filter;
+            return string.Format("[Start] >= '{0}' AND [End] <= '{1}'", range[0], range[1]);
         }
     }
 }

@@ -44,8 +44,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
 
             string dbCultureString = dbProps.GetValue($"{addonPrefix}_DefaultLanguage", string.Empty);
             CultureInfo dbCulture = dbCultureString.ToCultureInfo();
-            var culture = user.GetCurrentCulture(dbCulture);
-            return culture;
+            return user.GetCurrentCulture(dbCulture);
         }
     }
 }

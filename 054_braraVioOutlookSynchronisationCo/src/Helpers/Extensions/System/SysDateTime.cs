@@ -18,8 +18,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System
         {
             // Either placeholder default date maps to 0 rather than a real offset, so 0 means "no
             // date" to callers.
-            var total = dateTime.CheckIfDefault() ? 0 : (dateTime - Boundaries.UnixEpoch).TotalSeconds;
-            return total;
+            return dateTime.CheckIfDefault() ? 0 : (dateTime - Boundaries.UnixEpoch).TotalSeconds;
         }
 
         public static string[] GetDateRangeToString(this DateTime dateTimeUtc, int pastDays, int futureDays)

@@ -117,8 +117,7 @@ namespace braraVio.Outlook.Synchronisation.Managers.Transformers.BraraVio
         {
             // Returns only the keys from the first row, one per column, in column order.
             var keyValuePairs = GetKeyValuePairs(values, token);
-            var sourceFields = keyValuePairs.Select(pair => pair.Key).ToList();
-            return sourceFields;
+            return keyValuePairs.Select(pair => pair.Key).ToList();
         }
     }
 }

@@ -216,8 +216,7 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.System
                 }
 
                 var primarySmtpAddress = exchangeUser.PrimarySmtpAddress;
-                var smtpAddress = string.IsNullOrEmpty(primarySmtpAddress) ? email : primarySmtpAddress.ToLower();
-                return smtpAddress;
+                return string.IsNullOrEmpty(primarySmtpAddress) ? email : primarySmtpAddress.ToLower();
             }
         }
 
@@ -261,8 +260,7 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.System
         public static string ToFileExtension(this string fullname)
         {
             // A name without a dot returns the whole name; a trailing dot returns an empty string.
-            var extension = string.IsNullOrEmpty(fullname) ? string.Empty : fullname.Split('.').LastOrDefault();
-            return extension;
+            return string.IsNullOrEmpty(fullname) ? string.Empty : fullname.Split('.').LastOrDefault();
         }
     }
 }
