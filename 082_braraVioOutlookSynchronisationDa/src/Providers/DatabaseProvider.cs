@@ -76,7 +76,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
         }
         // 20190726 Aufwand in Einwände
 
-        public void Save(string emailPath, string mailBody) //20211022: Ticket#2021101110000011 - mailBody-Parameter hinzugefügt. 
+        public void Save(string emailPath, string mailBody)
         {
             if (!SaveInDatabase)
             {
@@ -100,7 +100,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
                 // Tables without a memo field keep only the document, with no mail text.
                 if (_targetTable.Fields.IsItem(MemoFieldName))
                 {
-                    _targetTable.Fields[MemoFieldName].Value = mailBody; //20211022: Ticket#2021101110000011 - statt Dateiname(mailSubject) wird jetzt der Inhalt von MemoFeld(mailBody) in braraVio gespeichert. 
+                    _targetTable.Fields[MemoFieldName].Value = mailBody; // statt Dateiname(mailSubject) wird jetzt der Inhalt von MemoFeld(mailBody) in braraVio gespeichert. 
                 }
 
                 if (saveInternally)
