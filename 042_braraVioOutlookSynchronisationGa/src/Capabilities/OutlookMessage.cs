@@ -285,14 +285,14 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
             {
                 using (var pool = Factory.Create<IComReleasePool>())
                 {
-                    var todaysOutbox = pool.Infuse(_mail.SaveSentMessageFolder);
+                    var sentItemsFolder = pool.Infuse(_mail.SaveSentMessageFolder);
                     var storeParent = pool.Infuse(_mail.Parent) as MAPIFolder;
 
                     // The item counts as outbound only when its parent folder has the same name as
                     // the sent-items folder, compared ignoring case. A missing folder or any
                     // failure leaves it inbound.
-                    if (storeParent is not null && todaysOutbox is not null)
-                        isInbound = !string.Equals(storeParent.Name, todaysOutbox.Name, StringComparison.OrdinalIgnoreCase);
+                    if (storeParent is not null && sentItemsFolder is not null)
+                        isInbound = !string.Equals(storeParent.Name, sentItemsFolder.Name, StringComparison.OrdinalIgnoreCase);
                 }
             }
             catch (System.Exception) { isInbound = true; }
