@@ -109,24 +109,24 @@ Partial Class generateFramePage
                 _controlCount += 1
 
                 Dim v1 As String = "8px"
-                Dim v2 As String = myButton.Style.Item("height")
-                Dim v4 As String = myButton.Style.Item("top")
-                Dim v3 As String = CStr(CInt(myButton.Style.Item("width").Replace("px", "")) + CInt(myButton.Style.Item("left").Replace("px", "")) - 14) & "px"
+                Dim arrowHeight As String = myButton.Style.Item("height")
+                Dim arrowTop As String = myButton.Style.Item("top")
+                Dim arrowLeft As String = CStr(CInt(myButton.Style.Item("width").Replace("px", "")) + CInt(myButton.Style.Item("left").Replace("px", "")) - 14) & "px"
                 Dim myNewWidth As String = CStr(CInt(myButton.Style.Item("width").Replace("px", "")) - 14) & "px"
                 myButton.Style.Remove("width")
                 myButton.Style.Add("width", myNewWidth)
-                iBtn.Style.Add("height", v2)
-                iBtn.Style.Add("top", v4)
-                iBtn.Style.Add("left", v3)
+                iBtn.Style.Add("height", arrowHeight)
+                iBtn.Style.Add("top", arrowTop)
+                iBtn.Style.Add("left", arrowLeft)
                 iBtn.Width = System.Web.UI.WebControls.Unit.Parse("14px")
 
                 myButton.Parent.Controls.Add(iBtn)
                 Dim cmenu As New Telerik.Web.UI.RadContextMenu()
                 cmenu.ID = "docContext_" & Session.SessionID & "_" & _controlCount.ToString()
                 _controlCount += 1
-                Dim t1 As New Telerik.Web.UI.ContextMenuControlTarget()
-                t1.ControlID = iBtn.ID
-                cmenu.Targets.Add(t1)
+                Dim arrowTarget As New Telerik.Web.UI.ContextMenuControlTarget()
+                arrowTarget.ControlID = iBtn.ID
+                cmenu.Targets.Add(arrowTarget)
 
 
                 If fieldExists Then
@@ -223,9 +223,9 @@ Partial Class generateFramePage
             If myButton.Enabled = True Then
 
                 If isDocked OrElse canDoc Then
-                    Dim t5 As New Telerik.Web.UI.ContextMenuControlTarget()
-                    t5.ControlID = myButton.ID
-                    menuExistingDocument.Targets.Add(t5)
+                    Dim existingDocumentTarget As New Telerik.Web.UI.ContextMenuControlTarget()
+                    existingDocumentTarget.ControlID = myButton.ID
+                    menuExistingDocument.Targets.Add(existingDocumentTarget)
 
 
                     If isDocked Then
@@ -237,9 +237,9 @@ Partial Class generateFramePage
 
                 Else
                     If canLink Then
-                        Dim t6 As New Telerik.Web.UI.ContextMenuControlTarget()
-                        t6.ControlID = myButton.ID
-                        menuNewDocument.Targets.Add(t6)
+                        Dim newDocumentTarget As New Telerik.Web.UI.ContextMenuControlTarget()
+                        newDocumentTarget.ControlID = myButton.ID
+                        menuNewDocument.Targets.Add(newDocumentTarget)
 
                         myButton.OnClientClick = "window.open('Library/Plugin/DocumentManager.aspx?upload=1&table=" & _table.Name & "&field=" & fieldId & "&recordoid=" & _table.RecordOid & "', 'DocumentManager', 'width=400,height=120,left=0,top=0,scrollbars=auto,status=no,toolbar=no,resizable=yes,menubar=no,location=no'); return false;"
 

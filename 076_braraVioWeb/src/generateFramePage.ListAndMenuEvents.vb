@@ -103,9 +103,9 @@ Partial Public Class generateFramePage
                     If _logger.IsDebugEnabled Then _logger.DebugFormat("have {0} items in grid", radList.MasterTableView.Items.Count)
 
                     ' The Guid constructor accepts the braced oid string the table returns.
-                    Dim x1 = radList.MasterTableView.FindItemByKeyValue("__Org_RecordOid", New Guid(_table.RecordOid))
-                    If (x1 IsNot Nothing) Then
-                        x1.Selected = True
+                    Dim currentItem = radList.MasterTableView.FindItemByKeyValue("__Org_RecordOid", New Guid(_table.RecordOid))
+                    If (currentItem IsNot Nothing) Then
+                        currentItem.Selected = True
                     Else
                         If _logger.IsWarnEnabled Then _logger.Warn("record not found in grid")
                     End If
