@@ -235,14 +235,14 @@ Partial Public Class generateFramePage
 
                     ' IsDynamicArray must parse as a Boolean, e.g. "True" or "False". Any other
                     ' text throws before the control is built.
-                    CreateControlActiveX(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        CType(node.Attributes("Align").Value, String), defaultFont, propertiesCollection, CType(targetControl, Object), _
+                    CreateControlActiveX(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        node.Attributes("Align").Value, defaultFont, propertiesCollection, targetControl, _
                         node.Attributes("Name").Value, node.Attributes("ToolTip").Value, node.Attributes("CustomOptions").Value, _
-                        CType(node.Attributes("IsDynamicArray").Value, Boolean), CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("DynamicParserRequest").Value, String))
+                        CType(node.Attributes("IsDynamicArray").Value, Boolean), node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("DynamicParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_RADIOBUTTONS"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -252,14 +252,14 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlRadio(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        CType(node.Attributes("Align").Value, String), defaultFont, propertiesCollection, CType(targetControl, Object), _
+                    CreateControlRadio(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        node.Attributes("Align").Value, defaultFont, propertiesCollection, targetControl, _
                         node.Attributes("Name").Value, node.Attributes("ToolTip").Value, node.Attributes("CustomOptions").Value, _
-                        CType(node.Attributes("IsDynamicArray").Value, Boolean), CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("DynamicParserRequest").Value, String))
+                        CType(node.Attributes("IsDynamicArray").Value, Boolean), node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("DynamicParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_CHECKBOX"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -269,21 +269,21 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlCheckbox(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        CType(node.Attributes("Align").Value, String), defaultFont, propertiesCollection, CType(targetControl, Object), _
-                        node.Attributes("Name").Value, CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String))
+                    CreateControlCheckbox(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        node.Attributes("Align").Value, defaultFont, propertiesCollection, targetControl, _
+                        node.Attributes("Name").Value, node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_POPUPTEXTBOX"
 
-                    CreateControlPopupTextbox(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        CType(targetControl, Object), CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("ToolTip").Value, String))
+                    CreateControlPopupTextbox(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        targetControl, node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("ToolTip").Value)
 
                 Case "ORGDATA_CONTROL_LOOKUPUSERS"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -296,13 +296,13 @@ Partial Public Class generateFramePage
                     ' The "lku", "lkn" and "lke" codes are the only difference between the three
                     ' lookup branches, together with the Boolean after FontPrq. That flag is True
                     ' only for LOOKUPEDIT.
-                    CreateControlDropDownlist(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        defaultFont, propertiesCollection, CType("lku", String), CType(targetControl, Object), node.Attributes("Name").Value, _
-                        CType(node.Attributes("IsDynamicArray").Value, Boolean), CType(node.Attributes("FontPrq").Value, String), False, _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("DynamicParserRequest").Value, String))
+                    CreateControlDropDownlist(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        defaultFont, propertiesCollection, "lku", targetControl, node.Attributes("Name").Value, _
+                        CType(node.Attributes("IsDynamicArray").Value, Boolean), node.Attributes("FontPrq").Value, False, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("DynamicParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_LOOKUPLIST"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -313,13 +313,13 @@ Partial Public Class generateFramePage
                     End If
                     'there is a problem in class _persistvar! it always says, that m_ContainsValueIndex ist not a selectable list
                     'we do no longer check this here!!
-                    CreateControlDropDownlist(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        defaultFont, propertiesCollection, CType("lkn", String), CType(targetControl, Object), node.Attributes("Name").Value, _
-                        CType(node.Attributes("IsDynamicArray").Value, Boolean), CType(node.Attributes("FontPrq").Value, String), False, _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("DynamicParserRequest").Value, String))
+                    CreateControlDropDownlist(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        defaultFont, propertiesCollection, "lkn", targetControl, node.Attributes("Name").Value, _
+                        CType(node.Attributes("IsDynamicArray").Value, Boolean), node.Attributes("FontPrq").Value, False, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("DynamicParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_LOOKUPEDIT"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -330,21 +330,21 @@ Partial Public Class generateFramePage
                     End If
 
 
-                    CreateControlDropDownlist(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        defaultFont, propertiesCollection, CType("lke", String), CType(targetControl, Object), node.Attributes("Name").Value, _
-                        CType(node.Attributes("IsDynamicArray").Value, Boolean), CType(node.Attributes("FontPrq").Value, String), True, _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("DynamicParserRequest").Value, String))
+                    CreateControlDropDownlist(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        defaultFont, propertiesCollection, "lke", targetControl, node.Attributes("Name").Value, _
+                        CType(node.Attributes("IsDynamicArray").Value, Boolean), node.Attributes("FontPrq").Value, True, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("DynamicParserRequest").Value)
 
                 ' The document control takes no font properties, so DefaultFont is not read for
                 ' it.
                 Case "ORGDATA_CONTROL_DOCUMENT"
-                    CreateControlDocument(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(targetControl, Object), _
-                        CType(node.Attributes("FontPrq").Value, String), CType(node.Attributes("ViewStateParserRequest").Value, String))
+                    CreateControlDocument(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, targetControl, _
+                        node.Attributes("FontPrq").Value, node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_DATEANDTIME"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -356,12 +356,12 @@ Partial Public Class generateFramePage
 
                     ' The two Boolean flags select the parts shown: DATEANDTIME passes True, True,
                     ' DATE passes True, False and TIME passes False, True.
-                    CreateControlDateTime(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), True, True, CType(targetControl, Object), _
+                    CreateControlDateTime(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, True, True, targetControl, _
                         node.Attributes("Name").Value, defaultFont, propertiesCollection, _
-                        CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String))
+                        node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_DATE"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -371,12 +371,12 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlDateTime(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), True, False, CType(targetControl, Object), _
+                    CreateControlDateTime(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, True, False, targetControl, _
                         node.Attributes("Name").Value, defaultFont, propertiesCollection, _
-                        CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String))
+                        node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_TIME"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -386,12 +386,12 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlDateTime(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), False, True, CType(targetControl, Object), _
+                    CreateControlDateTime(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, False, True, targetControl, _
                         node.Attributes("Name").Value, defaultFont, propertiesCollection, _
-                        CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String))
+                        node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_COMMANDBUTTON"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -401,13 +401,13 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlCommandButton(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("MacroName").Value, String), CType(node.Attributes("Text").Value, String), _
-                        CType(node.Attributes("Icon").Value, String), defaultFont, propertiesCollection, CType(targetControl, Object), _
+                    CreateControlCommandButton(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("MacroName").Value, node.Attributes("Text").Value, _
+                        node.Attributes("Icon").Value, defaultFont, propertiesCollection, targetControl, _
                         node.Attributes("Name").Value, node.Attributes("ToolTip").Value, _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("FontPrq").Value, String), CType(node.Attributes("CustomOptions").Value, String))
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("FontPrq").Value, node.Attributes("CustomOptions").Value)
 
                 Case "ORGDATA_CONTROL_FRAME"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -417,12 +417,12 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlFrame(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Text").Value, String), defaultFont, propertiesCollection, CType(targetControl, Object), _
-                        CType(node.Attributes("FontPrq").Value, String), _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), _
-                        CType(node.Attributes("ParserRequest").Value, String))
+                    CreateControlFrame(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Text").Value, defaultFont, propertiesCollection, targetControl, _
+                        node.Attributes("FontPrq").Value, _
+                        node.Attributes("ViewStateParserRequest").Value, _
+                        node.Attributes("ParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_LABEL3D"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -434,7 +434,7 @@ Partial Public Class generateFramePage
 
                     ' The label types receive only fc and the target. The collected font
                     ' properties are not passed on.
-                    CreateControlLabel(fc, CType(targetControl, Object))
+                    CreateControlLabel(fc, targetControl)
 
                 Case "ORGDATA_CONTROL_STATICTEXT"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -444,7 +444,7 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlLabel(fc, CType(targetControl, Object))
+                    CreateControlLabel(fc, targetControl)
 
                 Case "ORGDATA_CONTROL_LABEL"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -454,7 +454,7 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlLabel(fc, CType(targetControl, Object))
+                    CreateControlLabel(fc, targetControl)
 
                 Case "ORGDATA_CONTROL_DYNAMICTEXT"
                     If node.Attributes("DefaultFont").Value = "False" Then
@@ -464,42 +464,42 @@ Partial Public Class generateFramePage
                         Next
                     End If
 
-                    CreateControlLabel(fc, CType(targetControl, Object))
+                    CreateControlLabel(fc, targetControl)
 
                 Case "ORGDATA_CONTROL_MULTILINETEXTBOX"
                     ' The Boolean after Text is True only here, which separates the multi-line box
                     ' from ORGDATA_CONTROL_TEXTBOX. Decimals must be an integer string or the
                     ' conversion throws.
-                    CreateControlTextbox(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), True, CType(node.Attributes("MaxLength").Value, String), _
-                        CType(node.Attributes("Align").Value, String), CType(node.Attributes("Decimals").Value, Integer), CType(targetControl, Object), _
+                    CreateControlTextbox(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, True, node.Attributes("MaxLength").Value, _
+                        node.Attributes("Align").Value, CType(node.Attributes("Decimals").Value, Integer), targetControl, _
                         node.Attributes("ToolTip").Value, node.Attributes("Name").Value, _
-                        CType(node.Attributes("FontPrq").Value, String), CType(node.Attributes("ViewStateParserRequest").Value, String))
+                        node.Attributes("FontPrq").Value, node.Attributes("ViewStateParserRequest").Value)
 
                 Case "ORGDATA_CONTROL_TEXTBOX"
 
 
                     ' Unlike the other branches, neither textbox branch reads DefaultFont, so no
                     ' font properties are collected.
-                    CreateControlTextbox(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        False, CType(node.Attributes("MaxLength").Value, String), _
-                        CType(node.Attributes("Align").Value, String), CType(node.Attributes("Decimals").Value, Integer), CType(targetControl, Object), _
+                    CreateControlTextbox(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        False, node.Attributes("MaxLength").Value, _
+                        node.Attributes("Align").Value, CType(node.Attributes("Decimals").Value, Integer), targetControl, _
                         node.Attributes("ToolTip").Value, node.Attributes("Name").Value, _
-                        CType(node.Attributes("FontPrq").Value, String), CType(node.Attributes("ViewStateParserRequest").Value, String))
+                        node.Attributes("FontPrq").Value, node.Attributes("ViewStateParserRequest").Value)
                 Case "ORGDATA_CONTROL_TABSTRIP"
 
 
                     ' The tab strip is the only type that receives the whole XmlNode in addition
                     ' to the individual attributes.
-                    CreateControlTabStrip(CType(node.Attributes("Top").Value, String), CType(node.Attributes("Left").Value, String), _
-                        CType(node.Attributes("Width").Value, String), CType(node.Attributes("Height").Value, String), _
-                        CType(node.Attributes("Field").Value, String), CType(node.Attributes("Text").Value, String), _
-                        False, CType(node.Attributes("MaxLength").Value, String), _
-                        CType(node.Attributes("Align").Value, String), CType(node.Attributes("Decimals").Value, Integer), CType(node, XmlNode), CType(targetControl, Object), node.Attributes("Name").Value, _
-                        CType(node.Attributes("ViewStateParserRequest").Value, String), CType(node.Attributes("CustomOptions").Value, String), CType(node.Attributes("FontPrq").Value, String))
+                    CreateControlTabStrip(node.Attributes("Top").Value, node.Attributes("Left").Value, _
+                        node.Attributes("Width").Value, node.Attributes("Height").Value, _
+                        node.Attributes("Field").Value, node.Attributes("Text").Value, _
+                        False, node.Attributes("MaxLength").Value, _
+                        node.Attributes("Align").Value, CType(node.Attributes("Decimals").Value, Integer), CType(node, XmlNode), targetControl, node.Attributes("Name").Value, _
+                        node.Attributes("ViewStateParserRequest").Value, node.Attributes("CustomOptions").Value, node.Attributes("FontPrq").Value)
             End Select
 
         Catch ex As Exception
