@@ -301,8 +301,7 @@ Public Class DataSupport
     If Not IO.File.Exists(layoutFile) Then
       Throw New IO.FileNotFoundException(String.Format("layoutFile not found => {0}", layoutFile))
     End If
-    Dim cachedObject = CreateTableLayout(layoutFile)
-    Return cachedObject
+    Return CreateTableLayout(layoutFile)
   End Function
 
   Private Sub MoveXML(ByVal xmlNI As XPathNodeIterator)

@@ -108,7 +108,6 @@ Partial Class generateFramePage
                 iBtn.ID = "docBtn_" & Session.SessionID & "_" & _controlCount.ToString()
                 _controlCount += 1
 
-                Dim v1 As String = "8px"
                 Dim arrowHeight As String = myButton.Style.Item("height")
                 Dim arrowTop As String = myButton.Style.Item("top")
                 Dim arrowLeft As String = CStr(CInt(myButton.Style.Item("width").Replace("px", "")) + CInt(myButton.Style.Item("left").Replace("px", "")) - 14) & "px"
