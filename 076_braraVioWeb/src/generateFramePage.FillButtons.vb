@@ -294,7 +294,7 @@ Partial Class generateFramePage
                 Dim tooltipPrq As String = tButton.Attributes("tooltipPrq")
                 If Not String.IsNullOrEmpty(tooltipPrq) Then
                     Try
-                        tButton.ToolTip = _database.Parser.CreateRequest(HttpUtility.HtmlDecode(tooltipPrq), OrgDbCreateRequestEnum.orgDbPrqFromStatement).Evaluate(0)
+                        tButton.ToolTip = _database.Parser.CreateRequest(HttpUtility.HtmlDecode(tooltipPrq), OrgDbCreateRequestEnum.orgDbPrqFromStatement).Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                     Catch ex As Exception
                         If _logger.IsWarnEnabled Then _logger.Warn("Exception while evaluating tooltip prq for commandbutton", ex)
                     End Try
@@ -330,7 +330,7 @@ Partial Class generateFramePage
 
                         Select Case handlerName
                             Case "DialAdressenTelefon1"
-                                originNum = _database.Parser.CreateRequest("Adressen->Telefon1").Evaluate(0)
+                                originNum = _database.Parser.CreateRequest("Adressen->Telefon1").Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
@@ -341,7 +341,7 @@ Partial Class generateFramePage
                                     tButton.Style.Add("background-color", "#f5f5f5")
                                 End If
                             Case "DialAdressenTelefon2"
-                                originNum = _database.Parser.CreateRequest("Adressen->Telefon2").Evaluate(0)
+                                originNum = _database.Parser.CreateRequest("Adressen->Telefon2").Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
@@ -352,7 +352,7 @@ Partial Class generateFramePage
                                     tButton.Style.Add("background-color", "#f5f5f5")
                                 End If
                             Case "DialAnsprechpartnerTelMobil"
-                                originNum = _database.Parser.CreateRequest("Ansprechpartner->TelefonMobil").Evaluate(0)
+                                originNum = _database.Parser.CreateRequest("Ansprechpartner->TelefonMobil").Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
@@ -363,7 +363,7 @@ Partial Class generateFramePage
                                     tButton.Style.Add("background-color", "#f5f5f5")
                                 End If
                             Case "DialAnsprechpartnerTel"
-                                originNum = _database.Parser.CreateRequest("Ansprechpartner->Telefon").Evaluate(0)
+                                originNum = _database.Parser.CreateRequest("Ansprechpartner->Telefon").Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
@@ -397,7 +397,7 @@ Partial Class generateFramePage
                 Dim tooltipPrq As String = tButton.Attributes("tooltipPrq")
                 If Not String.IsNullOrEmpty(tooltipPrq) Then
                     Try
-                        tButton.ToolTip = _database.Parser.CreateRequest(HttpUtility.HtmlDecode(tooltipPrq), OrgDbCreateRequestEnum.orgDbPrqFromStatement).Evaluate(0)
+                        tButton.ToolTip = _database.Parser.CreateRequest(HttpUtility.HtmlDecode(tooltipPrq), OrgDbCreateRequestEnum.orgDbPrqFromStatement).Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                     Catch ex As Exception
                         If _logger.IsWarnEnabled Then _logger.Warn("Exception while evaluating tooltip prq for popuptextbox", ex)
                     End Try

@@ -139,7 +139,7 @@ Partial Public Class generateFramePage
                 ' other result leaves the control unchanged. It runs after the rights checks.
                 Dim viewStateParserRequest As String = control.Attributes("viewStateParserRequest")
                 If Not String.IsNullOrEmpty(viewStateParserRequest) Then
-                    Dim viewStateParserRequestValue As String = _database.Parser.CreateRequest(viewStateParserRequest).Evaluate(0).ToString
+                    Dim viewStateParserRequestValue As String = _database.Parser.CreateRequest(viewStateParserRequest).Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ).ToString
                     Select Case viewStateParserRequestValue
                         Case "1"
                             control.Enabled = False
@@ -364,7 +364,7 @@ Partial Public Class generateFramePage
                 ' earlier selections.
                 Dim overrideValue As String = DataSupport.GetPropertyValue(properties, "OverrideValue_")
                 If Not String.IsNullOrEmpty(overrideValue) AndAlso Page.IsPostBack = False Then
-                    rCombo.SelectedValue = _database.Parser.CreateRequest(overrideValue).Evaluate(0)
+                    rCombo.SelectedValue = _database.Parser.CreateRequest(overrideValue).Evaluate(OrgDbFieldEvalModesEnum.ORGDB_FIELDEVALMODE_READ)
                 End If
 
                 Dim stackBlank As Boolean = False
