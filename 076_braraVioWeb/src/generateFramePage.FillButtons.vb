@@ -485,7 +485,7 @@ Partial Class generateFramePage
             ' Filled from the record, only the record's button stays checked (not the one posted).
             If override Then control.Checked = False
             If (Me.Page.IsPostBack = False Or override) _
-               AndAlso String.IsNullOrEmpty(fieldId) = False AndAlso currentTable.Fields(fieldId).SpecialValue(valueMode) = CStr(control.Text) Then
+               AndAlso String.IsNullOrEmpty(fieldId) = False AndAlso currentTable.Fields(fieldId).SpecialValue(valueMode) = control.Text Then
                 control.Checked = True
                 _rdbFound = True
 
