@@ -132,7 +132,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
             // Each call adds the two handlers again without removing the earlier ones, so repeated
             // Initialize calls raise UpdateRecurringTask more than once per confirmation.
             _repeatControl = null;
-            _repeatControl = (RepeatUserControl)this.RepeatControl;
+            _repeatControl = this.RepeatControl;
             // The repeat control keeps these tab buttons collapsed by default; they are shown only
             // when it is embedded here.
             _repeatControl.TabSeparatorLeft.Visibility = Visibility.Visible;
