@@ -497,10 +497,8 @@ namespace braraVio.Outlook.Connector.Automation
 
                     await SynchroniseProc(gateway, isShowMessage);
 
-                    // The presenter's completion source must really be a
-                    // TaskCompletionSource<object>, or the cast throws. A null result leaves
-                    // _abortSyncTcs unset.
-                    var resultTcs = await ((TaskCompletionSource<object>)_notifyIconPresenter.TaskCompletionSource).Task;
+                    // A null result leaves _abortSyncTcs unset.
+                    var resultTcs = await _notifyIconPresenter.TaskCompletionSource.Task;
 
                     // A non-null result marks the run as not aborted, which lets Synchronize
                     // continue to the next item type.
