@@ -811,7 +811,7 @@ namespace braraVio.ePost.Filing.Contexts
                 var db = table.PrimaryMaster ?? StructuredTableProvider.SessionProvider.Application.ActiveTable;
                 var rec = new RecordInfo(db);
 
-                var selector = Steps.Count == 0 ? new RootSelectionStep(new List<RecordInfo>()) : (SelectionStep)Steps.Last();
+                var selector = Steps.Count == 0 ? new RootSelectionStep(new List<RecordInfo>()) : Steps.Last();
 
                 ContextFactory.SyncingFactory = syncingFactory;
 
