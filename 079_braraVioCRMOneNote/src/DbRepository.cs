@@ -906,7 +906,7 @@ namespace braraVio.CRM.OneNote
             try
             {
                 // get attribut table
-                var attributeTable = (dbs.Table)_db.Tables["Adressmerkmale"];
+                var attributeTable = _db.Tables["Adressmerkmale"];
 
                 // get all necessary attribute fields
                 var fieldArr = GetAttributeFieldArray(attributeTable);
@@ -982,7 +982,7 @@ namespace braraVio.CRM.OneNote
             try
             {
                 // get contacts table
-                var contactsTable = (dbs.Table)_db.Tables["Ansprechpartner"];
+                var contactsTable = _db.Tables["Ansprechpartner"];
 
                 // get all necessary contacts fields
                 var fieldArr = GetContactFieldArray(contactsTable);
@@ -1150,7 +1150,7 @@ namespace braraVio.CRM.OneNote
             try
             {
                 // get table with contact attributes
-                var attributeTable = (dbs.Table)_db.Tables["AnsprechpartnerMerkmale"];
+                var attributeTable = _db.Tables["AnsprechpartnerMerkmale"];
                 attributeTable.Indexes.SetActiveIndex("ID");
 
                 // get all necessary attribute fields
@@ -1245,7 +1245,7 @@ namespace braraVio.CRM.OneNote
             try
             {
                 // get process tables
-                var processTable = (dbs.Table)_db.Tables["Vorgaenge"];
+                var processTable = _db.Tables["Vorgaenge"];
 
                 // get all necessary process fields
                 var fieldArr = GetProcessFieldArray(processTable);
@@ -1404,7 +1404,7 @@ namespace braraVio.CRM.OneNote
             try
             {
                 // get table with activity
-                var activityTable = (dbs.Table)_db.Tables["Aktivitaeten"];
+                var activityTable = _db.Tables["Aktivitaeten"];
                 activityTable.Indexes.SetActiveIndex("ID");
 
                 // get all necessary attribute fields
