@@ -258,7 +258,7 @@ namespace braraVio.Outlook
 				if (info.Directory is {Exists: false}) 
 					Directory.CreateDirectory(info.DirectoryName);
 
-				var document = ((Database) targetTable.Parent.Parent).Documents.CreateDocumentFromTemplate(emailPath);
+				var document = targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
 
 				targetTable.Fields[_field].Value = document;
 				
@@ -293,7 +293,7 @@ namespace braraVio.Outlook
 					externalDocSavePath = Resources.DocumentFolder + Path.DirectorySeparatorChar + targetTable.Name;
 				}
 
-				var document = ((Database) targetTable.Parent.Parent).Documents.CreateDocumentFromTemplate(emailPath);
+				var document = targetTable.Parent.Parent.Documents.CreateDocumentFromTemplate(emailPath);
 				
 				targetTable.Fields[_field].Value = document;
 				
