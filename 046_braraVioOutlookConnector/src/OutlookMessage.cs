@@ -168,10 +168,8 @@ namespace braraVio.Outlook.Connector
                 var recipients = pool.Infuse(_mail.Recipients);
                 // ToArray runs the query while the pool is still open; a lazy sequence would
                 // enumerate recipients after they were released.
-                var x = recipients.OfType<Recipient>().OnlyToAndCc().Select(x => x.Address.ToSmtpAddress(_mail.Application)?.Trim())
+                return recipients.OfType<Recipient>().OnlyToAndCc().Select(x => x.Address.ToSmtpAddress(_mail.Application)?.Trim())
                     .Where(s => !string.IsNullOrWhiteSpace(s)).ToArray();
-
-                return x;
             });
 
             Responses.Add("to.name", () =>
@@ -221,9 +219,7 @@ namespace braraVio.Outlook.Connector
                 using var pool = new ComReleasePool();
                 
                 var recipients = pool.Infuse(_mail.Recipients);
-                var x = recipients.OfType<Recipient>().OnlyTo().Select(x => GetDomain(x.Address.ToSmtpAddress(_mail.Application))).FirstOrDefault();
-
-                return x;
+                return recipients.OfType<Recipient>().OnlyTo().Select(x => GetDomain(x.Address.ToSmtpAddress(_mail.Application))).FirstOrDefault();
             });
 
             Responses.Add("to.addresses", () => _mail.SenderEmailAddress.ToSmtpAddress(_mail.Application));

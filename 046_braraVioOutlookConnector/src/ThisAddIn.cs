@@ -64,8 +64,7 @@ namespace braraVio.Outlook.Connector
             ArchivingTaskPane.SetCostumTaskPane(pane);
             _activeExporer = activeExplorer; // save this for later               
             var paneWidth = Settings.Default.PaneWidth;
-            var pw = paneWidth == 0 ? 510 : paneWidth;
-            ArchivingTaskPane.PaneWidth = pw;
+            ArchivingTaskPane.PaneWidth = paneWidth == 0 ? 510 : paneWidth;
         }
 
         public IntPtr GetActiveExplorerHandle()
@@ -87,8 +86,7 @@ namespace braraVio.Outlook.Connector
             /* The active explorer is different, so re-add task pane to it */
             var archivingTaskPane = ArchivingTaskPane;
             var width = archivingTaskPane.PaneWidth;
-            var tp = archivingTaskPane.GetCustomTaskPane();
-            CustomTaskPanes.Remove(tp);
+            CustomTaskPanes.Remove(archivingTaskPane.GetCustomTaskPane());
 
             AddPaneToActiveExplorer();
             archivingTaskPane.PaneWidth = width;

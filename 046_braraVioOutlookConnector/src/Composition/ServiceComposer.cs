@@ -39,8 +39,7 @@ namespace braraVio.Outlook.Connector.Composition
 
         public ServiceComposer()
         {
-            var boo = new AggregateCatalog(BaseCatalogs);
-            Container = new CompositionContainer(boo);
+            Container = new CompositionContainer(new AggregateCatalog(BaseCatalogs));
         }
 
         #endregion
