@@ -124,9 +124,9 @@ namespace braraVio.Outlook.Connector
         {
             // The mapped row carries OrgId and OrgTableName, so both must be read from the user
             // properties first, which the constructor does.
-            var tmp = await _appointment.MapItemToArray(fieldMappings, OrgId, OrgTableName, true, token);
+            var olItemsToAdd = await _appointment.MapItemToArray(fieldMappings, OrgId, OrgTableName, true, token);
 
-            OlItems.Add(tmp.ToArray());
+            OlItems.Add(olItemsToAdd.ToArray());
         }
 
         private void ComposeQueryResponses()
