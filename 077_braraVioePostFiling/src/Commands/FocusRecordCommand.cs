@@ -19,7 +19,7 @@ namespace braraVio.ePost.Filing.Commands
     /// <summary>
     /// Navigation mode passed to FindOid.
     /// </summary>
-    private const OrgDbNavEnum FindOidNavigation = (OrgDbNavEnum)2;
+    private const OrgDbNavEnum FindOidNavigation = OrgDbNavEnum.ORGDB_NAV_FORCEREAD;
 
     public FocusRecordCommand(IFocusable context)
     {
