@@ -74,7 +74,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
     private readonly bool _executedFromDatabase;
     private readonly object _messageGuard = new object();
 
-    public static readonly DependencyProperty ExportDesignMetadataProperty = DependencyProperty.Register(nameof (ExportDesignMetadata), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportDesignMetadata), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ExportDesignMetadataProperty = DependencyProperty.Register(nameof (ExportDesignMetadata), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportDesignMetadata), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel) || !(args.NewValue is bool newValue))
         return;
@@ -83,56 +83,56 @@ namespace braraVio.SqlExport.Gui.ViewModels
       mainViewModel.ExportWorkspaceGroups = newValue;
       mainViewModel.ExportWorkspaces = newValue;
       mainViewModel.ExportDesignMetadata = newValue;
-      AppSettings.Instance.SetValue("ExportDesignMetadata", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportDesignMetadata", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportLayoutFontsProperty = DependencyProperty.Register(nameof (ExportLayoutFonts), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
-    public static readonly DependencyProperty ExportLayoutFramesProperty = DependencyProperty.Register(nameof (ExportLayoutFrames), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
-    public static readonly DependencyProperty ExportUserMacrosProperty = DependencyProperty.Register(nameof (ExportUserMacros), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
-    public static readonly DependencyProperty ExportVbaModulesProperty = DependencyProperty.Register(nameof (ExportVbaModules), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
-    public static readonly DependencyProperty ExportWorkspaceGroupsProperty = DependencyProperty.Register(nameof (ExportWorkspaceGroups), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
-    public static readonly DependencyProperty ExportWorkspacesProperty = DependencyProperty.Register(nameof (ExportWorkspaces), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
+    }));
+    public static readonly DependencyProperty ExportLayoutFontsProperty = DependencyProperty.Register(nameof (ExportLayoutFonts), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
+    public static readonly DependencyProperty ExportLayoutFramesProperty = DependencyProperty.Register(nameof (ExportLayoutFrames), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
+    public static readonly DependencyProperty ExportUserMacrosProperty = DependencyProperty.Register(nameof (ExportUserMacros), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
+    public static readonly DependencyProperty ExportVbaModulesProperty = DependencyProperty.Register(nameof (ExportVbaModules), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
+    public static readonly DependencyProperty ExportWorkspaceGroupsProperty = DependencyProperty.Register(nameof (ExportWorkspaceGroups), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
+    public static readonly DependencyProperty ExportWorkspacesProperty = DependencyProperty.Register(nameof (ExportWorkspaces), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
 
     public bool ExportDesignMetadata
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportDesignMetadataProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportDesignMetadataProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportDesignMetadataProperty, value);
     }
 
     public bool ExportLayoutFonts
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportLayoutFontsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportLayoutFontsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportLayoutFontsProperty, value);
     }
 
     public bool ExportLayoutFrames
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportLayoutFramesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportLayoutFramesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportLayoutFramesProperty, value);
     }
 
     public bool ExportUserMacros
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportUserMacrosProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportUserMacrosProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportUserMacrosProperty, value);
     }
 
     public bool ExportVbaModules
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportVbaModulesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportVbaModulesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportVbaModulesProperty, value);
     }
 
     public bool ExportWorkspaceGroups
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportWorkspaceGroupsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportWorkspaceGroupsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportWorkspaceGroupsProperty, value);
     }
 
     public bool ExportWorkspaces
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportWorkspacesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportWorkspacesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportWorkspacesProperty, value);
     }
 
     private async Task ExecuteDesignMetadataExportAsync(
@@ -175,40 +175,40 @@ namespace braraVio.SqlExport.Gui.ViewModels
       }
     }
 
-    public static readonly DependencyProperty CreateIndexesProperty = DependencyProperty.Register(nameof (CreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 65536) == 65536), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty CreateIndexesProperty = DependencyProperty.Register(nameof (CreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 65536) == 65536, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool CreateIndexes
     {
       get => (bool) this.GetValue(MainViewModel.CreateIndexesProperty);
-      set => this.SetValue(MainViewModel.CreateIndexesProperty, (object) value);
+      set => this.SetValue(MainViewModel.CreateIndexesProperty, value);
     }
 
-    public static readonly DependencyProperty CreateThumbnailsProperty = DependencyProperty.Register(nameof (CreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 262144) == 262144), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty CreateThumbnailsProperty = DependencyProperty.Register(nameof (CreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 262144) == 262144, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool CreateThumbnails
     {
       get => (bool) this.GetValue(MainViewModel.CreateThumbnailsProperty);
-      set => this.SetValue(MainViewModel.CreateThumbnailsProperty, (object) value);
+      set => this.SetValue(MainViewModel.CreateThumbnailsProperty, value);
     }
 
-    public static readonly DependencyProperty DocumentsPerCallProperty = DependencyProperty.Register(nameof (DocumentsPerCall), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 100));
+    public static readonly DependencyProperty DocumentsPerCallProperty = DependencyProperty.Register(nameof (DocumentsPerCall), typeof (int), typeof (MainViewModel), new PropertyMetadata(100));
     public int DocumentsPerCall
     {
       get => (int) this.GetValue(MainViewModel.DocumentsPerCallProperty);
-      set => this.SetValue(MainViewModel.DocumentsPerCallProperty, (object) value);
+      set => this.SetValue(MainViewModel.DocumentsPerCallProperty, value);
     }
 
-    public static readonly DependencyProperty ExportDocumentProperty = DependencyProperty.Register(nameof (ExportDocument), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) null, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ExportDocumentProperty = DependencyProperty.Register(nameof (ExportDocument), typeof (string), typeof (MainViewModel), new PropertyMetadata(null, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel) || !(args.NewValue is string s))
         return;
@@ -217,89 +217,89 @@ namespace braraVio.SqlExport.Gui.ViewModels
         return;
       mainViewModel.ExportDocumentObjectId = result;
       (mainViewModel.ExportDocumentCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public string ExportDocument
     {
       get => (string) this.GetValue(MainViewModel.ExportDocumentProperty);
-      set => this.SetValue(MainViewModel.ExportDocumentProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportDocumentProperty, value);
     }
 
-    public static readonly DependencyProperty ExportDocumentsProperty = DependencyProperty.Register(nameof (ExportDocuments), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.ExportDocuments, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ExportDocumentsProperty = DependencyProperty.Register(nameof (ExportDocuments), typeof (bool), typeof (MainViewModel), new PropertyMetadata(Settings.Default.ExportDocuments, (sender, args) =>
     {
       (((MainViewModel) sender)?.RunCommand as RelayCommand)?.OnCanExecuteChanged();
       Settings.Default.ExportDocuments = args.NewValue.To<bool>();
       Settings.Default.Save();
-    })));
+    }));
     public bool ExportDocuments
     {
       get => (bool) this.GetValue(MainViewModel.ExportDocumentsProperty);
-      set => this.SetValue(MainViewModel.ExportDocumentsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportDocumentsProperty, value);
     }
 
     public Guid ExportDocumentObjectId { get; set; }
 
-    public static readonly DependencyProperty IsFastExportProperty = DependencyProperty.Register(nameof (IsFastExport), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) true, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty IsFastExportProperty = DependencyProperty.Register(nameof (IsFastExport), typeof (bool), typeof (MainViewModel), new PropertyMetadata(true, (sender, args) =>
     {
       (((MainViewModel) sender)?.RunCommand as RelayCommand)?.OnCanExecuteChanged();
       Settings.Default.IsFastExport = args.NewValue.To<bool>();
       Settings.Default.Save();
-    })));
+    }));
     public bool IsFastExport
     {
       get => (bool) this.GetValue(MainViewModel.IsFastExportProperty);
-      set => this.SetValue(MainViewModel.IsFastExportProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsFastExportProperty, value);
     }
 
-    public static readonly DependencyProperty KeepTempFolderProperty = DependencyProperty.Register(nameof (KeepTempFolder), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 8388608) == 8388608), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty KeepTempFolderProperty = DependencyProperty.Register(nameof (KeepTempFolder), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 8388608) == 8388608, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool KeepTempFolder
     {
       get => (bool) this.GetValue(MainViewModel.KeepTempFolderProperty);
-      set => this.SetValue(MainViewModel.KeepTempFolderProperty, (object) value);
+      set => this.SetValue(MainViewModel.KeepTempFolderProperty, value);
     }
 
-    public static readonly DependencyProperty KeepTempFilesProperty = DependencyProperty.Register(nameof (KeepTempFiles), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 4194304) == 4194304), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty KeepTempFilesProperty = DependencyProperty.Register(nameof (KeepTempFiles), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 4194304) == 4194304, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool KeepTempFiles
     {
       get => (bool) this.GetValue(MainViewModel.KeepTempFilesProperty);
-      set => this.SetValue(MainViewModel.KeepTempFilesProperty, (object) value);
+      set => this.SetValue(MainViewModel.KeepTempFilesProperty, value);
     }
 
-    public static readonly DependencyProperty ReCreateIndexesProperty = DependencyProperty.Register(nameof (ReCreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 131072) == 131072), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ReCreateIndexesProperty = DependencyProperty.Register(nameof (ReCreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 131072) == 131072, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool ReCreateIndexes
     {
       get => (bool) this.GetValue(MainViewModel.ReCreateIndexesProperty);
-      set => this.SetValue(MainViewModel.ReCreateIndexesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ReCreateIndexesProperty, value);
     }
 
-    public static readonly DependencyProperty ReCreateThumbnailsProperty = DependencyProperty.Register(nameof (ReCreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) ((Settings.Default.MySettings & 524288) == 524288), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ReCreateThumbnailsProperty = DependencyProperty.Register(nameof (ReCreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 524288) == 524288, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.MySettings = (int) (mainViewModel.GetMetadataExportOptions() | mainViewModel.GetDocumentsExportOptions());
       Settings.Default.Save();
-    })));
+    }));
     public bool ReCreateThumbnails
     {
       get => (bool) this.GetValue(MainViewModel.ReCreateThumbnailsProperty);
-      set => this.SetValue(MainViewModel.ReCreateThumbnailsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ReCreateThumbnailsProperty, value);
     }
 
     public ICommand ExportDocumentCommand { get; }
@@ -315,12 +315,12 @@ namespace braraVio.SqlExport.Gui.ViewModels
       Guid? documentObjectId = null)
     {
       int documentsPerCall = 10;
-      Dispatcher.Invoke((Action) (() =>
+      Dispatcher.Invoke(() =>
       {
         documentsPerCall = this.DocumentsPerCall;
         Settings.Default.MySettings = (int) (this.GetMetadataExportOptions() | this.GetDocumentsExportOptions());
         Settings.Default.Save();
-      }));
+      });
       await using (ScriptedDocumentsExport documentsExport = new ScriptedDocumentsExport(documentsExportOptions)
       {
         DatabasePath = this.OrgDbPath,
@@ -388,7 +388,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private async Task InitializeAndExportSingleDocumentAsync(Guid documentObjectId)
     {
-      MainViewModel._logger.Debug((object) "InitializeAndExportSingleDocument");
+      MainViewModel._logger.Debug("InitializeAndExportSingleDocument");
       try
       {
         Settings.Default.MySettings = (int) (this.GetMetadataExportOptions() | this.GetDocumentsExportOptions());
@@ -404,7 +404,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             if (this.OdbxFileExists && this.ExportDocumentObjectId != Guid.Empty)
             {
               facade.InitializeFromFile(this.OdbxFilePath, true);
-              facade.Login(new NetworkCredential(this.UserName, this.Password), (ILoginOptions) null);
+              facade.Login(new NetworkCredential(this.UserName, this.Password), null);
               MetadataExportOptions exportOptions = MetadataExportOptions.None;
               this.Dispatcher.Invoke(() => exportOptions = this.GetDocumentsExportOptions());
               await this.ExecuteDocumentsExportAsync(exportOptions, facade, documentObjectId);
@@ -417,7 +417,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
         MainViewModel._logger.Fatal(ex, "Export FAILED");
         this.NotifyExportComplete(false);
       }
-      MainViewModel._logger.Info((object) ("Export finished @ " + DateTime.Now.ToLongTimeString()));
+      MainViewModel._logger.Info("Export finished @ " + DateTime.Now.ToLongTimeString());
     }
 
     private static string SettingsNamespace
@@ -427,25 +427,25 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private void Export_OnSubProgressControl(object sender, ProgressControlEventArgs args)
     {
-      Dispatcher?.Invoke((Action) (() =>
+      Dispatcher?.Invoke(() =>
       {
         this.IsSubProgressVisible = args.Action != ProgressControlAction.Close;
         this.SubProgressHeader = args.Header?.Replace(Environment.NewLine, " ") ?? "";
-      }));
+      });
     }
 
     private void Export_OnProgressControl(object sender, ProgressControlEventArgs args)
     {
-      Dispatcher?.Invoke((Action) (() =>
+      Dispatcher?.Invoke(() =>
       {
         this.IsTotalProgressVisible = args.Action == ProgressControlAction.Init;
         this.TotalProgressHeader = args.Header;
-      }));
+      });
     }
 
     private void Export_OnNotifyProgress(object sender, ProgressEventArgs args)
     {
-      Dispatcher?.Invoke((Action) (() =>
+      Dispatcher?.Invoke(() =>
       {
         if (!this.IsTotalProgressVisible)
           return;
@@ -454,12 +454,12 @@ namespace braraVio.SqlExport.Gui.ViewModels
           this.TotalProgressExpected = args.Total;
         }
         this.TotalProgressCurrent = args.Current;
-      }));
+      });
     }
 
     private void Export_OnNotifySubProgress(object sender, ProgressEventArgs args)
     {
-      Dispatcher?.Invoke((Action) (() =>
+      Dispatcher?.Invoke(() =>
       {
         if (!this.IsSubProgressVisible)
           return;
@@ -468,32 +468,32 @@ namespace braraVio.SqlExport.Gui.ViewModels
           this.SubProgressExpected = args.Total;
         }
         this.SubProgressCurrent = args.Current;
-      }));
+      });
     }
 
     public static readonly DependencyProperty CurrentDefaultTenantNameProperty = DependencyProperty.Register(nameof (CurrentDefaultTenantName), typeof (string), typeof (MainViewModel), new PropertyMetadata());
     public string CurrentDefaultTenantName
     {
       get => (string) this.GetValue(MainViewModel.CurrentDefaultTenantNameProperty);
-      set => this.SetValue(MainViewModel.CurrentDefaultTenantNameProperty, (object) value);
+      set => this.SetValue(MainViewModel.CurrentDefaultTenantNameProperty, value);
     }
 
     public string CurrentMasterTenant { get; private set; }
 
-    public static readonly DependencyProperty ExportDatabasePropertiesProperty = DependencyProperty.Register(nameof (ExportDatabaseProperties), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportDatabaseProperties), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ExportDatabasePropertiesProperty = DependencyProperty.Register(nameof (ExportDatabaseProperties), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportDatabaseProperties), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportDatabaseProperties", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportDatabaseProperties", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataProperty = DependencyProperty.Register(nameof (ExportMetadata), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.ExportMetadata, (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataProperty = DependencyProperty.Register(nameof (ExportMetadata), typeof (bool), typeof (MainViewModel), new PropertyMetadata(Settings.Default.ExportMetadata, (sender, args) =>
     {
       (((MainViewModel) sender)?.RunCommand as RelayCommand)?.OnCanExecuteChanged();
       Settings.Default.ExportMetadata = args.NewValue.To<bool>();
       Settings.Default.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataUsersPermissionsProperty = DependencyProperty.Register(nameof (ExportMetadataUsersPermissions), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataUsersPermissions), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataUsersPermissionsProperty = DependencyProperty.Register(nameof (ExportMetadataUsersPermissions), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataUsersPermissions), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel) || !(args.NewValue is bool newValue))
         return;
@@ -503,17 +503,17 @@ namespace braraVio.SqlExport.Gui.ViewModels
         mainViewModel.SecurePassword2.Clear();
       }
       mainViewModel.ValidateUserPassword();
-      AppSettings.Instance.SetValue("ExportMetadataUsersPermissions", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataUsersPermissions", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataLicensesProperty = DependencyProperty.Register(nameof (ExportMetadataLicenses), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataLicenses), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataLicensesProperty = DependencyProperty.Register(nameof (ExportMetadataLicenses), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataLicenses), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportMetadataLicenses", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataLicenses", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataOrgDbProperty = DependencyProperty.Register(nameof (ExportMetadataOrgDb), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataOrgDb), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataOrgDbProperty = DependencyProperty.Register(nameof (ExportMetadataOrgDb), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataOrgDb), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel) || !(args.NewValue is bool newValue))
         return;
@@ -522,132 +522,132 @@ namespace braraVio.SqlExport.Gui.ViewModels
       mainViewModel.ExportMetadataPersistVars = newValue;
       mainViewModel.ExportMetadataCustomFunctions = newValue;
       mainViewModel.ExportMetadataBinaryObjects = newValue;
-      AppSettings.Instance.SetValue("ExportMetadataOrgDb", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataOrgDb", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataTablesProperty = DependencyProperty.Register(nameof (ExportMetadataTables), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataTables), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataTablesProperty = DependencyProperty.Register(nameof (ExportMetadataTables), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataTables), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportMetadataTables", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataTables", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataPersistVarsProperty = DependencyProperty.Register(nameof (ExportMetadataPersistVars), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataPersistVars), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataPersistVarsProperty = DependencyProperty.Register(nameof (ExportMetadataPersistVars), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataPersistVars), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportMetadataPersistVars", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataPersistVars", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataCustomFunctionsProperty = DependencyProperty.Register(nameof (ExportMetadataCustomFunctions), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataCustomFunctions), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataCustomFunctionsProperty = DependencyProperty.Register(nameof (ExportMetadataCustomFunctions), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataCustomFunctions), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportMetadataCustomFunctions", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataCustomFunctions", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataBinaryObjectsProperty = DependencyProperty.Register(nameof (ExportMetadataBinaryObjects), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataBinaryObjects), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty ExportMetadataBinaryObjectsProperty = DependencyProperty.Register(nameof (ExportMetadataBinaryObjects), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataBinaryObjects), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), (sender, args) =>
     {
       if (!(sender is MainViewModel) || !(args.NewValue is bool newValue))
         return;
-      AppSettings.Instance.SetValue("ExportMetadataBinaryObjects", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataBinaryObjects", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
-    })));
-    public static readonly DependencyProperty ExportMetadataTenantsProperty = DependencyProperty.Register(nameof (ExportMetadataTenants), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataTenants), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), new PropertyChangedCallback(MainViewModel.ExportTenants_PropertyChanged)));
+    }));
+    public static readonly DependencyProperty ExportMetadataTenantsProperty = DependencyProperty.Register(nameof (ExportMetadataTenants), typeof (bool), typeof (MainViewModel), new PropertyMetadata(AppSettings.Instance.GetValue<bool>(nameof (ExportMetadataTenants), true, false, MainViewModel.SettingsNamespace, AppSettingsScope.CurrentUser), new PropertyChangedCallback(MainViewModel.ExportTenants_PropertyChanged)));
     public static readonly DependencyProperty IsAssignPasswordProperty = DependencyProperty.Register(nameof (IsAssignPassword), typeof (bool), typeof (MainViewModel));
     public static readonly DependencyProperty IsPasswordAssignedProperty = DependencyProperty.Register(nameof (IsPasswordAssigned), typeof (bool), typeof (MainViewModel));
     public static readonly DependencyProperty IsPasswordInfoShownProperty = DependencyProperty.Register(nameof (IsPasswordInfoShown), typeof (bool), typeof (MainViewModel));
-    public static readonly DependencyProperty IsPasswordValidProperty = DependencyProperty.Register(nameof (IsPasswordValid), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) true));
-    public static readonly DependencyProperty LimitUserMarksProperty = DependencyProperty.Register(nameof (LimitUserMarks), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 1000, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty IsPasswordValidProperty = DependencyProperty.Register(nameof (IsPasswordValid), typeof (bool), typeof (MainViewModel), new PropertyMetadata(true));
+    public static readonly DependencyProperty LimitUserMarksProperty = DependencyProperty.Register(nameof (LimitUserMarks), typeof (int), typeof (MainViewModel), new PropertyMetadata(1000, (sender, args) =>
     {
       if (!(sender is MainViewModel viewModel))
         return;
       viewModel.Dispatcher.Invoke((Action) (() => viewModel.UserMarksLimit = (int) args.NewValue));
-    })));
+    }));
     private int UserMarksLimit { get; set; } = 1000;
 
     public bool ExportDatabaseProperties
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportDatabasePropertiesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportDatabasePropertiesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportDatabasePropertiesProperty, value);
     }
 
     public bool ExportMetadata
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.ExportMetadataProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataProperty, value);
     }
 
     public bool ExportMetadataUsersPermissions
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataUsersPermissionsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataUsersPermissionsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataUsersPermissionsProperty, value);
     }
 
     public bool ExportMetadataLicenses
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataLicensesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataLicensesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataLicensesProperty, value);
     }
 
     public bool ExportMetadataOrgDb
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataOrgDbProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataOrgDbProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataOrgDbProperty, value);
     }
 
     public bool ExportMetadataTables
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataTablesProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataTablesProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataTablesProperty, value);
     }
 
     public bool ExportMetadataPersistVars
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataPersistVarsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataPersistVarsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataPersistVarsProperty, value);
     }
 
     public bool ExportMetadataCustomFunctions
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataCustomFunctionsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataCustomFunctionsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataCustomFunctionsProperty, value);
     }
 
     public bool ExportMetadataBinaryObjects
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataBinaryObjectsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataBinaryObjectsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataBinaryObjectsProperty, value);
     }
 
     public bool ExportMetadataTenants
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportMetadataTenantsProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportMetadataTenantsProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportMetadataTenantsProperty, value);
     }
 
     public bool IsAssignPassword
     {
       get => (bool) this.GetValue(MainViewModel.IsAssignPasswordProperty);
-      set => this.SetValue(MainViewModel.IsAssignPasswordProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsAssignPasswordProperty, value);
     }
 
     public bool IsPasswordAssigned
     {
       get => (bool) this.GetValue(MainViewModel.IsPasswordAssignedProperty);
-      set => this.SetValue(MainViewModel.IsPasswordAssignedProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsPasswordAssignedProperty, value);
     }
 
     public bool IsPasswordInfoShown
     {
       get => (bool) this.GetValue(MainViewModel.IsPasswordInfoShownProperty);
-      set => this.SetValue(MainViewModel.IsPasswordInfoShownProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsPasswordInfoShownProperty, value);
     }
 
     public bool IsPasswordValid
     {
       get => ((bool?) this.GetValue(MainViewModel.IsPasswordValidProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.IsPasswordValidProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsPasswordValidProperty, value);
     }
 
     public bool IsPasswordDifferent
@@ -658,7 +658,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
     public int LimitUserMarks
     {
       get => (int) this.GetValue(MainViewModel.LimitUserMarksProperty);
-      set => this.SetValue(MainViewModel.LimitUserMarksProperty, (object) value);
+      set => this.SetValue(MainViewModel.LimitUserMarksProperty, value);
     }
 
     public bool OdbxFileExists { get; set; }
@@ -672,25 +672,25 @@ namespace braraVio.SqlExport.Gui.ViewModels
       get
       {
         PasswordRules passwordRules = this.GetPasswordRules();
-        string message = string.Format(Resources.Text_PasswordError_1, (object) passwordRules.MinLength, (object) passwordRules.MaxLength);
+        string message = string.Format(Resources.Text_PasswordError_1, passwordRules.MinLength, passwordRules.MaxLength);
         if (passwordRules.MinCountCapitals > 0 || passwordRules.MinCountNumeric > 0 || passwordRules.MinCountSymbols > 0)
         {
           string extendedInfo = string.Empty;
           if (passwordRules.MinCountCapitals > 0)
-            extendedInfo += string.Format(Resources.Text_PasswordError_Capitals, (object) passwordRules.MinCountCapitals);
+            extendedInfo += string.Format(Resources.Text_PasswordError_Capitals, passwordRules.MinCountCapitals);
           if (passwordRules.MinCountNumeric > 0)
           {
             if (extendedInfo.Length > 0)
               extendedInfo += Resources.Text_PasswordError_Comma;
-            extendedInfo += string.Format(Resources.Text_PasswordError_Numeric, (object) passwordRules.MinCountNumeric);
+            extendedInfo += string.Format(Resources.Text_PasswordError_Numeric, passwordRules.MinCountNumeric);
           }
           if (passwordRules.MinCountSymbols > 0)
           {
             if (extendedInfo.Length > 0)
               extendedInfo += Resources.Text_PasswordError_Comma;
-            extendedInfo += string.Format(Resources.Text_PasswordError_Symbols, (object) passwordRules.MinCountSymbols);
+            extendedInfo += string.Format(Resources.Text_PasswordError_Symbols, passwordRules.MinCountSymbols);
           }
-          message = string.Format(Resources.Text_PasswordError_2, (object) message, (object) extendedInfo);
+          message = string.Format(Resources.Text_PasswordError_2, message, extendedInfo);
         }
         if (passwordRules.CanBeEmpty)
           message += Resources.Text_PasswordError_Empty;
@@ -743,7 +743,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
         metadataExport.NotifySubProgress += onNotifySubProgress;
         try
         {
-          this.Export_LogMessage((object) this, new UserMessageEventArgs(DateTime.Now.ToString(CultureInfo.CurrentCulture) + " - " + Resources.Text_Initialized));
+          this.Export_LogMessage(this, new UserMessageEventArgs(DateTime.Now.ToString(CultureInfo.CurrentCulture) + " - " + Resources.Text_Initialized));
           await metadataExport.RunAsync();
         }
         finally
@@ -769,7 +769,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       if (!(sender is MainViewModel mainViewModel) || !(args.NewValue is bool newValue))
         return;
       mainViewModel.IsTenantSelectEnabled = newValue;
-      AppSettings.Instance.SetValue("ExportMetadataTenants", (object) newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
+      AppSettings.Instance.SetValue("ExportMetadataTenants", newValue, AppSettingsScope.CurrentUser, MainViewModel.SettingsNamespace);
       AppSettings.Instance.Save();
     }
 
@@ -833,10 +833,10 @@ namespace braraVio.SqlExport.Gui.ViewModels
     public bool IsTenantSelectEnabled
     {
       get => (bool) this.GetValue(MainViewModel.IsTenantSelectEnabledProperty);
-      set => this.SetValue(MainViewModel.IsTenantSelectEnabledProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsTenantSelectEnabledProperty, value);
     }
 
-    public static readonly DependencyProperty IsTenantSelectEnabledProperty = DependencyProperty.Register(nameof (IsTenantSelectEnabled), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) true));
+    public static readonly DependencyProperty IsTenantSelectEnabledProperty = DependencyProperty.Register(nameof (IsTenantSelectEnabled), typeof (bool), typeof (MainViewModel), new PropertyMetadata(true));
 
     public ObservableCollection<TenantInfo> OdbTenantInfo { get; } = new ObservableCollection<TenantInfo>();
 
@@ -879,11 +879,11 @@ namespace braraVio.SqlExport.Gui.ViewModels
         {
           foreach (DbTenant tenant in ((IEnumerable) controller.Tenants).Cast<DbTenant>().OrderBy<DbTenant, string>((Func<DbTenant, string>) (o => o.Name)))
             this.OdbTenantInfo.Add(new TenantInfo(tenant.Name, Guid.Parse(tenant.Oid)));
-          this.SelectedTenant = (TenantInfo) null;
+          this.SelectedTenant = null;
           bool flag = false;
           if (!string.IsNullOrEmpty(this.CurrentDefaultTenantName))
           {
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>((Func<TenantInfo, bool>) (p => p.ObjectId == MetadataTenant.ObjectIdFromPropertyValue(this.CurrentMasterTenant)));
+            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == MetadataTenant.ObjectIdFromPropertyValue(this.CurrentMasterTenant));
             if (tenantInfo1 != null)
             {
               this.SelectedTenant = tenantInfo1;
@@ -893,12 +893,12 @@ namespace braraVio.SqlExport.Gui.ViewModels
           else if (str != null)
           {
             Guid objectId = Guid.Parse(str);
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>((Func<TenantInfo, bool>) (p => p.ObjectId == objectId));
+            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == objectId);
             this.SelectedTenant = tenantInfo1;
           }
           if (this.SelectedTenant == null)
           {
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>((Func<TenantInfo, bool>) (p => p.Name.Equals("Default", StringComparison.OrdinalIgnoreCase))) ?? this.OdbTenantInfo.First<TenantInfo>();
+            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.Name.Equals("Default", StringComparison.OrdinalIgnoreCase)) ?? this.OdbTenantInfo.First<TenantInfo>();
             this.SelectedTenant = tenantInfo1;
           }
           this.HasValidDefaultTenant = this.SelectedTenant != null && this.SelectedTenant.ObjectId != Guid.Empty;
@@ -912,8 +912,8 @@ namespace braraVio.SqlExport.Gui.ViewModels
     {
       using (DataContext context = new DataContext(this.TargetSqlConnectionString))
       {
-        ((DbContext) context).Configuration.AutoDetectChangesEnabled = false;
-        string str = SqlHelper.ExecuteScalar("SELECT [Value] FROM [org].[Properties] WHERE [Name] = N'Database.Settings.MasterTenant'", (DbContext) context)?.ToString();
+        context.Configuration.AutoDetectChangesEnabled = false;
+        string str = SqlHelper.ExecuteScalar("SELECT [Value] FROM [org].[Properties] WHERE [Name] = N'Database.Settings.MasterTenant'", context)?.ToString();
         GC.Collect();
         return str;
       }
@@ -939,16 +939,16 @@ namespace braraVio.SqlExport.Gui.ViewModels
       this.ExportDesignMetadata = this.ExportLayoutFonts | this.ExportLayoutFrames | this.ExportWorkspaceGroups | this.ExportWorkspaces;
     }
 
-    public static readonly DependencyProperty ActiveTabItemProperty = DependencyProperty.Register(nameof (ActiveTabItem), typeof (AvailableTabItems), typeof (MainViewModel), new PropertyMetadata((object) AvailableTabItems.OrgDatabase, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ActiveTabItemProperty = DependencyProperty.Register(nameof (ActiveTabItem), typeof (AvailableTabItems), typeof (MainViewModel), new PropertyMetadata(AvailableTabItems.OrgDatabase, (sender, args) =>
     {
       (((MainViewModel) sender)?.MoveNextCommand as RelayCommand)?.OnCanExecuteChanged();
       (((MainViewModel) sender)?.MovePreviousCommand as RelayCommand)?.OnCanExecuteChanged();
       (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public AvailableTabItems ActiveTabItem
     {
       get => ((AvailableTabItems?) this.GetValue(MainViewModel.ActiveTabItemProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.ActiveTabItemProperty, (object) value);
+      set => this.SetValue(MainViewModel.ActiveTabItemProperty, value);
     }
 
     public bool AutoClose { get; set; }
@@ -959,84 +959,84 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     public bool HasTenants { get; private set; }
 
-    public static readonly DependencyProperty IsCreateOdbBackupProperty = DependencyProperty.Register(nameof (IsCreateOdbBackup), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) true));
+    public static readonly DependencyProperty IsCreateOdbBackupProperty = DependencyProperty.Register(nameof (IsCreateOdbBackup), typeof (bool), typeof (MainViewModel), new PropertyMetadata(true));
     public bool IsCreateOdbBackup
     {
       get => ((bool?) this.GetValue(MainViewModel.IsCreateOdbBackupProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.IsCreateOdbBackupProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsCreateOdbBackupProperty, value);
     }
 
-    public static readonly DependencyProperty IsCreateSqlBackupProperty = DependencyProperty.Register(nameof (IsCreateSqlBackup), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) true));
+    public static readonly DependencyProperty IsCreateSqlBackupProperty = DependencyProperty.Register(nameof (IsCreateSqlBackup), typeof (bool), typeof (MainViewModel), new PropertyMetadata(true));
     public bool IsCreateSqlBackup
     {
       get => ((bool?) this.GetValue(MainViewModel.IsCreateSqlBackupProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.IsCreateSqlBackupProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsCreateSqlBackupProperty, value);
     }
 
-    public static readonly DependencyProperty IsSubProgressVisibleProperty = DependencyProperty.Register(nameof (IsSubProgressVisible), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
+    public static readonly DependencyProperty IsSubProgressVisibleProperty = DependencyProperty.Register(nameof (IsSubProgressVisible), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
     public bool IsSubProgressVisible
     {
       get => ((bool?) this.GetValue(MainViewModel.IsSubProgressVisibleProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsSubProgressVisibleProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsSubProgressVisibleProperty, value);
     }
 
     public bool IsSuccess { get; private set; }
 
-    public static readonly DependencyProperty IsTotalProgressVisibleProperty = DependencyProperty.Register(nameof (IsTotalProgressVisible), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false));
+    public static readonly DependencyProperty IsTotalProgressVisibleProperty = DependencyProperty.Register(nameof (IsTotalProgressVisible), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false));
     public bool IsTotalProgressVisible
     {
       get => ((bool?) this.GetValue(MainViewModel.IsTotalProgressVisibleProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsTotalProgressVisibleProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsTotalProgressVisibleProperty, value);
     }
 
-    public static readonly DependencyProperty IsOdbTestedProperty = DependencyProperty.Register(nameof (IsOdbTested), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty IsOdbTestedProperty = DependencyProperty.Register(nameof (IsOdbTested), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false, (sender, args) =>
     {
       (((MainViewModel) sender)?.MoveNextCommand as RelayCommand)?.OnCanExecuteChanged();
       (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public bool IsOdbTested
     {
       get => ((bool?) this.GetValue(MainViewModel.IsOdbTestedProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsOdbTestedProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsOdbTestedProperty, value);
     }
 
-    public static readonly DependencyProperty IsOdbTestFailedProperty = DependencyProperty.Register(nameof (IsOdbTestFailed), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false, (PropertyChangedCallback) ((sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged())));
+    public static readonly DependencyProperty IsOdbTestFailedProperty = DependencyProperty.Register(nameof (IsOdbTestFailed), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false, (sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged()));
     public bool IsOdbTestFailed
     {
       get => ((bool?) this.GetValue(MainViewModel.IsOdbTestFailedProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsOdbTestFailedProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsOdbTestFailedProperty, value);
     }
 
-    public static readonly DependencyProperty ExportDbStructureProperty = DependencyProperty.Register(nameof (ExportDbStructure), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.ExportSql, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty ExportDbStructureProperty = DependencyProperty.Register(nameof (ExportDbStructure), typeof (bool), typeof (MainViewModel), new PropertyMetadata(Settings.Default.ExportSql, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       (mainViewModel.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
       Settings.Default.ExportSql = (bool) args.NewValue;
       Settings.Default.Save();
-    })));
+    }));
     public bool ExportDbStructure
     {
       get => ((bool?) this.GetValue(MainViewModel.ExportDbStructureProperty)).GetValueOrDefault(true);
-      set => this.SetValue(MainViewModel.ExportDbStructureProperty, (object) value);
+      set => this.SetValue(MainViewModel.ExportDbStructureProperty, value);
     }
 
-    public static readonly DependencyProperty IsTargetSqlTestedProperty = DependencyProperty.Register(nameof (IsTargetSqlTested), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty IsTargetSqlTestedProperty = DependencyProperty.Register(nameof (IsTargetSqlTested), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false, (sender, args) =>
     {
       (((MainViewModel) sender)?.MoveNextCommand as RelayCommand)?.OnCanExecuteChanged();
       (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public bool IsTargetSqlTested
     {
       get => ((bool?) this.GetValue(MainViewModel.IsTargetSqlTestedProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsTargetSqlTestedProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsTargetSqlTestedProperty, value);
     }
 
-    public static readonly DependencyProperty IsTargetSqlTestFailedProperty = DependencyProperty.Register(nameof (IsTargetSqlTestFailed), typeof (bool), typeof (MainViewModel), new PropertyMetadata((object) false, (PropertyChangedCallback) ((sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged())));
+    public static readonly DependencyProperty IsTargetSqlTestFailedProperty = DependencyProperty.Register(nameof (IsTargetSqlTestFailed), typeof (bool), typeof (MainViewModel), new PropertyMetadata(false, (sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged()));
     public bool IsTargetSqlTestFailed
     {
       get => ((bool?) this.GetValue(MainViewModel.IsTargetSqlTestFailedProperty)).GetValueOrDefault();
-      set => this.SetValue(MainViewModel.IsTargetSqlTestFailedProperty, (object) value);
+      set => this.SetValue(MainViewModel.IsTargetSqlTestFailedProperty, value);
     }
 
     private bool _isRunning;
@@ -1075,7 +1075,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       }
     }
 
-    public static readonly DependencyProperty OrgDbServerModeProperty = DependencyProperty.Register(nameof (OrgDbServerMode), typeof (OrgDbServerMode), typeof (MainViewModel), new PropertyMetadata((object) OrgDbServerMode.Unknown));
+    public static readonly DependencyProperty OrgDbServerModeProperty = DependencyProperty.Register(nameof (OrgDbServerMode), typeof (OrgDbServerMode), typeof (MainViewModel), new PropertyMetadata(OrgDbServerMode.Unknown));
     private String _odbxFilePath;
     public String OdbxFilePath
     {
@@ -1106,7 +1106,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       {
         return ((OrgDbServerMode?) GetValue(MainViewModel.OrgDbServerModeProperty)).GetValueOrDefault();
       }
-      set => SetValue(MainViewModel.OrgDbServerModeProperty, (object) value);
+      set => SetValue(MainViewModel.OrgDbServerModeProperty, value);
     }
 
     private object _selectedItem;
@@ -1125,54 +1125,54 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     public object SelectedSqlServer { get; set; }
 
-    public static readonly DependencyProperty SelectedSqlServerProperty = DependencyProperty.Register(nameof (SelectedSqlServer), typeof (object), typeof (MainViewModel), new PropertyMetadata((object) null, (PropertyChangedCallback) ((sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged())));
-    public static readonly DependencyProperty SourceAuthenticationModeProperty = DependencyProperty.Register(nameof (SourceAuthenticationMode), typeof (AuthenticationMode), typeof (MainViewModel), new PropertyMetadata((object) AuthenticationMode.Windows, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty SelectedSqlServerProperty = DependencyProperty.Register(nameof (SelectedSqlServer), typeof (object), typeof (MainViewModel), new PropertyMetadata(null, (sender, args) => (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged()));
+    public static readonly DependencyProperty SourceAuthenticationModeProperty = DependencyProperty.Register(nameof (SourceAuthenticationMode), typeof (AuthenticationMode), typeof (MainViewModel), new PropertyMetadata(AuthenticationMode.Windows, (sender, args) =>
     {
       Settings.Default.SourceSqlAuthenticationMode = args.NewValue.ToString();
       ((MainViewModel) sender)?.OnPropertyChanged("SourceSqlConnectionString");
       (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public AuthenticationMode SourceAuthenticationMode
     {
       get => ((AuthenticationMode?) GetValue(MainViewModel.SourceAuthenticationModeProperty)).GetValueOrDefault();
-      set => SetValue(MainViewModel.SourceAuthenticationModeProperty, (object) value);
+      set => SetValue(MainViewModel.SourceAuthenticationModeProperty, value);
     }
     public string SourceSqlConnectionString => BuildSourceSqlConnectionString();
 
-    public static readonly DependencyProperty SourceSqlUserIdProperty = DependencyProperty.Register(nameof (SourceSqlUserId), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.SourceSqlUserId, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty SourceSqlUserIdProperty = DependencyProperty.Register(nameof (SourceSqlUserId), typeof (string), typeof (MainViewModel), new PropertyMetadata(Settings.Default.SourceSqlUserId, (sender, args) =>
     {
       Settings.Default.SourceSqlUserId = args.NewValue as string;
       ((MainViewModel) sender)?.OnPropertyChanged("SourceSqlConnectionString");
       (((MainViewModel) sender)?.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public string SourceSqlUserId
     {
       get => (string) this.GetValue(MainViewModel.SourceSqlUserIdProperty);
-      set => this.SetValue(MainViewModel.SourceSqlUserIdProperty, (object) value);
+      set => this.SetValue(MainViewModel.SourceSqlUserIdProperty, value);
     }
 
-    public static readonly DependencyProperty SourceSqlUserPasswordProperty = DependencyProperty.Register(nameof (SourceSqlUserPassword), typeof (SecureString), typeof (MainViewModel), new PropertyMetadata((object) null, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty SourceSqlUserPasswordProperty = DependencyProperty.Register(nameof (SourceSqlUserPassword), typeof (SecureString), typeof (MainViewModel), new PropertyMetadata(null, (sender, args) =>
     {
       ((MainViewModel) sender)?.OnPropertyChanged("SourceSqlConnectionString");
-    })));
+    }));
     public SecureString SourceSqlUserPassword
     {
       get => (SecureString) this.GetValue(MainViewModel.SourceSqlUserPasswordProperty);
-      set => this.SetValue(MainViewModel.SourceSqlUserPasswordProperty, (object) value);
+      set => this.SetValue(MainViewModel.SourceSqlUserPasswordProperty, value);
     }
 
-    public static readonly DependencyProperty SourceSqlDatabaseNameProperty = DependencyProperty.Register(nameof (SourceSqlDatabaseName), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.SourceSqlDatabaseName, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty SourceSqlDatabaseNameProperty = DependencyProperty.Register(nameof (SourceSqlDatabaseName), typeof (string), typeof (MainViewModel), new PropertyMetadata(Settings.Default.SourceSqlDatabaseName, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
       Settings.Default.SourceSqlDatabaseName = args.NewValue as string;
       mainViewModel.OnPropertyChanged("SourceSqlConnectionString");
       (mainViewModel.RunCommand as AsyncCommand)?.OnCanExecuteChanged();
-    })));
+    }));
     public string SourceSqlDatabaseName
     {
       get => (string) this.GetValue(MainViewModel.SourceSqlDatabaseNameProperty);
-      set => this.SetValue(MainViewModel.SourceSqlDatabaseNameProperty, (object) value);
+      set => this.SetValue(MainViewModel.SourceSqlDatabaseNameProperty, value);
     }
 
     private string _userName;
@@ -1206,83 +1206,83 @@ namespace braraVio.SqlExport.Gui.ViewModels
       }
     }
 
-    public static readonly DependencyProperty TargetAuthenticationModeProperty = DependencyProperty.Register(nameof (TargetAuthenticationMode), typeof (AuthenticationMode), typeof (MainViewModel), new PropertyMetadata((object) AuthenticationMode.Windows, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty TargetAuthenticationModeProperty = DependencyProperty.Register(nameof (TargetAuthenticationMode), typeof (AuthenticationMode), typeof (MainViewModel), new PropertyMetadata(AuthenticationMode.Windows, (sender, args) =>
     {
       AuthenticationMode newValue = (AuthenticationMode) args.NewValue;
       Settings.Default.TargetSqlAuthenticationMode = newValue.ToString();
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
+    }));
     public AuthenticationMode TargetAuthenticationMode
     {
       get
       {
         return ((AuthenticationMode?) this.GetValue(MainViewModel.TargetAuthenticationModeProperty)).GetValueOrDefault();
       }
-      set => this.SetValue(MainViewModel.TargetAuthenticationModeProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetAuthenticationModeProperty, value);
     }
 
-    public static readonly DependencyProperty TargetSqlDatabaseNameProperty = DependencyProperty.Register(nameof (TargetSqlDatabaseName), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.TargetSqlDatabaseName, (PropertyChangedCallback) ((sender, args) =>
+    public static readonly DependencyProperty TargetSqlDatabaseNameProperty = DependencyProperty.Register(nameof (TargetSqlDatabaseName), typeof (string), typeof (MainViewModel), new PropertyMetadata(Settings.Default.TargetSqlDatabaseName, (sender, args) =>
     {
       Settings.Default.TargetSqlDatabaseName = args.NewValue as string;
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
-    public static readonly DependencyProperty TargetSqlServerInstanceModeProperty = DependencyProperty.Register(nameof (TargetSqlServerInstanceMode), typeof (SqlServerInstanceMode), typeof (MainViewModel), new PropertyMetadata(Enum.Parse(typeof (SqlServerInstanceMode), Settings.Default.TargetSqlInstanceMode ?? SqlServerInstanceMode.ExpressEdition.ToString()), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty TargetSqlServerInstanceModeProperty = DependencyProperty.Register(nameof (TargetSqlServerInstanceMode), typeof (SqlServerInstanceMode), typeof (MainViewModel), new PropertyMetadata(Enum.Parse(typeof (SqlServerInstanceMode), Settings.Default.TargetSqlInstanceMode ?? SqlServerInstanceMode.ExpressEdition.ToString()), (sender, args) =>
     {
       Settings.Default.TargetSqlInstanceMode = args.NewValue.ToString();
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
-    public static readonly DependencyProperty TargetSqlServerModeProperty = DependencyProperty.Register(nameof (TargetSqlServerMode), typeof (SqlServerMode), typeof (MainViewModel), new PropertyMetadata((object) (Enum.TryParse<SqlServerMode>(Settings.Default.TargetSqlServerMode, out SqlServerMode _) ? Enum.Parse(typeof (SqlServerMode), Settings.Default.TargetSqlServerMode) : (object) SqlServerMode.Local), (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty TargetSqlServerModeProperty = DependencyProperty.Register(nameof (TargetSqlServerMode), typeof (SqlServerMode), typeof (MainViewModel), new PropertyMetadata(Enum.TryParse<SqlServerMode>(Settings.Default.TargetSqlServerMode, out SqlServerMode _) ? Enum.Parse(typeof (SqlServerMode), Settings.Default.TargetSqlServerMode) : SqlServerMode.Local, (sender, args) =>
     {
       if (Enum.IsDefined(typeof (SqlServerMode), args.NewValue))
         Settings.Default.TargetSqlServerMode = args.NewValue.ToString();
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
-    public static readonly DependencyProperty TargetSqlInstanceNameProperty = DependencyProperty.Register(nameof (TargetSqlInstanceName), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.TargetSqlInstanceName, (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty TargetSqlInstanceNameProperty = DependencyProperty.Register(nameof (TargetSqlInstanceName), typeof (string), typeof (MainViewModel), new PropertyMetadata(Settings.Default.TargetSqlInstanceName, (sender, args) =>
     {
       Settings.Default.TargetSqlInstanceName = args.NewValue as string;
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
-    public static readonly DependencyProperty TargetSqlUserIdProperty = DependencyProperty.Register(nameof (TargetSqlUserId), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Settings.Default.TargetSqlUserId, (PropertyChangedCallback) ((sender, args) =>
+    }));
+    public static readonly DependencyProperty TargetSqlUserIdProperty = DependencyProperty.Register(nameof (TargetSqlUserId), typeof (string), typeof (MainViewModel), new PropertyMetadata(Settings.Default.TargetSqlUserId, (sender, args) =>
     {
       Settings.Default.TargetSqlUserId = args.NewValue as string;
       MainViewModel.TargetSqlConnectionChanged(sender, args);
-    })));
-    public static readonly DependencyProperty TargetSqlUserPasswordProperty = DependencyProperty.Register(nameof (TargetSqlUserPassword), typeof (SecureString), typeof (MainViewModel), new PropertyMetadata((object) null, new PropertyChangedCallback(MainViewModel.TargetSqlConnectionChanged)));
+    }));
+    public static readonly DependencyProperty TargetSqlUserPasswordProperty = DependencyProperty.Register(nameof (TargetSqlUserPassword), typeof (SecureString), typeof (MainViewModel), new PropertyMetadata(null, new PropertyChangedCallback(MainViewModel.TargetSqlConnectionChanged)));
 
     public SqlServerMode TargetSqlServerMode
     {
       get => ((SqlServerMode?) this.GetValue(MainViewModel.TargetSqlServerModeProperty)).GetValueOrDefault(SqlServerMode.Network);
-      set => this.SetValue(MainViewModel.TargetSqlServerModeProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlServerModeProperty, value);
     }
 
     public SqlServerInstanceMode TargetSqlServerInstanceMode
     {
       get => ((SqlServerInstanceMode?) this.GetValue(MainViewModel.TargetSqlServerInstanceModeProperty)).GetValueOrDefault(SqlServerInstanceMode.StandardInstance);
-      set => this.SetValue(MainViewModel.TargetSqlServerInstanceModeProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlServerInstanceModeProperty, value);
     }
 
     public string TargetSqlInstanceName
     {
       get => (string) this.GetValue(MainViewModel.TargetSqlInstanceNameProperty);
-      set => this.SetValue(MainViewModel.TargetSqlInstanceNameProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlInstanceNameProperty, value);
     }
 
     public string TargetSqlUserId
     {
       get => (string) this.GetValue(MainViewModel.TargetSqlUserIdProperty);
-      set => this.SetValue(MainViewModel.TargetSqlUserIdProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlUserIdProperty, value);
     }
 
     public SecureString TargetSqlUserPassword
     {
       get => (SecureString) this.GetValue(MainViewModel.TargetSqlUserPasswordProperty);
-      set => this.SetValue(MainViewModel.TargetSqlUserPasswordProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlUserPasswordProperty, value);
     }
 
     public string TargetSqlDatabaseName
     {
       get => (string) this.GetValue(MainViewModel.TargetSqlDatabaseNameProperty);
-      set => this.SetValue(MainViewModel.TargetSqlDatabaseNameProperty, (object) value);
+      set => this.SetValue(MainViewModel.TargetSqlDatabaseNameProperty, value);
     }
 
     public string TargetSqlConnectionString => this.BuildTargetSqlConnectionString(true);
@@ -1432,7 +1432,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
         Title = Resources.Title_Application,
         Content = (success ? Resources.Text_ExportSuccessful : Resources.Text_ErrorOccuredOnExport)
       };
-      Dispatcher?.Invoke((Action) (() => this.ShowMessageBox.Raise((IConfirmation) confirmation)));
+      Dispatcher?.Invoke(() => this.ShowMessageBox.Raise(confirmation));
     }
 
     public void Setup(string[] args = null)
@@ -1461,17 +1461,17 @@ namespace braraVio.SqlExport.Gui.ViewModels
         this.HandleArguments(args);
         if (this.AutoStart && !string.IsNullOrEmpty(this.OrgDbPath) && !string.IsNullOrEmpty(this.UserName))
         {
-          this.TestOdbCommand.Execute((object) null);
+          this.TestOdbCommand.Execute(null);
           if (!this.IsOdbTested)
             return;
-          this.TestSqlConnection.Execute((object) null);
-          if (this.RunCommand.CanExecute((object) null))
-            this.RunCommand.Execute((object) null);
+          this.TestSqlConnection.Execute(null);
+          if (this.RunCommand.CanExecute(null))
+            this.RunCommand.Execute(null);
         }
         else
         {
-          this.Export_LogMessage((object) this, new UserMessageEventArgs(Resources.Text_IncompleteOrInvalidParameters + ":", UserMessageSeverity.Stop));
-          this.Export_LogMessage((object) this, new UserMessageEventArgs(string.Join(" ", args.Select<string, string>(arg => arg.IndexOf("password=", StringComparison.OrdinalIgnoreCase) >= 0 ? arg.Substring(0, arg.IndexOf('=') + 1) + "***" : arg)), UserMessageSeverity.Stop));
+          this.Export_LogMessage(this, new UserMessageEventArgs(Resources.Text_IncompleteOrInvalidParameters + ":", UserMessageSeverity.Stop));
+          this.Export_LogMessage(this, new UserMessageEventArgs(string.Join(" ", args.Select<string, string>(arg => arg.IndexOf("password=", StringComparison.OrdinalIgnoreCase) >= 0 ? arg.Substring(0, arg.IndexOf('=') + 1) + "***" : arg)), UserMessageSeverity.Stop));
         }
       }
     }
@@ -1502,7 +1502,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       }
       catch (Exception ex)
       {
-        MainViewModel._logger.Error((object) ex);
+        MainViewModel._logger.Error(ex);
       }
     }
 
@@ -1511,7 +1511,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       try
       {
         FileVersionInfo versionInfo = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location);
-        ShowInfoBox.Raise((IConfirmation) new DefaultConfirmation()
+        ShowInfoBox.Raise(new DefaultConfirmation()
         {
           Title = Resources.Title_Application,
           Content = (Resources.Text_Version + ": " + versionInfo.FileVersion + Environment.NewLine + Resources.Text_ProductVersion + ": " + versionInfo.ProductVersion)
@@ -1580,7 +1580,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
         if (password != null && password.Length > 0 && !this.IsPasswordInfoShown && !this.IsAssignPassword && !this.IsPasswordAssigned)
         {
           this.ActiveTabItem = AvailableTabItems.Metadata;
-          this.ShowPasswordInfo.Execute((object) null);
+          this.ShowPasswordInfo.Execute(null);
           return;
         }
         if (this.IsAssignPassword && !this.IsPasswordAssigned)
@@ -1591,32 +1591,32 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private async Task AssignPasswordAsync(string userName, SecureString password)
     {
-      this.Export_LogMessage((object) this, new UserMessageEventArgs(Resources.Text_AssigningPassword));
+      this.Export_LogMessage(this, new UserMessageEventArgs(Resources.Text_AssigningPassword));
       DataServerProxy orgDatabase = new DataServerProxy(this.Scope, this.OrgDbPath);
       try
       {
         orgDatabase.Login(this.UserName, this.Password);
         await using (ISecurityContext securityContext = SecurityContextFactory.CreateFromFile(this.OdbxFilePath, ComponentFactory.CurrentScope.BeginLifetimeScope(), false))
         {
-          IUser u = await securityContext.GetUserAsync((object) userName);
+          IUser u = await securityContext.GetUserAsync(userName);
           securityContext.SecurityDataFacade.UserObjectId = orgDatabase.CurrentUserObjectId;
           if (u == null)
           {
-            this.Export_LogMessage((object) this, new UserMessageEventArgs(string.Format(Resources.Text_UserIsBeingCreated1, (object) this.UserName)));
-            u = this.Scope.Resolve<IUser>(new NamedParameter("objectId", (object) orgDatabase.CurrentUserObjectId), new NamedParameter("name", (object) orgDatabase.Username), new NamedParameter("isBuiltIn", (object) false));
+            this.Export_LogMessage(this, new UserMessageEventArgs(string.Format(Resources.Text_UserIsBeingCreated1, UserName)));
+            u = this.Scope.Resolve<IUser>(new NamedParameter("objectId", orgDatabase.CurrentUserObjectId), new NamedParameter("name", orgDatabase.Username), new NamedParameter("isBuiltIn", false));
             u.CanChangePassword = true;
             u.MustChangePassword = false;
-            await securityContext.SaveEntityAsync((IDataEntityBase) u);
+            await securityContext.SaveEntityAsync(u);
           }
           await securityContext.ChangePasswordAsync(u, new SecureString(), password, true);
           this.IsPasswordAssigned = true;
-          this.Export_LogMessage((object) this, new UserMessageEventArgs(Resources.Text_AssigningPasswordFinished));
+          this.Export_LogMessage(this, new UserMessageEventArgs(Resources.Text_AssigningPasswordFinished));
         }
       }
       catch (COMException ex)
       {
-        MainViewModel._logger.Error((object) ex);
-        this.Dispatcher?.Invoke((Action) (() => this._messageDispatcher.Publish(Resources.Error_OpenOdbFileFailed)));
+        MainViewModel._logger.Error(ex);
+        this.Dispatcher?.Invoke(() => this._messageDispatcher.Publish(Resources.Error_OpenOdbFileFailed));
         throw;
       }
       finally
@@ -1628,7 +1628,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private async Task InitializeAndRunAsync()
     {
-      MainViewModel._logger.Debug((object) nameof (InitializeAndRunAsync));
+      MainViewModel._logger.Debug(nameof (InitializeAndRunAsync));
       try
       {
         this.ClearLogMessages();
@@ -1657,7 +1657,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             if (this.OdbxFileExists && exportMetadata | exportDesignMetadata | exportDocuments)
             {
               facade.InitializeFromFile(this.OdbxFilePath, true);
-              facade.Login(new NetworkCredential(this.UserName, this.Password), (ILoginOptions) null);
+              facade.Login(new NetworkCredential(this.UserName, this.Password), null);
               if (exportMetadata)
                 await this.ExecuteMetadataExportAsync(metadataExportOptions);
               if (exportDesignMetadata)
@@ -1670,7 +1670,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
               this.IsRunning = true;
               if (this.ExportOptions == (ExportOptionsEnum.MakeConsistent | ExportOptionsEnum.ForceTableRebuild))
               {
-                MainViewModel._logger.Info((object) "First export run: make database structure consistent before rebuilding all tables.");
+                MainViewModel._logger.Info("First export run: make database structure consistent before rebuilding all tables.");
                 ExportOptionsEnum originalOptions = this.ExportOptions;
                 this.ExportOptions = ExportOptionsEnum.MakeConsistent;
                 this.InitExportEngine(connectionString, sourceSqlDatabaseName, targetSqlDatabaseName);
@@ -1687,7 +1687,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             else if (this.ExportEngine != null)
             {
               this.ExportEngine.Dispose();
-              this.ExportEngine = (Engine70) null;
+              this.ExportEngine = null;
             }
           }
         }, this._cancelationSource.Token);
@@ -1698,7 +1698,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
         MainViewModel._logger.Fatal(ex, "Export FAILED");
         this.NotifyExportComplete(false);
       }
-      MainViewModel._logger.Info((object) ("Export finished @ " + DateTime.Now.ToLongTimeString()));
+      MainViewModel._logger.Info("Export finished @ " + DateTime.Now.ToLongTimeString());
       if (this.AutoClose)
         Application.Current.Shutdown();
     }
@@ -1718,34 +1718,34 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private async Task RunSqlExportAsync()
     {
-      MainViewModel._logger.Debug((object) nameof (RunSqlExportAsync));
+      MainViewModel._logger.Debug(nameof (RunSqlExportAsync));
       try
       {
-        MainViewModel._logger.Info((object) ("Engine started @ " + DateTime.Now.ToLongTimeString()));
+        MainViewModel._logger.Info("Engine started @ " + DateTime.Now.ToLongTimeString());
         await this.ExportEngine.RunAsync();
       }
       catch (VersionMismatchException)
       {
-        MainViewModel._logger.Warn((object) "Version mismatch");
+        MainViewModel._logger.Warn("Version mismatch");
       }
       catch (OperationCanceledException ex)
       {
-        MainViewModel._logger.Warn((object) "Operation canceled");
+        MainViewModel._logger.Warn("Operation canceled");
         string message = Resources.Text_OperationCanceled;
         if (!string.IsNullOrEmpty(ex.Message))
           message = message + Environment.NewLine + ex.Message;
-        this.Dispatcher?.Invoke((Action) (() => this.ShowMessageBox.Raise((IConfirmation) new DefaultConfirmation()
+        this.Dispatcher?.Invoke(() => this.ShowMessageBox.Raise(new DefaultConfirmation()
         {
           Title = Resources.Title_Application,
-          Content = (object) message
-        })));
+          Content = message
+        }));
       }
       catch (Exception ex)
       {
         MainViewModel._logger.Fatal(ex, "SQL export FAILED");
         throw;
       }
-      MainViewModel._logger.Info((object) ("SQL export finished @ " + DateTime.Now.ToLongTimeString()));
+      MainViewModel._logger.Info("SQL export finished @ " + DateTime.Now.ToLongTimeString());
     }
 
     private void Execute_SelectDatabaseCommand(object o)
@@ -1768,23 +1768,23 @@ namespace braraVio.SqlExport.Gui.ViewModels
       catch (Exception ex)
       {
         string message = ex.Message + Environment.NewLine + ex.InnerException?.ToString() + Environment.NewLine + ex.StackTrace;
-        MainViewModel._logger.Error((object) ex);
-        this.ShowMessageBox.Raise((IConfirmation) new DefaultConfirmation()
+        MainViewModel._logger.Error(ex);
+        this.ShowMessageBox.Raise(new DefaultConfirmation()
         {
           Title = Resources.Title_Application,
-          Content = ((object) message)
+          Content = message
         });
       }
     }
 
     private void Execute_SelectedTabChanged(object parameter)
     {
-      Dispatcher?.Invoke((Action) (() => this._messageDispatcher.Clear(MessagePrecedence.None)));
+      Dispatcher?.Invoke(() => this._messageDispatcher.Clear(MessagePrecedence.None));
     }
 
     private async void Execute_TestOdbCommand(object parameter)
     {
-      MainViewModel._logger.Debug((object) nameof (Execute_TestOdbCommand));
+      MainViewModel._logger.Debug(nameof (Execute_TestOdbCommand));
       this.IsOdbTested = false;
       try
       {
@@ -1805,7 +1805,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
               string connectionString = controller.ConnectionStringNoProvider;
               if (connectionString == null)
               {
-                MainViewModel._logger.Warn((object) ("No connection string found for controller " + this.OrgDbPath));
+                MainViewModel._logger.Warn("No connection string found for controller " + this.OrgDbPath);
               }
               else
               {
@@ -2001,7 +2001,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
     {
       string connectionStr = "Data Source=";
 
-            Dispatcher.Invoke((Action)(() =>
+            Dispatcher.Invoke(() =>
             {
                 if (TargetSqlServerMode == SqlServerMode.Local)
                 {
@@ -2035,7 +2035,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
                         connectionStr += ";";
                     connectionStr += "TrustServerCertificate=true";
                 }
-            }));
+            });
 
 
             return connectionStr;
@@ -2139,7 +2139,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       if (this.ExportEngine != null)
       {
         this.ExportEngine.Dispose();
-        this.ExportEngine = (Engine70) null;
+        this.ExportEngine = null;
       }
       this.InitializeEngine(new Engine70());
     }
@@ -2149,13 +2149,13 @@ namespace braraVio.SqlExport.Gui.ViewModels
       this.ExportEngine = exportEngine;
       this.ExportEngine.UserMessage += new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
       this.ExportEngine.TableExportStatus += new EventHandler<TableExportEventArgs>(this.ExportEngineOnTableExportStatus);
-      this.Export_LogMessage((object) this, new UserMessageEventArgs(DateTime.Now.ToString(CultureInfo.CurrentCulture) + " - " + Resources.Text_Initialized));
-      MainViewModel._logger.Info((object) string.Format("Engine initialized @ {0} (memory={1} MB)", (object) DateTime.Now.ToLongTimeString(), (object) ((double) GC.GetTotalMemory(false) / 1000000.0)));
+      this.Export_LogMessage(this, new UserMessageEventArgs(DateTime.Now.ToString(CultureInfo.CurrentCulture) + " - " + Resources.Text_Initialized));
+      MainViewModel._logger.Info(string.Format("Engine initialized @ {0} (memory={1} MB)", DateTime.Now.ToLongTimeString(), GC.GetTotalMemory(false) / 1000000.0));
     }
 
     private void ExportEngineOnTableExportStatus(object sender, TableExportEventArgs args)
     {
-      Dispatcher?.Invoke((Action) (() =>
+      Dispatcher?.Invoke(() =>
       {
         switch (args.Action)
         {
@@ -2167,16 +2167,16 @@ namespace braraVio.SqlExport.Gui.ViewModels
           case TableExportEventAction.TableExportTableTypeExportCompleted:
             int totalProgressCurrent1 = this.TotalProgressCurrent;
             this.TotalProgressCurrent = totalProgressCurrent1 + 1;
-            TableExportItem tableExportItem1 = this.TableExportItems.FirstOrDefault<TableExportItem>((Func<TableExportItem, bool>) (p => p.TableObjectId == args.TableObjectId));
+            TableExportItem tableExportItem1 = this.TableExportItems.FirstOrDefault<TableExportItem>(p => p.TableObjectId == args.TableObjectId);
             if (tableExportItem1 != null)
             {
               this.TableExportItems.Remove(tableExportItem1);
               break;
             }
-            MainViewModel._logger.Warn((object) ("Export item for table '" + args.TableObjectId.ToStringWithoutBraces() + "' could not be removed: table does not exist in TableExportItems collection"));
+            MainViewModel._logger.Warn("Export item for table '" + args.TableObjectId.ToStringWithoutBraces() + "' could not be removed: table does not exist in TableExportItems collection");
             break;
           case TableExportEventAction.TableExportCountAvailable:
-            MainViewModel._logger.Info((object) ("Adding table export updater for table '" + args.TableObjectId.ToStringWithoutBraces() + "'"));
+            MainViewModel._logger.Info("Adding table export updater for table '" + args.TableObjectId.ToStringWithoutBraces() + "'");
             if (args.ExpectedCount == 0)
             {
               int totalProgressCurrent2 = this.TotalProgressCurrent;
@@ -2186,19 +2186,19 @@ namespace braraVio.SqlExport.Gui.ViewModels
             this.TableExportItems.Add(new TableExportItem(args.TableObjectId, args.TableName, args.ExpectedCount));
             break;
           case TableExportEventAction.TableExportPerform:
-            TableExportItem tableExportItem2 = this.TableExportItems.FirstOrDefault<TableExportItem>((Func<TableExportItem, bool>) (p => p.TableObjectId == args.TableObjectId));
+            TableExportItem tableExportItem2 = this.TableExportItems.FirstOrDefault<TableExportItem>(p => p.TableObjectId == args.TableObjectId);
             if (tableExportItem2 != null)
             {
               tableExportItem2.CurrentCount = args.CurrentCount;
               break;
             }
-            MainViewModel._logger.Warn((object) ("Export status for table '" + args.TableObjectId.ToStringWithoutBraces() + "' could not be propagated: table does not exist in TableExportItems collection"));
+            MainViewModel._logger.Warn("Export status for table '" + args.TableObjectId.ToStringWithoutBraces() + "' could not be propagated: table does not exist in TableExportItems collection");
             break;
           case TableExportEventAction.TableExportCompleted:
             this.IsTotalProgressVisible = false;
             break;
         }
-      }));
+      });
     }
 
     private void Export_LogMessage(object sender, UserMessageEventArgs args)
@@ -2212,7 +2212,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       {
         this._messageTimer?.Change(-1, -1);
         this._messageCancelationToken = this._cancelationSource.Token;
-        Dispatcher?.Invoke((Action) (() =>
+        Dispatcher?.Invoke(() =>
         {
           if (this._messageCancelationToken.IsCancellationRequested)
             return;
@@ -2229,7 +2229,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
           if (this._messageCancelationToken.IsCancellationRequested)
             return;
           this.OnPropertyChanged("LogMessages");
-        }), System.Windows.Threading.DispatcherPriority.Background, this._messageCancelationToken);
+        }, System.Windows.Threading.DispatcherPriority.Background, this._messageCancelationToken);
       }
       catch (TaskCanceledException)
       {
@@ -2256,21 +2256,21 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     private async Task<ObservableCollection<ServerInstanceInfo>> EnumerateServers(bool forceClear)
     {
-      return this._executedFromDatabase ? (ObservableCollection<ServerInstanceInfo>) null : await Task.Run<ObservableCollection<ServerInstanceInfo>>((Func<ObservableCollection<ServerInstanceInfo>>) (() =>
+      return this._executedFromDatabase ? null : await Task.Run<ObservableCollection<ServerInstanceInfo>>(() =>
       {
         if (this._isServersInitialized && !forceClear)
           return this._serverInfo;
-        Application.Current.Dispatcher?.Invoke((Action) (() => this._serverInfo.Clear()));
-        Application.Current.Dispatcher?.Invoke((Action) (() => this._serverInfo.Add(new ServerInstanceInfo()
+        Application.Current.Dispatcher?.Invoke(() => this._serverInfo.Clear());
+        Application.Current.Dispatcher?.Invoke(() => this._serverInfo.Add(new ServerInstanceInfo()
         {
           ServerName = this.TargetSqlInstanceName
-        })));
-        Application.Current.Dispatcher?.Invoke((Action) (() => this._serverInfo.Add(new ServerInstanceInfo()
+        }));
+        Application.Current.Dispatcher?.Invoke(() => this._serverInfo.Add(new ServerInstanceInfo()
         {
           Info = "Bitte warten, die Suche läuft..."
-        })));
+        }));
         DataTable dataSources = SqlDataSourceEnumerator.Instance.GetDataSources();
-        Application.Current.Dispatcher?.Invoke((Action) (() => this._serverInfo.RemoveAt(this._serverInfo.Count - 1)));
+        Application.Current.Dispatcher?.Invoke(() => this._serverInfo.RemoveAt(this._serverInfo.Count - 1));
         foreach (DataRow row in (InternalDataCollectionBase) dataSources.Rows)
         {
           string version = row["Version"].ToString();
@@ -2282,12 +2282,12 @@ namespace braraVio.SqlExport.Gui.ViewModels
               InstanceName = row["InstanceName"].ToString(),
               Version = version
             };
-            Application.Current.Dispatcher?.Invoke((Action) (() => this._serverInfo.Add(serverInfo)));
+            Application.Current.Dispatcher?.Invoke(() => this._serverInfo.Add(serverInfo));
           }
         }
         this._isServersInitialized = true;
         return this._serverInfo;
-      }));
+      });
     }
 
     private static void TargetSqlConnectionChanged(
@@ -2308,69 +2308,69 @@ namespace braraVio.SqlExport.Gui.ViewModels
 
     public MetadataExportOptions UseMySettingsValue { get; set; }
 
-    public static readonly DependencyProperty SubProgressCurrentProperty = DependencyProperty.Register(nameof (SubProgressCurrent), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 0));
+    public static readonly DependencyProperty SubProgressCurrentProperty = DependencyProperty.Register(nameof (SubProgressCurrent), typeof (int), typeof (MainViewModel), new PropertyMetadata(0));
     public int SubProgressCurrent
     {
       get => (int) this.GetValue(MainViewModel.SubProgressCurrentProperty);
-      set => this.SetValue(MainViewModel.SubProgressCurrentProperty, (object) value);
+      set => this.SetValue(MainViewModel.SubProgressCurrentProperty, value);
     }
 
-    public static readonly DependencyProperty SubProgressExpectedProperty = DependencyProperty.Register(nameof (SubProgressExpected), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 0));
+    public static readonly DependencyProperty SubProgressExpectedProperty = DependencyProperty.Register(nameof (SubProgressExpected), typeof (int), typeof (MainViewModel), new PropertyMetadata(0));
     public int SubProgressExpected
     {
       get => (int) this.GetValue(MainViewModel.SubProgressExpectedProperty);
-      set => this.SetValue(MainViewModel.SubProgressExpectedProperty, (object) value);
+      set => this.SetValue(MainViewModel.SubProgressExpectedProperty, value);
     }
 
-    public static readonly DependencyProperty SubProgressHeaderProperty = DependencyProperty.Register(nameof (SubProgressHeader), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Resources.Text_ExportingTables));
+    public static readonly DependencyProperty SubProgressHeaderProperty = DependencyProperty.Register(nameof (SubProgressHeader), typeof (string), typeof (MainViewModel), new PropertyMetadata(Resources.Text_ExportingTables));
     public string SubProgressHeader
     {
       get => (string) this.GetValue(MainViewModel.SubProgressHeaderProperty);
-      set => this.SetValue(MainViewModel.SubProgressHeaderProperty, (object) value);
+      set => this.SetValue(MainViewModel.SubProgressHeaderProperty, value);
     }
 
-    public static readonly DependencyProperty TotalProgressCurrentProperty = DependencyProperty.Register(nameof (TotalProgressCurrent), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 0));
+    public static readonly DependencyProperty TotalProgressCurrentProperty = DependencyProperty.Register(nameof (TotalProgressCurrent), typeof (int), typeof (MainViewModel), new PropertyMetadata(0));
     public int TotalProgressCurrent
     {
       get => (int) this.GetValue(MainViewModel.TotalProgressCurrentProperty);
-      set => this.SetValue(MainViewModel.TotalProgressCurrentProperty, (object) value);
+      set => this.SetValue(MainViewModel.TotalProgressCurrentProperty, value);
     }
 
-    public static readonly DependencyProperty TotalProgressExpectedProperty = DependencyProperty.Register(nameof (TotalProgressExpected), typeof (int), typeof (MainViewModel), new PropertyMetadata((object) 0));
+    public static readonly DependencyProperty TotalProgressExpectedProperty = DependencyProperty.Register(nameof (TotalProgressExpected), typeof (int), typeof (MainViewModel), new PropertyMetadata(0));
     public int TotalProgressExpected
     {
       get => (int) this.GetValue(MainViewModel.TotalProgressExpectedProperty);
-      set => this.SetValue(MainViewModel.TotalProgressExpectedProperty, (object) value);
+      set => this.SetValue(MainViewModel.TotalProgressExpectedProperty, value);
     }
 
-    public static readonly DependencyProperty TotalProgressHeaderProperty = DependencyProperty.Register(nameof (TotalProgressHeader), typeof (string), typeof (MainViewModel), new PropertyMetadata((object) Resources.Text_ExportingTables));
+    public static readonly DependencyProperty TotalProgressHeaderProperty = DependencyProperty.Register(nameof (TotalProgressHeader), typeof (string), typeof (MainViewModel), new PropertyMetadata(Resources.Text_ExportingTables));
     public string TotalProgressHeader
     {
       get => (string) this.GetValue(MainViewModel.TotalProgressHeaderProperty);
-      set => this.SetValue(MainViewModel.TotalProgressHeaderProperty, (object) value);
+      set => this.SetValue(MainViewModel.TotalProgressHeaderProperty, value);
     }
 
     public MainViewModel()
     {
-      this.CloseCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_CloseCommand));
-      this.InfoCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_InfoCommand));
-      this.MoveNextCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_MoveNextCommand), new Func<object, bool>(this.CanExecute_MoveNextCommand));
-      this.MovePreviousCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_MovePreviousCommand), (Func<object, bool>) (o => this.ActiveTabItem > AvailableTabItems.OrgDatabase));
-      this.RunCommand = (ICommand) new AsyncCommand((Func<object, Task>) (o => this.Execute_RunCommand(o)), (Func<object, bool>) (p => this.CanExecute_RunCommand(p)));
-      this.SelectDatabaseCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_SelectDatabaseCommand));
-      this.SelectedTabChanged = (ICommand) new RelayCommand(new Action<object>(this.Execute_SelectedTabChanged));
-      this.ShowPasswordInfo = (ICommand) new RelayCommand(new Action<object>(this.Execute_ShowPasswordInfo));
-      this.TestOdbCommand = (ICommand) new RelayCommand(new Action<object>(this.Execute_TestOdbCommand), (Func<object, bool>) (o => !string.IsNullOrEmpty(this.OrgDbPath) && !string.IsNullOrEmpty(this.UserName)));
-      this.TestSqlConnection = (ICommand) new RelayCommand(new Action<object>(this.Execute_TestSqlConnection));
-      this.ExportDocumentCommand = (ICommand) new AsyncCommand((Func<object, Task>) (o => this.ExecuteSelectDocumentCommandAsync(o)), (Func<object, bool>) (p => this.CanExecuteExportDocumentCommand(p)));
+      this.CloseCommand = new RelayCommand(new Action<object>(this.Execute_CloseCommand));
+      this.InfoCommand = new RelayCommand(new Action<object>(this.Execute_InfoCommand));
+      this.MoveNextCommand = new RelayCommand(new Action<object>(this.Execute_MoveNextCommand), new Func<object, bool>(this.CanExecute_MoveNextCommand));
+      this.MovePreviousCommand = new RelayCommand(new Action<object>(this.Execute_MovePreviousCommand), o => this.ActiveTabItem > AvailableTabItems.OrgDatabase);
+      this.RunCommand = new AsyncCommand(o => this.Execute_RunCommand(o), p => this.CanExecute_RunCommand(p));
+      this.SelectDatabaseCommand = new RelayCommand(new Action<object>(this.Execute_SelectDatabaseCommand));
+      this.SelectedTabChanged = new RelayCommand(new Action<object>(this.Execute_SelectedTabChanged));
+      this.ShowPasswordInfo = new RelayCommand(new Action<object>(this.Execute_ShowPasswordInfo));
+      this.TestOdbCommand = new RelayCommand(new Action<object>(this.Execute_TestOdbCommand), o => !string.IsNullOrEmpty(this.OrgDbPath) && !string.IsNullOrEmpty(this.UserName));
+      this.TestSqlConnection = new RelayCommand(new Action<object>(this.Execute_TestSqlConnection));
+      this.ExportDocumentCommand = new AsyncCommand(o => this.ExecuteSelectDocumentCommandAsync(o), p => this.CanExecuteExportDocumentCommand(p));
       this.ShowInfoBox = new InteractionRequest<IConfirmation>();
       this.ShowMessageBox = new InteractionRequest<IConfirmation>();
       this.ShowPasswordInfoBox = new InteractionRequest<IConfirmation>();
       this._cancelationSource = new CancellationTokenSource();
-      this._messageTimer = new Timer(new TimerCallback(this.LogMessagesTimer_Callback), (object) null, 0, 300);
+      this._messageTimer = new Timer(new TimerCallback(this.LogMessagesTimer_Callback), null, 0, 300);
       if (this._executedFromDatabase)
         return;
-      Task.Run<ObservableCollection<ServerInstanceInfo>>((Func<Task<ObservableCollection<ServerInstanceInfo>>>) (() => this.EnumerateServers(false)));
+      Task.Run<ObservableCollection<ServerInstanceInfo>>(() => this.EnumerateServers(false));
     }
 
     public MainViewModel(bool executedFromDatabase)
