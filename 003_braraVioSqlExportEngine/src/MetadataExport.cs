@@ -143,7 +143,7 @@ namespace braraVio.SqlExport.Engine
         // yet. An existing registered context is reused as it is, and the credentials given here
         // are not applied to it.
         if (!ComponentFactory.HasService<IMetadataContext>()) {
-          ((ISharedMetadataContext)MetadataContextFactory.CreateFromFile(OdbxFilePath, null, true))
+          MetadataContextFactory.CreateFromFile(OdbxFilePath, null, true)
             .Login(new NetworkCredential(UserName, Password), null);
         }
 

@@ -824,7 +824,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                     Debug.WriteLine("Image: " + b);
                     // The bitmap is copied into a new Bitmap, so the ImageList keeps its own image
                     // once the GdPicture thumbnail is released below.
-                    imageList1.Images.Add(j.ToString(), new Bitmap((Image)b));
+                    imageList1.Images.Add(j.ToString(), new Bitmap(b));
                     // The image index j - 1 matches the order in which images are added to
                     // imageList1, so item n shows page n + 1.
                     listView1.Items.Add(_documentID.ToString() + " : Seite " + j.ToString(), j - 1);
@@ -871,13 +871,13 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                 // image at index pBild - 1 is replaced in place, for example after a rotation.
                 if (imageList1.Images.Count < pBild)
                 {
-                    imageList1.Images.Add(new Bitmap((Image)this._gdpictureImaging.GetBitmapFromGdPictureImage(miniatureId)));
+                    imageList1.Images.Add(new Bitmap(this._gdpictureImaging.GetBitmapFromGdPictureImage(miniatureId)));
                     listView1.Items.Add(_documentID.ToString() + " : Seite " + pBild.ToString(), pBild - 1);
                     listView1.Refresh();
                 }
                 else
                 {
-                    imageList1.Images[pBild - 1] = new Bitmap((Image)this._gdpictureImaging.GetBitmapFromGdPictureImage(miniatureId));
+                    imageList1.Images[pBild - 1] = new Bitmap(this._gdpictureImaging.GetBitmapFromGdPictureImage(miniatureId));
                 }
                 _gdpictureImaging.ReleaseGdPictureImage(miniatureId);
             }

@@ -567,7 +567,7 @@ WHERE " + B("TableOid") + " NOT IN (" + tableOidList + @")
                     if (!(((ADODB.Fields) rs.Fields)["constraint_type"].Value).ToString().StartsWith("PRIMARY KEY ", StringComparison.OrdinalIgnoreCase))
                     {
                         object objTmp = ((ADODB.Fields)rs.Fields)["constraint_name"].Value;
-                        var sConstraintName = ((object) objTmp).ToString();
+                        var sConstraintName = objTmp.ToString();
                         if (!sConstraintName.StartsWith("repl_identity_range_", StringComparison.OrdinalIgnoreCase))
                         {
                             sCommand += "ALTER TABLE " + B(tableInfo.Name) + @" DROP CONSTRAINT " + sConstraintName + Environment.NewLine;
@@ -1407,7 +1407,7 @@ THEN 1 ELSE 0 END", OrgSqlExecuteOptionsEnum.CantIgnoreErrors);
                         if (sIndexDef.EndsWith(sNewStuff))
                         {
                             if (sDropList.Length > 0) sDropList += ", ";
-                            sDropList = sDropList + B(tableInfo.Name) + "." + B((string) key);
+                            sDropList = sDropList + B(tableInfo.Name) + "." + B(key);
                             tableInfo.IndexesDictionary.Remove(key);
                             break;
                         }
@@ -1710,7 +1710,7 @@ AND " + B("TableOid") + " = '" + EscapeLiteral(tableOid) + @"'
                 object objTmp1 = aImportIndexes[0, i];
                 var sIndexName = objTmp1.ToString();
                 object objTmp2 = aImportIndexes[2, i];
-                var sKeyName = ((object) objTmp2).ToString();
+                var sKeyName = objTmp2.ToString();
                 if (dictImportIndexes.ContainsKey(sIndexName))
                 {
                     string sExistingKeyNames = dictImportIndexes[sIndexName] + ", " + sKeyName;
@@ -1719,7 +1719,7 @@ AND " + B("TableOid") + " = '" + EscapeLiteral(tableOid) + @"'
                 else
                 {
                     object objTmp3 = aImportIndexes[1, i];
-                    var index = ((object) objTmp3).ToString().Split("located on".ToCharArray()[0]);
+                    var index = objTmp3.ToString().Split("located on".ToCharArray()[0]);
                     string sIndexSpecs = index[0].TrimEnd();
                     string sIndexDef = IndexController.GetIndexDecl((" " + sIndexSpecs + ",").EndsWith(" unique", StringComparison.OrdinalIgnoreCase),
                         sIndexName, sTableName, sKeyName);

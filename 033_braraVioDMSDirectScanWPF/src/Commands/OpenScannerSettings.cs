@@ -32,7 +32,7 @@ namespace braraVio.DMS_DirectScanWPF.Commands
         public void Execute(object parameter)
         {
             scannerSettingsDialog = new Dialogs.ScannerSettingsDialog(viewModel);
-            scannerSettingsDialog.Owner = (System.Windows.Window)viewModel.AppWindow;
+            scannerSettingsDialog.Owner = viewModel.AppWindow;
             scannerSettingsDialog.ShowDialog();
         }
     }

@@ -52,7 +52,7 @@ namespace braraVio.DMS_DirectScanWPF.Commands
             if (Properties.Settings.Default.EnableCommandMenus)
             {
                 saveToBraravioSettingsDialog = new SaveToDiscOrBraravioDialog(viewModel, "Speichern nach braraVio - Optionen");
-                saveToBraravioSettingsDialog.Owner = (Window)viewModel.AppWindow;
+                saveToBraravioSettingsDialog.Owner = viewModel.AppWindow;
                 saveToBraravioSettingsDialog.ShowDialog();
             }
             else

@@ -32,7 +32,7 @@ public class PermissionExporter : ExporterBase2
     private static readonly ILog _logger = typeof(PermissionExporter).Logger();
     private ISecurityDataFacade _securityFacade;
 
-    private ISecurityDataFacade SecurityFacade => _securityFacade ?? (_securityFacade = ((ISharedSecurityContext)ComponentFactory.GetService<braraVio.Security.Contracts.ISecurityContext>()).SecurityDataFacade);
+    private ISecurityDataFacade SecurityFacade => _securityFacade ?? (_securityFacade = ComponentFactory.GetService<braraVio.Security.Contracts.ISecurityContext>().SecurityDataFacade);
 
     public PermissionExporter(string targetConnectionString, Database database)
         : base(targetConnectionString, database)
@@ -126,7 +126,7 @@ public class PermissionExporter : ExporterBase2
         int nProps = 0;
         foreach (Property property in ksPermission.Properties.Cast<Property>())
         {
-            ngPermission.AddProperty(property.Name, (object)property.Value);
+            ngPermission.AddProperty(property.Name, property.Value);
             nProps++;
         }
 

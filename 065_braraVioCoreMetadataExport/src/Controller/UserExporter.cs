@@ -143,7 +143,7 @@ namespace braraVio.Core.MetadataExport.Controller
 
                     // The user must already exist, so ExecuteAsync has to run before this pass. A
                     // user that is missing throws and ends the whole loop.
-                    IUser ngUser = await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.GetUserAsync(userObjectId, true);
+                    IUser ngUser = await SecurityInstance.SecurityDataFacade.GetUserAsync(userObjectId, true);
                     if (ngUser == null)
                     {
                         throw new EntityNotFoundException(userObjectId);
@@ -159,7 +159,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         OnNotifyEntryExecuting(typeof(IUserPermissions), ksPermission.Name, 0);
                         Guid permissionObjectId = ksPermission.ObjectId();
 
-                        IPermission permission = await ((ISharedSecurityContext)SecurityInstance).GetPermissionAsync(permissionObjectId, false);
+                        IPermission permission = await SecurityInstance.GetPermissionAsync(permissionObjectId, false);
                         if (permission == null)
                         {
                             throw new EntityNotFoundException(permissionObjectId);
@@ -171,7 +171,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         // left as it is.
                         if (ngUser.PermissionsEffective.All(p => p.ObjectId != permissionObjectId))
                         {
-                            await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.AssignUserPermissionAsync(userObjectId, permission.ObjectId);
+                            await SecurityInstance.SecurityDataFacade.AssignUserPermissionAsync(userObjectId, permission.ObjectId);
                         }
                         else
                         {
@@ -190,12 +190,12 @@ namespace braraVio.Core.MetadataExport.Controller
                         // When no "Administratoren" permission exists, the admin grant is skipped
                         // quietly. Any admin permission the user already holds stays on the drop
                         // list and is removed.
-                        IPermission adminPermission = await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.GetPermissionByNameAsync("Administratoren");
+                        IPermission adminPermission = await SecurityInstance.SecurityDataFacade.GetPermissionByNameAsync("Administratoren");
                         if (adminPermission != null)
                         {
                             if (ngUser.PermissionsEffective.All(p => p.ObjectId != adminPermission.ObjectId))
                             {
-                                await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.AssignUserPermissionAsync(userObjectId, adminPermission.ObjectId);
+                                await SecurityInstance.SecurityDataFacade.AssignUserPermissionAsync(userObjectId, adminPermission.ObjectId);
                             }
                             else
                             {
@@ -210,14 +210,14 @@ namespace braraVio.Core.MetadataExport.Controller
 
                     foreach (IPermission obsoletePermission in obsoletePermissions)
                     {
-                        await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.DropUserPermissionAsync(ngUser.ObjectId, obsoletePermission.ObjectId);
+                        await SecurityInstance.SecurityDataFacade.DropUserPermissionAsync(ngUser.ObjectId, obsoletePermission.ObjectId);
                     }
 
                     count++;
                     OnNotifyProgress(count, total);
                 }
 
-                OnNotifyEntityExecuted(typeof(IUserPermissions), (string)null, count);
+                OnNotifyEntityExecuted(typeof(IUserPermissions), null, count);
             }
             catch (Exception ex)
             {
@@ -267,7 +267,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         }
                         else
                         {
-                            ngUser.PrivateProperties.Add(ksProperty.Name, (object)ksProperty.Value, false);
+                            ngUser.PrivateProperties.Add(ksProperty.Name, ksProperty.Value, false);
                         }
                         count++;
                         OnNotifyEntryExecuted(typeof(IDataProperty), ngUser.Name + "->" + ksProperty.Name, count);
@@ -287,7 +287,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         }
                         else
                         {
-                            ngUser.PublicProperties.Add(ksProperty.Name, (object)ksProperty.Value, false);
+                            ngUser.PublicProperties.Add(ksProperty.Name, ksProperty.Value, false);
                         }
                         count++;
                         OnNotifyEntryExecuted(typeof(IDataProperty), ngUser.Name + "->" + ksProperty.Name, count);
@@ -361,7 +361,7 @@ namespace braraVio.Core.MetadataExport.Controller
                     // The first save uses true and the second uses false, which appears to choose
                     // the private or the public property set. The count is the number of stored
                     // instances after the save, not the number copied.
-                    await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.SaveUserPropertiesAsync(realUser, true);
+                    await SecurityInstance.SecurityDataFacade.SaveUserPropertiesAsync(realUser, true);
                     count += realUser.PrivatePropertiesInstances.Count;
                 }
 
@@ -403,7 +403,7 @@ namespace braraVio.Core.MetadataExport.Controller
                         braraVio.Common.Interop.Extensions.ReleaseIfComObject(ksProperty, false);
                     }
 
-                    await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.SaveUserPropertiesAsync(realUser, false);
+                    await SecurityInstance.SecurityDataFacade.SaveUserPropertiesAsync(realUser, false);
                     count += realUser.PublicPropertiesInstances.Count;
                 }
 
@@ -446,7 +446,7 @@ namespace braraVio.Core.MetadataExport.Controller
             // one lower than the total.
             int total = OrgDatabase.Users.Count;
             OnNotifyProgress(0, total);
-            OnNotifyEntityExecuting(typeof(IUsers), (string)null, total);
+            OnNotifyEntityExecuting(typeof(IUsers), null, total);
 
             int count = 0;
             bool hasAcl = OrgDatabase.get_LicenseHasFeature("ACL");
@@ -463,7 +463,7 @@ namespace braraVio.Core.MetadataExport.Controller
                 OnNotifyProgress(count, total);
             }
 
-            OnNotifyEntityExecuted(typeof(IUsers), (string)null, count);
+            OnNotifyEntityExecuted(typeof(IUsers), null, count);
             return count;
         }
 
@@ -473,9 +473,9 @@ namespace braraVio.Core.MetadataExport.Controller
             string userName = ksUser.Name;
             OnNotifyEntryExecuting(typeof(IUser), userName, 0);
 
-            IUser ngUser = await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.GetUserAsync(userObjectId, true);
+            IUser ngUser = await SecurityInstance.SecurityDataFacade.GetUserAsync(userObjectId, true);
 
-            IUser namedUser = await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.GetUserByNameAsync(userName);
+            IUser namedUser = await SecurityInstance.SecurityDataFacade.GetUserByNameAsync(userName);
             // Another account that already has this name but a different ObjectId is retired
             // first, so the source user's name can be taken without a clash.
             if (namedUser != null && namedUser.ObjectId != userObjectId)
@@ -485,7 +485,7 @@ namespace braraVio.Core.MetadataExport.Controller
 
             // The signed-in user must already exist and is never rebuilt or reset here. Its
             // display name, admin mode and password flags stay as they are.
-            if (userObjectId == ((ISharedSecurityContext)SecurityInstance).CurrentUser.ObjectId)
+            if (userObjectId == SecurityInstance.CurrentUser.ObjectId)
             {
                 if (ngUser == null)
                 {
@@ -552,7 +552,7 @@ namespace braraVio.Core.MetadataExport.Controller
             // marks a row that has not been stored yet. The default password below is set only for
             // new users.
             bool isNew = ngUser.UniqueId == 0;
-            await ((IDataFacadeBase)((ISharedSecurityContext)SecurityInstance).SecurityDataFacade).SaveAsync<IUser>(ngUser);
+            await SecurityInstance.SecurityDataFacade.SaveAsync<IUser>(ngUser);
 
             // The second half of this condition can never hold: Any requires an item named
             // "Administratoren" while All requires none, so only the 65536 bit in AdminRights
@@ -562,8 +562,8 @@ namespace braraVio.Core.MetadataExport.Controller
                 || (ngUser.PermissionsEffective.Any(p => p.Name == "Administratoren")
                     && ngUser.PermissionsEffective.All(p => p.Name != "Administratoren")))
             {
-                IPermission adminPermission = await ((ISharedSecurityContext)SecurityInstance).SecurityDataFacade.GetPermissionByNameAsync("Administratoren");
-                await ((IDataFacadeBase)((ISharedSecurityContext)SecurityInstance).SecurityDataFacade).SaveAsync<SecurityData.UserPermission>(new SecurityData.UserPermission(userObjectId, adminPermission.ObjectId));
+                IPermission adminPermission = await SecurityInstance.SecurityDataFacade.GetPermissionByNameAsync("Administratoren");
+                await SecurityInstance.SecurityDataFacade.SaveAsync<SecurityData.UserPermission>(new SecurityData.UserPermission(userObjectId, adminPermission.ObjectId));
             }
 
             // Bit 131072 gives full access to the user, permission and authentication metadata
@@ -586,7 +586,7 @@ namespace braraVio.Core.MetadataExport.Controller
                 MetadataInstance.ClearAccess(ngUser.ObjectId, typeof(DbServer.Users).GUID, false);
             }
 
-            if (userObjectId != ((ISharedSecurityContext)SecurityInstance).CurrentUser.ObjectId && isNew)
+            if (userObjectId != SecurityInstance.CurrentUser.ObjectId && isNew)
             {
                 SecureString password = new SecureString();
                 foreach (char c in DefaultUserPassword)

@@ -223,7 +223,7 @@ namespace braraVio.Core.Interop.IO
         // Path.GetExtension includes the leading dot, which is needed to match the keys in
         // _mediaTypePatterns such as ".jpg".
         DocumentInfo.Extension = Path.GetExtension(path);
-        ((IDataEntityBase)DocumentInfo).Name = Path.GetFileName(path);
+        DocumentInfo.Name = Path.GetFileName(path);
 
         return DocumentInfo.Extension;
       }

@@ -1782,7 +1782,7 @@ public class TableLayoutExporter : ExporterBase2
             // An existing tab control is refreshed before its items are parsed again.
             if (control != null)
             {
-                ((LayoutContainer)control).Refresh(true);
+                control.Refresh(true);
             }
             else
             {

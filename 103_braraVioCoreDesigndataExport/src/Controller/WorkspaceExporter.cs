@@ -396,7 +396,7 @@ namespace braraVio.Core.DesigndataExport.Controller
         foreach (WorkspaceColumn ksColumn in ksFrame.Columns.Cast<WorkspaceColumn>().OrderBy(o => o.ItemIndex))
         {
           await ExportWorkspaceColumnAsync(ngFrame.ObjectId, ksColumn, context);
-          ((object) ksColumn).ReleaseIfComObject();
+          ksColumn.ReleaseIfComObject();
         }
       }
     }
