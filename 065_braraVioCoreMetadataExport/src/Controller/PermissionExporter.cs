@@ -27,7 +27,7 @@ namespace braraVio.Core.MetadataExport.Controller;
 
 public class PermissionExporter : ExporterBase2
 {
-    private const OrgDbMemberPermissionsEnum UserMemberPermissions = (OrgDbMemberPermissionsEnum)3;
+    private const OrgDbMemberPermissionsEnum UserMemberPermissions = OrgDbMemberPermissionsEnum.ORGDB_PERM_CONTAINING_EXPLICIT;
 
     private static readonly ILog _logger = typeof(PermissionExporter).Logger();
     private ISecurityDataFacade _securityFacade;

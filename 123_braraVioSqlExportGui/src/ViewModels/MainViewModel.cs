@@ -175,7 +175,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       }
     }
 
-    public static readonly DependencyProperty CreateIndexesProperty = DependencyProperty.Register(nameof (CreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 65536) == 65536, (sender, args) =>
+    public static readonly DependencyProperty CreateIndexesProperty = DependencyProperty.Register(nameof (CreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.CreateIndex) == (int) MetadataExportOptions.CreateIndex, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -188,7 +188,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       set => this.SetValue(MainViewModel.CreateIndexesProperty, value);
     }
 
-    public static readonly DependencyProperty CreateThumbnailsProperty = DependencyProperty.Register(nameof (CreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 262144) == 262144, (sender, args) =>
+    public static readonly DependencyProperty CreateThumbnailsProperty = DependencyProperty.Register(nameof (CreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.CreateThumbnails) == (int) MetadataExportOptions.CreateThumbnails, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -250,7 +250,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       set => this.SetValue(MainViewModel.IsFastExportProperty, value);
     }
 
-    public static readonly DependencyProperty KeepTempFolderProperty = DependencyProperty.Register(nameof (KeepTempFolder), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 8388608) == 8388608, (sender, args) =>
+    public static readonly DependencyProperty KeepTempFolderProperty = DependencyProperty.Register(nameof (KeepTempFolder), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.KeepTempFolder) == (int) MetadataExportOptions.KeepTempFolder, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -263,7 +263,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       set => this.SetValue(MainViewModel.KeepTempFolderProperty, value);
     }
 
-    public static readonly DependencyProperty KeepTempFilesProperty = DependencyProperty.Register(nameof (KeepTempFiles), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 4194304) == 4194304, (sender, args) =>
+    public static readonly DependencyProperty KeepTempFilesProperty = DependencyProperty.Register(nameof (KeepTempFiles), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.KeepTempFiles) == (int) MetadataExportOptions.KeepTempFiles, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -276,7 +276,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       set => this.SetValue(MainViewModel.KeepTempFilesProperty, value);
     }
 
-    public static readonly DependencyProperty ReCreateIndexesProperty = DependencyProperty.Register(nameof (ReCreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 131072) == 131072, (sender, args) =>
+    public static readonly DependencyProperty ReCreateIndexesProperty = DependencyProperty.Register(nameof (ReCreateIndexes), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.ReCreateIndex) == (int) MetadataExportOptions.ReCreateIndex, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -289,7 +289,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
       set => this.SetValue(MainViewModel.ReCreateIndexesProperty, value);
     }
 
-    public static readonly DependencyProperty ReCreateThumbnailsProperty = DependencyProperty.Register(nameof (ReCreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & 524288) == 524288, (sender, args) =>
+    public static readonly DependencyProperty ReCreateThumbnailsProperty = DependencyProperty.Register(nameof (ReCreateThumbnails), typeof (bool), typeof (MainViewModel), new PropertyMetadata((Settings.Default.MySettings & (int) MetadataExportOptions.ReCreateThumbnails) == (int) MetadataExportOptions.ReCreateThumbnails, (sender, args) =>
     {
       if (!(sender is MainViewModel mainViewModel))
         return;
@@ -1857,14 +1857,14 @@ namespace braraVio.SqlExport.Gui.ViewModels
       {
         switch (ex.HResult)
         {
-          case -2147217389:
+          case (int) OrgDbErrorEnum.ORGDB_E_CANTOPENDATABASEFILE:
             await this._messageDispatcher.PublishAsync(Resources.Error_CantOpenOdbFile, MessagePrecedence.Warning);
             break;
-          case -2147217360:
-          case -2147217358:
+          case (int) OrgDbErrorEnum.ORGDB_E_INVALIDUSERNAME:
+          case (int) OrgDbErrorEnum.ORGDB_E_WRONGPASSWORD:
             await this._messageDispatcher.PublishAsync(Resources.Error_BadCredentials, MessagePrecedence.Warning);
             break;
-          case -2147217229:
+          case (int) OrgDbErrorEnum.ORGDB_E_OLDSERVERVERSION:
             await this._messageDispatcher.PublishAsync(Resources.Error_OldServerVersion, MessagePrecedence.Error);
             break;
         }
