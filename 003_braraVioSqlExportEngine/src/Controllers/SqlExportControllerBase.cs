@@ -518,13 +518,13 @@ namespace braraVio.SqlExport.Engine.Controllers
                         // as an escaped character and does not end the literal.
                         if (tmp == delimiter && j < queryLength)
                         {
-                            string tmp2 = query.Substring(j + 1 - 1, 1);
-                            if (tmp2 != delimiter)
+                            string nextCharacter = query.Substring(j + 1 - 1, 1);
+                            if (nextCharacter != delimiter)
                             {
                                 break;
                             }
 
-                            result += tmp2;
+                            result += nextCharacter;
                             j++;
                         }
 
