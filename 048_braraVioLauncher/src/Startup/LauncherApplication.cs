@@ -286,17 +286,17 @@ public class LauncherApplication(ILogger<ILauncherApplication> logger,
     /// <returns>The executable file name or <see langword="null"/> if not found</returns>
     private string? GetExecutablePathFromRegistry(string progId, RegistryView view) {
         try {
-            using RegistryKey hklm = RegistryKey.OpenBaseKey(RegistryHive.ClassesRoot, view);
+            using RegistryKey baseKey = RegistryKey.OpenBaseKey(RegistryHive.ClassesRoot, view);
 
-            using RegistryKey? shellOpenKey = hklm.OpenSubKey(progId);
+            using RegistryKey? progIdKey = baseKey.OpenSubKey(progId);
 
-            if (shellOpenKey is null) {
+            if (progIdKey is null) {
                 logger.LogInfo($"ProgID nicht gefunden in {view} Registry: {progId}");
                 return null;
             }
 
             // HKEY_CLASSES_ROOT\{ProgID}\CLSID
-            using RegistryKey? clsidKey = shellOpenKey.OpenSubKey("CLSID");
+            using RegistryKey? clsidKey = progIdKey.OpenSubKey("CLSID");
             if (clsidKey == null) {
                 logger.LogInfo($"CLSID-Schlüssel nicht gefunden für ProgID: {progId} in {view}");
                 return null;
@@ -311,7 +311,7 @@ public class LauncherApplication(ILogger<ILauncherApplication> logger,
             logger.LogInfo($"CLSID gefunden in {view}: {clsid}");
 
             // HKEY_CLASSES_ROOT\CLSID\{CLSID}\LocalServer32
-            using RegistryKey? localServer32Key = hklm.OpenSubKey("CLSID\\" + clsid + "\\LocalServer32");
+            using RegistryKey? localServer32Key = baseKey.OpenSubKey("CLSID\\" + clsid + "\\LocalServer32");
             if (localServer32Key == null) {
                 logger.LogInfo($"LocalServer32-Schlüssel nicht gefunden für CLSID: {clsid} in {view}");
                 return null;

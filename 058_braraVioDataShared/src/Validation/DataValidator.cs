@@ -230,9 +230,9 @@ namespace braraVio.Data.Shared.Validation
                 var typename = typeElement.Value<string>();
                 // Type.GetType needs an assembly-qualified name unless the type is in the calling
                 // assembly or mscorlib.
-                var gagoTyp = Type.GetType(typename);
-                if (gagoTyp == null || !typeof(IDataValidator).IsAssignableFrom(gagoTyp)) return null;
-                var deserialized = JsonConvert.DeserializeObject(jsonString, gagoTyp) as IDataValidator;
+                var validatorType = Type.GetType(typename);
+                if (validatorType == null || !typeof(IDataValidator).IsAssignableFrom(validatorType)) return null;
+                var deserialized = JsonConvert.DeserializeObject(jsonString, validatorType) as IDataValidator;
                 return deserialized;
             }
         }

@@ -46,10 +46,10 @@ namespace braraVio.Data.SqlProvider.Extensions
         public static DbParameter CreateParameter(this DbCommand command, string name, object value, SqlDbType dbType)
         {
             DbParameter p = command.CreateParameter();
-            var sdpTpe = p.GetType().GetProperty("SqlDbType");
-            if( sdpTpe == null)
+            var sqlDbTypeProperty = p.GetType().GetProperty("SqlDbType");
+            if( sqlDbTypeProperty == null)
                 throw new InvalidOperationException($"Parameter of type '{p.GetType().Name}' does not have property 'SqlDbType'");
-            sdpTpe.SetValue(p, dbType);
+            sqlDbTypeProperty.SetValue(p, dbType);
             p.ParameterName = name;
             p.Value = value;
             return p;

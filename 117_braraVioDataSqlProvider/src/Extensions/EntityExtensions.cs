@@ -25,20 +25,20 @@ namespace braraVio.Data.SqlProvider.Extensions
             var type = enumerator.GetType();
             var relationalCommandCacheField = type.GetField("_relationalCommandCache", BindingFlags.NonPublic | BindingFlags.Instance) 
                 ?? throw new InvalidOperationException($"cannot find field _relationalCommandCache on type {type.Name}");
-            var sqlGenerator = relationalCommandCacheField.GetValue(enumerator);
-            var relationalCommandCacheType = sqlGenerator.GetType();
+            var relationalCommandCache = relationalCommandCacheField.GetValue(enumerator);
+            var relationalCommandCacheType = relationalCommandCache.GetType();
             var selectExpressionField = relationalCommandCacheType.GetField("_selectExpression", BindingFlags.NonPublic | BindingFlags.Instance)
                 ?? throw new InvalidOperationException($"cannot find field _selectExpression on type {type.Name}");
-            var querySqlGeneratorFactoryProject = relationalCommandCacheType.GetField("_querySqlGeneratorFactory", BindingFlags.NonPublic | BindingFlags.Instance);
-            if (querySqlGeneratorFactoryProject == null)
+            var querySqlGeneratorFactoryField = relationalCommandCacheType.GetField("_querySqlGeneratorFactory", BindingFlags.NonPublic | BindingFlags.Instance);
+            if (querySqlGeneratorFactoryField == null)
                 throw new InvalidOperationException($"cannot find field _querySqlGeneratorFactory on type {type.Name}");
-            var selectExpression = selectExpressionField.GetValue(sqlGenerator) as SelectExpression
+            var selectExpression = selectExpressionField.GetValue(relationalCommandCache) as SelectExpression
                 ?? throw new InvalidOperationException("could not get SelectExpression");
-            var factory = querySqlGeneratorFactoryProject.GetValue(sqlGenerator) as IQuerySqlGeneratorFactory
+            var factory = querySqlGeneratorFactoryField.GetValue(relationalCommandCache) as IQuerySqlGeneratorFactory
                 ?? throw new InvalidOperationException("could not get IQuerySqlGeneratorFactory");
-            var sqlGeneratorX = factory.Create();
+            var sqlGenerator = factory.Create();
             // Only the command text is returned; parameter values stay as placeholders.
-            var command = sqlGeneratorX.GetCommand(selectExpression);
+            var command = sqlGenerator.GetCommand(selectExpression);
             return command.CommandText;
         }
 

@@ -452,9 +452,9 @@ namespace braraVio.Data.Common.Entity
                     ctx.SaveChanges();
                 }
             }
-            catch (Exception whatEver)
+            catch (Exception ex)
             {
-                Logger.Error(whatEver, $"FAILED removing access for {actorObjectId}");
+                Logger.Error(ex, $"FAILED removing access for {actorObjectId}");
                 throw;
             }
         }
@@ -508,9 +508,9 @@ namespace braraVio.Data.Common.Entity
                     command.Transaction?.Commit();
 
             }
-            catch (Exception whatever)
+            catch (Exception ex)
             {
-                Logger.Error(whatever, $"FAILED saving {GetType()} '{ObjectId}|{Name}'");
+                Logger.Error(ex, $"FAILED saving {GetType()} '{ObjectId}|{Name}'");
                 command.Transaction?.Rollback();
                 throw;
             }
@@ -549,12 +549,12 @@ namespace braraVio.Data.Common.Entity
                                 dataContext.SaveChanges();
                                 break;
                             }
-                            catch (DbUpdateConcurrencyException whatever)
+                            catch (DbUpdateConcurrencyException ex)
                             {
                                 if (versionCheckCount > 2)
-                                    throw new InvalidOperationException(Resources.Error_TooManyRetries, whatever);
+                                    throw new InvalidOperationException(Resources.Error_TooManyRetries, ex);
                                 ++versionCheckCount;
-                                whatever.Entries.Single().Reload();
+                                ex.Entries.Single().Reload();
                             }
                         }
                     }
