@@ -42,8 +42,7 @@ namespace braraVio.Metadata.Shared
         /// </summary>
         protected override IPropertyGroup LoadPropertyGroup()
         {
-            var result = new PropertyGroup(ObjectId, GroupName, false);
-            return result;
+            return new PropertyGroup(ObjectId, GroupName, false);
         }
 
         public string Expression

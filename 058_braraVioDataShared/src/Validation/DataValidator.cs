@@ -232,8 +232,7 @@ namespace braraVio.Data.Shared.Validation
                 // assembly or mscorlib.
                 var validatorType = Type.GetType(typename);
                 if (validatorType == null || !typeof(IDataValidator).IsAssignableFrom(validatorType)) return null;
-                var deserialized = JsonConvert.DeserializeObject(jsonString, validatorType) as IDataValidator;
-                return deserialized;
+                return JsonConvert.DeserializeObject(jsonString, validatorType) as IDataValidator;
             }
         }
 

@@ -64,8 +64,7 @@ namespace braraVio.Common.Diagnostics
             // A null argument never matches `is T`, so it always fails this check.
             if (self is T)
             {
-                var result = (T)self;
-                return result;
+                return (T)self;
             }
 
             // The message names the expected type first, then the actual runtime type.

@@ -200,8 +200,7 @@ namespace braraVio.Data.Common.Collections
                     // are added and removed stored elements subtracted. Example: 10 stored rows, 2
                     // new unsaved, 1 removed gives 10 + 2 - 1 = 11. Stored elements already loaded
                     // into CurrentElements are not counted twice, since only UniqueId 0 is added.
-                    var count = context.Set<T>().Count() + CurrentElements.Count(p => p.UniqueId == 0) - DeletedElements.Count;
-                    return count;
+                    return context.Set<T>().Count() + CurrentElements.Count(p => p.UniqueId == 0) - DeletedElements.Count;
                 }
             }
         }

@@ -156,8 +156,7 @@ namespace braraVio.Data.Common.Entity
                     var addedProperties = this.InternalProperties.Where(p => p.UniqueId == 0).ToList();
                     // Example: 5 stored rows, 2 local additions and 1 pending delete give 5 + 2 -
                     // 1 = 6.
-                    var unique = dbProperties.Union(addedProperties, new ObjectIdEqualityComparer()).Except(this.DeletedProperties, new ObjectIdEqualityComparer()).Count();
-                    return unique;
+                    return dbProperties.Union(addedProperties, new ObjectIdEqualityComparer()).Except(this.DeletedProperties, new ObjectIdEqualityComparer()).Count();
                 }
             }
         }
