@@ -149,7 +149,7 @@ namespace braraVio.Security.Shared.SqlProvider
 
                 using (var context = CreateDataContext())
                 {
-                    var instanceId = context.Properties.FirstOrDefault(p => p.Name == InstanceIdTag) as DataProperty;
+                    var instanceId = context.Properties.FirstOrDefault(p => p.Name == InstanceIdTag);
                     // The property must exist and its string value must parse as a Guid. A missing
                     // property or an unparsable value leaves the cache empty and throws below.
                     // Because a failure is not cached, the next read tries the database again.

@@ -15,7 +15,7 @@ namespace braraVio.Data.Shared.Validation
 		[JsonProperty]
 	    public int? MaxLength
         {
-	        get { return (int?)MaxNumeric?.To<int>(); }
+	        get { return MaxNumeric?.To<int>(); }
 	        set
 	        {
 	            // A null length clears the upper bound, so any length passes it.
@@ -27,7 +27,7 @@ namespace braraVio.Data.Shared.Validation
         [JsonProperty]
         public int? MinLength
         {
-            get { return (int?)MinNumeric?.To<int>(); }
+            get { return MinNumeric?.To<int>(); }
             set
             {
                 // Negative minimums are clamped to zero; null is not clamped and leaves the lower

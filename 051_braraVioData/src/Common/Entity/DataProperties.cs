@@ -65,7 +65,7 @@ namespace braraVio.Data.Common.Entity
 
                 // Memory is checked first so that unsaved additions and local edits take
                 // precedence over the stored rows.
-                var property = this.InternalProperties.FirstOrDefault(p => p.Name == name) as DataProperty;
+                var property = this.InternalProperties.FirstOrDefault(p => p.Name == name);
                 if (property != null)
                 {
                     return property;
@@ -93,7 +93,7 @@ namespace braraVio.Data.Common.Entity
                 // it.
                 Guard.ArgumentNotNull(objectId, nameof(objectId));
 
-                var property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId) as DataProperty;
+                var property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
                 if (property != null)
                 {
                     return property;
@@ -111,7 +111,7 @@ namespace braraVio.Data.Common.Entity
                     context.Entry(this).Collection(c => c.InternalProperties).Load();
 
                     // Get the exact item
-                    property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId) as DataProperty;
+                    property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
 
                     // throw if not found
                     if (property == null)
@@ -402,7 +402,7 @@ namespace braraVio.Data.Common.Entity
                 return false;
             }
 
-            var property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId) as DataProperty;
+            var property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
             if (property != null)
             {
                 return true;
@@ -442,7 +442,7 @@ namespace braraVio.Data.Common.Entity
             }
 
             // If it's in memory, return true
-            var property = this.InternalProperties.FirstOrDefault(p => p.Name == name) as DataProperty;
+            var property = this.InternalProperties.FirstOrDefault(p => p.Name == name);
             if (property != null)
             {
                 return true;
@@ -545,7 +545,7 @@ namespace braraVio.Data.Common.Entity
         public IDataProperty Find(Guid objectId)
         {
             // See if our object has loaded (or added) it already
-            var entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId) as DataProperty;
+            var entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
 
             if (entity != null && this.DeletedProperties.All(p => p.ObjectId != objectId))
             {
@@ -565,7 +565,7 @@ namespace braraVio.Data.Common.Entity
             }
 
             // Try again; we may have refreshed the record via the context
-            entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId) as DataProperty;
+            entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
             if (entity != null && this.DeletedProperties.All(p => p.ObjectId != objectId))
             {
                 return entity;
@@ -608,7 +608,7 @@ namespace braraVio.Data.Common.Entity
             this.InternalProperties.Clear();
             this.DeletedProperties.Clear();
             await context.Entry(this).Collection(c => c.InternalProperties).LoadAsync();
-            return (T)result;
+            return result;
 
         }
 
