@@ -71,7 +71,7 @@ namespace braraVio.OdbUtil.Model
                 switch (ex.HResult)
                 {
                     // These HRESULTs are reported to the console as access denied on the file.
-                    case -2147217381:
+                    case (int)OrgDbErrorEnum.ORGDB_E_INVALIDOPENMODE:
                     case -2147024864:
                         _logger.Warn("Could not access the database file '{0}'!", Filename);
                         Console.WriteLine(Properties.Resources.AccessDeniedFormat, Filename);

@@ -85,7 +85,7 @@ namespace braraVio.OdbPropertyManager.Model
         DatabaseInstance?.Rollback();
         switch (e.HResult)
         {
-          case -2147217381:
+          case (int)OrgDbErrorEnum.ORGDB_E_INVALIDOPENMODE:
           // A file locked by another session surfaces as this distinct exception type, so callers
           // can tell it apart from other failures.
           case -2147024864: // HRESULT 80070020 - File is blocked by another user/session
