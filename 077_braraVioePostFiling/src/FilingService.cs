@@ -279,7 +279,7 @@ namespace braraVio.ePost.Filing
                     // This COM error code is treated as a save-check failure on a field; the
                     // failing field's name and, when defined, its evaluated message are added so
                     // the user sees which field blocked the save.
-                    if (table != null && e.ErrorCode == -2147217290)
+                    if (table != null && e.ErrorCode == (int)braraVio.Interop.DbServer.OrgDbErrorEnum.ORGDB_E_ILLEGALFIELDVALUE)
                     {
                         var errMessage = "";
                         if (table.LastSaveErrorField.SaveCheckErrorMessagePrq != null)
@@ -453,7 +453,7 @@ namespace braraVio.ePost.Filing
             {
                 // Same save-check error code as in Filing: the failing field and its evaluated
                 // message replace the raw COM text in the balloon tip.
-                if (table != null && e.ErrorCode == -2147217290)
+                if (table != null && e.ErrorCode == (int)braraVio.Interop.DbServer.OrgDbErrorEnum.ORGDB_E_ILLEGALFIELDVALUE)
                 {
                     var errMessage = "";
                     if (table.LastSaveErrorField.SaveCheckErrorMessagePrq != null)

@@ -926,7 +926,7 @@ Partial Public Class DbAlarmRepository
             ' The log message treats this code as ORGDB_E_ILLEGALFIELDVALUE. It is rethrown as
             ' FieldContentDoesNotMatchConditionException carrying the failing field and its
             ' save-check message. Other COM errors are only logged and rethrown unchanged.
-            If ex.ErrorCode = -2147217290 Then
+            If ex.ErrorCode = OrgDbErrorEnum.ORGDB_E_ILLEGALFIELDVALUE Then
                 Dim txtMsg As String = String.Empty
                 If Not wufAlarmTable.LastSaveErrorField.SaveCheckErrorMessagePrq Is Nothing Then
                     txtMsg = CStr(wufAlarmTable.LastSaveErrorField.SaveCheckErrorMessagePrq.Evaluate())
