@@ -145,32 +145,22 @@ namespace braraVio.SqlExport.Gui.ViewModels
         designDataExport.OdbxFilePath = this.OdbxFilePath;
         designDataExport.Password = new NetworkCredential(string.Empty, this.Password).Password;
         designDataExport.UserName = this.UserName;
-        EventHandler<UserMessageEventArgs> handler = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-        designDataExport.UserMessage += handler;
-        EventHandler<ProgressControlEventArgs> onProgressControl = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-        designDataExport.ProgressControl += onProgressControl;
-        EventHandler<ProgressEventArgs> onNotifyProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-        designDataExport.NotifyProgress += onNotifyProgress;
-        EventHandler<ProgressControlEventArgs> subProgress = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-        designDataExport.SubProgressControl += subProgress;
-        EventHandler<ProgressEventArgs> onNotifySubProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-        designDataExport.NotifySubProgress += onNotifySubProgress;
+        designDataExport.UserMessage += this.Export_LogMessage;
+        designDataExport.ProgressControl += this.Export_OnProgressControl;
+        designDataExport.NotifyProgress += this.Export_OnNotifyProgress;
+        designDataExport.SubProgressControl += this.Export_OnSubProgressControl;
+        designDataExport.NotifySubProgress += this.Export_OnNotifySubProgress;
         try
         {
           await designDataExport.RunAsync(facade);
         }
         finally
         {
-          EventHandler<ProgressEventArgs> onNotifySubProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-          designDataExport.NotifySubProgress -= onNotifySubProgress1;
-          EventHandler<ProgressControlEventArgs> subProgress1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-          designDataExport.SubProgressControl -= subProgress1;
-          EventHandler<ProgressEventArgs> onNotifyProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-          designDataExport.NotifyProgress -= onNotifyProgress1;
-          EventHandler<ProgressControlEventArgs> onProgressControl1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-          designDataExport.ProgressControl -= onProgressControl1;
-          EventHandler<UserMessageEventArgs> handler1 = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-          designDataExport.UserMessage -= handler1;
+          designDataExport.NotifySubProgress -= this.Export_OnNotifySubProgress;
+          designDataExport.SubProgressControl -= this.Export_OnSubProgressControl;
+          designDataExport.NotifyProgress -= this.Export_OnNotifyProgress;
+          designDataExport.ProgressControl -= this.Export_OnProgressControl;
+          designDataExport.UserMessage -= this.Export_LogMessage;
         }
       }
     }
@@ -331,32 +321,22 @@ namespace braraVio.SqlExport.Gui.ViewModels
         UserName = this.UserName
       })
       {
-        EventHandler<UserMessageEventArgs> handler = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-        documentsExport.UserMessage += handler;
-        EventHandler<ProgressControlEventArgs> onProgressControl = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-        documentsExport.ProgressControl += onProgressControl;
-        EventHandler<ProgressEventArgs> onNotifyProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-        documentsExport.NotifyProgress += onNotifyProgress;
-        EventHandler<ProgressControlEventArgs> subProgress = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-        documentsExport.SubProgressControl += subProgress;
-        EventHandler<ProgressEventArgs> onNotifySubProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-        documentsExport.NotifySubProgress += onNotifySubProgress;
+        documentsExport.UserMessage += this.Export_LogMessage;
+        documentsExport.ProgressControl += this.Export_OnProgressControl;
+        documentsExport.NotifyProgress += this.Export_OnNotifyProgress;
+        documentsExport.SubProgressControl += this.Export_OnSubProgressControl;
+        documentsExport.NotifySubProgress += this.Export_OnNotifySubProgress;
         try
         {
           await documentsExport.RunAsync(facade);
         }
         finally
         {
-          EventHandler<ProgressEventArgs> onNotifySubProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-          documentsExport.NotifySubProgress -= onNotifySubProgress1;
-          EventHandler<ProgressControlEventArgs> subProgress1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-          documentsExport.SubProgressControl -= subProgress1;
-          EventHandler<ProgressEventArgs> onNotifyProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-          documentsExport.NotifyProgress -= onNotifyProgress1;
-          EventHandler<ProgressControlEventArgs> onProgressControl1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-          documentsExport.ProgressControl -= onProgressControl1;
-          EventHandler<UserMessageEventArgs> handler1 = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-          documentsExport.UserMessage -= handler1;
+          documentsExport.NotifySubProgress -= this.Export_OnNotifySubProgress;
+          documentsExport.SubProgressControl -= this.Export_OnSubProgressControl;
+          documentsExport.NotifyProgress -= this.Export_OnNotifyProgress;
+          documentsExport.ProgressControl -= this.Export_OnProgressControl;
+          documentsExport.UserMessage -= this.Export_LogMessage;
         }
       }
     }
@@ -731,16 +711,11 @@ namespace braraVio.SqlExport.Gui.ViewModels
         metadataExport.OdbxFilePath = this.OdbxFilePath;
         metadataExport.Password = new NetworkCredential(string.Empty, this.Password).Password;
         metadataExport.UserName = this.UserName;
-        EventHandler<UserMessageEventArgs> handler = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-        metadataExport.UserMessage += handler;
-        EventHandler<ProgressControlEventArgs> onProgressControl = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-        metadataExport.ProgressControl += onProgressControl;
-        EventHandler<ProgressEventArgs> onNotifyProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-        metadataExport.NotifyProgress += onNotifyProgress;
-        EventHandler<ProgressControlEventArgs> subProgress = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-        metadataExport.SubProgressControl += subProgress;
-        EventHandler<ProgressEventArgs> onNotifySubProgress = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-        metadataExport.NotifySubProgress += onNotifySubProgress;
+        metadataExport.UserMessage += this.Export_LogMessage;
+        metadataExport.ProgressControl += this.Export_OnProgressControl;
+        metadataExport.NotifyProgress += this.Export_OnNotifyProgress;
+        metadataExport.SubProgressControl += this.Export_OnSubProgressControl;
+        metadataExport.NotifySubProgress += this.Export_OnNotifySubProgress;
         try
         {
           this.Export_LogMessage(this, new UserMessageEventArgs(DateTime.Now.ToString(CultureInfo.CurrentCulture) + " - " + Resources.Text_Initialized));
@@ -748,16 +723,11 @@ namespace braraVio.SqlExport.Gui.ViewModels
         }
         finally
         {
-          EventHandler<ProgressEventArgs> onNotifySubProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifySubProgress);
-          metadataExport.NotifySubProgress -= onNotifySubProgress1;
-          EventHandler<ProgressControlEventArgs> subProgress1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnSubProgressControl);
-          metadataExport.SubProgressControl -= subProgress1;
-          EventHandler<ProgressEventArgs> onNotifyProgress1 = new EventHandler<ProgressEventArgs>(this.Export_OnNotifyProgress);
-          metadataExport.NotifyProgress -= onNotifyProgress1;
-          EventHandler<ProgressControlEventArgs> onProgressControl1 = new EventHandler<ProgressControlEventArgs>(this.Export_OnProgressControl);
-          metadataExport.ProgressControl -= onProgressControl1;
-          EventHandler<UserMessageEventArgs> handler1 = new EventHandler<UserMessageEventArgs>(this.Export_LogMessage);
-          metadataExport.UserMessage -= handler1;
+          metadataExport.NotifySubProgress -= this.Export_OnNotifySubProgress;
+          metadataExport.SubProgressControl -= this.Export_OnSubProgressControl;
+          metadataExport.NotifyProgress -= this.Export_OnNotifyProgress;
+          metadataExport.ProgressControl -= this.Export_OnProgressControl;
+          metadataExport.UserMessage -= this.Export_LogMessage;
         }
       }
     }
@@ -863,17 +833,17 @@ namespace braraVio.SqlExport.Gui.ViewModels
           this.CurrentDefaultTenantName = MetadataTenant.NameFromPropertyValue(this.CurrentMasterTenant);
       }
       DbTenants tenants = controller.Tenants;
-      TenantInfo tenantInfo1;
+      TenantInfo tenantInfo;
       if (tenants != null && tenants.Count > 0)
       {
         this.HasTenants = true;
         if (controller.Tenants.Count == 1)
         {
-          tenantInfo1 = new TenantInfo(controller.Tenants[(object) 0]);
-          this.OdbTenantInfo.Add(tenantInfo1);
+          tenantInfo = new TenantInfo(controller.Tenants[(object) 0]);
+          this.OdbTenantInfo.Add(tenantInfo);
           this.SelectedTenant = this.OdbTenantInfo.First<TenantInfo>();
           this.HasDefaultTenant = true;
-          this.HasValidDefaultTenant = tenantInfo1.ObjectId != Guid.Empty;
+          this.HasValidDefaultTenant = tenantInfo.ObjectId != Guid.Empty;
         }
         else
         {
@@ -883,23 +853,23 @@ namespace braraVio.SqlExport.Gui.ViewModels
           bool flag = false;
           if (!string.IsNullOrEmpty(this.CurrentDefaultTenantName))
           {
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == MetadataTenant.ObjectIdFromPropertyValue(this.CurrentMasterTenant));
-            if (tenantInfo1 != null)
+            tenantInfo = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == MetadataTenant.ObjectIdFromPropertyValue(this.CurrentMasterTenant));
+            if (tenantInfo != null)
             {
-              this.SelectedTenant = tenantInfo1;
+              this.SelectedTenant = tenantInfo;
               flag = true;
             }
           }
           else if (str != null)
           {
             Guid objectId = Guid.Parse(str);
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == objectId);
-            this.SelectedTenant = tenantInfo1;
+            tenantInfo = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.ObjectId == objectId);
+            this.SelectedTenant = tenantInfo;
           }
           if (this.SelectedTenant == null)
           {
-            tenantInfo1 = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.Name.Equals("Default", StringComparison.OrdinalIgnoreCase)) ?? this.OdbTenantInfo.First<TenantInfo>();
-            this.SelectedTenant = tenantInfo1;
+            tenantInfo = this.OdbTenantInfo.FirstOrDefault<TenantInfo>(p => p.Name.Equals("Default", StringComparison.OrdinalIgnoreCase)) ?? this.OdbTenantInfo.First<TenantInfo>();
+            this.SelectedTenant = tenantInfo;
           }
           this.HasValidDefaultTenant = this.SelectedTenant != null && this.SelectedTenant.ObjectId != Guid.Empty;
           this.HasDefaultTenant = true;
@@ -2165,8 +2135,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             this.IsTotalProgressVisible = true;
             break;
           case TableExportEventAction.TableExportTableTypeExportCompleted:
-            int totalProgressCurrent1 = this.TotalProgressCurrent;
-            this.TotalProgressCurrent = totalProgressCurrent1 + 1;
+            ++this.TotalProgressCurrent;
             TableExportItem tableExportItem1 = this.TableExportItems.FirstOrDefault<TableExportItem>(p => p.TableObjectId == args.TableObjectId);
             if (tableExportItem1 != null)
             {
@@ -2179,8 +2148,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             MainViewModel._logger.Info("Adding table export updater for table '" + args.TableObjectId.ToStringWithoutBraces() + "'");
             if (args.ExpectedCount == 0)
             {
-              int totalProgressCurrent2 = this.TotalProgressCurrent;
-              this.TotalProgressCurrent = totalProgressCurrent2 + 1;
+              ++this.TotalProgressCurrent;
               break;
             }
             this.TableExportItems.Add(new TableExportItem(args.TableObjectId, args.TableName, args.ExpectedCount));
