@@ -49,13 +49,12 @@ namespace braraVio.TextModule
         /// <returns>Der Text ohne HTML-Tags</returns>
         public string RemoveHTMLTags(string HTMLCode)
         {
-            // Entities are decoded before tags are stripped, so escaped markup such as "&lt;b&gt;"
-            // also becomes a tag and is removed. For example "&lt;b&gt;Hi&lt;/b&gt;" turns into
-            // "Hi".
-            string decoded = WebUtility.HtmlDecode(HTMLCode);
+            // Tags are stripped before entities are decoded, so escaped text such as "&lt;b&gt;"
+            // stays as text. For example "&lt;b&gt;Hi&lt;/b&gt;" turns into "<b>Hi</b>".
             // The pattern removes anything from '<' to the next '>'. A lone '<' with no closing
             // '>' stays in the text.
-            string cleaned = System.Text.RegularExpressions.Regex.Replace(decoded, "<[^>]*>", string.Empty);
+            string stripped = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "<[^>]*>", string.Empty);
+            string cleaned = WebUtility.HtmlDecode(stripped);
 
             return cleaned;
         }

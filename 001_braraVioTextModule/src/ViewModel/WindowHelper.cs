@@ -27,12 +27,13 @@ namespace braraVio.TextModule.ViewModel
 
             try
             {
-                TextModule textModule = new TextModule(orgDb);
+                ViewModule viewModel = null;
 
-                // Marshals to the UI thread. Note that the TextModule is created before this call,
-                // on the caller's thread.
+                // Marshals to the UI thread. The TextModule is created and shown on the UI thread.
                 Application.Current.Dispatcher.Invoke(() =>
                 {
+                    TextModule textModule = new TextModule(orgDb);
+                    viewModel = textModule.DataContext as ViewModule;
                     Element element = new Element();
                     // Blocks until the window closes through Insert, Exit or the close box. After
                     // Exit, SelectedItem_TextModule is null.
@@ -50,13 +51,13 @@ namespace braraVio.TextModule.ViewModel
 
                 // This check runs after the dialog has closed, on the calling thread, and contacts
                 // the database again.
-                if ((textModule.DataContext as ViewModule).IsFeatureCodeValid == false)
+                if (viewModel.IsFeatureCodeValid == false)
                 {
                     // Ohne FeatureCode wird nur Klartext zurückgegeben
                     // Durchsucht den HTML-Code nach HTML-Tags und entfernt diese
                     // Ursache: Nicht alle Email-Server verkraften auch nur ein HTML-Tag im Body
-                    returnValue = WebUtility.HtmlDecode(returnValue);
                     returnValue = Regex.Replace(returnValue, "<[^>]*>", String.Empty);
+                    returnValue = WebUtility.HtmlDecode(returnValue);
                 }
 
                 return returnValue;
