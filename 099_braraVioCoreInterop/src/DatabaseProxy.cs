@@ -103,13 +103,13 @@ namespace braraVio.Core.Interop
 
                 // build result
                 var sb = new DbConnectionStringBuilder();
-                // Example: Provider=X;Data Source="a.odb" gives Data Source=a.odb. Empty pieces,
-                // and pieces whose value holds another '=', give more or fewer than two parts and
-                // are dropped. So is any key that contains "provider".
+                // Example: Provider=X;Data Source="a.odb" gives Data Source=a.odb. Empty pieces
+                // give fewer than two parts and are dropped, and so is any key that contains
+                // "provider". A value keeps any '=' it holds.
                 foreach (var piece in ConnectionString.Split(';'))
                 {
                     // split up into pairs/Value
-                    var keyValue = piece.Trim().Split('=');
+                    var keyValue = piece.Trim().Split(new[] { '=' }, 2);
 
                     // add to result
                     if (keyValue.Length == 2 && !keyValue[0].ToLowerInvariant().Contains("provider"))

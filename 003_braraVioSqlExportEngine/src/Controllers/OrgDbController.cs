@@ -41,18 +41,16 @@ namespace braraVio.SqlExport.Engine.Controllers
             {
                 if (string.IsNullOrWhiteSpace(ConnectionString)) return null;
                 var builder = new DbConnectionStringBuilder();
-                // The string is split by hand on ';' and '='. Any part whose value itself holds
-                // '=' or ';' has more than two pieces and is dropped without notice.
-                var orgConnectionStringParts = ConnectionString.Split(';');
-                foreach (var part in orgConnectionStringParts)
+                // The string is parsed by DbConnectionStringBuilder, so quoted values and values
+                // holding '=' or ';' are kept whole.
+                var orgConnectionStringParts = new DbConnectionStringBuilder { ConnectionString = ConnectionString };
+                foreach (string key in orgConnectionStringParts.Keys)
                 {
-                    var nameValuePair = part.Trim().Split('=');
-                    if (nameValuePair.Length != 2) continue;
                     // Every key whose name contains "provider" is removed, in any case, because
                     // the plain DbConnectionStringBuilder form is meant for clients that reject
                     // that key.
-                    if (nameValuePair[0].ToLowerInvariant().Contains("provider")) continue;
-                    builder.Add(nameValuePair[0], nameValuePair[1].TrimStart('"').TrimEnd('"'));
+                    if (key.ToLowerInvariant().Contains("provider")) continue;
+                    builder.Add(key, orgConnectionStringParts[key]);
                 }
                 return builder.ToString();
             }
@@ -480,9 +478,10 @@ namespace braraVio.SqlExport.Engine.Controllers
         {
             ExportControllerBase.EnsureTableArray(ref indirectMasterTables);
             var pos = indirectMasterTables.Length + 1 - 1;
-            // An ImportView table is neither added nor walked past. Master tables reached twice
-            // are added again, because there is no visited set.
+            // An ImportView table is neither added nor walked past. Master tables already in the
+            // array are not added or walked again, so cycles end.
             if (TableInfoDictionary.ContainsKey(table.Name) && TableInfoDictionary[table.Name].ImportView) return;
+            if (Array.IndexOf(indirectMasterTables, table) >= 0) return;
             Array.Resize(ref indirectMasterTables, pos + 1);
             indirectMasterTables[pos] = table;
             foreach (OrgDbDef.Relation relation in table.MasterRelations)
