@@ -135,7 +135,7 @@ namespace braraVio.SqlExport.Engine.Controllers
           }
 
           SqlTransaction trans = conn.BeginTransaction();
-          var r = new Regex(@"\s[gG][oO]");
+          var r = new Regex(@"^\s*GO\s*(?:--.*)?$", RegexOptions.Multiline | RegexOptions.IgnoreCase);
           var statements = r.Split(script).Select(s => s.Trim()).Where(p => !string.IsNullOrEmpty(p)).ToArray();
 
           try
