@@ -138,8 +138,9 @@ namespace braraVio.SqlExport.Engine.Controllers
                 }
 
                 bool success = false;
-                // There is no retry limit: an error that keeps returning the unspecified HRESULT,
-                // or a connection that stays busy, keeps this loop running forever.
+                bool retried = false;
+                // An error with the unspecified HRESULT is retried once; a connection that stays
+                // busy keeps this loop running forever.
                 while (!success)
                 {
                     try
@@ -162,10 +163,11 @@ namespace braraVio.SqlExport.Engine.Controllers
                     }
                     catch (System.Runtime.InteropServices.COMException ex)
                     {
-                        // Unspecified errors are retried
-                        if (ex.HResult == unchecked((int)0x80004005))
+                        // Unspecified errors are retried once
+                        if (ex.HResult == unchecked((int)0x80004005) && !retried)
                         {
-                            // Only E_FAIL (0x80004005) is retried; every other COM error is
+                            retried = true;
+                            // Only E_FAIL (0x80004005) is retried, and only once; every other COM error or a repeated one is
                             // rethrown and logged by the outer handler with its HRESULT shown as
                             // eight hex digits.
                             continue;
