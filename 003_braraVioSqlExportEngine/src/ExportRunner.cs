@@ -1226,7 +1226,7 @@ public sealed class ExportRunner : ControllerBase
             return;
 
         OnUserMessage($"Lösche Original-Tabelle '{tableInfo.SourceTableName}'.", UserMessageSeverity.Information);
-        TargetSqlController.ExecuteCommand("DROP TABLE " + tableInfo.SourceTableName + " ", OrgSqlExecuteOptionsEnum.Normal);
+        TargetSqlController.ExecuteCommand("DROP TABLE " + SqlControllerBase.B(tableInfo.SourceTableName) + " ", OrgSqlExecuteOptionsEnum.Normal);
         tableInfo.SourceTableName = "";
     }
 

@@ -251,6 +251,8 @@ namespace braraVio.SqlExport.Engine.Controllers
                 var parser = SourceTable.Parent.Parent.Parser;
                 var descriptors = FieldNames.Where(p => { return parser.CheckExpression(p, out _) == -1; })
                     .Select(s => parser.CreateRequest(s)).Cast<object>().ToList();
+                FieldNamesByRecordsetPosition = FieldNamesByRecordsetPosition
+                    .Where((k, i) => parser.CheckExpression(FieldNames.ElementAt(i), out _) == -1).ToArray();
 
                 // Calculate amount of records to fetch with each step
                 int recordsToFetch = _countRecordsToFetch + 1;
@@ -360,9 +362,9 @@ namespace braraVio.SqlExport.Engine.Controllers
                 // IDENTITY_INSERT is turned on so identity values from the source are kept; the
                 // finally block turns it off again even when the insert fails.
                 var cmd = "SET IDENTITY_INSERT " + B(TableInfo.Name) + " ON" + Environment.NewLine +
-                          "INSERT INTO " + TableInfo.Name + Environment.NewLine +
+                          "INSERT INTO " + B(TableInfo.Name) + Environment.NewLine +
                           " (" + TableInfo.DestFieldNames + ")" + Environment.NewLine +
-                          " SELECT " + TableInfo.SourceFieldNames + " FROM " + B(SourceSqlDatabaseName) + ".." + TableInfo.SourceTableName;
+                          " SELECT " + TableInfo.SourceFieldNames + " FROM " + B(SourceSqlDatabaseName) + ".." + B(TableInfo.SourceTableName);
 
                 controller.ExecuteCommand(cmd);
                 OnUserMessage($"Abschluss des Imports der Tabellendaten aus {TableInfo.SourceTableName}.",
