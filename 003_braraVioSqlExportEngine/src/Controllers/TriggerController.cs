@@ -102,8 +102,8 @@ namespace braraVio.SqlExport.Engine.Controllers
 						case OrgDbValTypesEnum.OrgOdbValLong:
 							// Excludes the row being numbered, so its own value does not count.
 							// With existing values 1..7 the new row gets 8. MAX over no rows is
-							// NULL, so the first row of an empty table gets NULL.
-							autoCountValue = "(SELECT MAX(" + strAutoCountFieldName + ") FROM " + tablename + " WHERE " + B(Definitions.RECORDNO_FIELD_NAME) + " <> @RecordNo) + 1";
+							// NULL and counts as 0, so the first row of an empty table gets 1.
+							autoCountValue = "ISNULL((SELECT MAX(" + strAutoCountFieldName + ") FROM " + tablename + " WHERE " + B(Definitions.RECORDNO_FIELD_NAME) + " <> @RecordNo), 0) + 1";
 							break;
 						case OrgDbValTypesEnum.OrgOdbValString:
 							// String counters only consider values starting with the replica id
