@@ -1013,7 +1013,7 @@ namespace braraVio.SqlExport.Engine
 
     /// <summary>
     /// Does nothing when no database is assigned. Otherwise it closes the database and releases it
-    /// if it is a COM object. The field keeps its reference.
+    /// if it is a COM object, and then clears the field.
     /// </summary>
     public void CloseDatabase()
     {
@@ -1024,6 +1024,7 @@ namespace braraVio.SqlExport.Engine
 
       OrgDatabase.Close();
       OrgDatabase.ReleaseIfComObject(false);
+      _database = null;
     }
 
     /// <summary>
