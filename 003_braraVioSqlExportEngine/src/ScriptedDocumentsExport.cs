@@ -96,10 +96,9 @@ namespace braraVio.SqlExport.Engine
 
         public override void Dispose()
     {
-            // Resources are only freed by Dispose(true), so this path leaves the database and
-            // scope open.
-            Dispose(disposing: false);
-            base.Dispose(false);
+            // Resources are only freed by Dispose(true).
+            Dispose(disposing: true);
+            base.Dispose(true);
             GC.SuppressFinalize(this);
         }
 
@@ -224,6 +223,7 @@ namespace braraVio.SqlExport.Engine
                 {
                     _logger.Error(ex);
                     await facade.RollbackTransactionAsync();
+                    throw;
                 }
                 finally
                 {
