@@ -43,9 +43,9 @@ namespace braraVio.Components.HTMLEMails
                   }
                   catch (Exception ex)
                   {
-                        // Errors are only logged; the caller gets no sign of a failed save, and a
-                        // truncated file may be left behind.
+                        // Errors are logged and rethrown so the caller learns of a failed save.
                         _logger.Error(ex);
+                        throw;
                   }
                   finally
                   {
