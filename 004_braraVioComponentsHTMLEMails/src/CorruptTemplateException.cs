@@ -10,6 +10,7 @@ namespace braraVio.Components.HTMLEMails
       public class CorruptTemplateException : Exception
       {
             public CorruptTemplateException(string templatePath, Exception innerException)
+                  : base(Properties.Resources.CorruptTemplateExceptionMessage + " (" + new FileInfo(templatePath).Name + ")", innerException)
             {
                   TemplateInfo = new FileInfo(templatePath);
                   InnerException = innerException;
@@ -18,13 +19,12 @@ namespace braraVio.Components.HTMLEMails
             public FileInfo TemplateInfo { get; }
 
             /// <summary>
-            /// Hides the base property, so a caller typed as Exception sees the base InnerException
-            /// instead of this one.
+            /// Hides the base property; the base InnerException holds the same exception.
             /// </summary>
             public new Exception InnerException { get; }
 
             /// <summary>
-            /// Hides the base Message, so it only shows through a reference of this type.
+            /// Hides the base Message; the base carries the same text.
             /// </summary>
             public new string Message =>
                  Properties.Resources.CorruptTemplateExceptionMessage + " (" + TemplateInfo.Name + ")";
