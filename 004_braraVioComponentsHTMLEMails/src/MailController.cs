@@ -157,11 +157,10 @@ namespace braraVio.Components.HTMLEMails
             try
             {
                 List<MailAddress> addressePlus = new List<MailAddress>(){};
-                // Split never yields null entries, so the filter passes everything; an empty
-                // segment such as the one after a trailing separator reaches GetMailAddressObject
-                // and throws.
+                // Empty or blank segments, such as the one after a trailing separator, are
+                // skipped so they do not reach GetMailAddressObject.
                 var adresses = addresses.Split(separator);
-                foreach (var item in adresses.Where(ad => ad != null))
+                foreach (var item in adresses.Where(ad => !string.IsNullOrWhiteSpace(ad)))
                 {
                     var add = GetMailAddressObject(item);
                     addressePlus.Add(add);
