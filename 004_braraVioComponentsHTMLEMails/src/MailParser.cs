@@ -466,6 +466,7 @@ namespace braraVio.Components.HTMLEMails
                     fileName = item;
                 }
 
+                file = new FileInfo(fileName);
                 try
                 {
                     _logger.DebugFormat("Final attachment path: {0}", fileName);
@@ -474,8 +475,7 @@ namespace braraVio.Components.HTMLEMails
                 }
                 catch (Exception ex)
                 {
-                    // file is never assigned, so this branch never runs and a failing attachment
-                    // is silently skipped.
+                    // file holds the attachment path, so a failing attachment aborts the request.
                     if (file != null)
                     {
                         _logger.FatalFormat("Exception while adding attachment: \"{0}\" - aborting request: {1} ",file.FullName, ex);
