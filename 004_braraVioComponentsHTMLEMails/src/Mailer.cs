@@ -204,7 +204,7 @@ namespace braraVio.Components.HTMLEMails
                 else if (account.SmtpAuthMethod == "CRAM-MD5")
                     _smtpServer.LoginCRAM(account.UserName, pwd);
                 else if (account.SmtpAuthMethod == "NTLM")
-                    _smtpServer.LoginSSPI(Limilabs.Client.Authentication.SSPIMechanism.NTLM, account.Domain + @"/" + account.UserName, pwd);
+                    _smtpServer.LoginSSPI(Limilabs.Client.Authentication.SSPIMechanism.NTLM, account.Domain + @"\" + account.UserName, pwd);
                 else
                     _logger.Error(MethodBase.GetCurrentMethod()?.Name + "()...invalid SmtpAuthMethod");
             }
@@ -449,10 +449,10 @@ namespace braraVio.Components.HTMLEMails
             try
             {
                 IMail limiMail = this.ConvertToLimiMail(mail);
-                // If sending throws, the mail's LimiMail and log stay unset, yet the send entry is
+                mail.LimiMail = limiMail;
+                // If sending throws, the mail's log stays unset, yet the send entry is
                 // still written in the finally block with the error text.
                 retVal = _smtpServer.SendMessage(limiMail);
-                mail.LimiMail = limiMail;
                 SMTPLog = GetSendMessageResultAllResponses(retVal.AllResponses);
                 mail.SMTPLogFull = SMTPLog;
             }
