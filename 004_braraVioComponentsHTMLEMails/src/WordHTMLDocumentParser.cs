@@ -116,9 +116,9 @@ namespace braraVio.Components.HTMLEMails
             fileType = Match.Groups[2].Value;
             switch (fileType.ToLower())
             {
-                // Only http links stay remote; https sources have "https:" in group 2 and are
-                // treated as a subfolder.
+                // http and https links stay remote.
                 case "http:":
+                case "https:":
                     return retVal;
 
                 case "file:":
