@@ -54,9 +54,9 @@ namespace braraVio.Shared.Windows.Behaviors
 				settings[settingsName] = value;
 			}
 			catch {
-				// Registers the unknown setting on failure; the given value is then only stored
-				// when nothing was saved yet.
+				// Registers the unknown setting on failure; the given value is then stored.
 				settings.Get(value, settingsName);
+				settings[settingsName] = value;
 			}
 		}
 
