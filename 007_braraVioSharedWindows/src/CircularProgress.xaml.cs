@@ -92,8 +92,8 @@ namespace braraVio.Shared.Windows
         {
             _animationTimer.Stop();
             _animationTimer.Tick -= CircularProgress_AnimationTick;
-            // Resets to the arrow cursor globally, even if another indicator is still visible.
-            Mouse.OverrideCursor = Cursors.Arrow;
+            // Clears the global cursor override, even if another indicator is still visible.
+            Mouse.OverrideCursor = null;
         }
     }
 }
