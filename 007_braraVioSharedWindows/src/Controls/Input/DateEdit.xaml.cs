@@ -149,6 +149,7 @@ namespace braraVio.Shared.Windows.Controls.Input
 		{
 			InitializeComponent();
 			ExpandEditorCommand = new RelayCommand(Execute_ExpandEditorCommand);
+			AvailableDays = Enumerable.Range(1, MaxDays);
 			// The control binds to its own properties, so an outer DataContext is not inherited by
 			// its children.
 			DataContext = this;
