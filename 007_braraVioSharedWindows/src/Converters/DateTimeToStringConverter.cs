@@ -14,7 +14,7 @@ namespace braraVio.Shared.Windows.Converters
             if (dtValue != null)
                 return dtValue.Value.ToString(String.IsNullOrEmpty(parameter as string) ? "yyyy-MM-dd HH:mm" : (string)parameter, culture);
             if (tsValue != null)
-                return tsValue.Value.ToString(String.IsNullOrEmpty(parameter as string) ? "dd hh\\:mm\\:ss" : (string)parameter, culture);
+                return tsValue.Value.ToString(String.IsNullOrEmpty(parameter as string) ? "dd\\ hh\\:mm\\:ss" : (string)parameter, culture);
 
             return String.Empty;
         }
