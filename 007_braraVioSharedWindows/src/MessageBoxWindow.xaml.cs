@@ -307,12 +307,12 @@ namespace braraVio.Shared.Windows
                 {
                     MessageBoxImage.Question => SystemIcons.Question,
                     MessageBoxImage.Hand => SystemIcons.Error,
-                    MessageBoxImage.None => SystemIcons.Hand,
+                    MessageBoxImage.None => null,
                     MessageBoxImage.Exclamation => SystemIcons.Exclamation,
                     MessageBoxImage.Asterisk => SystemIcons.Asterisk,
                     _ => throw new ArgumentOutOfRangeException()
                 };
-                ImageSource = Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
+                ImageSource = icon == null ? null : Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
             }
             catch { /* ignore the exception */ }
         }
@@ -342,12 +342,12 @@ namespace braraVio.Shared.Windows
             {
                 MessageBoxImage.Question => SystemIcons.Question,
                 MessageBoxImage.Hand => SystemIcons.Error,
-                MessageBoxImage.None => SystemIcons.Hand,
+                MessageBoxImage.None => null,
                 MessageBoxImage.Exclamation => SystemIcons.Exclamation,
                 MessageBoxImage.Asterisk => SystemIcons.Information,
                 _ => throw new ArgumentOutOfRangeException()
             };
-            ImageSource = Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
+            ImageSource = icon == null ? null : Imaging.CreateBitmapSourceFromHIcon(icon.Handle, Int32Rect.Empty, BitmapSizeOptions.FromEmptyOptions());
         }
     }
 }
