@@ -107,7 +107,14 @@ namespace braraVio.Shared.Windows
         {
             // The timer is paused while the callback runs so slow UI work cannot overlap the next
             // tick; the finally block re-arms it.
-            _messageTimer.Change(-1,-1);
+            try
+            {
+                _messageTimer.Change(-1,-1);
+            }
+            catch (ObjectDisposedException)
+            {
+                return;
+            }
             int messageDuration = MessageDuration;
 
             // Anything created at or before now minus the duration expires. Example: at 12:00:10
@@ -150,7 +157,13 @@ namespace braraVio.Shared.Windows
             {
                 // Re-arms the timer even after a cancellation; once the timer is disposed, Change
                 // throws ObjectDisposedException.
-                _messageTimer.Change(MessageTimerInterval, MessageTimerInterval);
+                try
+                {
+                    _messageTimer.Change(MessageTimerInterval, MessageTimerInterval);
+                }
+                catch (ObjectDisposedException)
+                {
+                }
             }
         }
         private void OnClearObservers(object sender, EventArgs args)
