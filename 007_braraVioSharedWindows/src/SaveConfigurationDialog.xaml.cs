@@ -30,11 +30,12 @@ namespace braraVio.Shared.Windows
       // start.
       DataContext = this;
 
-      InitializeComponent();
-
       CancelCommand = new RelayCommand(Execute_CancelCommand);
       FolderCommand = new RelayCommand(Execute_FolderCommand, CanExecute_FolderCommand);
       SaveCommand = new RelayCommand(Execute_SaveCommand, CanExecute_SaveCommand);
+
+      InitializeComponent();
+
       // The commands only re-evaluate CanExecute when RequerySuggested fires, so each property
       // change below invalidates it explicitly.
       CommandManager.RequerySuggested += CommandManager_OnRequerySuggested;
@@ -171,13 +172,13 @@ namespace braraVio.Shared.Windows
 
     private void Execute_SaveCommand(object obj)
     {
-      if (SaveExisting)
+      if (SaveExisting && File.Exists(ConfigurationFile))
       {
         // The backup takes the full file name plus "_bak", e.g. "a.odbx" becomes "a.odbx_bak".
         var newFilepath = ConfigurationFile + "_bak";
-        // File.Copy without overwrite throws if a backup of that name already exists, and also
-        // throws if the source file does not exist.
-        File.Copy(ConfigurationFile, newFilepath);
+        // File.Copy with overwrite replaces an earlier backup of that name; no backup is made
+        // when the source file does not exist.
+        File.Copy(ConfigurationFile, newFilepath, true);
       }
 
       DialogResult = true;
