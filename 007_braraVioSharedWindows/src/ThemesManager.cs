@@ -101,7 +101,7 @@ namespace braraVio.Shared.Windows
         {
             // use default if no theme was supplied
             if (string.IsNullOrEmpty(themeName)) themeName = DefaultThemeName;
-            // throw if specified theme can't be loaded
+            // throw if specified theme is not available
             if (AvailableThemes.All(p => p != themeName))
                 throw new ArgumentException("Name '" + themeName + "' is not a valid theme name");
             // try to load user'd selected theme
@@ -113,7 +113,7 @@ namespace braraVio.Shared.Windows
             }
 
             // default to default theme, if available
-            theme = LoadTheme(DefaultThemeName, _availableThemes[DefaultThemeName]);
+            theme = _availableThemes.TryGetValue(DefaultThemeName, out var defaultThemePath) ? LoadTheme(DefaultThemeName, defaultThemePath) : null;
             if (theme != null)
             {
                 InstallTheme(Application.Current, theme);
@@ -203,9 +203,9 @@ namespace braraVio.Shared.Windows
             catch (Exception ex)
             {
                 _logger.Error(ex);
-                // The exception is rethrown after logging, so Initialize does not reach its
-                // fallbacks when loading fails.
-                throw;
+                // Null is returned after logging, so Initialize can try its fallbacks when
+                // loading fails.
+                return null;
             }
         }
 
