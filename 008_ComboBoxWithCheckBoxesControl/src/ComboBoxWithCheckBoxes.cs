@@ -138,6 +138,13 @@ namespace ComboBoxWithCheckBoxesControl
                 _ComboListBoxPlain.Visibility = Visibility.Hidden;
             else
                 _ComboListBoxPlain.Visibility = Visibility.Visible;
+
+            if (ItemsSource != null)
+            {
+                _ComboListBox.ItemsSource = (IEnumerable)ItemsSource;
+                _ComboListBoxPlain.ItemsSource = (IEnumerable)ItemsSource;
+                UpdateSelectedValues();
+            }
         }
 
         private void ClosePreviewBox()
@@ -235,7 +242,9 @@ namespace ComboBoxWithCheckBoxesControl
         {
             var comboBox = sender as ComboBoxWithCheckBoxes;
 
-            if (comboBox != null)
+            // ItemsSource can be set before the template is applied. Until then the template
+            // parts are null, and OnApplyTemplate passes the source on instead.
+            if (comboBox != null && comboBox._ComboListBox != null && comboBox._ComboListBoxPlain != null)
             {
                 // Both lists get the same source, so the IsChecked flags stay shared when
                 // switching between checkbox and single-pick mode.
