@@ -260,11 +260,11 @@ namespace braraVio.Metadata.Entity
 				command.CommandText = "[org].[spInsertCustomFunction]";
 				command.Parameters.Add(new SqlParameter("@currentUser", CurrentUser.ObjectId));
 				command.Parameters.Add(new SqlParameter("@objectId", ObjectId));
-				command.Parameters.Add(new SqlParameter("@name", Name));
-				command.Parameters.Add(new SqlParameter("@expression", Expression));
-				command.Parameters.Add(new SqlParameter("@arguments", ArgumentValues));
+				command.Parameters.Add(new SqlParameter("@name", (object)Name ?? DBNull.Value));
+				command.Parameters.Add(new SqlParameter("@expression", (object)Expression ?? DBNull.Value));
+				command.Parameters.Add(new SqlParameter("@arguments", (object)ArgumentValues ?? DBNull.Value));
 				command.Parameters.Add(new SqlParameter("@returnType", ReturnTypeValue));
-				command.Parameters.Add(new SqlParameter("@comment", Comment));
+				command.Parameters.Add(new SqlParameter("@comment", (object)Comment ?? DBNull.Value));
 				command.Parameters.Add(new SqlParameter("@uniqueId", SqlDbType.Int) { Direction = ParameterDirection.Output });
 				await SaveAsync(context, command);
 				// The procedure returns the database-assigned UniqueId through the output

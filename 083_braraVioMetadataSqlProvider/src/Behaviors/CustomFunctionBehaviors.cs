@@ -89,11 +89,11 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
                     command.CommandText = "[org].[spInsertCustomFunction]";
                     command.Parameters.Add(command.CreateParameter("@currentUser", context.CurrentUserObjectId));
                     command.Parameters.Add(command.CreateParameter("@objectId", function.ObjectId));
-                    command.Parameters.Add(command.CreateParameter("@name", function.Name));
-                    command.Parameters.Add(command.CreateParameter("@expression", function.Expression));
-                    command.Parameters.Add(command.CreateParameter("@arguments", function.ArgumentsValue));
+                    command.Parameters.Add(command.CreateParameter("@name", (object)function.Name ?? DBNull.Value));
+                    command.Parameters.Add(command.CreateParameter("@expression", (object)function.Expression ?? DBNull.Value));
+                    command.Parameters.Add(command.CreateParameter("@arguments", (object)function.ArgumentsValue ?? DBNull.Value));
                     command.Parameters.Add(command.CreateParameter("@returnType", function.ReturnType));
-                    command.Parameters.Add(command.CreateParameter("@comment", function.Comment));
+                    command.Parameters.Add(command.CreateParameter("@comment", (object)function.Comment ?? DBNull.Value));
                     // InputOutput so the procedure can hand back the row's UniqueId, including for
                     // a function saved for the first time.
                     command.Parameters.Add(command.CreateParameter("@uniqueId", function.UniqueId, ParameterDirection.InputOutput));
