@@ -48,7 +48,7 @@ namespace braraVio.Metadata.Entity
                     var dataEntity =
                         dataContext.CustomFunctions.FirstOrDefault(p => p.Name == name);
 
-                    if (dataEntity == null)
+                    if (dataEntity == null || DeletedElements.Any(p => p.Name == name))
                         throw new EntityNotFoundException(name);
 
                     CurrentElements.Add(dataEntity);
@@ -193,6 +193,11 @@ namespace braraVio.Metadata.Entity
 
         public override bool Remove(string name)
         {
+            if (!CanDelete)
+                throw new UnauthorizedAccessException(Resources.Error_PermissionCantDelete);
+            if (IsReadOnly)
+                throw new InvalidOperationException(Resources.Error_CollectionCurrentlyReadOnly);
+
             // Contains may load the entity from the database into the cache, so the cache lookup
             // below can find it.
             if (!Contains(name))
