@@ -200,7 +200,7 @@ namespace braraVio.Metadata.Entity
     #region "IUserMark"
 
     /// <summary>
-    /// Toggles a mark on: an entry already marked is removed first so it is never listed twice. An
+    /// Toggles a mark on: an entry already marked is kept as it is so it is never listed twice. An
     /// entry removed since the last save is revived as Unchanged instead of being re-added, so no
     /// delete and insert of the same row is sent. Returns the new count of marks.
     /// </summary>
@@ -209,7 +209,7 @@ namespace braraVio.Metadata.Entity
       var entry = _markedRecords.FirstOrDefault(p => p.ReferenceObjectId == objectId);
       if (entry != null)
       {
-        _markedRecords.Remove(entry);
+        return _markedRecords.Count;
       }
       entry = _removedEntries.FirstOrDefault(p => p.ReferenceObjectId == objectId);
       if (entry != null)
