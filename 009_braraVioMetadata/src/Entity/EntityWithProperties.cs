@@ -66,6 +66,7 @@ namespace braraVio.Metadata.Entity
 
         public void ClearProperties()
         {
+            _ = Properties;
             InternalDataProperties.Clear();
         }
 
@@ -149,8 +150,9 @@ namespace braraVio.Metadata.Entity
 
         protected virtual async Task SaveAssociatedAsync<TContext>(TContext context) where TContext : DbContext
         {
-            // Empty or never-loaded groups skip the stored-procedure round trip.
-            if (InternalDataProperties?.Any() == true)
+            // Never-loaded groups, and empty groups with no removals, skip the stored-procedure round trip.
+            if (InternalDataProperties != null &&
+                (InternalDataProperties.Any() || InternalDataProperties.IsCollectionDirty))
                 await InternalDataProperties.SaveAsync(context);
         }
 
