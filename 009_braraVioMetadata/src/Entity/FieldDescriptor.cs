@@ -151,6 +151,13 @@ namespace braraVio.Metadata.Entity
             set
             {
                 SetPropertyValue(ref _lookupValuesInstance, value);
+
+                if (value != null)
+                {
+                    SetPropertyValue(ref _lookupObjectId, (Guid?)value.ObjectId, nameof(LookupObjectId));
+                    OnPropertyChanged(nameof(HasLookupValues));
+                }
+
                 // Raise the event for LookupValues as well, since that property reads the same
                 // backing field.
                 OnPropertyChanged(nameof(LookupValues));
@@ -466,18 +473,18 @@ namespace braraVio.Metadata.Entity
 
                 command.Parameters.Add(new SqlParameter("@objectId", ObjectId));
                 command.Parameters.Add(new SqlParameter("@name", Name));
-                command.Parameters.Add(new SqlParameter("@sqlName", _sqlName));
+                command.Parameters.Add(new SqlParameter("@sqlName", (object)_sqlName ?? DBNull.Value));
                 command.Parameters.Add(new SqlParameter("@tableObjectId", TableObjectId));
 
-                command.Parameters.Add(new SqlParameter("@lookupObjectId", _lookupObjectId));
+                command.Parameters.Add(new SqlParameter("@lookupObjectId", (object)_lookupObjectId ?? DBNull.Value));
 
-                command.Parameters.Add(new SqlParameter("@comment", _comment));
+                command.Parameters.Add(new SqlParameter("@comment", (object)_comment ?? DBNull.Value));
                 command.Parameters.Add(new SqlParameter("@isDocument", _isDocument));
-                command.Parameters.Add(new SqlParameter("@defaultValueExpression", _defaultValueExpression));
-                command.Parameters.Add(new SqlParameter("@saveCheckErrorMessageExpression", _saveCheckErrorMessageExpression));
-                command.Parameters.Add(new SqlParameter("@saveCheckExpression", _saveCheckExpression));
-                command.Parameters.Add(new SqlParameter("@saveValueExpression", _saveValueExpression));
-                command.Parameters.Add(new SqlParameter("@stringLength", _stringLength));
+                command.Parameters.Add(new SqlParameter("@defaultValueExpression", (object)_defaultValueExpression ?? DBNull.Value));
+                command.Parameters.Add(new SqlParameter("@saveCheckErrorMessageExpression", (object)_saveCheckErrorMessageExpression ?? DBNull.Value));
+                command.Parameters.Add(new SqlParameter("@saveCheckExpression", (object)_saveCheckExpression ?? DBNull.Value));
+                command.Parameters.Add(new SqlParameter("@saveValueExpression", (object)_saveValueExpression ?? DBNull.Value));
+                command.Parameters.Add(new SqlParameter("@stringLength", (object)_stringLength ?? DBNull.Value));
                 command.Parameters.Add(new SqlParameter("@valueType", ValueTypeField));
                 command.Parameters.Add(new SqlParameter("@isNoInput", _isNoInput));
                 command.Parameters.Add(new SqlParameter("@isNoUpdate", _isNoUpdate));
@@ -485,7 +492,7 @@ namespace braraVio.Metadata.Entity
                 command.Parameters.Add(new SqlParameter("@position", _position));
 
                 // This parameter is declared as BigInt although the property is stored as a short.
-                command.Parameters.Add(new SqlParameter("@applicationScope", SqlDbType.BigInt));
+                command.Parameters.Add(new SqlParameter("@applicationScope", SqlDbType.BigInt) { Value = (object)_scopeOfVisibilityValue ?? DBNull.Value });
                 // The procedure returns the generated UniqueId through this output parameter.
                 command.Parameters.Add(new SqlParameter("@uniqueId", SqlDbType.Int) { Direction = ParameterDirection.Output });
 
