@@ -433,6 +433,8 @@ namespace braraVio.Metadata.Entity
 
                 if (!initialized)
                     candidate.Database.CurrentTransaction?.Commit();
+
+                DeletedElements.Clear();
             }
             catch (Exception ex)
             {
