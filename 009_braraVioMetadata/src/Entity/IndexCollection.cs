@@ -288,9 +288,9 @@ namespace braraVio.Metadata.Entity
 
             using (var context = CreateSafeDataContext<DataContext>())
             {
-                // This lookup does not filter by table, so an index that belongs to another table
-                // can be returned and cached here.
-                result = context.IndexDescriptors.FirstOrDefault(p => p.ObjectId == objectId);
+                // This lookup is restricted to this collection's table, so an index that belongs
+                // to another table is not returned or cached here.
+                result = context.IndexDescriptors.FirstOrDefault(p => p.ObjectId == objectId && p.TableObjectId == Owner.ObjectId);
                 if (result != null)
                 {
                     // The stored row is cached so that later lookups return the same instance.
@@ -327,11 +327,11 @@ namespace braraVio.Metadata.Entity
             {
                 // All stored index rows are loaded into memory before filtering by table; new
                 // elements are merged and deleted ones removed by ObjectId. Loaded elements that
-                // were modified but already stored are taken from the database copy, not the
-                // in-memory one.
+                // were modified but already stored are taken from the in-memory instance, not the
+                // database copy.
                 return (from p in context.IndexDescriptors.ToList()
                     where p.TableObjectId == Owner.ObjectId
-                    select p)
+                    select CurrentElements.FirstOrDefault(c => c.ObjectId == p.ObjectId) ?? p)
                     .Union<IndexDescriptor>(from p in CurrentElements
                         where p.UniqueId == 0
                         select p,
