@@ -120,7 +120,8 @@ namespace braraVio.Metadata.Entity
 
                 // An index deleted locally but not yet saved still exists in the database; it must
                 // not come back as found.
-                if (found is null || DeletedElements.Any(p => p.ObjectId == found.ObjectId))
+                if (found is null || DeletedElements.Any(p => p.ObjectId == found.ObjectId) ||
+                    CurrentElements.Any(p => p.ObjectId == found.ObjectId))
                 {
                     return false;
                 }
