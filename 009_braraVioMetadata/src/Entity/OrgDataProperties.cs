@@ -161,9 +161,9 @@ namespace braraVio.Metadata.Entity
 
         public OrgDataProperties(Guid objectId, DbContext context) : base(objectId)
         {
-            // The load is started but not awaited, so the group may still be loading when the
-            // constructor returns.
-            base.LoadFromDatastoreAsync<OrgDataProperties>(objectId, context, false).ConfigureAwait(false);
+            // The load is waited on, so the group is loaded when the constructor returns and any
+            // load exception reaches the caller.
+            Task.Run(() => base.LoadFromDatastoreAsync<OrgDataProperties>(objectId, context, false)).GetAwaiter().GetResult();
         }
     }
 }
