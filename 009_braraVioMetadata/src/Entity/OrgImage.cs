@@ -54,8 +54,8 @@ namespace braraVio.Metadata.Entity
 		{
 			get
 			{
-				// The Base64 string is computed once and cached; setting ImageData does not clear
-				// this cache, so a value read before a later change to ImageData stays stale.
+				// The Base64 string is computed once and cached; setting ImageData clears
+				// this cache, so the next read reflects the new image.
 				if (_base64Data == null)
 				{
 					// A null ImageData yields an empty string rather than null, so callers always
@@ -107,6 +107,7 @@ namespace braraVio.Metadata.Entity
 			set
 			{
 				SetPropertyValue(ref _imageData, value);
+				_base64Data = null;
 				// ImageSize is kept in step with the byte array length, e.g. a 2048-byte array
 				// sets ImageSize to 2048, and null sets it to 0.
 				ImageSize = value != null ? value.Length : 0;
