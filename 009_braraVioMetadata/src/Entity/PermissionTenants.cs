@@ -168,10 +168,10 @@ namespace braraVio.Metadata.Entity
       }
       // get the current state from the database
       using var context = CreateDataContext<DataContext>();
-      // Unlike the id overload, this lookup does not consult pending deletions, so a tenant
-      // removed by id but still in the database can be reported as contained again.
+      // Like the id overload, a link that is pending deletion is reported as absent even though the
+      // database still holds it.
       var item = context.TenantPermissions.Where(p => p.PermissionObjectId == Owner.ObjectId && p.TenantEntity.Name == name).Include(i => i.TenantEntity).FirstOrDefault();
-      if (item == null)
+      if (item == null || DeletedElements.Any(p => p.TenantObjectId == item.TenantObjectId))
       {
         return false;
       }
@@ -351,6 +351,14 @@ namespace braraVio.Metadata.Entity
 
     public override Boolean Remove(String name)
     {
+      if (!CanDelete)
+      {
+        throw new UnauthorizedAccessException(Resources.Error_PermissionCantDelete);
+      }
+      if (IsReadOnly)
+      {
+        throw new InvalidOperationException(Resources.Error_CollectionCurrentlyReadOnly);
+      }
       var item = CurrentElements.FirstOrDefault(p => p.TenantEntity.Name == name);
       if (item != null)
       {
