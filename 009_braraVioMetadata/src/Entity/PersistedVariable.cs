@@ -240,7 +240,7 @@ namespace braraVio.Metadata.Entity
 			set
 			{
 				_tableDescriptor = value;
-				TableDescriptorObjectId = _tableDescriptor?.ObjectId ?? Guid.Empty;
+				TableDescriptorObjectId = _tableDescriptor?.ObjectId;
 			}
 		}
 
@@ -340,6 +340,7 @@ namespace braraVio.Metadata.Entity
 				if (value == null)
 				{
 					ValueEntry = null;
+					ValueEntries.Clear();
 					return;
 				}
 
@@ -530,21 +531,23 @@ namespace braraVio.Metadata.Entity
 			{
 				Logger.Debug($"Modifying entity {ObjectId}");
 
-				// delete all existing enteries for this value
+				// delete the stored entries this value no longer holds; the stored copies of the
+				// ones it still holds are detached, so this value's own instances can be attached
 				var entity = dataContext.PersistedVariables.Include(i => i.ValueEntries).FirstOrDefault(p => p.ObjectId == ObjectId);
+				var storedEntries = entity?.ValueEntries.Select(p => p.ObjectId).ToList() ?? new List<Guid>();
 				if (entity != null)
 				{
 					foreach (var entry in entity.ValueEntries.ToList())
-						dataContext.Entry(entry).State = EntityState.Deleted;
-					dataContext.Entry(entity).State = EntityState.Unchanged;
+						dataContext.Entry(entry).State = ValueEntries.Any(p => p.ObjectId == entry.ObjectId) ? EntityState.Detached : EntityState.Deleted;
+					dataContext.Entry(entity).State = ReferenceEquals(entity, this) ? EntityState.Unchanged : EntityState.Detached;
 				}
 
 				// now save this value
 				dataContext.Entry(this).State = EntityState.Modified;
 				
-				// and create all value enteries
+				// and update the stored entries it still holds, create the others
 				foreach (var entry in ValueEntries)
-					dataContext.Entry(entry).State = EntityState.Added;
+					dataContext.Entry(entry).State = storedEntries.Contains(entry.ObjectId) ? EntityState.Modified : EntityState.Added;
 			}
 
 			InternalDataProperties?.Save(context);
