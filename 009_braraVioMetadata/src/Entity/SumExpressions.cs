@@ -256,6 +256,7 @@ namespace braraVio.Metadata.Entity {
         // unsaved element with the same ObjectId as a stored row is dropped in favour of the
         // stored one.
         var list = context.SumExpressions.Where(p => p.TableObjectId == TableObjectId).ToList()
+                                     .Select(p => CurrentElements.OfType<SumExpression>().FirstOrDefault(c => c.UniqueId != 0 && c.ObjectId == p.ObjectId) ?? p)
                                      .Union<SumExpression>(CurrentElements.OfType<SumExpression>().Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer());
         // Pending deletions are matched by ObjectId rather than by reference, so a fresh copy of a
         // deleted entity is also hidden.
