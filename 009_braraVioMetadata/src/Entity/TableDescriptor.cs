@@ -541,6 +541,7 @@ namespace braraVio.Metadata.Entity
         /// </summary>
         public IEnumerable<IIndexDescriptor> IndexDescriptors {
             get {
+                _ = Indexes;
                 return IndexCollection;
             }
         }
@@ -817,19 +818,19 @@ namespace braraVio.Metadata.Entity
                 new("@currentUser", CurrentUser.ObjectId),
                 new("@objectId", ObjectId),
                 new("@name", Name),
-                new("@sqlName", SqlNameValue),
+                new("@sqlName", (object)SqlNameValue ?? DBNull.Value),
                 new("@multiTenancyOptions", _multiTenancyOptions),
                 new("@includeNewTenants", _includeNewTenants),
-                new("@staticTitle", StaticTitle),
-                new("@titleExpression", TitleExpression),
-                new("@titleObjectId", TitleObjectId),
-                new("@deletePermissionExpression", _deletePermissionExpression),
-                new("@filterExpression", _filterExpression),
-                new("@readPermissionListExpression", _readPermissionListExpression),
-                new("@readUserListExpression", _readUserListExpression),
-                new("@writePermissionListExpression", _writePermissionListExpression),
-                new("@writeUserListExpression", _writeUserListExpression),
-                new("@comment", Comment),
+                new("@staticTitle", (object)StaticTitle ?? DBNull.Value),
+                new("@titleExpression", (object)TitleExpression ?? DBNull.Value),
+                new("@titleObjectId", (object)TitleObjectId ?? DBNull.Value),
+                new("@deletePermissionExpression", (object)_deletePermissionExpression ?? DBNull.Value),
+                new("@filterExpression", (object)_filterExpression ?? DBNull.Value),
+                new("@readPermissionListExpression", (object)_readPermissionListExpression ?? DBNull.Value),
+                new("@readUserListExpression", (object)_readUserListExpression ?? DBNull.Value),
+                new("@writePermissionListExpression", (object)_writePermissionListExpression ?? DBNull.Value),
+                new("@writeUserListExpression", (object)_writeUserListExpression ?? DBNull.Value),
+                new("@comment", (object)Comment ?? DBNull.Value),
                 uniqueIdParameter
             });
             await SaveAsync(context, command, SaveAssociatedAsync, false);
@@ -847,6 +848,11 @@ namespace braraVio.Metadata.Entity
             if (_fields != null) {
                 await ((IDataCollection)_fields).SaveAsync(context);
             }
+            DataContext dataContext = Guard.ArgumentIsOfType<DataContext>(context);
+            (_indexes as IndexCollection)?.Save(dataContext);
+            (_sumExpressions as SumExpressions)?.Save(dataContext);
+            (_userMarks as UserMarks)?.Save(dataContext);
+            (_userMarkExpressions as UserMarkExpressions)?.Save(dataContext);
         }
 
         private readonly string _accessorCacheKey = $"{"TableDescriptorAccessors".GetHashCode()}";
