@@ -158,6 +158,12 @@ namespace braraVio.Metadata.Entity
                 throw new DuplicateEntryException(local.ObjectId);
             }
 
+            var deleted = DeletedElements.FirstOrDefault( p => p.ObjectId == local.ObjectId );
+            if( deleted != null )
+            {
+                DeletedElements.Remove( deleted );
+            }
+
             // Added items keep UniqueId 0 until saved, which is how Count and the enumerator tell
             // them apart from stored rows.
             CurrentElements.Add( local );
@@ -172,6 +178,11 @@ namespace braraVio.Metadata.Entity
             if( CurrentElements.Any( p => p.ObjectId == objectId ) )
             {
                 return true;
+            }
+
+            if( DeletedElements.Any( p => p.ObjectId == objectId ) )
+            {
+                return false;
             }
 
             using( DataContext context = CreateDataContext<DataContext>() )
@@ -222,7 +233,7 @@ namespace braraVio.Metadata.Entity
             {
                 var tableDescriptorFromDb = context.TableDescriptors.Where( p => p.Name == name ).Include( i => i.FieldsCollection ).Include( i => i.IndexCollection ).FirstOrDefault();
 
-                if( tableDescriptorFromDb == null )
+                if( tableDescriptorFromDb == null || DeletedElements.Any( p => p.ObjectId == tableDescriptorFromDb.ObjectId ) )
                 {
                     return false;
                 }
