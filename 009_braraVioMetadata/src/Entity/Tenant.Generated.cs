@@ -236,9 +236,8 @@ namespace braraVio.Metadata.Entity
 			}
 
 			// The format check only proves a bracketed id ends the text; the name is then taken as
-			// the leading run of word characters, so a name with spaces or punctuation comes back
-			// cut short, e.g. "ACME LTD [..]" yields "ACME".
-			return Regex.Match(propertyValue, "^\\w+", RegexOptions.IgnoreCase).Value.Trim('[');
+			// everything before the last opening bracket, trimmed of surrounding spaces.
+			return Regex.Match(propertyValue, @"^.*(?=\[)", RegexOptions.IgnoreCase).Value.Trim();
 		}
 
 		/// <summary>
