@@ -78,7 +78,7 @@ namespace braraVio.Metadata.Entity
                 using (var ctx = CreateSafeDataContext<DataContext>())
                 {
                     found = ctx.Tenants.FirstOrDefault(p => p.Name == name);
-                    if (found == null)
+                    if (found == null || DeletedElements.Any(p => p.ObjectId == found.ObjectId))
                         throw new EntityNotFoundException(name);
                     CurrentElements.Add(found);
                 }
@@ -135,7 +135,7 @@ namespace braraVio.Metadata.Entity
             using (var ctx = CreateSafeDataContext<DataContext>())
             {
                 var found = ctx.Tenants.FirstOrDefault(p => p.Name == name);
-                if (found == null)
+                if (found == null || DeletedElements.Any(p => p.ObjectId == found.ObjectId))
                     return false;
                 CurrentElements.Add(found);
                 return true;
@@ -206,7 +206,7 @@ namespace braraVio.Metadata.Entity
             using (var ctx = CreateSafeDataContext<DataContext>())
             {
                 found = ctx.Tenants.Find(objectId);
-                // Unlike the indexer, a tenant marked for deletion is reported as absent even
+                // Unlike the id indexer, a tenant marked for deletion is reported as absent even
                 // though its row still exists.
                 if (found == null || DeletedElements.Any(p => p.ObjectId == found.ObjectId))
                     return null;
