@@ -228,9 +228,9 @@ namespace braraVio.Metadata.Entity
 			}
 			
 			using(DataContext context = CreateDataContext<DataContext>()) {
-				// Lookup by name on a miss is also not limited to this table, and the first match
+				// Lookup by name on a miss is limited to this table, and the first match
 				// in the database is cached.
-				UserMark metadataEntry = context.UserMarks.Where(p => p.Name == name)
+				UserMark metadataEntry = context.UserMarks.Where(p => p.Name == name && p.TableObjectId == TableObjectId)
 				                                                .Include(i=>i.Entries)
 				                                                .FirstOrDefault();
 				
