@@ -81,7 +81,7 @@ namespace braraVio.Metadata.Entity
             // exposes a MetadataInstance property receives the current MetadataContext. Renaming
             // that property on an entity stops the assignment without raising an error.
             var p = e.Entity.GetType().GetProperty("MetadataInstance",
-                BindingFlags.Public | BindingFlags.NonPublic);
+                BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic);
 
             if (p != null)
                 p.SetValue(e.Entity, MetadataContext);
@@ -170,6 +170,7 @@ namespace braraVio.Metadata.Entity
                 {
                     command.CommandType = System.Data.CommandType.StoredProcedure;
                     command.CommandText = "[org].[spGetAccessTrusteesFor]";
+                    command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                     command.Parameters.Add(new System.Data.SqlClient.SqlParameter("@referenceObjectId", referenceObjectId));
                     if(wasClosed)
                         Database.Connection.Open();
@@ -199,6 +200,7 @@ namespace braraVio.Metadata.Entity
             {
                 command.CommandType = System.Data.CommandType.StoredProcedure;
                 command.CommandText = "[org].[spGetAccessTrusteesFor]";
+                command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                 command.Parameters.Add(new System.Data.SqlClient.SqlParameter()
                     { ParameterName = "@referenceObjectId", Value = referenceObjectId });
                 try
@@ -262,6 +264,7 @@ namespace braraVio.Metadata.Entity
                 {
                     command.CommandType = System.Data.CommandType.StoredProcedure;
                     command.CommandText = "[org].[spGetAccessVectors]";
+                    command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                     // Parameters are bound by name, so their order here does not matter, but each
                     // name must match the stored procedure's parameter name.
                     command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@trusteeObjectId", Value = trusteeObjectId });
@@ -302,6 +305,7 @@ namespace braraVio.Metadata.Entity
                 {
                     command.CommandType = System.Data.CommandType.StoredProcedure;
                     command.CommandText = "[org].[spGetAccessVectorsForPermission]";
+                    command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                     // The permission id is passed under the parameter name @userObjectId, because
                     // that is the parameter name the procedure's call expects.
                     command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@userObjectId", Value = permissionObjectId });
@@ -340,6 +344,7 @@ namespace braraVio.Metadata.Entity
                 {
                     command.CommandType = System.Data.CommandType.StoredProcedure;
                     command.CommandText = "[org].[spGetAccessVectorsForUser]";
+                    command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                     command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@userObjectId", Value = userObjectId });
                     // The C# argument includePermission is sent as @includePermissions, with a
                     // trailing s.
@@ -369,6 +374,7 @@ namespace braraVio.Metadata.Entity
             {
                 command.CommandType = System.Data.CommandType.StoredProcedure;
                 command.CommandText = "[org].[spGetCustomFunctions]";
+                command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                 // A parameter is added only when a filter value is given. Guid.Empty and a null or
                 // empty name are not sent at all, so the procedure's own defaults apply to them.
                 if (objectId != Guid.Empty)
@@ -413,6 +419,7 @@ namespace braraVio.Metadata.Entity
                 {
                     command.CommandType = System.Data.CommandType.StoredProcedure;
                     command.CommandText = "[org].[spGetFieldDescriptorsForTable]";
+                    command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                     command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@tableObjectId", Value = tableObjectId });
 
                     if (wasClosed)
@@ -437,6 +444,7 @@ namespace braraVio.Metadata.Entity
             {
                 command.CommandType = System.Data.CommandType.StoredProcedure;
                 command.CommandText = "[org].[spGetFieldDescriptorsForTable]";
+                command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                 command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@tableObjectId", Value = tableObjectId });
                 // Unlike the synchronous overload, this also sends the current user's id.
                 // CurrentUser must be set and must implement IDataEntityBase, or the cast throws
@@ -469,6 +477,7 @@ namespace braraVio.Metadata.Entity
                 // This procedure name uses a different naming pattern from the others, so keep it
                 // exactly as the database defines it.
                 command.CommandText = "[org].[sp_getIndexDescriptorsForTable]";
+                command.Transaction = Database.CurrentTransaction?.UnderlyingTransaction;
                 command.Parameters.Add(new System.Data.SqlClient.SqlParameter() { ParameterName = "@tableObjectId", Value = tableObjectId });
                 // The index name filter is sent only when it is non-empty. Otherwise all index
                 // descriptors of the table are returned.
@@ -744,8 +753,8 @@ namespace braraVio.Metadata.Entity
             // TableObjectId is declared as the foreign key to the table entry, which links it to
             // the IndexCollection relationship configured on TableDescriptor.
             modelBuilder.Entity<IndexDescriptor>()
-                .HasOptional(o => o.TableEntry)
-                .WithMany()
+                .HasRequired(o => o.TableEntry)
+                .WithMany(m => m.IndexCollection)
                 .HasForeignKey(k => k.TableObjectId);
             
 
