@@ -94,7 +94,16 @@ namespace braraVio.Data.Settings
 				// also makes Type.GetType return null here rather than throw.
 				if (!string.IsNullOrEmpty( ValueTypeName ))
 				{
-					return System.Type.GetType( ValueTypeName );
+					var type = System.Type.GetType( ValueTypeName );
+					if (type == null)
+					{
+						foreach (var assembly in AppDomain.CurrentDomain.GetAssemblies())
+						{
+							type = assembly.GetType( ValueTypeName );
+							if (type != null) break;
+						}
+					}
+					return type;
 				}
 				return typeof( object );
 			}
@@ -104,7 +113,7 @@ namespace braraVio.Data.Settings
 			    // value through this setter.
 			    Guard.ArgumentNotNull( value, "Value" );
 				// Only FullName is stored, so Type.GetType later finds types from mscorlib or the
-				// calling assembly, but may return null for types in other assemblies.
+				// calling assembly; the getter then searches the other loaded assemblies.
 				ValueTypeName = value.FullName;
 			}
 		}
