@@ -159,15 +159,18 @@ namespace braraVio.CRM.Attributes.DataModel
 		}
 
 		/// <summary>
-		/// Returns the base hash code for the current <see cref="T:System.Object" />.
+		/// Returns a hash code for the current <see cref="T:System.Object" />.
 		/// </summary>
 		/// <returns>
 		/// A 32-bit signed integer hash code.
 		/// </returns>
 		public override int GetHashCode()
 		{
-			// Hash codes come from object identity, not from the name pair used by Equals.
-			return base.GetHashCode();
+			// Hash codes come from the name pair used by Equals.
+			unchecked
+			{
+				return ((Name?.GetHashCode() ?? 0) * 397) ^ (Group?.Name?.GetHashCode() ?? 0);
+			}
 		}
     }
 }
