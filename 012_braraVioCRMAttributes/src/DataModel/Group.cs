@@ -126,15 +126,15 @@ namespace braraVio.CRM.Attributes.DataModel
 		}
 
 		/// <summary>
-		/// Returns the base hash code for the current <see cref="T:System.Object" />.
+		/// Returns a hash code based on the name of the current <see cref="Group" />.
 		/// </summary>
 		/// <returns>
 		/// A 32-bit signed integer hash code.
 		/// </returns>
 		public override int GetHashCode()
 		{
-			// Hash codes come from object identity, not from Name as used by Equals.
-			return base.GetHashCode();
+			// Hash codes come from Name, as used by Equals.
+			return Name?.GetHashCode() ?? 0;
 		}
     }
 }
