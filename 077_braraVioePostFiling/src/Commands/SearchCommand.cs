@@ -86,6 +86,9 @@ namespace braraVio.ePost.Filing.Commands
             catch (Exception ex)
             {
                 Log.Error(ex.Message, ex);
+                _context.Errors.Clear();
+                _context.Errors.Add(new ErrorContext(ex));
+                _context.ActivityState = ActivityState.Erroneous;
             }
         }
 

@@ -223,9 +223,12 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Commands.Filing
                 // still produced matches.
                 DisplayErrorsIfAny(errors);
             }
-            catch(Exception)
+            catch(Exception ex)
             {
-                // Omitted
+                // The failure is reported in the error list so the search does not end silently.
+                var orgException = _factory.Create<IOrgException>();
+                orgException.Init(ex.Message);
+                DisplayErrorsIfAny(new IOrgErrorsAndWarnings[] { orgException });
             }
         }
 
