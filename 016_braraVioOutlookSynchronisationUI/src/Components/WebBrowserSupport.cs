@@ -28,7 +28,11 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.Components
       newValue = Regex.Replace(newValue, "(?i)<a([^>]+)>(.+?)</a>",
         x => Regex.Replace(x.ToString(), "\\s*(?i)target\\s*=\\s*(\"([^\"]*\")|'[^']*'|([^'\">\\s]+))", ""));
 
-      newValue = Regex.Replace(newValue, "<script.+?>.*?</script>|<script.+?/>",
+      newValue = Regex.Replace(newValue, "<script\\b[^>]*/>|<script\\b[^>]*>.*?</script>",
+        string.Empty,
+        RegexOptions.IgnoreCase | RegexOptions.Singleline);
+
+      newValue = Regex.Replace(newValue, "(?<=<[^>]*[\\s/\"'])on\\w+\\s*=\\s*(\"[^\"]*\"|'[^']*'|[^\\s>]+)",
         string.Empty,
         RegexOptions.IgnoreCase | RegexOptions.Singleline);
 
