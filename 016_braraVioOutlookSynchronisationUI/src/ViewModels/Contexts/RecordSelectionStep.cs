@@ -387,6 +387,8 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
         {
             // Steps after this one belong to the old selection and are rebuilt from the new one.
             ClassicView.RemoveStepsAfter(this);
+            if (SelectedRecord == null)
+                return;
 
             var masterRecord = SelectedRecord.RecordInfo;
 
