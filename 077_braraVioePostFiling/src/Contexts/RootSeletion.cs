@@ -124,11 +124,9 @@ namespace braraVio.ePost.Filing.Contexts
                         else
                         {
                             var tenants = pool.Infuse(table.Tenants);
-                            // Aggregate without a seed throws on an empty sequence, so a found
-                            // record must list at least one tenant here.
-                            var permittedTenants = tenants.OfType<Interop.DbServer.Tenant>()
-                                .Select(t => pool.Infuse(t).get_DisplayName(OrgDbDisplayNameEnum.orgDbDisplayNameBoth))
-                                .Aggregate((c, n) => c + ", " + n);
+                            // Joining yields an empty list text when the record lists no tenants.
+                            var permittedTenants = string.Join(", ", tenants.OfType<Interop.DbServer.Tenant>()
+                                .Select(t => pool.Infuse(t).get_DisplayName(OrgDbDisplayNameEnum.orgDbDisplayNameBoth)));
                             var message = string.Format(
                                 "Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar.{0}Berechtigte Mandanten: {1}",
                                 Environment.NewLine,

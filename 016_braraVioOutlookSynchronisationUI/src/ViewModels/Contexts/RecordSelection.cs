@@ -73,10 +73,10 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
 					return "Dieser Datensatz ist nicht mehr vorhanden.";
 				}
 				PermittedTenants permittedTenants = comReleasePool.Infuse(table.Tenants);
-				return "Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar." + Environment.NewLine + "Berechtigte Mandanten: " + permittedTenants.OfType<Tenant>().Select(delegate (Tenant x)
+				return "Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar." + Environment.NewLine + "Berechtigte Mandanten: " + string.Join(", ", permittedTenants.OfType<Tenant>().Select(delegate (Tenant x)
 				{
 					return comReleasePool.Infuse(x)[OrgDbDisplayNameEnum.orgDbDisplayName];
-				}).Aggregate((string c, string n) => c + ", " + n);
+				}));
 			}
 		}
 

@@ -66,8 +66,8 @@ internal sealed class RootSeletion : SelectionObject, IRootSeletion<GroupInfo>
 					var permittedTenants = pool.Infuse (table.Tenants);
 
 					var quoted = permittedTenants.OfType<Tenant> ().Select (x => pool.Infuse (x).DisplayName);
-					// Aggregate without a seed throws when the record lists no tenants.
-					var tenantNames = quoted.Aggregate ((c, n) => c + ", " + n);
+					// Joining yields an empty list text when the record lists no tenants.
+					var tenantNames = string.Join (", ", quoted);
 
 					return $"Dieser Datensatz ist für den aktiven Mandanten nicht sichtbar.{Environment.NewLine}Berechtigte Mandanten: {tenantNames}";
 				}
