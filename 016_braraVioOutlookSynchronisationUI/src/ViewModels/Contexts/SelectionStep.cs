@@ -28,11 +28,11 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
         /// </summary>
         protected SelectionStep()
         {
-            // The command can always execute; IsDisabled only re-raises CanExecuteChanged and does
-            // not block activation.
+            // The command can execute only while the step is not disabled; IsDisabled re-raises
+            // CanExecuteChanged so bindings refresh.
             ActivateCommand = new RelayCommand
             {
-                CanExecuteCallback = p => true,
+                CanExecuteCallback = p => !IsDisabled,
                 ExecuteCallback = OnActivationChanged
             };
         }
