@@ -623,6 +623,7 @@ namespace braraVio.Core.Exporter {
                     // Only the first row is read; if the table holds several rows for one
                     // identifier, the rest are ignored.
                     command.CommandText = "SELECT [deu], [eng], [fra] FROM [dbo].[Translations] WHERE [Identifier] = @p0";
+                    command.Transaction = context.Database.CurrentTransaction?.GetDbTransaction();
                     command.Parameters.Add(new SqlParameter("@p0", identifier));
 
                     using (var reader = await command.ExecuteReaderAsync()) {
