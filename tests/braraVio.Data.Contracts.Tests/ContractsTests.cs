@@ -54,7 +54,7 @@ namespace braraVio.Data.Contracts.Tests
         public void UnlistedSystemTypeBecomesNothing()
         {
             Assert.Equal(PropertyType.Long, PropertyTypeToSystemTypeConverter.ConvertToPropertyType(typeof(long)));
-            Assert.Equal(PropertyType.Nothing, PropertyTypeToSystemTypeConverter.ConvertToPropertyType(typeof(decimal)));
+            Assert.Equal(PropertyType.Nothing, PropertyTypeToSystemTypeConverter.ConvertToPropertyType(typeof(Guid)));
         }
     }
 }

@@ -79,7 +79,9 @@ namespace braraVio.Data.Contracts.ComponentModel
                     return PropertyType.Document;
                 case "string":
                     return PropertyType.String;
-                // Any unlisted type, decimal included, becomes Nothing instead of throwing.
+                case "decimal":
+                    return PropertyType.Decimal;
+                // Any unlisted type becomes Nothing instead of throwing.
                 default:
                     return PropertyType.Nothing;
             }
@@ -121,6 +123,8 @@ namespace braraVio.Data.Contracts.ComponentModel
                     return PropertyType.Document;
                 case "string":
                     return PropertyType.String;
+                case "decimal":
+                    return PropertyType.Decimal;
                 default:
                     return PropertyType.Nothing;
             }
