@@ -20,9 +20,9 @@ namespace braraVio.CRM.Model
             bw.RunWorkerCompleted += (sender, e) =>
             {
                 BackgroundTaskCompleted?.Invoke(null, EventArgs.Empty);
-                // If taskFunc threw, reading e.Result rethrows here, so completionAction is
-                // skipped while BackgroundTaskCompleted has already fired.
-                completionAction.Invoke((T)e.Result);
+                // If taskFunc threw, e.Result is not read and completionAction receives
+                // the default value of T.
+                completionAction.Invoke(e.Error == null ? (T)e.Result : default(T));
             };
             BackgroundTaskStarted?.Invoke(null, EventArgs.Empty);
             bw.RunWorkerAsync();
