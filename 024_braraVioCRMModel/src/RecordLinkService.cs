@@ -204,8 +204,7 @@ namespace braraVio.CRM.Model
             }
 
             string tableName;
-            // HasTableLayout compares against upper-cased layout names, so a table name that is
-            // not upper case never matches here.
+            // HasTableLayout compares table names without regard to case.
             if (this.HasTableLayout(recordLink.TableName))
             {
                 tableName = recordLink.TableName;
@@ -257,7 +256,7 @@ namespace braraVio.CRM.Model
             // checking if each table registered in Json2CrmTables has a table layout.
             foreach (TableLayout tl in this._orgData.TableLayouts)
             {
-                if (tl.Table != null && tl.Table.Name.ToUpper() == tableName)
+                if (tl.Table != null && tl.Table.Name.ToUpper() == tableName.ToUpper())
                 {
                     return true;
                 }
@@ -292,7 +291,7 @@ namespace braraVio.CRM.Model
                         case OrgDataWorkspaceFrameTypesEnum.orgDataWsFrameTableLayout:
                             {
                                 // Inside the switch, continue moves on to the next frame.
-                                if (wsFrame.TableLayout.Table == null || wsFrame.TableLayout.Table.Name.ToUpper() != tableName)
+                                if (wsFrame.TableLayout.Table == null || wsFrame.TableLayout.Table.Name.ToUpper() != tableName.ToUpper())
                                 {
                                     continue;
                                 }
@@ -301,10 +300,13 @@ namespace braraVio.CRM.Model
                             }
                         case OrgDataWorkspaceFrameTypesEnum.orgDataWsFrameTabs:
                             {
-                                // A tabs frame returns the result of its nested columns directly,
-                                // so frames after the first tabs frame in that column are never
-                                // checked.
-                                return this.HasWorkspace(tableName, wsFrame.Columns);
+                                // A tabs frame is searched through its nested columns; without a
+                                // match the search goes on with the next frame.
+                                if (this.HasWorkspace(tableName, wsFrame.Columns))
+                                {
+                                    return true;
+                                }
+                                continue;
                             }
                         default:
                             continue;
