@@ -21,12 +21,12 @@ namespace braraVio.CRM.Model
         }
 
         /// <summary>
-        /// The hash is per instance while Equals compares Name, so two equal users can land in
-        /// different hash buckets.
+        /// The hash is derived from Name, as Equals compares Name, so two equal users land in
+        /// the same hash bucket.
         /// </summary>
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            return this.Name == null ? 0 : this.Name.GetHashCode();
         }
 
         public override bool Equals(object obj)
