@@ -399,7 +399,7 @@ namespace braraVio.CRM.StaffTimes
                     string[] years = dataSetFunctions.Length > 2 ? dataSetFunctions[2].Split(',') : null;
                     string[] months = dataSetFunctions.Length > 3 ? dataSetFunctions[3].Split(',') : null;
 
-                    if (employees != null && employees.Length > 0)
+                    if (employees != null && employees.Length > 0 && EmployeesComboBox.CheckedItems.Count == 0)
                     {
                         foreach (string employeeId in employees)
                         {
@@ -413,7 +413,7 @@ namespace braraVio.CRM.StaffTimes
                         }
                     }
 
-                    if (years != null && years.Length > 0)
+                    if (years != null && years.Length > 0 && YearsComboBox.CheckedItems.Count == 0)
                     {
                         foreach (var yearVal in years)
                         {
@@ -424,7 +424,7 @@ namespace braraVio.CRM.StaffTimes
                         }
                     }
 
-                    if (months != null && months.Length > 0)
+                    if (months != null && months.Length > 0 && MonthsComboBox.CheckedItems.Count == 0)
                     {
                         foreach (var monthVal in months)
                         {
@@ -687,6 +687,7 @@ namespace braraVio.CRM.StaffTimes
                 // write error in log file
                 ShowErrorLog(exception.Message);
                 _logger.Error(exception);
+                throw;
             }
 
             return tblName;
@@ -715,6 +716,7 @@ namespace braraVio.CRM.StaffTimes
                 // write error in log file
                 ShowErrorLog(exception.Message);
                 _logger.Error(exception);
+                throw;
             }
 
             return readCondition;

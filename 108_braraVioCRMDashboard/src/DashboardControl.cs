@@ -415,6 +415,7 @@ namespace braraVio.CRM.Dashboard
             {
                 ShowErrorLog(exception.Message);
                 _logger.Error(exception);
+                throw;
             }
 
             return result;
@@ -441,6 +442,7 @@ namespace braraVio.CRM.Dashboard
             {
                 ShowErrorLog(exception.Message);
                 _logger.Error(exception);
+                throw;
             }
 
             return result;
