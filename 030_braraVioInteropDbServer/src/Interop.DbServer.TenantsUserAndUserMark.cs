@@ -154,14 +154,6 @@ namespace braraVio.Interop.DbServer
             [DispId(1610743812)]
             [return: MarshalAs(UnmanagedType.BStr)]
             get;
-            // The Name setter is restricted and hidden, so late-bound clients see Name as
-            // read-only.
-            [MethodImpl(MethodImplOptions.InternalCall)]
-            [TypeLibFunc(TypeLibFuncFlags.FRestricted | TypeLibFuncFlags.FHidden)]
-            [DispId(1610743812)]
-            [param: In]
-            [param: MarshalAs(UnmanagedType.BStr)]
-            set;
         }
 
         [DispId(1610743813)]
