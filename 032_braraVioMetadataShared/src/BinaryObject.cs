@@ -51,7 +51,7 @@ namespace braraVio.Metadata.Shared
 				// whole, without using Length.
 				if (IsString)
 				{
-					return Encoding.Unicode.GetString(BinaryContent);
+					return BinaryContent == null ? null : Encoding.Unicode.GetString(BinaryContent);
 				}
 
 				if (BinaryContent == null)

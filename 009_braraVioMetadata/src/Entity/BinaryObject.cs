@@ -53,7 +53,7 @@ namespace braraVio.Metadata.Entity
                 // For text, the whole buffer is decoded. For binary, a new array of Length bytes
                 // is returned, so callers cannot change the stored array.
                 if (IsString)
-                    return Encoding.Unicode.GetString(BinaryContent);
+                    return BinaryContent == null ? null : Encoding.Unicode.GetString(BinaryContent);
                 if (BinaryContent == null) return null;
               
                 var o = new byte[Length];
