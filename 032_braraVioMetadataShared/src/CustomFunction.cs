@@ -184,8 +184,8 @@ namespace braraVio.Metadata.Shared
 		}
 
 		/// <summary>
-		/// Unlike Arguments, names here are parsed without trimming and without the AnsiString
-		/// fallback.
+		/// As in Arguments, names here are trimmed before parsing and an unknown name falls
+		/// back to AnsiString.
 		/// </summary>
 		private static PropertyType[] GetArgumentTypes(string arguments)
 		{
@@ -206,10 +206,7 @@ namespace braraVio.Metadata.Shared
 
 			foreach (var type in types)
 			{
-				if (Enum.TryParse<PropertyType>(type, out PropertyType argumentType))
-				{
-					returnTypes[index++] = argumentType;
-				}
+				returnTypes[index++] = Enum.TryParse<PropertyType>(type.Trim(), out PropertyType argumentType) ? argumentType : PropertyType.AnsiString;
 			}
 
 			return returnTypes;

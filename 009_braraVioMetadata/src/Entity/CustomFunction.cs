@@ -298,13 +298,7 @@ namespace braraVio.Metadata.Entity
 				var index = 0;
 				foreach (var value in values)
 				{
-					if (Enum.TryParse(value, out PropertyType argType))
-					{
-						// Unparsable tokens are skipped without shrinking the array, leaving
-						// default(PropertyType) entries at the end; e.g. "Text,Bogus" gives [Text,
-						// default].
-						args[index++] = argType;
-					}
+					args[index++] = Enum.TryParse(value.Trim(), out PropertyType argType) ? argType : default(PropertyType);
 				}
 				return args;
 			}
