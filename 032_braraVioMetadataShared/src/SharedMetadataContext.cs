@@ -242,8 +242,8 @@ namespace braraVio.Metadata.Shared
 
         /// <summary>
         /// Returns this context on success. A second login by the user already logged in throws
-        /// DuplicateLoginException. A different user being logged in only rebinds the session to
-        /// this instance.
+        /// DuplicateLoginException. A different user being logged in is logged off before the
+        /// supplied credentials are checked.
         /// </summary>
         public virtual ISharedMetadataContext Login(NetworkCredential credential, ILoginOptions loginOptions)
         {
@@ -255,8 +255,7 @@ namespace braraVio.Metadata.Shared
                     if (SecurityInstance.CurrentUser.Name == credential.UserName)
                         throw new DuplicateLoginException();
 
-                    SecurityInstance.SessionInfo.MetadataIntanceId = InstanceId;
-                    return this;
+                    Logoff();
                 }
 
                 SecurityInstance.Login(credential, loginOptions);
