@@ -605,12 +605,12 @@ namespace braraVio.Metadata.Shared {
             // Index descriptors do a lot of lookups afterwards.  We need to ensure that neither their name nor their ObjectId collide.
 
             // If this index descriptor is already included, we remove it and add the new one.
-            var matchingDescriptorById = _indexDescriptorInstances?.FirstOrDefault(p => p.ObjectId == indexDescriptor.ObjectId);
+            var matchingDescriptorById = IndexDescriptorInstances.FirstOrDefault(p => p.ObjectId == indexDescriptor.ObjectId);
             // At most one existing entry is replaced. If one entry matches the ObjectId and a
             // different entry matches the name, the entry with that name stays, and two indexes
             // then share the name.
             if (matchingDescriptorById == null) {
-                var matchingDescriptorByName = _indexDescriptorInstances?.FirstOrDefault(p => p.Name.Equals(indexDescriptor.Name, StringComparison.InvariantCultureIgnoreCase));
+                var matchingDescriptorByName = IndexDescriptorInstances.FirstOrDefault(p => p.Name.Equals(indexDescriptor.Name, StringComparison.InvariantCultureIgnoreCase));
                 matchingDescriptorById = matchingDescriptorByName;
             }
 
