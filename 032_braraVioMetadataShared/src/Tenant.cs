@@ -112,7 +112,7 @@ namespace braraVio.Metadata.Shared
         }
 
         [JsonIgnore]
-        public override bool IsValid => _regex.IsMatch(Name);
+        public override bool IsValid => Name != null && _regex.IsMatch(Name);
 
         public Guid MasterTenantObjectId
         {
