@@ -18,6 +18,8 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
 
         private ViewModel viewModel;
 
+        private bool loadingSettings;
+
         /// <summary>
         /// The view model is shared with the rest of the add-on, so every choice made here changes
         /// the live scanner and editor state at once, even if the dialog is later cancelled.
@@ -40,6 +42,7 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
         /// </summary>
         private void ScannerSettingsDialog_Loaded(object sender, RoutedEventArgs e)
         {
+            loadingSettings = true;
             this.DataContext = viewModel;
             CheckForDriverTypeAndDisableTabItem();
             EnableDisableUseWIATWAINPreferencesChkBox();
@@ -48,6 +51,7 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
             CheckPageOptionsComboBox();
             CheckPDFCheckboxes();
             CheckPageRangeTxtBox();
+            loadingSettings = false;
         }
 
         private void ClosingWindow(object sender, EventArgs e)
@@ -237,7 +241,8 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
 
         /// <summary>
         /// Only PDF and TIFF can hold several pages; every other format is forced to all pages and
-        /// locked. Changing the format always resets the page option to its default.
+        /// locked. Changing the format resets the page option to its default; while the dialog
+        /// loads, the saved option is kept.
         /// </summary>
         private void CheckPageOptionsComboBox()
         {
@@ -253,7 +258,10 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
                 else
                 {
                     PageOptionsCombobox.IsEnabled = true;
-                    PageOptionsCombobox.SelectedItem = ICImageSavePageOptions.Default;
+                    if (!loadingSettings)
+                    {
+                        PageOptionsCombobox.SelectedItem = ICImageSavePageOptions.Default;
+                    }
                 }
             }
         }
@@ -315,7 +323,7 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
 
         /// <summary>
         /// The page range is editable only for the Range option, and any change of page option
-        /// resets it to page 1.
+        /// resets it to page 1; while the dialog loads, a saved range is kept.
         /// </summary>
         private void CheckPageRangeTxtBox()
         {
@@ -330,7 +338,10 @@ namespace braraVio.DMS_DirectScanWPF.Dialogs
                 }
                 else
                 {
-                    PageRangeTxtBox.Text = "1";
+                    if (!loadingSettings)
+                    {
+                        PageRangeTxtBox.Text = "1";
+                    }
                     PageRangeTxtBox.IsEnabled = true;
                 }
             }
