@@ -461,13 +461,14 @@ namespace braraVio.Preview
                         {
                             break;
                         }
-                        // A matched detail table is only logged here and is never returned;
+                        // A matched detail table is logged and returned;
                         // GetTableWrapper throws when the frame's table is missing.
                         if (IsDetailTable(currentTable, GetTableWrapper(frame.TableLayout.Table.Name)))
                         {
                             string tablename = frame.TableLayout.Table.Name;
                             _log.DebugIfEnabled(()=> String.Format("Visible detailtable: {0}",
                                            tablename));
+                            return tablename;
                         }
                     }
                 }
