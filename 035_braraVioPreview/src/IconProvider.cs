@@ -67,7 +67,8 @@ namespace braraVio.Preview
             var shell = new WshShell();
 
             // hack around: IWshShortcut does not yet work with usual paths but uncpaths
-            var fileName = Path.GetTempFileName() + ".lnk";
+            var tempName = Path.GetTempFileName();
+            var fileName = tempName + ".lnk";
             var uncPath = (IWshShortcut) shell.CreateShortcut(fileName);
             uncPath.TargetPath = path;
             uncPath.Save();
@@ -78,6 +79,7 @@ namespace braraVio.Preview
 
             try
             {
+                File.Delete(tempName);
                 File.Delete(fileName);
 
             }
@@ -96,22 +98,30 @@ namespace braraVio.Preview
             try
             {
                 ImageSource imageSource = null;
-                // GetTempFileName creates an empty file which stays behind; only the file with the
-                // appended suffix is deleted below.
-                var fileName = Path.GetTempFileName() + ".url";
-                // A minimal internet-shortcut file so the shell returns the icon registered for
-                // URLs.
-                var bytes = Encoding.UTF8.GetBytes("[InternetShortcut]\nURL=" + filePath);
-                File.WriteAllBytes(fileName, bytes);
-
-                using (var bitmap = FileInfoProvider.GetFileIcon(fileName, FileInfoProvider.IconSize.Large, false).ToBitmap())
+                // GetTempFileName creates an empty file; both it and the file with the appended
+                // suffix are deleted below.
+                var tempName = Path.GetTempFileName();
+                var fileName = tempName + ".url";
+                try
                 {
-                    var memoryStream = new MemoryStream();
-                    bitmap.Save(memoryStream, ImageFormat.Png);
-                    imageSource = System.Windows.Media.Imaging.BitmapFrame.Create(memoryStream);
-                }
+                    // A minimal internet-shortcut file so the shell returns the icon registered for
+                    // URLs.
+                    var bytes = Encoding.UTF8.GetBytes("[InternetShortcut]\nURL=" + filePath);
+                    File.WriteAllBytes(fileName, bytes);
 
-                File.Delete(fileName);
+                    using (var bitmap = FileInfoProvider.GetFileIcon(fileName, FileInfoProvider.IconSize.Large, false).ToBitmap())
+                    {
+                        var memoryStream = new MemoryStream();
+                        bitmap.Save(memoryStream, ImageFormat.Png);
+                        memoryStream.Seek(0, SeekOrigin.Begin);
+                        imageSource = System.Windows.Media.Imaging.BitmapFrame.Create(memoryStream);
+                    }
+                }
+                finally
+                {
+                    File.Delete(tempName);
+                    File.Delete(fileName);
+                }
                 return imageSource;
             }
             catch (Exception)
