@@ -224,13 +224,13 @@ namespace braraVio.Preview.ViewModels
             }
         }
 
-        public string CreationTime => _model.CreationTime.ToString("dd.MM.yyyy hh:mm");
+        public string CreationTime => _model.CreationTime.ToString("dd.MM.yyyy HH:mm");
 
         public string ModificationTime
         {
             get
             {
-                var value = _model.ModificationTime.ToString("dd.MM.yyyy hh:mm");
+                var value = _model.ModificationTime.ToString("dd.MM.yyyy HH:mm");
                 if (_log.IsInfoEnabled)
                 {
                     _log.InfoFormat("Creatiom time requested - {0}", value);
