@@ -330,14 +330,15 @@ namespace braraVio.Components.HTMLEMails
                                             {
                                                 // The table's default-file-name expression, if
                                                 // valid, names the temp file; otherwise the
-                                                // expression text without '>' is used. The name is
+                                                // expression text without '>' is used. Characters
+                                                // not valid in a file name are replaced; the name is
                                                 // joined to the extension as is, so a value that
                                                 // already has an extension gets two.
                                                 var customNamePrqString = table.Properties["OrgDataLinkedDocDefaultFilePrq"].Value.ToString();
                                                 if (parserOdb.Parser.CheckExpression(customNamePrqString, out var _) >= 0)
                                                 {
                                                     var customName = parserOdb.Parser.CreateRequest(customNamePrqString, OrgDbCreateRequestEnum.OrgDbCreateRequestFieldEvaluation).Evaluate();
-                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), customName + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
+                                                    tmpDocPath = System.IO.Path.Combine(System.IO.Path.GetTempPath(), string.Join("_", Convert.ToString(customName).Split(System.IO.Path.GetInvalidFileNameChars())) + dok[OrgDbDocSaveAsEnum.ORGDB_DOCSAVEAS_FILE]);
                                                 }
                                                 else
                                                 {

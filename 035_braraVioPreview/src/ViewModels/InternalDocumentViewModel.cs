@@ -198,8 +198,8 @@ namespace braraVio.Preview.ViewModels
 
         /// <summary>
         /// Builds the file name from the table's default-file expression when it is present and
-        /// parses, otherwise "File" plus the record OID. Name characters are not sanitised before
-        /// saving.
+        /// parses, otherwise "File" plus the record OID. Characters not valid in a file name are
+        /// replaced before saving.
         /// </summary>
         public String SaveOnTempPathWithUsefullName(String fileExtension)
         {
@@ -217,7 +217,7 @@ namespace braraVio.Preview.ViewModels
                 // and the OID fallback applies.
                 if (parser.CheckExpression(itemexpression, out position) != 0)
                 {
-                    fileName = (String)parser.CreateRequest(itemexpression, OrgDbCreateRequestEnum.OrgDbCreateRequestSimple).Evaluate(OrgDbFieldEvalModesEnum.OrgDbFieldEvalModeDisplayFormat);
+                    fileName = ToSafeFileName((String)parser.CreateRequest(itemexpression, OrgDbCreateRequestEnum.OrgDbCreateRequestSimple).Evaluate(OrgDbFieldEvalModesEnum.OrgDbFieldEvalModeDisplayFormat));
                 }
             }
             if (String.IsNullOrEmpty(fileName))
@@ -488,6 +488,16 @@ namespace braraVio.Preview.ViewModels
             _relay = relay;
             SetSizeInBytes(document);
             SetSubject(document);
+        }
+
+        private static String ToSafeFileName(String name)
+        {
+            if (name == null)
+            {
+                return null;
+            }
+            String safe = String.Join("_", name.Split(Path.GetInvalidFileNameChars()));
+            return safe.Trim('.').Length == 0 ? String.Empty : safe;
         }
 
         private void SetSizeInBytes(Document doc)

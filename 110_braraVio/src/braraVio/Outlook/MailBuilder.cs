@@ -321,11 +321,12 @@ namespace braraVio.Outlook
                                                     OrgDbCreateRequestEnum.OrgDbCreateRequestDefault);
                                                 var docname = fileRequest.Evaluate();
                                                 // The document is saved under the temp folder with
-                                                // the default name from the table property, or else
-                                                // with the field expression minus '>' characters,
-                                                // plus the document's default extension.
+                                                // the default name from the table property (characters
+                                                // not valid in a file name replaced), or else with the
+                                                // field expression minus '>' characters, plus the
+                                                // document's default extension.
                                                 tempPath = Path.Combine(Path.GetTempPath(),
-                                                    docname + attachmentDoc.get_DefaultExtension());
+                                                    string.Join("_", Convert.ToString(docname).Split(Path.GetInvalidFileNameChars())) + attachmentDoc.get_DefaultExtension());
                                             }
                                             else
                                             {

@@ -265,11 +265,12 @@ namespace braraVio.Outlook.Synchronisation.Managers.Builders
 												var expressionObjectRequest = newSession.Parser.CreateRequest(defaultFilePrq);
 												var expressionObject = expressionObjectRequest.Evaluate();
 												// The temp file name comes from the table's
-												// default-file expression plus the document's
+												// default-file expression, with characters not valid
+												// in a file name replaced, plus the document's
 												// default extension.
 												tempFilePath = Path.Combine(
 													Path.GetTempPath(),
-													expressionObject + document.get_DefaultExtension());
+													string.Join("_", Convert.ToString(expressionObject).Split(Path.GetInvalidFileNameChars())) + document.get_DefaultExtension());
 											}
 											else
 											{
