@@ -113,12 +113,12 @@ namespace braraVio.Preview.ViewModels
         { get => CanAccess ? _userType : Strings.TypeOfUnknownOle; }
 
         /// <summary>
-        /// "hh" is the 12-hour clock with no AM/PM marker, so 14:30 and 02:30 look the same. The
-        /// value comes from a UTC time and is not converted.
+        /// "HH" is the 24-hour clock, so 14:30 and 02:30 are told apart. The value comes from a
+        /// UTC time and is converted to local time.
         /// </summary>
-        public string CreationTime => _creationTime.ToString("dd.MM.yyyy hh:mm");
+        public string CreationTime => _creationTime.ToLocalTime().ToString("dd.MM.yyyy HH:mm");
 
-        public string ModificationTime => _modificationTime.ToString("dd.MM.yyyy hh:mm");
+        public string ModificationTime => _modificationTime.ToLocalTime().ToString("dd.MM.yyyy HH:mm");
 
         public string DisplayType
         {
@@ -245,10 +245,10 @@ namespace braraVio.Preview.ViewModels
             catch (Exception)
             {
                 // If writing fails (for example, the fixed file is still locked by the program
-                // that opened it), an empty file with an alternate fixed name is created instead.
-                // This call can itself throw.
+                // that opened it), the data is written to a file with an alternate fixed name
+                // instead. This call can itself throw.
                 tmpFileFullPath = Path.Combine(tmpDirPath, "braraVioAttachmentPreviewTempFile1" + fileExtension);
-                using (File.Create(tmpFileFullPath)) { }
+                File.WriteAllBytes(tmpFileFullPath, _pdfAttachment.Data ?? new byte[0]);
             }
 
             // This is the path that DoVerb opens afterwards.
