@@ -50,22 +50,22 @@ namespace braraVio.Preview
             // gives left 193, top 50.
             if (state == "Normal")
             {
-                int left;
-                if (!int.TryParse(winPos[0], out left))
+                double left;
+                if (!double.TryParse(winPos[0], out left))
                     left = 193;
-                int top;
-                if (!int.TryParse(winPos[1], out top))
+                double top;
+                if (!double.TryParse(winPos[1], out top))
                     top = 125;
-                int width;
-                if (!int.TryParse(winPos[2], out width))
+                double width;
+                if (!double.TryParse(winPos[2], out width) || double.IsNaN(width))
                     width = 342;
-                int height;
-                if (!int.TryParse(winPos[3], out height))
+                double height;
+                if (!double.TryParse(winPos[3], out height) || double.IsNaN(height))
                     height = 600;
 
                 // A stored rectangle that touches no screen's working area is ignored, so a window
                 // from a removed monitor opens at the default spot.
-                if (IsVisibleOnAnyScreen(left, top, width, height))
+                if (IsVisibleOnAnyScreen((int)left, (int)top, (int)width, (int)height))
                 {
                     windowIn.Left = left;
                     windowIn.Top = top;
