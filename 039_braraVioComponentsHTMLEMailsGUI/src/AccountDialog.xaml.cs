@@ -541,6 +541,10 @@ namespace braraVio.Components.HTMLEMails.GUI
                     if(MessageBox.Show("Die Einstellung wurde geändert. Wollen Sie es speichern?",
                                         _GlobalConst.TitlePrefix, MessageBoxButton.YesNo, MessageBoxImage.Question) == MessageBoxResult.Yes)
                     {
+                        if(!_isPasswordChanged)
+                        {
+                            _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
+                        }
                         SaveSetting();
                     }
                 }
@@ -565,6 +569,10 @@ namespace braraVio.Components.HTMLEMails.GUI
                 // OK saves without asking whenever the account is dirty.
                 if(IsAccountDirty())
                 {
+                    if(!_isPasswordChanged)
+                    {
+                        _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
+                    }
                     SaveSetting();
                 }
                 Close();
