@@ -5,6 +5,7 @@ using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Media;
 using System.ComponentModel;
+using System.Globalization;
 using System.Runtime.CompilerServices;
 using System.Drawing;
 using System.Drawing.Imaging;
@@ -92,7 +93,8 @@ namespace braraVio.Components.HTMLEMails.GUI
             {
                 // Parses whatever the text box holds, so typed text that is not a valid date
                 // throws a FormatException here; the stored field is overwritten on every read.
-                _selectedDateTime = Convert.ToDateTime(this.DateDisplay.Text);
+                if (!DateTime.TryParseExact(this.DateDisplay.Text, "dd.MM.yyyy HH:mm", CultureInfo.InvariantCulture, DateTimeStyles.None, out _selectedDateTime))
+                    _selectedDateTime = Convert.ToDateTime(this.DateDisplay.Text);
                 return _selectedDateTime;
             }
             set
