@@ -348,11 +348,12 @@ namespace braraVio.Components.HTMLEMails.GUI
 
                 ReceiverEMailAddresses = GetReceiverEMails();
 
-                // The early return still goes through finally, which re-enables controls, but the
-                // status stays Busy, so closing the dialog will ask for confirmation.
+                // The early return resets the status, so finally re-enables controls; closing the
+                // dialog will still ask for confirmation.
                 if (ReceiverEMailAddresses.Count == 0)
                 {
                     Mouse.OverrideCursor = null;
+                    _sendStatus = SendStatus.Lazy;
 
                     MessageBox.Show("Keine E-Mail-Adresse gefunden!", GlobalConst.TitlePrefix, MessageBoxButton.OK, MessageBoxImage.Information);
                     return;
@@ -476,13 +477,12 @@ namespace braraVio.Components.HTMLEMails.GUI
 
                                     if (chkAddActivities.IsChecked == true)
                                     {
-                                        // The responsible combo must have a selection here; a null
-                                        // SelectedItem makes this throw, which is caught per
-                                        // recipient and logged.
+                                        // Without a selection in the responsible combo the
+                                        // activity gets an empty responsible.
                                         activityOid = GenerateActivity(eMailAddress, 
                                         "E-Mail", 
                                         cboEventSubject.Text, 
-                                        (cboEventResponsible.SelectedItem as UserNameFullname).Name, 
+                                        (cboEventResponsible.SelectedItem as UserNameFullname)?.Name ?? String.Empty, 
                                         eMail.Subject, 
                                         DateTime.Now, 
                                         linkActivityRecord, 
@@ -510,6 +510,7 @@ namespace braraVio.Components.HTMLEMails.GUI
 
                                     if (result.Status == Limilabs.Client.SMTP.SendMessageStatus.Success)
                                     {
+                                        doneCount++;
                                         if (activityOid.Length > 0)
                                         {
                                             if (chkSaveEmailAsDocumentInActivity.IsChecked == true)
@@ -533,7 +534,7 @@ namespace braraVio.Components.HTMLEMails.GUI
                                                     eMailAddress,
                                                     "Termin",
                                                     cboEventSubject2.Text,
-                                                    (cboRemindResponsible.SelectedItem as UserNameFullname).Name,
+                                                    (cboRemindResponsible.SelectedItem as UserNameFullname)?.Name ?? String.Empty,
                                                     eMail.Subject,
                                                     dtpReminder.SelectedDateTime,
                                                     false, false);
@@ -548,16 +549,15 @@ namespace braraVio.Components.HTMLEMails.GUI
                                         }
                                     }
 
-                                    // The counter advances for every attempted mail with an
-                                    // address, including those whose status is not Success; the
-                                    // summary therefore counts attempts, e.g. 3 of 5 means two
-                                    // recipients were skipped or threw.
-                                    doneCount = ++n; CountToBeDone = n;
-                                    pbrStatus.Value = doneCount / (double)CountToDo * 100;
+                                    // The progress counter advances for every attempted mail with
+                                    // an address, including those whose status is not Success; the
+                                    // summary counts only mails sent with status Success.
+                                    CountToBeDone = ++n;
+                                    pbrStatus.Value = n / (double)CountToDo * 100;
 
                                     // Invoking at Background priority lets pending render work run
                                     // so the bar repaints while the loop keeps the UI thread busy.
-                                    pbrStatus.Dispatcher.Invoke(() => pbrStatus.Value = doneCount / (double)CountToDo * 100, DispatcherPriority.Background);
+                                    pbrStatus.Dispatcher.Invoke(() => pbrStatus.Value = n / (double)CountToDo * 100, DispatcherPriority.Background);
 
                                     AppendLineInTextFile(BuildSendInfoLine(SendMessageStatusInGerman(result.Status), eMailAddress));
                                 }
@@ -604,7 +604,7 @@ namespace braraVio.Components.HTMLEMails.GUI
 
                 if (chkOpenLog.IsChecked == true)
                 {
-                    Process.Start(_reportFilePath);
+                    Process.Start(new ProcessStartInfo(_reportFilePath) { UseShellExecute = true });
                 }
 
                 // The separate session is closed only if one was created; when NewSession returned
@@ -1103,7 +1103,7 @@ namespace braraVio.Components.HTMLEMails.GUI
                                 {
                                     case "cboEventResponsible":
                                     case "cboRemindResponsible":
-                                        controlSettingValue = (combo.SelectedItem as UserNameFullname).Name;
+                                        controlSettingValue = (combo.SelectedItem as UserNameFullname)?.Name ?? String.Empty;
                                         break;
 
                                     default:
@@ -1140,10 +1140,9 @@ namespace braraVio.Components.HTMLEMails.GUI
                     // later resolves with FindName; renaming a control in XAML silently drops its
                     // stored value.
                     settingNode = domObject.CreateNode(XmlNodeType.Element, controlName, "");
-                    // The value is assigned as InnerXml, not InnerText, so it is parsed as markup;
-                    // a combo box text containing '<' or '&' makes this throw and the whole save
-                    // fails with an ApplicationException.
-                    settingNode.InnerXml = controlSettingValue;
+                    // The value is assigned as InnerText, so markup characters such as '<' or '&'
+                    // are escaped rather than parsed.
+                    settingNode.InnerText = controlSettingValue;
                     root.AppendChild(settingNode);
                 }
                 domObject.AppendChild(root);
