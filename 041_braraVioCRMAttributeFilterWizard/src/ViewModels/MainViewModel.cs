@@ -412,7 +412,11 @@ namespace braraVio.CRM.AttributeFilterWizard.UI.ViewModels
             if (nvm_att != null)
             {
                 nvm_att.IsUsed = false;
-                nvm_att.Children.ForEach(x => { x.IsUsed = false; });
+                nvm_att.Children.ForEach(x =>
+                {
+                    x.IsUsed = FilterItems.Any(f => !f.IsRemoved && !f.IsUseless && f.Table == filterItem.Table && f.Group == filterItem.Group
+                                                    && f.Attribute == filterItem.Attribute && f.Value == x.Name && f.IsValid == x.IsValid);
+                });
             }
         }
 
