@@ -74,11 +74,9 @@ namespace braraVio.Outlook.Connector
             try
             {
                 var appData = Path.GetTempPath();
-                // GetTempFileName creates an empty .tmp file, and only the .msg name is written
-                // and deleted, so the .tmp file stays behind.
-                var tempName = Path.GetTempFileName().Replace(".tmp", ".msg");
-                // GetTempFileName already returns a full path, so Combine returns it unchanged and
-                // Filename holds that full path.
+                // A random file name with a .msg extension is used; only that path is written and
+                // deleted, and Filename holds the file name alone.
+                var tempName = Path.ChangeExtension(Path.GetRandomFileName(), ".msg");
                 var path = Path.Combine(appData, tempName);
                 _report.SaveAs(path, Outlook.OlSaveAsType.olMSG);
                 var bytes = File.ReadAllBytes(path);

@@ -222,14 +222,16 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
         private async Task<Document> GetDocumentAsync()
         {
             string tempPath = null;
+            string createdTempFile = null;
 
             try
             {
                 var temporaryPath = Path.GetTempPath();
-                // GetTempFileName creates an empty .tmp file. Only the renamed .msg path is
-                // deleted later, so the .tmp file is left behind. The returned value is already a
+                // GetTempFileName creates an empty .tmp file. Both that file and the renamed .msg
+                // path are deleted later. The returned value is already a
                 // full path, so the Combine below yields that same path.
-                var temporaryFile = Path.GetTempFileName().Replace(".tmp", ".msg");
+                createdTempFile = Path.GetTempFileName();
+                var temporaryFile = createdTempFile.Replace(".tmp", ".msg");
 
                 tempPath = Path.Combine(temporaryPath, temporaryFile);
 
@@ -254,6 +256,12 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
                         File.Exists(tempPath))
                     {
                         File.Delete(tempPath);
+                    }
+
+                    if (!string.IsNullOrEmpty(createdTempFile) &&
+                        File.Exists(createdTempFile))
+                    {
+                        File.Delete(createdTempFile);
                     }
                 }
                 catch (IOException)
