@@ -47,7 +47,10 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
         /// </summary>
         public override async Task BeginQuery(object importType)
         {
-            await _mail.BeginQuery(importType);
+            if (_mail != null)
+            {
+                await _mail.BeginQuery(importType);
+            }
             await ComposeQueryResponses();
         }
         #endregion
@@ -109,7 +112,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Files
             ClearQueryResponses();
             // The mail's query is ended after this wrapper's responses are cleared, the reverse of
             // the order in BeginQuery.
-            _mail.EndQuery();
+            _mail?.EndQuery();
         }
 #endregion
 
