@@ -331,6 +331,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
             // loop there.
             const int maxConcurrency = 10;
             var semaphore = new SemaphoreSlim(maxConcurrency);
+            var tableLock = new SemaphoreSlim(1);
             var tasks = new List<Task>();
 
             foreach (var olItem in missingOlItems)
@@ -348,14 +349,17 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
                         // A table name missing from tablesDict leaves table null, and that null is
                         // passed on to Find.
                         tablesDict.TryGetValue(tableName, out var table);
+                        // Find moves the table's cursor and the query reads the shared
+                        // repository's Table and that cursor, while up to 10 tasks run at once.
+                        // Both happen under tableLock, so each query reads its own record.
+                        await tableLock.WaitAsync(token);
+                        try
+                        {
                         var recordFound = await _braraVioRepository.Find(table, orgId, token, "ID");
 
                         if (recordFound.HasValue && recordFound.Value)
                         {
                             var kvp = fieldMappingsPairs.FirstOrDefault(x => object.Equals(x.Key, tableName));
-                            // The shared repository's Table is set just before querying, while up
-                            // to 10 tasks run at once. The query reads whichever table was set
-                            // last.
                             _braraVioRepository.Table = table;
                             var newRecord = await _activityRepository.QuerySingleOrDefaultAsync(kvp, token);
                             if (newRecord != null) newRecords.Add(newRecord);
@@ -368,6 +372,11 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
                             var removed = appointmentItem != null && await _outlookRepository.Delete(appointmentItem, token);
 
                             if (removed) removedOlItems.Add(olItem);
+                        }
+                        }
+                        finally
+                        {
+                            tableLock.Release();
                         }
                     }
                     finally
