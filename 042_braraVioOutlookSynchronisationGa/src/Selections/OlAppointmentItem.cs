@@ -488,11 +488,14 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
 
                         tablesDict.TryGetValue(tableName, out var table);
 
+                        await _semaphore.WaitAsync(token);
+                        try
+                        {
                         var wasFound = await BraraVioRepository.Find(table, orgId, token, "ID");
                         if (wasFound.HasValue && wasFound.Value)
                         {
-                            // This sets a shared repository property from parallel tasks. It must
-                            // be set before QuerySingleOrDefaultAsync, which reads it.
+                            // This sets a shared repository property, so it is done under the
+                            // lock. It must be set before QuerySingleOrDefaultAsync, which reads it.
                             BraraVioRepository.Table = table;
                             var record = await _activityRepository.QuerySingleOrDefaultAsync(fieldMappingsPair, token);
                             if (record != null)
@@ -511,6 +514,11 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
                             {
                                 removedOlItems.Add(olItem);
                             }
+                        }
+                        }
+                        finally
+                        {
+                            _semaphore.Release();
                         }
                     }
                     finally
