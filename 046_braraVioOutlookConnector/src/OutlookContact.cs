@@ -144,7 +144,7 @@ namespace braraVio.Outlook.Connector
             Responses.Add("businesshomepage", () => _contact.BusinessHomePage);
             Responses.Add("businesstelephonenumber", () => _contact.BusinessTelephoneNumber);
             Responses.Add("business2telephonenumber", () => _contact.Business2TelephoneNumber);
-            Responses.Add("businessfaxNumber", () => _contact.BusinessFaxNumber);
+            Responses.Add("businessfaxnumber", () => _contact.BusinessFaxNumber);
             Responses.Add("body", () => _contact.Body);
             Responses.Add("title", () => string.IsNullOrEmpty(_contact.Title) ? "???" : _contact.Title);
             Responses.Add("firstname", () => _contact.FirstName);
