@@ -222,7 +222,15 @@ namespace braraVio.Outlook.Connector
                 return recipients.OfType<Recipient>().OnlyTo().Select(x => GetDomain(x.Address.ToSmtpAddress(_mail.Application))).FirstOrDefault();
             });
 
-            Responses.Add("to.addresses", () => _mail.SenderEmailAddress.ToSmtpAddress(_mail.Application));
+            Responses.Add("to.addresses", () =>
+            {
+                using var pool = new ComReleasePool();
+
+                var recipients = pool.Infuse(_mail.Recipients);
+                // The same addresses as to.address, joined with ";" into one string.
+                return string.Join(";", recipients.OfType<Recipient>().OnlyToAndCc().Select(x => x.Address.ToSmtpAddress(_mail.Application)?.Trim())
+                    .Where(s => !string.IsNullOrWhiteSpace(s)));
+            });
             Responses.Add("subject", () => string.IsNullOrEmpty(_mail.Subject) ? "?" : _mail.Subject);
             // An unset ReceivedTime, such as on a draft or sent item, is replaced by the fixed
             // boundary date instead of a default DateTime.
@@ -269,9 +277,9 @@ namespace braraVio.Outlook.Connector
         private Document GetDocument()
         {
             var tempPath = System.IO.Path.GetTempPath();
-            // GetTempFileName creates an empty .tmp file on disk; only the renamed .msg path is
-            // saved to and deleted here.
-            var tmpFilename = System.IO.Path.GetTempFileName().Replace(".tmp", ".msg");
+            // A random file name with a .msg extension is used; only that path is saved to and
+            // deleted here.
+            var tmpFilename = System.IO.Path.ChangeExtension(System.IO.Path.GetRandomFileName(), ".msg");
             var tmpSaveAsPath = Path.Combine(tempPath, tmpFilename);
 
             _mail.SaveAs(tmpSaveAsPath, OlSaveAsType.olMSG);

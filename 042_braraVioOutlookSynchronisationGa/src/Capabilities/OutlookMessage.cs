@@ -368,7 +368,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
                 var bytes = await msg_file.ReadAllBytesAsync().ConfigureAwait(false);
                 return new Document()
                 {
-                    Filename = temp_file,
+                    Filename = Path.GetFileName(temp_file),
                     Bytes = bytes
                 };
             }

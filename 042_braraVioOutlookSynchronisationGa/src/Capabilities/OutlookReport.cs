@@ -239,10 +239,10 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
 
                 var bytes = await tempPath.ReadAllBytesAsync().ConfigureAwait(false);
 
-                // Filename holds the full temporary path, not just a file name.
+                // Filename holds the file name alone, not the temporary path.
                 return new Document
                 {
-                    Filename = temporaryFile,
+                    Filename = Path.GetFileName(temporaryFile),
                     Bytes    = bytes
                 };
             }
