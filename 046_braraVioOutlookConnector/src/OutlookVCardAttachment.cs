@@ -32,8 +32,7 @@ namespace braraVio.Outlook.Connector
         private const string VCardExtension = ".vcf";
 
         /// <summary>
-        /// Any failure is logged and swallowed, so _contact stays null and the later query calls
-        /// throw NullReferenceException.
+        /// Any failure is logged and rethrown, so no object is built without a contact.
         /// </summary>
         private void InitVCard(Outlook.Attachment attachment)
         {
@@ -64,10 +63,12 @@ namespace braraVio.Outlook.Connector
             catch (IOException ex)
             {
                 Log.Warn(ex.Message, ex);
+                throw;
             }
             catch (Exception ex)
             {
                 Log.Error(ex.Message, ex);
+                throw;
             }
             finally
             {
