@@ -76,7 +76,7 @@ namespace braraVio.Outlook.Connector
         {
             return recipients.Select(x => string.IsNullOrWhiteSpace(x.Name)
                 ? x.Address.ToSmtpAddress(application)
-                : string.Format("{0} <{1}>", x.Name, x.Address.ToSmtpAddress(application))).Aggregate((c, n) => c + ", " + n);
+                : string.Format("{0} <{1}>", x.Name, x.Address.ToSmtpAddress(application))).DefaultIfEmpty(string.Empty).Aggregate((c, n) => c + ", " + n);
         }
     }
 }

@@ -38,7 +38,7 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook
             return recipients.Select(x => string.IsNullOrWhiteSpace(x.Name)
                     ? x.Address.ToSmtpAddress(application)
                     : $"{x.Name} <{x.Address.ToSmtpAddress(application)}>")
-                .Aggregate((c, n) => c + ", " + n);
+                .DefaultIfEmpty(string.Empty).Aggregate((c, n) => c + ", " + n);
         }
 
         private static IEnumerable<Outlook.Recipient> OfType(this IEnumerable<Outlook.Recipient> recipients, OlMailRecipientType type)
