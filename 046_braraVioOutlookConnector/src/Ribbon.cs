@@ -577,7 +577,7 @@ public partial class Ribbon : IRibbonExtensibility, IInitializable
         {
             await Application.Current.Dispatcher.InvokeAsync(async () =>
             {
-                if (!_sessionProvider.CheckConnection())
+                if (pressed && !_sessionProvider.CheckConnection())
                 {
                     MessageBox.Show(ResourcesDecoder.NoConnectionOld, ResourcesDecoder.ApplicationName,
                         MessageBoxButton.OK, MessageBoxImage.Error);
@@ -782,7 +782,7 @@ public partial class Ribbon : IRibbonExtensibility, IInitializable
                 // Plain-text mails get the plain variant so that no markup is typed in as literal
                 // text.
                 var selectedContent = selectedMailItem.BodyFormat is OlBodyFormat.olFormatPlain
-                    ? textModuleInfo.PlainText
+                    ? System.Net.WebUtility.HtmlEncode(textModuleInfo.PlainText).Replace("\r\n", "<br>").Replace("\n", "<br>")
                     : textModuleInfo.HTMLText;
 
                 Microsoft.Office.Interop.Word.Document outlookCaret =
@@ -854,7 +854,7 @@ public partial class Ribbon : IRibbonExtensibility, IInitializable
     }
 
     [DllImport("shlwapi.dll", EntryPoint = "#185", ExactSpelling = true,
-        CallingConvention = CallingConvention.Cdecl)]
+        CallingConvention = CallingConvention.StdCall)]
     public static extern int SHMessageBoxCheck(
         [In] nint hwnd,
         [In] string pszText,
