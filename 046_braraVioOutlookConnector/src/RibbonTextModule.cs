@@ -3,7 +3,7 @@ using Microsoft.Office.Tools.Ribbon;
 
 namespace braraVio.Outlook.Connector
 {
-    public class RibbonTextModule : RibbonBase
+    public partial class RibbonTextModule : RibbonBase
     {
         private IContainer components = null;
 
