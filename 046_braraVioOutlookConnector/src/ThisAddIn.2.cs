@@ -147,6 +147,8 @@ namespace braraVio.Outlook.Connector
             // during this session.
             int lastWidth = pane.PaneWidth;
             var customTaskPane = pane.GetCustomTaskPane();
+            // The hosted control is detached first, so removing the pane does not dispose it and it can be added again.
+            customTaskPane.Control.Parent = null;
             CustomTaskPanes.Remove(customTaskPane);
 
             AddPaneToActiveExplorer();

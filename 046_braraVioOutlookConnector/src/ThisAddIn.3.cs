@@ -107,6 +107,8 @@ namespace braraVio.Outlook.Connector
 			// saved settings and this restores the live width.
 			var width = archivingTaskPane.PaneWidth;
 			var customTaskPane = archivingTaskPane.GetCustomTaskPane();
+			// The hosted control is detached first, so removing the pane does not dispose it and it can be added again.
+			customTaskPane.Control.Parent = null;
 			CustomTaskPanes.Remove(customTaskPane);
 			AddPaneToActiveExplorer();
 			archivingTaskPane.PaneWidth = width;

@@ -86,7 +86,10 @@ namespace braraVio.Outlook.Connector
             /* The active explorer is different, so re-add task pane to it */
             var archivingTaskPane = ArchivingTaskPane;
             var width = archivingTaskPane.PaneWidth;
-            CustomTaskPanes.Remove(archivingTaskPane.GetCustomTaskPane());
+            var customTaskPane = archivingTaskPane.GetCustomTaskPane();
+            // The hosted control is detached first, so removing the pane does not dispose it and it can be added again.
+            customTaskPane.Control.Parent = null;
+            CustomTaskPanes.Remove(customTaskPane);
 
             AddPaneToActiveExplorer();
             archivingTaskPane.PaneWidth = width;
