@@ -419,7 +419,7 @@ namespace braraVio.Security.Shared.SqlProvider
             if (typeof(IPermission).IsAssignableFrom(typeof(T)))
             {
                 return fullGraph ?
-                    Permissions.AsNoTracking().Include(i => (i as Data.Permission).PermissionUserInstances).Include(i => (i as Data.Permission).PropertyGroupInstance).Cast<T>().ToList() :
+                    Permissions.AsNoTracking().Include(i => (i as Data.Permission).PropertyGroupInstance).Cast<T>().ToList() :
                     Permissions.AsNoTracking().Cast<T>().ToList();
             }
 
@@ -917,8 +917,8 @@ namespace braraVio.Security.Shared.SqlProvider
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.PropertyGroup);
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.Tenants);
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.OwnerInstances);
-            // PermissionUserInstances is ignored in the model, so the Include of it in GetList's
-            // full graph has no mapped navigation to load.
+            // PermissionUserInstances is ignored in the model, so GetList's full graph does not
+            // load it.
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.PermissionUserInstances);
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.PermissionUsers);
             modelBuilder.Entity<Data.Permission>().Ignore(p => p.SubPermissions);
