@@ -69,7 +69,7 @@ internal static class OfficeAccessVbomRepairHelper
             return new RegistryRepairResult
             {
                Name = taskName,
-               Status = RegistryRepairStatus.AlreadyOk,
+               Status = RegistryRepairStatus.AlreadyCorrect,
                Message = $"{ValueName} bereits auf 1 gesetzt ({appName}, Office {officeVersion})"
             };
          }
