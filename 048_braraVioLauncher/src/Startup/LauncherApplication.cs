@@ -328,8 +328,9 @@ public class LauncherApplication(ILogger<ILauncherApplication> logger,
                     if (endQuote > 0) path = path[1..endQuote];
                 }
                 else {
-                    // Remove command line arguments
-                    int spaceIndex = path.IndexOf(' ');
+                    // Remove command line arguments after the ".exe", keeping spaces in folder names
+                    int exeIndex = path.IndexOf(".exe", StringComparison.OrdinalIgnoreCase);
+                    int spaceIndex = exeIndex > 0 ? path.IndexOf(' ', exeIndex) : path.IndexOf(' ');
                     if (spaceIndex > 0) path = path[..spaceIndex];
                 }
 

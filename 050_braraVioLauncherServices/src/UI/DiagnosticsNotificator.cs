@@ -178,9 +178,12 @@ internal class DiagnosticsNotificator : IDiagnosticsNotificator
             }
             else
             {
-                Int32 spaceIndex = serverPath.IndexOf(" ", StringComparison.Ordinal);
-                // An unquoted path is cut at its first space, so C:\Program Files\db.exe becomes
-                // C:\Program.
+                Int32 exeIndex = serverPath.IndexOf(".exe", StringComparison.OrdinalIgnoreCase);
+                Int32 spaceIndex = exeIndex > 0
+                    ? serverPath.IndexOf(" ", exeIndex, StringComparison.Ordinal)
+                    : serverPath.IndexOf(" ", StringComparison.Ordinal);
+                // An unquoted path is cut at the first space after its ".exe", so spaces in folder
+                // names are kept and trailing arguments are dropped.
                 if (spaceIndex > 0)
                     serverPath = serverPath.Substring(0, spaceIndex);
             }
