@@ -216,7 +216,8 @@ namespace braraVio.Metadata.Entity
 					{
 						// Entries that the context does not already track are attached before
 						// removal. Removing an untracked entity would otherwise fail.
-						if (context.UserMarkExpressions.Local.FirstOrDefault(p => p.ObjectId == element.ObjectId) == null)
+						var found = context.UserMarkExpressions.Local.FirstOrDefault(p => p.ObjectId == element.ObjectId);
+						if (found == null)
 						{
 							// If the context already tracks the owning table descriptor, that
 							// instance is reused so the attached graph does not bring in a second
@@ -224,8 +225,9 @@ namespace braraVio.Metadata.Entity
 							var target = context.TableDescriptors.Local.FirstOrDefault(p => p.ObjectId == element.TableObjectId);
 							if (target != null) element.TableEntry = target;
 							context.UserMarkExpressions.Attach(element);
+							found = element;
 						}
-						context.UserMarkExpressions.Remove(element);
+						context.UserMarkExpressions.Remove(found);
 					}
 				}
 				// Only entries that are modified or have never been stored (UniqueId 0) are

@@ -711,8 +711,9 @@ namespace braraVio.Data.Common.Collections
                             if (found == null)
                             {
                                 context.Set<T>().Attach(element);
+                                found = element;
                             }
-                            context.Set<T>().Remove(element);
+                            context.Set<T>().Remove(found);
                         }
                     }
                 }
