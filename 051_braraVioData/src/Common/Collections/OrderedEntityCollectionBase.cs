@@ -120,9 +120,9 @@ namespace braraVio.Data.Common.Collections
         {
             Guard.ArgumentNotNull(item, nameof(item));
 
-            // This check runs before the range guard, so an item already at targetPosition returns
-            // at once even when that value is out of range.
-            if (item.Position == targetPosition)
+            // When not inserting, this check runs before the range guard, so an item already at
+            // targetPosition returns at once even when that value is out of range.
+            if (!inserting && item.Position == targetPosition)
             {
                 return targetPosition;
             }
@@ -249,10 +249,10 @@ namespace braraVio.Data.Common.Collections
         protected void ShiftElements(int startPosition, int endPosition, int increment)
         {
             // no shifting is needed if the the end position is smaller than the start position
-            if (startPosition >= endPosition)
+            if (startPosition > endPosition)
             {
-                // An empty or reversed range shifts nothing, including the case where start equals
-                // end.
+                // A reversed range shifts nothing; when start equals end, that single slot is
+                // shifted.
                 return;
             }
 
