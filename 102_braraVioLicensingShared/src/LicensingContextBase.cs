@@ -204,7 +204,7 @@ namespace braraVio.Licensing.Shared
 		{
 			XElement root = new( ContextTag );
 			root.Add( new XAttribute( "provider", Provider ) );
-			root.Add( new XAttribute( "connectionString", ConnectionString ) );
+			root.Add( ConnectionString == null ? null : new XAttribute( "connectionString", ConnectionString ) );
 			return root;
 		}
 

@@ -238,7 +238,7 @@ namespace braraVio.Data.Common
       var context = new XElement(ContextTagValue);
       context.Add(new XAttribute("provider", Provider));
       // A null ConnectionString leaves this attribute out, because XElement skips null content.
-      context.Add(new XAttribute("connectionString", ConnectionString));
+      context.Add(ConnectionString == null ? null : new XAttribute("connectionString", ConnectionString));
 
       return context;
     }
