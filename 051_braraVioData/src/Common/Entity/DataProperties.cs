@@ -109,6 +109,7 @@ namespace braraVio.Data.Common.Entity
 
                     // Load the collection from the datastore
                     context.Entry(this).Collection(c => c.InternalProperties).Load();
+                    DropDeletedProperties();
 
                     // Get the exact item
                     property = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
@@ -317,11 +318,11 @@ namespace braraVio.Data.Common.Entity
             }
 
             // Contains(name) may query the database, and the indexer may load the stored row;
-            // changing Value on that detached row does not change InternalProperties.
+            // Find then loads that row into InternalProperties so the new Value is kept.
             if (Contains(name))
             {
                 // If the property already exists, update the value
-                var existing = this[name];
+                var existing = Find(this[name].ObjectId);
                 existing.Value = value;
                 return existing;
             }
@@ -563,6 +564,7 @@ namespace braraVio.Data.Common.Entity
                 }
                 context.Entry(this).Collection(c => c.InternalProperties).Load();
             }
+            DropDeletedProperties();
 
             // Try again; we may have refreshed the record via the context
             entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
@@ -701,6 +703,7 @@ namespace braraVio.Data.Common.Entity
                         // Load the collection from the datastore
                         context.Entry(this).Collection(p => p.InternalProperties).Load();
                     }
+                    DropDeletedProperties();
                     propertyToRemove = InternalProperties.FirstOrDefault(p => p.ObjectId == property.ObjectId);
                 }
 
@@ -730,6 +733,14 @@ namespace braraVio.Data.Common.Entity
             {
                 _logger.Error(ex, Resources.Error_FailedRemovingEntity);
                 throw;
+            }
+        }
+
+        private void DropDeletedProperties()
+        {
+            foreach (var p in InternalProperties.Where(p => DeletedProperties.Any(d => d.ObjectId == p.ObjectId)).ToList())
+            {
+                InternalProperties.Remove(p);
             }
         }
 
