@@ -186,12 +186,12 @@ namespace braraVio.Data.Common.Entity
           #endregion
 
           SystemTypeValue = valueType.FullName;
-          // DateTime is written in the universal sortable pattern, for example 2020-01-02
-          // 03:04:05Z, so it parses back independently of culture. Every other type is converted
-          // with To<string>.
+          // DateTime is converted to UTC and written in the universal sortable pattern with
+          // optional fractional seconds, for example 2020-01-02 03:04:05Z, so it parses back
+          // independently of culture. Every other type is converted with To<string>.
           ValueField      = Equals(valueType, typeof(DateTime))
-            ? ( ( (DateTime) value ).ToString
-            (UniversalTypeConverter.DefaultCulture.DateTimeFormat.UniversalSortableDateTimePattern) )
+            ? ( ( (DateTime) value ).ToUniversalTime().ToString
+            ("yyyy'-'MM'-'dd HH':'mm':'ss.FFFFFFF'Z'", UniversalTypeConverter.DefaultCulture) )
             : value.To<string>();
         }
         else {
