@@ -24,7 +24,10 @@ namespace braraVio.Data.Common.Entity
     public override bool IsModified
     {
       get => base.IsModified || _isDirtyProperties;
-      set => base.IsModified = value;
+      set {
+        base.IsModified = value;
+        if ( !value ) { _isDirtyProperties = false; }
+      }
     }
 
     [NotMapped]
