@@ -30,8 +30,8 @@ namespace braraVio.CRM.Attributes.Gui
         /// </summary>
         private DbRepository _repository = null;
         /// <summary>
-        /// One worker is reused for every save; the CanExecute handlers check IsBusy so that
-        /// RunWorkerAsync is never called while a save is still running, which would throw.
+        /// One worker is reused for every save; the CanExecute handlers and Apply check IsBusy so
+        /// that RunWorkerAsync is never called while a save is still running, which would throw.
         /// </summary>
         private BackgroundWorker _backgroundWorker = new BackgroundWorker();
 
@@ -1146,10 +1146,14 @@ namespace braraVio.CRM.Attributes.Gui
             var newSet = _repository.AddAttributeSet(setName, validFrom, validTo, _selectedSet.AttributeValues);
             if (newSet != null)
             {
+                AttributeSet savedFromSet = _selectedSet;
                 _attributeSetList.Add(newSet);
-                _attributeSetList.RemoveAt(0);
+                if (savedFromSet.Name.Equals("<NewSet>"))
+                {
+                    _attributeSetList.Remove(savedFromSet);
+                    savedFromSet.AttributeValues.Clear();
+                }
                 StatusInfo = string.Format(Gui.Resources.Localization.Strings.StatusInfo_SetSaved, setName);
-                _selectedSet.AttributeValues.Clear();
                 cmbAttributeSets.SelectedItem = newSet;
             }
             else
@@ -1196,12 +1200,12 @@ namespace braraVio.CRM.Attributes.Gui
                 Close();
                 return;
             }
-            else if (SelectedAttribute == null)
+            Guid selectedAttUid = SelectedAttribute != null ? SelectedAttribute.Uid : Guid.Empty;
+
+            if (_backgroundWorker.IsBusy)
             {
                 return;
             }
-
-            Guid selectedAttUid = SelectedAttribute.Uid;
 
             _closeAtCompletion = closeAtComletion;
 
@@ -1731,8 +1735,7 @@ namespace braraVio.CRM.Attributes.Gui
         {
             try
             {
-                // Throws when no row is selected; the outer catch shows the error.
-                Guid selectedAttUid = SelectedAttribute.Uid;
+                Guid selectedAttUid = SelectedAttribute != null ? SelectedAttribute.Uid : Guid.Empty;
                 string setName = txtSetName.Text;
                 DateTime? validFrom = setValidFrom.SelectedDate;
                 DateTime? validTo = setValidTo.SelectedDate;
@@ -2027,8 +2030,7 @@ namespace braraVio.CRM.Attributes.Gui
         {
             try
             {
-                // The placeholder goes at index 0, which SaveSet relies on when it removes index 0
-                // after saving.
+                // The placeholder goes at index 0; SaveSet removes it after saving.
                 _attributeSetList.Insert(0, new AttributeSet("<NewSet>", string.Empty));
                 cmbAttributeSets.SelectedIndex = 0;
             }
