@@ -1409,9 +1409,9 @@ namespace braraVio.CRM.Attributes.Gui
                     model.Value.Attribute.WorkflowName,
                     model.Value.Attribute.Position,
                     model.Value.Attribute.Oid);
-                // A "<DatePickerControl>" value takes its text from the picked date. A null
-                // DateValue throws when cast.
-                string attValue = model.Value.Name == "<DatePickerControl>" ? ((DateTime)model.DateValue).Date.ToShortDateString() : model.Value.Name;
+                // A "<DatePickerControl>" value takes its text from the picked date; with no date
+                // picked it defaults to today, as in the value combo box.
+                string attValue = model.Value.Name == "<DatePickerControl>" ? (model.DateValue ?? DateTime.Now).Date.ToShortDateString() : model.Value.Name;
                 attributeValue = new AttributeValue(
                     attValue,
                     model.Value.Id,

@@ -33,8 +33,7 @@ namespace braraVio.CRM.Attributes.Gui.ViewModel
         public string Period { get { return DateToTextConverter(Value.ValidFrom, Value.ValidTo); } }
         public DateTime? DateValue {
             get {
-                DateTime.TryParse(Value.DateValue, out DateTime parsedTime);
-                return parsedTime;
+                return DateTime.TryParse(Value.DateValue, out DateTime parsedTime) ? parsedTime : (DateTime?)null;
             }
             set
             {
