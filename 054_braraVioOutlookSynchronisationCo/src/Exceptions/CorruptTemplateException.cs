@@ -5,7 +5,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Exceptions
 {
     /// <summary>
     /// InnerException and Message hide the base members and do not override them. Code holding this
-    /// as Exception sees the base message and a null inner exception.
+    /// as Exception sees the same message and inner exception, which are passed to the base.
     /// </summary>
     public class CorruptTemplateException : Exception
     {
@@ -13,6 +13,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Exceptions
         //  constructors
         //------------------------------------------------------------
         public CorruptTemplateException(string templatePath, Exception innerException)
+            : base(ResourcesDecoder.CorruptTemplateExceptionMessage + " (" + new System.IO.FileInfo(templatePath).Name + ")", innerException)
         {
             // FileInfo throws for an empty or invalid path, so building this exception can itself
             // fail.

@@ -5,8 +5,8 @@ using braraVio.Outlook.Properties;
 namespace braraVio.Outlook
 {
 	/// <summary>
-	/// Message and InnerException hide the base members, so they are seen only through this type;
-	/// through Exception the base values apply.
+	/// Message and InnerException hide the base members; the same message and inner exception
+	/// are passed to the base, so code holding this as Exception sees them too.
 	/// </summary>
 	public class CorruptTemplateException : Exception
 	{
@@ -15,6 +15,7 @@ namespace braraVio.Outlook
 
 
 		public CorruptTemplateException(string templatePath, Exception innerException)
+			: base(Resources.CorruptTemplateExceptionMessage + " (" + new FileInfo(templatePath).Name + ")", innerException)
 		{
 			_template = new FileInfo(templatePath);
 			_innerEx = innerException;
