@@ -128,7 +128,7 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
                     {
                         // Keys are matched case-insensitively and written in a fixed spelling;
                         // unknown keys are left out.
-                        switch (splitt2[0].ToUpper())
+                        switch (splitt2[0].Trim().ToUpper())
                         {
                             case "PASSWORD":
                                 _ = sb.AppendFormat("Password={0};", splitt2[1]);
