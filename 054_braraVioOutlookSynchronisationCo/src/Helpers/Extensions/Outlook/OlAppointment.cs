@@ -122,10 +122,10 @@ public static class OlAppointment
                         }
                         else //Attempt to parse datetime if applicable
                         {
-                            // Any value whose text parses as a date is sent as a DateTime,
-                            // including strings that happen to look like dates. Default dates
+                            // Only values that already are a DateTime are sent as a DateTime;
+                            // other values keep their own type. Default dates
                             // become null.
-                            if (DateTime.TryParse(value.ToString(), out DateTime dateTimeValue))
+                            if (value is DateTime dateTimeValue)
                             {
                                 filteredArray.Add(dateTimeValue.CheckIfDefault() ? null : dateTimeValue);
                             }

@@ -132,9 +132,9 @@ public static class OlContact
                         // the date parsing below.
                         if (olResult != null && !Equals(olResult, string.Empty))
                         {
-                            // Any custom property whose text parses as a date is sent as a
-                            // DateTime. Text that only looks like a date is converted too.
-                            if (DateTime.TryParse(olResult.ToString(), out var dateTimeResult))
+                            // Only a custom property that already is a DateTime is sent as a
+                            // DateTime; other values keep their own type.
+                            if (olResult is DateTime dateTimeResult)
                             {
                                 // Default dates become null, matching the Birthday handling.
                                 if (dateTimeResult.CheckIfDefault())

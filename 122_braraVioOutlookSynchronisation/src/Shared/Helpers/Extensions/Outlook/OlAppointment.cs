@@ -89,9 +89,9 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook
                             continue;
                         }
 
-                        // Any value whose text parses as a date is stored as DateTime, even if the
-                        // property itself is a string.
-                        if (DateTime.TryParse(value.ToString(), out var dateResult))
+                        // Only a value that already is a DateTime is stored as DateTime; other
+                        // values keep their own type.
+                        if (value is DateTime dateResult)
                         {
                             if (dateResult.CheckIfDefault())
                             {

@@ -123,10 +123,10 @@ namespace braraVio.Outlook.Synchronisation.Shared.Helpers.Extensions.Outlook
                             var value = GetValue(contacItem, field);
                             if (value != null && !Equals(value, string.Empty))
                             {
-                                // Any non-empty value that parses as a date is sent as a DateTime,
-                                // even if it came from a text property. A default date becomes
-                                // null, as with Birthday.
-                                if (DateTime.TryParse(value.ToString(), out var tmp))
+                                // Only a value that already is a DateTime is sent as a DateTime;
+                                // other values keep their own type. A default date becomes null,
+                                // as with Birthday.
+                                if (value is DateTime tmp)
                                 {
                                     if (tmp.CheckIfDefault())
                                     {
