@@ -13,9 +13,8 @@ public static class Pack
     /// <returns></returns>
     public static Uri GetAbsolutePath(Assembly assembly, string path)
     {
-        // Uses the full assembly name, including version and public key token. The path must begin
-        // with "/", for example "/Images/a.gif".
-        string pth = String.Format("pack://application:,,,/{0};component{1}", assembly.FullName, path);
+        // Uses the short assembly name. The path must begin with "/", for example "/Images/a.gif".
+        string pth = String.Format("pack://application:,,,/{0};component{1}", assembly.GetName().Name, path);
         return new Uri(pth, UriKind.Absolute);
     }
 
@@ -24,7 +23,7 @@ public static class Pack
     /// </summary>
     public static Uri GetRelativePath(Assembly assembly, string path)
     {
-        string pth = String.Format("/{0};component{1}", assembly.FullName, path);
+        string pth = String.Format("/{0};component{1}", assembly.GetName().Name, path);
         return new Uri(pth, UriKind.Relative);
     }
 

@@ -17,7 +17,7 @@ public static class SysAssembly
     public static Uri GetAbsolutePath(this Assembly assembly, string path)
     {
         // Builds a WPF pack URI. The path must begin with "/", as in "/Views/X.xaml".
-        return new Uri($"pack://application:,,,/{assembly.FullName};component{path}", UriKind.Absolute);
+        return new Uri($"pack://application:,,,/{assembly.GetName().Name};component{path}", UriKind.Absolute);
     }
 
     /// <summary>
@@ -29,6 +29,6 @@ public static class SysAssembly
     public static Uri GetRelativePath(this Assembly assembly, string path)
     {
         // This is the relative form of the pack URI. Path should begin with "/".
-        return new Uri($"/{assembly.FullName};component{path}", UriKind.Relative);
+        return new Uri($"/{assembly.GetName().Name};component{path}", UriKind.Relative);
     }
 }
