@@ -12,11 +12,11 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System
         }
 
         /// <summary>
-        /// Goes through UInt32 so flag values with the top bit set wrap to a negative int instead
+        /// Goes through Int64 so flag values with the top bit set wrap to a negative int instead
         /// of overflowing.
         /// </summary>
         public static int ToIntBitwise<T>(this T value ) where T : Enum => 
-            unchecked((int)Convert.ToUInt32(value));
+            unchecked((int)Convert.ToInt64(value));
 
         #endregion
     }
