@@ -42,6 +42,7 @@ internal class OlContactComparer : BaseObjectArrayComparer, IOlContactComparer
                     // as equal.
                     if (dt.Date != ot.Date)
                         return false;
+                    continue;
                 }
             }
 
