@@ -30,9 +30,9 @@ namespace braraVio.PortalConnector.Contracts.Model
         public ServiceConnectResult Result { get; set; }
 
         /// <summary>
-        /// Get-only, so callers add to this list rather than replace it.
+        /// Has no public setter, so callers add to this list rather than replace it.
         /// </summary>
         [DataMember]
-        public ICollection<IConnectorPoolItemInfo> RegisteredDomains { get; } = new List<IConnectorPoolItemInfo>();
+        public ICollection<IConnectorPoolItemInfo> RegisteredDomains { get; private set; } = new List<IConnectorPoolItemInfo>();
     }
 }
