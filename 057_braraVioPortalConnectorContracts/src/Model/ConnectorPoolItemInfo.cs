@@ -12,10 +12,10 @@ namespace braraVio.PortalConnector.Contracts.Model
     public class ConnectorPoolItemInfo : MessageBodyBase<ConnectorPoolItemInfo>, IConnectorPoolItemInfo
     {
         /// <summary>
-        /// Get-only and starts empty; entries are added, never replaced as a whole.
+        /// Publicly get-only and starts empty; entries are added, never replaced as a whole.
         /// </summary>
         [DataMember]
-        public IDictionary<Guid, IRemoteDataProviderAdapterInfo> ActiveAdapters { get; } = new Dictionary<Guid, IRemoteDataProviderAdapterInfo>();
+        public IDictionary<Guid, IRemoteDataProviderAdapterInfo> ActiveAdapters { get; private set; } = new Dictionary<Guid, IRemoteDataProviderAdapterInfo>();
 
         [DataMember]
         public Guid ParentConnectorId { get; set; }
