@@ -84,7 +84,16 @@ namespace braraVio.Data.Shared {
             if (setting == null) {
                 // A missing setting is created with the fallback, so the next read returns it
                 // unchanged; it only reaches disk if autosave is set or Save is called.
-                SetValue(name, fallback, scope, nspace);
+                var created = new AppSetting {
+                                                 Name = name,
+                                                 NameSpace = nspace,
+                                                 Scope = scope
+                                             };
+                if (fallback != null) {
+                    created.Value = ((Object)fallback).To<String>(new CultureInfo("de-DE"));
+                    created.ValueType = fallback.GetType().Name;
+                }
+                Settings.Add(created);
                 if (autosave) { Save(); }
                 return fallback;
             }
