@@ -99,17 +99,16 @@ namespace braraVio.Data.Shared {
 
         /// <inheritdoc />
         public virtual IDataProperty AddProperty(String name, Object value) {
-            // Reads PropertyGroupInstance directly, so if the group loader returns null this
-            // throws before ProvidePropertyGroup can create one.
-            var dataProperty = PropertyGroupInstance.PropertyInstances.FirstOrDefault(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase)) 
-                ?? new DataProperty(ObjectId, name, value);
+            // A new property carries the value; AddProperty(IDataProperty) provides the group and
+            // copies the value onto an existing property with the same name.
+            var dataProperty = new DataProperty(ObjectId, name, value);
             return AddProperty(dataProperty);
         }
 
         /// <inheritdoc />
         public override void ClearIsModified() {
-            // Loads the property group if it is not yet loaded, and expects it to be non-null.
-            PropertyGroupInstance.ClearIsModified();
+            // Loads the property group if it is not yet loaded; a null group has nothing to clear.
+            PropertyGroupInstance?.ClearIsModified();
             base.ClearIsModified();
         }
 
