@@ -64,7 +64,11 @@ namespace braraVio.Data.Shared
         {
             if (serializerSettings == null)
             {
-                serializerSettings = DefaultSerializerSettings;
+                serializerSettings = new JsonSerializerSettings
+                                         {
+                                             NullValueHandling = DefaultSerializerSettings.NullValueHandling,
+                                             TypeNameHandling = TypeNameHandling.None
+                                         };
             }
 
             try

@@ -635,7 +635,7 @@ namespace braraVio.Data.Common.Entity
 
         public virtual void ParseJson(string jsonString, JsonSerializerSettings serializerSettings = null)
         {
-            serializerSettings = serializerSettings ?? DefaultSerializerSettings;
+            serializerSettings = serializerSettings ?? new JsonSerializerSettings { NullValueHandling = DefaultSerializerSettings.NullValueHandling, TypeNameHandling = TypeNameHandling.None };
 
             JsonConvert.PopulateObject(jsonString, this, serializerSettings);
             IsModified = false;
