@@ -108,7 +108,7 @@ namespace braraVio.Data.Shared
             {
                 if (value == null)
                 {
-                    _valueAsString = null;
+                    ValueAsString = null;
                     return;
                 }
 
