@@ -683,9 +683,14 @@ namespace braraVio.Data.Shared.IO
         {
             if (String.IsNullOrEmpty(filepath)) throw new ArgumentNullException(nameof(filepath));
             Filepath = filepath;
-            // This overload only reads the file and returns the instance; it does not compare
-            // signatures, so callers wanting the check must call the parameterless ValidateAsync
-            // afterwards.
+            // This overload reads the file, compares signatures and returns the reloaded instance;
+            // a file whose signature does not match throws.
+            await ReadOdbxAsync();
+            if (!await ValidateAsync())
+            {
+                _logger.Error($"Signature of {filepath} does not match its contents");
+                throw new InvalidDataException(@"File signature does not match its contents");
+            }
             return await ReadOdbxAsync();
         }
 
