@@ -145,13 +145,20 @@ namespace braraVio.Data.Shared
             }
             set
             {
-                // When Owner has the id property, its value replaces the assigned one; the setter
-                // does not write to Owner.
+                // When Owner has the id property, the assigned value is written to Owner as well,
+                // unless Owner is keyed by its own ObjectId, which it keeps.
                 _translationObjectId = value;
                 var ownerIdProperty = Owner.GetType().GetProperty(OwnerIdProperty);
                 if (ownerIdProperty != null)
                 {
-                    _translationObjectId = ownerIdProperty.GetValue(Owner) as Guid?;
+                    if (OwnerIdProperty == "ObjectId")
+                    {
+                        _translationObjectId = ownerIdProperty.GetValue(Owner) as Guid?;
+                    }
+                    else
+                    {
+                        ownerIdProperty.SetValue(Owner, _translationObjectId);
+                    }
                 }
                 OnPropertyChanged(nameof(TranslationObjectId));
             }
