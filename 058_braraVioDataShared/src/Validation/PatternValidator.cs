@@ -15,7 +15,9 @@ namespace braraVio.Data.Shared.Validation
 
         public override bool Validate(object value, object referenceValue = null)
         {
-			string check = value.To<string>();
+			// Null passes; an empty value is left to a NotNullValidator to reject.
+			if (value == null) return true;
+			string check = value.To<string>() ?? string.Empty;
             return Expression.IsMatch(check);
         }
 
