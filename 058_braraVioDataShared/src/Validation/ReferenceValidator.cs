@@ -39,16 +39,15 @@ namespace braraVio.Data.Shared.Validation
 	        // Both sides must have the exact same runtime type; an int is never compared with a
 	        // long or a double.
 	        if (value.GetType() != referenceValue.GetType()) return false;
-            if (!value.IsConvertibleTo(value.GetType()))
+            if (value is string || value is Guid || value is bool)
 	        {
 		        switch (ComparisionType)
 		        {
 			        case ComparisionType.Equal:
-				        // For values that cannot be converted these are reference comparisons of
-				        // the boxed objects, not value equality.
-				        return value == referenceValue;
+				        // For strings, Guids and booleans these compare by value equality.
+				        return value.Equals(referenceValue);
 			        case ComparisionType.NotEqual:
-				        return value != referenceValue;
+				        return !value.Equals(referenceValue);
 			        default:
 				        return true;
 		        }
