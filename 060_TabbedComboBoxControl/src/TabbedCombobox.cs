@@ -241,7 +241,10 @@ namespace TabbedComboBoxControl
         /// </summary>
         private void SelectBenutzer(object selectedValue)
         {
-            TabListBoxBenutzerSelectedValue = selectedValue;
+            if (SelectedType != SelectionType.User && Equals(TabListBoxBenutzerSelectedValue, selectedValue))
+                OnSelectedBenutzerValueChanged(this, new DependencyPropertyChangedEventArgs(TabListBoxBenutzerSelectedValueProperty, selectedValue, selectedValue));
+            else
+                TabListBoxBenutzerSelectedValue = selectedValue;
 
             ClosePreviewBox();
 
@@ -250,7 +253,10 @@ namespace TabbedComboBoxControl
 
         private void SelectGruppe(object selectedValue)
         {
-            TabListBoxGruppeSelectedValue = selectedValue;
+            if (SelectedType != SelectionType.Group && Equals(TabListBoxGruppeSelectedValue, selectedValue))
+                OnSelectedGruppeValueChanged(this, new DependencyPropertyChangedEventArgs(TabListBoxGruppeSelectedValueProperty, selectedValue, selectedValue));
+            else
+                TabListBoxGruppeSelectedValue = selectedValue;
 
             ClosePreviewBox();
 
