@@ -7,13 +7,13 @@ namespace braraVio.Tools.Pdf.Models.Installers;
 public static class PdfConfigsInstaller
 {
     /// <summary>
-    /// Both registrations are transient, so every resolve returns a new instance and changes made
-    /// to one are not seen by other consumers.
+    /// Both registrations are singletons, so every resolve returns the same instance and changes made
+    /// to it are seen by all consumers.
     /// </summary>
     public static IServiceCollection PdfConfigsInstall(this IServiceCollection collection)
     {
-        _ = collection.AddTransient<IAppConfig, AppConfig>();
-        _ = collection.AddTransient<IMetadataSection, MetadataSection>();
+        _ = collection.AddSingleton<IAppConfig, AppConfig>();
+        _ = collection.AddSingleton<IMetadataSection, MetadataSection>();
 
         return collection;
     }
