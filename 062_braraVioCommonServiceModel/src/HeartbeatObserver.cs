@@ -368,7 +368,7 @@ namespace braraVio.Common.ServiceModel
                                 observable.HeartbeatName);
 
                             // second challenge              
-                            observable.HeartbeatRetryCount += observable.HeartbeatRetryCount;
+                            observable.HeartbeatRetryCount += 1;
                             // no pending within 30 seconds
                             return (observable.HeartbeatState = checkingTimestamp - 
                                 observable.HeartbeatTimestamp < TimeSpan.FromSeconds(30) ? 
@@ -425,7 +425,14 @@ namespace braraVio.Common.ServiceModel
 
             lock (this._syncObject)
             {
-                this._heartbeatTimer.Change(this.Interval, Timeout.Infinite);
+                try
+                {
+                    this._heartbeatTimer.Change(this.Interval, Timeout.Infinite);
+                }
+                catch (ObjectDisposedException)
+                {
+                    // the observer has been disposed meanwhile
+                }
             }
         }
     }

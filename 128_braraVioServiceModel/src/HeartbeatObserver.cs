@@ -348,7 +348,7 @@ namespace braraVio.ServiceModel
 						else {
 							_logger.Debug("Heartbeat observable: 2nd challenge for '{0}'", observable.HeartbeatName);
 
-							observable.HeartbeatRetryCount += observable.HeartbeatRetryCount;
+							observable.HeartbeatRetryCount += 1;
 							// Within 30 s of the last challenge the service stays Pending; after
 							// that it becomes Yellow.
 							return observable.HeartbeatState = (now - observable.HeartbeatTimestamp) < TimeSpan.FromSeconds(30)
@@ -403,7 +403,14 @@ namespace braraVio.ServiceModel
 
 			lock (_syncObject)
 			{
-				_heartbeatTimer.Change(Interval, Timeout.Infinite);
+				try
+				{
+					_heartbeatTimer.Change(Interval, Timeout.Infinite);
+				}
+				catch (ObjectDisposedException)
+				{
+					// the observer has been disposed meanwhile
+				}
 			}
 		}
 	}
