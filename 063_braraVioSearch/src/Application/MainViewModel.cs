@@ -485,6 +485,7 @@ namespace braraVio.Search.Application
                 // tables finish in any order. The finally block counts every table, including
                 // failed or cancelled ones, so IsBusy clears only after all SearchTableCount
                 // tables have reported.
+                var searchText = SearchText;
                 tables.ForEach(async tbl =>
                 {
                     try
@@ -494,9 +495,9 @@ namespace braraVio.Search.Application
                             // A search cancelled before this table's task starts yields null,
                             // which the caller treats like an empty result and skips.
                             if (_tokenSource.IsCancellationRequested) return null;
-                            // SearchText is read again inside the worker, so text changed after
-                            // the command started can reach tables that begin late.
-                            return GetTableResultModels(tbl, SearchText);
+                            // The text captured when the command started is used, so every
+                            // table searches the same text.
+                            return GetTableResultModels(tbl, searchText);
                         }, _token);
                         // Tables with zero hits are left out of the result list, but they still
                         // count toward SearchedTableCount in the finally block.
@@ -536,7 +537,7 @@ namespace braraVio.Search.Application
                 });
                 // LastSearchedText is set as soon as the per-table tasks are started, not when
                 // they complete, so it can name a search whose results are still arriving.
-                LastSearchedText = SearchText;
+                LastSearchedText = searchText;
             }, p =>
             {
                 lock (this)
@@ -642,7 +643,8 @@ namespace braraVio.Search.Application
                 catch (Exception ex)
                 {
                     _logger.Error(ex);
-                    Debugger.Break();
+                    if (Debugger.IsAttached)
+                        Debugger.Break();
                 }
             }, p => true);
 
@@ -705,7 +707,7 @@ namespace braraVio.Search.Application
             {
                 if (CurrentConfigChanged())
                 {
-                    var result = MessageBox.Show(System.Windows.Application.Current.MainWindow, "Änderungen Speichern?", $"Suchprofil '{Config.Current.Name}' - braraVio Volltextsuche", MessageBoxButton.YesNoCancel);
+                    var result = MessageBox.Show(System.Windows.Application.Current.MainWindow, "Änderungen Speichern?", $"Suchprofil '{Config.Current?.Name}' - braraVio Volltextsuche", MessageBoxButton.YesNoCancel);
                     if (result == MessageBoxResult.Yes)
                     {
                         UpdateConfig();
