@@ -78,7 +78,7 @@ namespace braraVio.Core.MetadataExport.Controller
                     OnNotifyEntryExecuted(typeof(ICustomFunction), targetFunction.Name, itemCount);
                 }
 
-                OnNotifyEntityExecuting(typeof(ICustomFunctions), null, itemCount);
+                OnNotifyEntityExecuted(typeof(ICustomFunctions), null, itemCount);
                 
             }
             catch (Exception ex) {
