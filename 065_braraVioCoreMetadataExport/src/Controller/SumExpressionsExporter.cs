@@ -71,6 +71,7 @@ public class SumExpressionsExporter : ExporterBase2
 				if (title.StartsWith("MRU", StringComparison.OrdinalIgnoreCase))
 				{
 					title = "MRU";
+					i = ++_mruDuplicateCount;
 				}
 				title = $"{title}{i}";
 				OnUserMessage(
@@ -140,6 +141,7 @@ public class SumExpressionsExporter : ExporterBase2
 	private static readonly ILog _logger = LoggerExtensions.Logger(typeof(SumExpressionsExporter));
 	private ISharedMetadataFacade _metadataFacade;
 	private readonly Dictionary<string, int> _umexDuplicates = new ();
+	private int _mruDuplicateCount;
 
 	#endregion
 

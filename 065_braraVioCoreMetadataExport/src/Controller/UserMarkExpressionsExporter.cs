@@ -28,6 +28,7 @@ namespace braraVio.Core.MetadataExport.Controller
         /// many renames that title has had so far.
         /// </summary>
         private readonly Dictionary<string, int> _umexDuplicates = new Dictionary<string, int>();
+        private int _mruDuplicateCount;
 
         public UserMarkExpressionsExporter(string targetConnectionString, Database database)
             : base(targetConnectionString, database)
@@ -76,10 +77,13 @@ namespace braraVio.Core.MetadataExport.Controller
                     var orgName = title;
                     var number = _umexDuplicates[title.ToUpperInvariant()];
                     _umexDuplicates[title.ToUpperInvariant()] = ++number;
-                    // Any title starting with "MRU" in any case collapses to "MRU" plus the
-                    // number, e.g. a second "MRU_Last" becomes "MRU1".
+                    // Any title starting with "MRU" in any case collapses to "MRU" plus a
+                    // number counted over all MRU titles, e.g. a second "MRU_Last" becomes "MRU1".
                     if (title.StartsWith("MRU", StringComparison.OrdinalIgnoreCase))
+                    {
                         title = "MRU";
+                        number = ++_mruDuplicateCount;
+                    }
                     // Example: a third "Sales" becomes "Sales2". The new name is not itself added
                     // to the set, so a real title "Sales1" can still clash with it.
                     title = $"{title}{number}";
