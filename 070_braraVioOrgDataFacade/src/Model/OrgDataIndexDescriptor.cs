@@ -35,7 +35,14 @@ namespace braraVio.OrgDataFacade.Model
 
 		public override int GetHashCode()
 		{
-			return base.GetHashCode();
+			unchecked
+			{
+				var hash = DisplayName != null ? DisplayName.GetHashCode() : 0;
+				hash = (hash * 397) ^ (Expresssion != null ? Expresssion.GetHashCode() : 0);
+				hash = (hash * 397) ^ (Name != null ? Name.GetHashCode() : 0);
+				hash = (hash * 397) ^ (Title != null ? Title.GetHashCode() : 0);
+				return hash;
+			}
 		}
 
 		public OrgDataIndexDescriptor()
