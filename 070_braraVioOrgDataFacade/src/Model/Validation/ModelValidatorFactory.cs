@@ -104,7 +104,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 
 								// Capped at 10 characters. For example, "dd.MM.yyyy" gives 10 and
 								// "dddd, MMMM d, yyyy" is also held to 10.
-								validator.Length = Math.Min( culture.DateTimeFormat.ShortDatePattern.Length, 10 );
+								validator.Length = Math.Min( ModelValidatorFactory.EvaluateFieldLength( culture.DateTimeFormat.ShortDatePattern, culture ), 10 );
 								validator.IsDateTime = true;
 								break;
 
