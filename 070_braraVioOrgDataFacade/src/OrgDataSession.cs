@@ -96,7 +96,7 @@ namespace braraVio.OrgDataFacade
                 // never handed out again under this user name.
                 lock (_sessionCache)
                 {
-                    if (_sessionCache.ContainsKey(Username))
+                    if (Username != null && _sessionCache.ContainsKey(Username))
                     {
                         _sessionCache.Remove(Username);
                     }
@@ -106,8 +106,12 @@ namespace braraVio.OrgDataFacade
 
         public void Close(string username)
         {
-            // This lookup runs without the cache lock, unlike the removal in Close.
-            var session = _sessionCache.ContainsKey(username) ? _sessionCache[username] : null;
+            // This lookup holds the cache lock, like the removal in Close.
+            IOrgDataSession session;
+            lock (_sessionCache)
+            {
+                session = _sessionCache.ContainsKey(username) ? _sessionCache[username] : null;
+            }
             session?.Close();
         }
 
