@@ -534,7 +534,7 @@ where LinkedTable = '{tbl.Name}'
                         );
 
                     extRecordNumersList.ForEach(q =>
-                        queryCommand += $"and DocText like '%\"{EscapeSqlString(q)}\"%'\n"
+                        queryCommand += $"and DocText like '%{EscapeSqlString(q)}%'\n"
                         );
                 }
 
@@ -1061,7 +1061,7 @@ where LinkedTable = '{tbl.Name}'
                                       ((string)reader[1]).ToLower() != "beschreibung",
                         IsPrimaryKey = primaryKeys.Any(p => (p.Table == (string)reader[0] && p.Column == (string)reader[1]))
                     };
-                    column.CanRead = column.IsHiddenColumn;
+                    column.CanRead = !column.IsHiddenColumn;
                     column.MaxLenght = (column.Type == SQLFieldType.Text) ? ((int)reader[3] == -1) ? int.MaxValue : (int)reader[3] : -1;
                     Tables.Where(x => x.Name == column.Table).ForEach(t => t.Columns.Add(column));
                 }
@@ -1185,6 +1185,7 @@ where LinkedTable = '{tbl.Name}'
                 foreach (Match m in dts)
                 {
                     wordList.Add(m.Value);
+                    query = query.Replace(m.Value, string.Empty);
                 }
             }
             wordList.AddRange(query.Split(' ').Where(x => !string.IsNullOrEmpty(x)));
@@ -1290,8 +1291,8 @@ where LinkedTable = '{tbl.Name}'
             var builder = new StringBuilder();
             #region Numbers
 
-            float queryNumber = 0;
-            if (float.TryParse(phrase, out queryNumber))
+            decimal queryNumber = 0;
+            if (decimal.TryParse(phrase, out queryNumber))
             {
                 var numCols = table.Columns.Where(x => x.Type == SQLFieldType.Digit
                                                        && !x.IsOrgGroupPermissionColumn
@@ -1590,11 +1591,10 @@ where LinkedTable = '{tbl.Name}'
                             while (reader.Read())
                             {
                                 var entry = new System.Dynamic.ExpandoObject() as IDictionary<string, object>;
-                                targetColumns.ForEach(x =>
+                                for (var index = 0; index < reader.FieldCount; index++)
                                 {
-                                    var index = targetColumns.IndexOf(x);
                                     entry.Add(reader.GetName(index), reader[index]);
-                                });
+                                }
                                 if ((type & ResultTypeEnum.Api) == ResultTypeEnum.Api)
                                 {
                                     entry.Add("_GetRecordOID", new Func<string>(() =>
