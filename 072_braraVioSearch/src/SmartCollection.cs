@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Collections.Specialized;
+using System.ComponentModel;
 
 namespace braraVio.Search
 {
@@ -15,8 +16,17 @@ namespace braraVio.Search
 
 		protected override void OnCollectionChanged(NotifyCollectionChangedEventArgs e)
 		{
-			if (!SuppressCollectionChanged)
-				base.OnCollectionChanged(e);
+			if (SuppressCollectionChanged)
+				return;
+
+			// The bulk methods write to Items directly and end with a Reset, so the Count and
+			// indexer changes that the base class raises per item are raised here for them.
+			if (e.Action == NotifyCollectionChangedAction.Reset)
+			{
+				OnPropertyChanged(new PropertyChangedEventArgs("Count"));
+				OnPropertyChanged(new PropertyChangedEventArgs("Item[]"));
+			}
+			base.OnCollectionChanged(e);
 		}
 
 		public void NotifyCollectionChanged()
