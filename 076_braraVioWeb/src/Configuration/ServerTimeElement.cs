@@ -13,9 +13,9 @@ namespace braraVio.Web.Configuration
         [ConfigurationProperty(ServerTimeZoneTag, IsRequired = true)]
         public CultureInfo ServerTimeZone
         {
-            // Throws CultureNotFoundException when the configured name is not a known culture.
-            get { return CultureInfo.GetCultureInfo((string) this[ServerTimeZoneTag]); }
-            set { this[ServerTimeZoneTag] = value.Name; }
+            // The configuration system throws when the configured name is not a known culture.
+            get { return (CultureInfo) this[ServerTimeZoneTag]; }
+            set { this[ServerTimeZoneTag] = value; }
         }
 
         [ConfigurationProperty(ServerOffsetTag, IsRequired = true, DefaultValue = "1899-12-30 00:00:00")]
@@ -23,14 +23,13 @@ namespace braraVio.Web.Configuration
         {
             get
             {
-                DateTime t;
-                // A value that cannot be parsed yields DateTime.MinValue instead of throwing.
-                return !(DateTime.TryParse((string) this[ServerOffsetTag], out t)) ? DateTime.MinValue : t;
+                // The configuration system converts the stored text; a value that cannot be parsed throws.
+                return (DateTime) this[ServerOffsetTag];
             }
 
-            // Stored as UTC in sortable form, so a local value read back through the getter comes
+            // Stored as UTC, so a local value read back through the getter comes
             // out shifted by the local offset.
-            set { this[ServerOffsetTag] = value.ToUniversalTime().ToString("s"); }
+            set { this[ServerOffsetTag] = value.ToUniversalTime(); }
         }
 
         [ConfigurationProperty(UseLocalTag, IsRequired = true)]
