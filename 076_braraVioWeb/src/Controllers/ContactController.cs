@@ -135,12 +135,13 @@ namespace braraVio.Web.Controllers
                         // chosen, so the client can refresh its letter bar after the switch.
                         result.Add("shortcuts", provider.GetListShortcuts<IOrgDataShortContact>("Name"));
                         // Success is set only after all three provider calls finish. Any exception
-                        // leaves Success at whatever the resolved IAjaxQueryResult starts with.
+                        // clears Success.
                         result.Success = true;
                     }
                     catch (Exception ex)
                     {
                         _logger.Error(ex, string.Format("FAILED async changing index to {0} on table AnsprechPartner!", index));
+                        result.Success = false;
                         result.Error = Resources.Error_ProviderFailed;
                     }
                 });
@@ -149,6 +150,7 @@ namespace braraVio.Web.Controllers
             catch (Exception ex)
             {
                 _logger.Error(ex, string.Format("Failed changing index to {0} on table AnsprechPartner!", index));
+                result.Success = false;
                 result.Error = Resources.Error_ProviderFailed;
             }
 
