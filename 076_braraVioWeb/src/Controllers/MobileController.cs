@@ -57,9 +57,9 @@ namespace braraVio.Web.Controllers {
 
    Guid oid;
 
-   // The OID from the route is used only when it parses and IsEmptyGuid returns true; otherwise
+   // The OID from the route is used only when it parses and IsEmptyGuid returns false; otherwise
    // CurrentOid stays unset.
-   if (Guid.TryParse(id, out oid) && oid.IsEmptyGuid()) {
+   if (Guid.TryParse(id, out oid) && !oid.IsEmptyGuid()) {
 
     model.CurrentOid = oid.ToStringWithoutBraces();
 
@@ -94,7 +94,7 @@ namespace braraVio.Web.Controllers {
 
    Guid oid;
 
-   if (Guid.TryParse(id, out oid) && oid.IsEmptyGuid()) {
+   if (Guid.TryParse(id, out oid) && !oid.IsEmptyGuid()) {
 
     model.CurrentOid = oid.ToStringWithoutBraces();
 
@@ -130,7 +130,7 @@ namespace braraVio.Web.Controllers {
 
    Guid oid;
 
-   if (Guid.TryParse(id, out oid) && oid.IsEmptyGuid()) {
+   if (Guid.TryParse(id, out oid) && !oid.IsEmptyGuid()) {
 
     model.CurrentOid = oid.ToStringWithoutBraces();
 
@@ -167,7 +167,7 @@ namespace braraVio.Web.Controllers {
 
    Guid oid;
 
-   if (Guid.TryParse(id, out oid) && oid.IsEmptyGuid()) {
+   if (Guid.TryParse(id, out oid) && !oid.IsEmptyGuid()) {
 
     model.CurrentOid = oid.ToStringWithoutBraces();
 
