@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Data.Entity;
 using System.Data.Entity.Migrations;
@@ -100,7 +101,7 @@ namespace braraVio.Web.Data {
 
         public string Username { get; set; }
 
-        private IDictionary<string, IOrgDataTypeValidator> _modelValidators;
+        private IDictionary<string, IOrgDataTypeValidator> _modelValidators = new ConcurrentDictionary<string, IOrgDataTypeValidator>();
         /// <summary>
         /// Every read refreshes LastAccess. Entries are keyed by the type's short Name, so types
         /// with the same name in different namespaces share one entry.
@@ -108,7 +109,7 @@ namespace braraVio.Web.Data {
         public IDictionary<string, IOrgDataTypeValidator> ModelValidators {
             get {
                 LastAccess = DateTime.UtcNow;
-                return _modelValidators ?? (_modelValidators = new Dictionary<string, IOrgDataTypeValidator>());
+                return _modelValidators ?? (_modelValidators = new ConcurrentDictionary<string, IOrgDataTypeValidator>());
             }
         }
 
@@ -175,7 +176,7 @@ namespace braraVio.Web.Data {
                     if (l_Validator != null) {
                         // Only a non-null result is cached, so a null result asks the provider
                         // again next time. The full provider result is returned unnarrowed.
-                        ModelValidators.Add(typeof(T).Name, l_Validator);
+                        ModelValidators[typeof(T).Name] = l_Validator;
                     }
                     return l_Validator ?? DependencyResolver.Current.GetService<IOrgDataTypeValidator>();
                 });
@@ -221,7 +222,7 @@ namespace braraVio.Web.Data {
 
                 var validator = ProviderAdapter.Provider.GetValidator<T>(fieldnames, CurrentCulture);
                 if (validator != null) {
-                    ModelValidators.Add(typeof(T).Name, validator);
+                    ModelValidators[typeof(T).Name] = validator;
                 }
 
                 // The resolver fallback is not cached.
