@@ -45,7 +45,10 @@ namespace braraVio.Web.Data {
         if (disposing) {            
           // Dispose managed resources.
           if (_uasClient!=null) {
-            if (_uasClient.State != CommunicationState.Closing || _uasClient.State == CommunicationState.Closed) {
+            if (_uasClient.State == CommunicationState.Faulted) {
+                _uasClient.Abort();
+                _uasClient = null;
+            } else if (_uasClient.State != CommunicationState.Closing || _uasClient.State == CommunicationState.Closed) {
                 _uasClient.Close(); 
                 // Cleared so a later Dispose call does not touch this client again.
                 _uasClient = null;          
