@@ -266,7 +266,7 @@ namespace braraVio.Web.Provider
             // AuthenticationIds and PendingAdapters creates empty collections if none exist yet,
             // so neither value is written as null.
             info.AddValue("AdapterId", AdapterId);
-            info.AddValue("DomainNames", DomainNames);
+            info.AddValue("DomainNames", DomainNames.ToList());
             info.AddValue("AuthenticationIds", AuthenticationIds);
             info.AddValue("PendingAdapters", PendingAdapters);
         }
