@@ -890,7 +890,7 @@ namespace braraVio.ePost.Filing.Contexts
                     }
                 }
             }
-            catch (SerializationException ex)
+            catch (Exception ex) when (ex is SerializationException || ex is InvalidOperationException)
             {
                 Log.Error("error while loading settings", ex);
             }

@@ -1045,7 +1045,7 @@ namespace braraVio.Outlook.Synchronisation.UIInfrastructure.ViewModels.Contexts
                 // active selector.
                 this.ShowHiddenRecords = settings.ShowHiddenRecords;
             }
-            catch (System.Runtime.Serialization.SerializationException)
+            catch (Exception ex) when (ex is System.Runtime.Serialization.SerializationException || ex is InvalidOperationException)
             {
                 // ignored
             }
