@@ -39,7 +39,7 @@ namespace braraVio.Common.Configuration
             XmlConfiguration = XDocument.Load(reader).Root;
             try
             {
-                base.DeserializeSection(reader);
+                base.DeserializeSection(XmlConfiguration.CreateReader());
             }
             catch (ConfigurationErrorsException)
             {
@@ -52,7 +52,9 @@ namespace braraVio.Common.Configuration
 
             try
             {
-                base.DeserializeElement(reader, serializeCollectionKey);
+                var elementReader = XmlConfiguration.CreateReader();
+                elementReader.MoveToContent();
+                base.DeserializeElement(elementReader, serializeCollectionKey);
             }
             catch(ConfigurationErrorsException)
             {
