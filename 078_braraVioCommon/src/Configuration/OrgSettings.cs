@@ -95,18 +95,18 @@ public class OrgSettings<T> : OrgSettingsBase<T> where T : class
         else
         {
             // A bare file name such as "s.xml" has no directory part, so it is placed in the
-            // parent of ApplicationData. A rooted path stays unchanged, because Path.Combine
-            // returns a rooted second argument as is.
+            // parent of ApplicationData. A path with a directory part keeps that directory,
+            // because only its file name is joined to it.
             string? spath = Path.GetDirectoryName(path);
             if (string.IsNullOrEmpty(spath))
             {
                 spath = Path.GetDirectoryName(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData))!;
             }
-            path = Path.Combine(spath!, path);
+            path = Path.Combine(spath!, Path.GetFileName(path));
         }
         if (!File.Exists(path))
         {
-            xdoc = new XDocument();
+            xdoc = new XDocument(new XElement(XName.Get("orgSettings")));
             using FileStream fStream = File.Create(path);
             xdoc.Save(fStream);
         }
