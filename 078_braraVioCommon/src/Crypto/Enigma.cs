@@ -152,6 +152,11 @@ namespace braraVio.Common.Crypto
             var saltBytes = _encoding.GetBytes(_salt);
             var valueBytes = _encoding.GetBytes(value);
 
+            if (string.IsNullOrEmpty(password))
+            {
+                password = GlobalPassword;
+            }
+
             byte[] encrypted;
             using (var t = new T())
             {
