@@ -69,7 +69,7 @@ namespace braraVio.Common.Diagnostics
 
             // The message names the expected type first, then the actual runtime type.
             throw new InvalidCastException(string.Format(Resources.Exception_InvalidTypeInsteadOf, typeof (T).FullName,
-                                                         self.GetType().FullName));
+                                                         self == null ? null : self.GetType().FullName));
         }
 
         /// <summary>
