@@ -65,8 +65,9 @@ namespace braraVio.Common.Diagnostics
                 };
 
                 process.Start();
+                var errorTask = process.StandardError.ReadToEndAsync();
                 result.StandardOutput = process.StandardOutput.ReadToEnd();
-                result.ErrorOutput = process.StandardError.ReadToEnd();
+                result.ErrorOutput = errorTask.GetAwaiter().GetResult();
                 if (waitTimeout > 0)
                 {
                     result.IsFaulted = !process.WaitForExit(waitTimeout);
@@ -105,8 +106,9 @@ namespace braraVio.Common.Diagnostics
                     };
 
                     process.Start();
+                    var errorTask = process.StandardError.ReadToEndAsync();
                     res.StandardOutput = process.StandardOutput.ReadToEnd();
-                    res.ErrorOutput = process.StandardError.ReadToEnd();
+                    res.ErrorOutput = errorTask.GetAwaiter().GetResult();
                     process.WaitForExit();
                 }
                 catch (Exception e)
