@@ -75,7 +75,7 @@ namespace braraVio.Common.Interop.OrgDb
 
         /// <summary>
         /// The finalizer drops the document and calls Release. If the site was already disposed,
-        /// Release throws from the finalizer thread.
+        /// Release is skipped.
         /// </summary>
         ~OleClientSite()
         {
@@ -85,7 +85,7 @@ namespace braraVio.Common.Interop.OrgDb
         private void ReleaseDocRef()
         {
             _document = null;
-            Release();
+            if (!IsDisposed) Release();
         }
     }
 
