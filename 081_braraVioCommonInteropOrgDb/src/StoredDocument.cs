@@ -46,8 +46,8 @@ namespace braraVio.Common.Interop.OrgDb
 
         /// <summary>
         /// A null buffer is rejected. A buffer that is not a compound storage throws
-        /// ArgumentException. A failure after that is swallowed in the catch block, which leaves an
-        /// object whose storage may be unset.
+        /// ArgumentException. A failure after that releases the opened storage and is rethrown to
+        /// the caller.
         /// </summary>
         public StoredDocument(byte[] buffer)
         {
@@ -78,6 +78,7 @@ namespace braraVio.Common.Interop.OrgDb
             {
                 if (storage != null)
                     Marshal.ReleaseComObject(storage);
+                throw;
             }
             finally
             {
