@@ -22,9 +22,10 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Installers {
     /// Configuration pool.
     /// </param>
     public void Install(IWindsorContainer container, IConfigurationStore store) {
-      // Both providers are singletons, so every component resolving them shares one instance for
-      // the container's lifetime. Their state must therefore tolerate concurrent use.
-      container.Register(Component.For<IDatabaseProvider>().ImplementedBy<DatabaseProvider>().LifeStyle.Singleton);
+      // The database provider is transient, so every component resolving it gets its own instance.
+      // The session provider is a singleton shared for the container's lifetime, so its state must
+      // tolerate concurrent use.
+      container.Register(Component.For<IDatabaseProvider>().ImplementedBy<DatabaseProvider>().LifeStyle.Transient);
       // Registering ISessionProvider a second time in the same container throws a component
       // registration exception, so this installer must run only once.
       container.Register(Component.For<ISessionProvider>().ImplementedBy<SessionProvider>().LifeStyle.Singleton);
