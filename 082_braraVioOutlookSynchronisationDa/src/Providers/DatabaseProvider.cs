@@ -32,7 +32,7 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
         private Table _targetTable;
 
         // 2019-8-26: Null-Functionality  
-        public bool SaveInDatabase => !string.IsNullOrWhiteSpace(_tableName) || !string.IsNullOrWhiteSpace(_field);
+        public bool SaveInDatabase => !string.IsNullOrWhiteSpace(_tableName) && !string.IsNullOrWhiteSpace(_field);
 
         private const string DateToFieldName = "DatumBis";
         private const string DateFieldName = "Datum";
@@ -58,8 +58,8 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Providers
             _updateDoneField = GetProperyValue(@"OSOLC_SetDoneField", true);
             _doneFieldValue = GetProperyValue(@"OSOLC_SetDoneFieldPrq", true);
 
-            // An empty table name leaves _targetTable null; Save still runs when a field name is
-            // set, so it then relies on _targetTable being present.
+            // An empty table name leaves _targetTable null; Save then does nothing, since it
+            // needs both a table name and a field name.
             if (string.IsNullOrEmpty(table))
             {
                 return;

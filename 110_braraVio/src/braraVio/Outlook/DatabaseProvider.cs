@@ -29,10 +29,10 @@ namespace braraVio.Outlook
 		private const string DoneFieldName = "Erledigt";	// Feld auf Erledigt 
 
 		/// <summary>
-		/// Saving is skipped only when both table and field are blank; with a table but no field,
-		/// _field is still used to index Fields.
+		/// Saving is skipped unless both table and field are set, since Save needs the target
+		/// table and indexes its Fields by _field.
 		/// </summary>
-		private bool SaveInDatabase => !string.IsNullOrWhiteSpace(_tableName) || !string.IsNullOrWhiteSpace(_field);
+		private bool SaveInDatabase => !string.IsNullOrWhiteSpace(_tableName) && !string.IsNullOrWhiteSpace(_field);
 		private readonly bool _saveDocumentInternally = true;
 		public DatabaseProvider(Database db, string table, string field, string recOid)
 		{
