@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Xml.Linq;
 using braraVio.CRM.Model;
 using braraVio.Interop.Data;
 using Xunit;
@@ -45,6 +46,40 @@ public class ModelTests
         Assert.False(service.ShowInApplication(new RecordLink("9", "Adressen")));
         Assert.False(service.ShowInApplication(new RecordLink("1", "Unbekannt")));
         Assert.False(service.ShowInApplication(RecordLink.EmptyRecordLink));
+        app.Quit();
+        File.Delete(file);
+    }
+
+    [Fact]
+    public void RecordLinkService_OpensTheWorkspaceThatShowsTheTable()
+    {
+        string file = Path.Combine(Path.GetTempPath(), "recordlink-" + Guid.NewGuid().ToString("N") + ".odb");
+        var doc = XDocument.Load(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "crm.odb"));
+        // The workspace "Kunden" holds a tabs frame (another table) above the frame that shows Adressen.
+        doc.Root.Add(
+            new XElement("layouts",
+                new XElement("layout", new XAttribute("name", "Adressen"), new XAttribute("table", "Adressen")),
+                new XElement("layout", new XAttribute("name", "Vorgaenge"), new XAttribute("table", "Vorgaenge"))),
+            new XElement("workspaces",
+                new XElement("workspace", new XAttribute("name", "Vorgaenge"),
+                    new XElement("column", new XElement("frame", new XAttribute("layout", "Vorgaenge")))),
+                new XElement("workspace", new XAttribute("name", "Kunden"),
+                    new XElement("column",
+                        new XElement("frame", new XElement("column", new XElement("frame", new XAttribute("layout", "Vorgaenge")))),
+                        new XElement("frame", new XAttribute("layout", "Adressen"))))),
+            new XElement("workspaceGroups",
+                new XElement("workspaceGroup", new XAttribute("name", "Vertrieb"),
+                    new XElement("workspace", new XAttribute("name", "Vorgaenge")),
+                    new XElement("workspace", new XAttribute("name", "Kunden")))));
+        doc.Save(file);
+        var app = new ApplicationClass();
+        app.OpenDatabase(file, "ADMIN", "secret");
+        app.Database.Tables["Adressen"].Indexes.SetActiveIndex("ID");
+        var service = new RecordLinkService(app);
+
+        Assert.True(service.ShowInApplication(new RecordLink("{2}", "Adressen")));
+        Assert.Equal("Kunden", app.Workspaces.ActiveWorkspace?.Name);
+        Assert.Equal("Adressen", app.ActiveTable.Name);
         app.Quit();
         File.Delete(file);
     }
