@@ -1,5 +1,7 @@
 using System;
+using System.Collections.Concurrent;
 using System.IO;
+using System.Threading;
 using System.Xml.Linq;
 using braraVio.CRM.Model;
 using braraVio.Interop.Data;
@@ -82,5 +84,33 @@ public class ModelTests
         Assert.Equal("Adressen", app.ActiveTable.Name);
         app.Quit();
         File.Delete(file);
+    }
+
+    /// <summary>The UI thread's context: what is posted to it runs on the test's thread when it pumps.</summary>
+    private sealed class UiContext : SynchronizationContext
+    {
+        public readonly BlockingCollection<Action> Posted = new BlockingCollection<Action>();
+        public override void Post(SendOrPostCallback d, object state) => Posted.Add(() => d(state));
+    }
+
+    [Fact]
+    public void BackgroundTaskManager_CompletesATaskThatFailed()
+    {
+        var previous = SynchronizationContext.Current;
+        var ui = new UiContext();
+        SynchronizationContext.SetSynchronizationContext(ui);
+        try
+        {
+            bool completed = false;
+            BackgroundTaskManager.RunBackgroundTask<string>(() => throw new InvalidOperationException("no database"), result => completed = true);
+
+            Assert.True(ui.Posted.TryTake(out var completion, TimeSpan.FromSeconds(30)));
+            completion();
+            Assert.True(completed);
+        }
+        finally
+        {
+            SynchronizationContext.SetSynchronizationContext(previous);
+        }
     }
 }
