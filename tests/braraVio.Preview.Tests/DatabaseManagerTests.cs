@@ -96,6 +96,21 @@ namespace braraVio.Preview.Tests
         }
 
         [Fact]
+        public void ADraggedOutDocumentIsNamedByTheTablesExpression_InTheTempFolder()
+        {
+            _application.ShowTable(_application.Database.Tables["Address"]);
+            var table = _application.ActiveTable;
+            table.Properties.Create("OrgDataLinkedDocDefaultFilePrq", "Address.Name");
+            table.Fields["Name"].Value = "Smith/Jones";
+            var document = new InternalDocumentViewModel(table.Fields["Letter"].Document, new[] { ".doc" }, false, new TableChangedWrapper(table));
+
+            var path = document.SaveOnTempPathWithUsefullName(document.FileExtension);
+
+            Assert.Equal(Path.Combine(Path.GetTempPath(), "braraVioDocumentPreviewTemp", "Smith_Jones.txt"), path);
+            Assert.Equal("Dear customer,\nyour order has shipped.\n", File.ReadAllText(path));
+        }
+
+        [Fact]
         public void TheSelectedEntryGoesToThePreviewControlByNameAndBytes()
         {
             _application.ShowTable(_application.Database.Tables["Address"]);
