@@ -77,6 +77,23 @@ namespace braraVio.Preview.Tests
         }
 
         [Fact]
+        public void ATableWithoutDocuments_ListsThoseOfItsDetailTableShownInTheWorkspace()
+        {
+            var manager = NewDatabaseManager();
+            var layouts = new List<PreviewChangedEventArgs>();
+            manager.ActiveTableLayoutChanged += (sender, e) => layouts.Add(e);
+            manager.WakeUp();
+            _application.Workspaces.ActiveWorkspace = _application.Workspaces["Customers"];
+            _application.TableLayouts.ActiveTableLayout = _application.TableLayouts["Company"];
+
+            _application.ShowTable(_application.Database.Tables["Company"]);
+
+            // The addresses' documents are listed; which of them hold one, the listing asks SQL Server.
+            var entry = Assert.IsType<ErrorViewModel>(Assert.Single(layouts.Last().DocumentFields));
+            Assert.Equal("Address", entry.TableDisplayName);
+        }
+
+        [Fact]
         public void SavesAStoredDocumentOfTheCurrentRecord()
         {
             _application.ShowTable(_application.Database.Tables["Address"]);
