@@ -66,6 +66,16 @@ namespace braraVio.Data.Tests
         protected override bool HasCurrentUser => true;
     }
 
+    /// <summary>The ordered collection over an in-memory database of its own, whose rows a test can write.</summary>
+    public class StoredItems : OrderedItems
+    {
+        private readonly DbConnection _connection = Effort.DbConnectionFactory.CreateTransient();
+
+        protected override TContext CreateDataContext<TContext>() => (TContext)(object)NewContext();
+
+        public ItemContext NewContext() => new ItemContext(_connection);
+    }
+
     public class OwnedItems : OwnedCollection<Item, Item, ItemContext>
     {
         public OwnedItems(Item owner) : base(owner) { }
@@ -97,6 +107,60 @@ namespace braraVio.Data.Tests
             Assert.Equal(new[] { "third", "first", "second" }, Enumerable.Range(0, 3).Select(p => items[p].Name));
             Assert.Equal(2, items.GetItemPosition(second.ObjectId));
             Assert.Throws<ArgumentOutOfRangeException>(() => items.MoveItem(first, 3));
+        }
+
+        [Fact]
+        public void OrderedCollection_MoveOneSlotToTheFrontShiftsTheNeighbour()
+        {
+            var items = new OrderedItems();
+            var first = new Item { Name = "first" };
+            var second = new Item { Name = "second" };
+            items.Add(first);
+            items.Add(second);
+
+            Assert.Equal(1, items.MoveItem(second, 0));
+
+            Assert.Equal(new[] { 1, 0 }, new[] { first.Position, second.Position });
+        }
+
+        [Fact]
+        public void OrderedCollection_AddAtAPositionShiftsTheElementsFromThere()
+        {
+            var items = new OrderedItems();
+            var first = new Item { Name = "first" };
+            var second = new Item { Name = "second" };
+            items.Add(first);
+            items.Add(second);
+
+            var inserted = new Item { Name = "inserted", Position = 0 };
+            items.Add(inserted);
+
+            Assert.Equal(new[] { 0, 1, 2 }, new[] { inserted.Position, first.Position, second.Position });
+        }
+
+        [Fact]
+        public void Save_DeletesARemovedItemThatTheContextAlreadyHolds()
+        {
+            var items = new StoredItems();
+            var stored = new Item { Name = "stored", UniqueId = 1 };
+            using (var context = items.NewContext())
+            {
+                context.Items.Add(stored);
+                context.SaveChanges();
+            }
+
+            Assert.True(items.Remove(stored.ObjectId));
+            using (var context = items.NewContext())
+            {
+                context.Items.Load();
+                items.Save(context);
+                context.SaveChanges();
+            }
+
+            using (var context = items.NewContext())
+            {
+                Assert.Empty(context.Items);
+            }
         }
 
         [Fact]
