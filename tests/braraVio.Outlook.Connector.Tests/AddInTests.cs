@@ -144,6 +144,26 @@ namespace braraVio.Outlook.Connector.Tests
         }
 
         /// <summary>
+        /// A received mail queried for "to.addresses", as a field mapping of the filing asks: its
+        /// recipients' addresses, not its sender's.
+        /// </summary>
+        [Fact]
+        public void A_mails_to_addresses_are_its_recipients_addresses()
+        {
+            var inbox = _office.Outlook.Session.GetDefaultFolder(Ol.OlDefaultFolders.olFolderInbox);
+            Ol.StoreFile.Load(inbox, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Data", "inbox.xml"));
+
+            var addresses = _office.Run(() =>
+            {
+                var message = new OutlookMessage((Ol.MailItem)inbox.Items[3]);
+                message.BeginQuery();
+                return message.Query("to.addresses");
+            });
+
+            Assert.Equal("bernd@berg.example;user@braravio.example", addresses);
+        }
+
+        /// <summary>
         /// Registers the client, selects the mail at the given place of the inbox file and, with
         /// "select first match" on, presses the given search button.
         /// </summary>
