@@ -52,5 +52,17 @@ namespace braraVio.Data.Shared.Tests
             Assert.Single(settings.Settings, p => p.NameSpace == Space && p.Name == "Ratio");
             Assert.Equal(7, settings.GetValue("Missing", 7, nspace: Space));
         }
+
+        [Fact]
+        public void ReadingAUserSettingWithFallback_KeepsTheApplicationSettingOfTheSameName()
+        {
+            var settings = AppSettings.Instance;
+            settings.SetValue("Server", "crm01", AppSettingsScope.Application, Space);
+
+            Assert.Equal("localhost", settings.GetValue("Server", "localhost", nspace: Space, scope: AppSettingsScope.User));
+
+            Assert.Equal("crm01", settings.Settings.Single(p => p.NameSpace == Space && p.Name == "Server" && p.Scope == AppSettingsScope.Application).Value);
+            settings.Settings.Clear();
+        }
     }
 }

@@ -80,5 +80,17 @@ namespace braraVio.Data.Shared.Tests
             File.WriteAllText(path, File.ReadAllText(path).Replace("server2", "server3"));
             Assert.False(await new OdbxFile(path).ValidateAsync());
         }
+
+        [Fact]
+        public async Task ValidatingByPath_RefusesAFileChangedAfterSaving()
+        {
+            var path = WriteOdbx();
+            var odbx = await new OdbxFile(path).ReadOdbxAsync();
+            await odbx.SaveAsync();
+            Assert.Equal("crm", (await new OdbxFile().ValidateAsync(path)).MetadataConnectionString);
+
+            File.WriteAllText(path, File.ReadAllText(path).Replace("Catalog=Security", "Catalog=Other"));
+            await Assert.ThrowsAsync<InvalidDataException>(() => new OdbxFile().ValidateAsync(path));
+        }
     }
 }

@@ -50,6 +50,14 @@ namespace braraVio.Data.Shared.Tests
         }
 
         [Fact]
+        public void ReferenceValidator_ComparesTextsByValue()
+        {
+            var equal = new ReferenceValidator { ComparisionType = ComparisionType.Equal };
+            Assert.True(equal.Validate("Berlin", "Berlin"));
+            Assert.False(equal.Validate("Berlin", "Bonn"));
+        }
+
+        [Fact]
         public void CreateFromJson_RestoresTheValidatorOfTheStoredType()
         {
             var json = JsonConvert.SerializeObject(new PatternValidator { Pattern = "^a+$", ErrorMessage = "only a" }, DataValidator.DefaultSerializerSettings);
