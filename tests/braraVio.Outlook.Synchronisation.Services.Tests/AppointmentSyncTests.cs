@@ -57,5 +57,36 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             Assert.Equal("Raum 2", activities.Fields["Ort"].Value);
             Assert.Contains("Von insgesamt", (string)result);
         }
+
+        /// <summary>
+        /// An appointment moved in Outlook beyond the calendar's day window is looked up by its
+        /// activity; its room number "3.12", which reads like a date, reaches the activity's text
+        /// field as written.
+        /// </summary>
+        [Fact]
+        public async Task An_appointment_moved_out_of_the_window_keeps_a_location_that_reads_like_a_date()
+        {
+            using var engine = new Engine("crm.xml");
+            engine.TakeSnapshot();
+
+            var presenter = engine.Factory.Create<INotifyIconPresenter>();
+            presenter.Reset();
+            var folder = engine.Outlook.GetOutlookFolder(OlDefaultFolders.olFolderCalendar, null);
+            StoreFile.Load(folder, DataFile("calendar.xml"));
+            var moved = folder.Items.Cast<AppointmentItem>().Single(a => a.Subject == "Telefonat Cord");
+            moved.Start = DateTime.Today.AddYears(20);
+            moved.End = moved.Start.AddMinutes(30);
+            moved.Location = "3.12";
+            engine.Factory.Create<IOutlookBaseRepository>().OlFolderData.AppointmentsTarget = folder;
+            var gateway = engine.Factory.Create<IOlAppointmentItem>();
+            gateway.SynchronizationType = SyncingType.Both;
+
+            await engine.Factory.Create<IFilingService<SearchConfiguration, ImportConfiguration>>().OlSynchronizationProc(gateway);
+            await presenter.TaskCompletionSource.Task;
+
+            var activities = new ServerClass().Open(engine.DatabaseFile, "ADMIN", "secret").Tables["Aktivitaeten"];
+            Assert.True(activities.FindOid("t2"));
+            Assert.Equal("3.12", activities.Fields["Ort"].Value);
+        }
     }
 }
