@@ -85,4 +85,31 @@ public class SearchTests
         Assert.Contains("(' ' + __Org_ReadPerm_Adressen + ' ' like '% Vertrieb %' or [__Org_ReadPerm_Adressen] = '')", query);
         Assert.EndsWith(" and __Org_Tenants & 0 > 0 ", query);
     }
+
+    [Fact]
+    public void PrimaryKeyQuery_MatchesALongNumberExactly()
+    {
+        var table = Adressen();
+        table.Columns.Add(new ColumnModel { Name = "Nummer", Table = "Adressen", Type = SQLFieldType.Digit, CanRead = true, Search = true });
+
+        var query = (string)Call(Provider(), "GeneratePrimaryKeyQuery", table, "123456789");
+
+        Assert.Contains("[Nummer] = 123456789 ", query);
+    }
+
+    [Fact]
+    public void DocumentQuery_WithoutFullTextIndexLooksForThePhraseAsWritten()
+    {
+        var provider = Provider();
+        var documents = new TableModel { Name = "__Org_Documents" };
+        documents.Columns.Add(new ColumnModel { Name = "DocText", Table = "__Org_Documents", Type = SQLFieldType.Text });
+        typeof(SQlDataBaseProvider).GetProperty("Tables").SetValue(provider, new List<TableModel> { documents });
+        var table = Adressen();
+        table.Columns.Add(new ColumnModel { Name = "__Org_RecordOID", Table = "Adressen", Type = SQLFieldType.Text });
+        table.Columns.Add(new ColumnModel { Name = "Anlage", Table = "Adressen", Type = SQLFieldType.Text, CanRead = true, Search = true, IsDocumentColumn = true });
+
+        var query = (string)Call(provider, "GenerateDocumentQuery", table, "\"Hans Peter\"");
+
+        Assert.Contains("and DocText like '%Hans Peter%'", query);
+    }
 }
