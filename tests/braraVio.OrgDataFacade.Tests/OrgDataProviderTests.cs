@@ -143,6 +143,17 @@ public sealed class OrgDataProviderTests : IDisposable
     }
 
     [Fact]
+    public void Validator_OfADateTakesAFullDateOfTheCulture()
+    {
+        Assert.True(_provider.TryOpen("ADMIN", "secret"));
+
+        var validator = _provider.GetValidator<IOrgDataShortAddress>(new[] { "Geburtstag" }, CultureInfo.GetCultureInfo("en-US"));
+
+        var maxLength = validator.MemberValidators.Single().Validators.Single(v => v.ValidationType == braraVio.OrgDataFacade.Public.Model.Validation.ValidationType.MaxLength);
+        Assert.True(maxLength.Validate("12/24/2024"));
+    }
+
+    [Fact]
     public void UnknownTable_IsRefused()
     {
         Assert.True(_provider.TryOpen("ADMIN", "secret"));
