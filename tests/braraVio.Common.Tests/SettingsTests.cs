@@ -1,4 +1,5 @@
 using System;
+using System.Configuration;
 using System.IO;
 
 using braraVio.Common.Configuration;
@@ -39,5 +40,13 @@ public class SettingsTests
             File.Delete(file);
             OrgSettingsBase.AllSettings.Clear();
         }
+    }
+
+    [Fact]
+    public void ConfigurationHandler_ReadsTheSettingsLocation()
+    {
+        var handler = (OrgConfigurationHandler)ConfigurationManager.GetSection("orgConfiguration");
+
+        Assert.Equal("settings/app.xml", handler.ConfigSection.SettingsConfig.Location);
     }
 }
