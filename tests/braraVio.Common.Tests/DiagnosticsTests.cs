@@ -1,4 +1,5 @@
 using System;
+using System.Threading.Tasks;
 
 using braraVio.Common.Diagnostics;
 
@@ -15,6 +16,17 @@ public class DiagnosticsTests
 
         Assert.False(result.IsFaulted);
         Assert.Equal("hello", result.StandardOutput.Trim());
+    }
+
+    [Fact]
+    public async Task ProcessHelper_ReadsALargeErrorOutputBesideTheOutput()
+    {
+        ProcessHelperResult result = null!;
+        Task run = Task.Run(() => ProcessHelper.Execute("sh", "-c \"head -c 200000 /dev/zero | tr '\\000' e >&2; echo done\"", out result, 10000));
+
+        Assert.Same(run, await Task.WhenAny(run, Task.Delay(30000)));
+        Assert.Equal("done", result.StandardOutput.Trim());
+        Assert.Equal(200000, result.ErrorOutput.Length);
     }
 
     [Fact]
