@@ -128,4 +128,43 @@ public class SqlExportEngineTests
         Assert.Equal(new[] { "K2", "k2" }, marked.Select(r => r.Value));
         File.Delete(odb);
     }
+
+    [Fact]
+    public async Task Connection_string_without_provider_keeps_a_password_holding_an_equals_sign()
+    {
+        string odb = Path.Combine(Path.GetTempPath(), "SqlExportConnection" + Guid.NewGuid().ToString("N") + ".odb");
+        File.WriteAllText(odb, @"<orgdb connectionString=""Provider=SQLOLEDB;Data Source=srv;Initial Catalog=crm;User ID=sa;Password=ab=cd"">
+  <users><user name=""ADMIN"" password=""secret""/></users><tables/></orgdb>");
+
+        await using (var controller = new Controllers.OrgDbController(odb, ExportOptionsInternal.Test))
+        {
+            controller.Open("ADMIN", "secret");
+            var connection = new SqlConnectionStringBuilder(controller.ConnectionStringNoProvider);
+
+            Assert.Equal("srv", connection.DataSource);
+            Assert.Equal("ab=cd", connection.Password);
+        }
+        File.Delete(odb);
+    }
+
+    [Fact]
+    public async Task Indirect_master_tables_of_a_relation_cycle_are_listed_once()
+    {
+        string odb = Path.Combine(Path.GetTempPath(), "SqlExportCycle" + Guid.NewGuid().ToString("N") + ".odb");
+        File.WriteAllText(odb, @"<orgdb><users><user name=""ADMIN"" password=""secret""/></users><tables>
+  <table name=""Kunden""><field name=""Nummer"" type=""BSTR""/><field name=""Projekt"" type=""BSTR""/></table>
+  <table name=""Projekte""><field name=""Nummer"" type=""BSTR""/><field name=""Kunde"" type=""BSTR""/></table></tables>
+  <relations><relation name=""KundenProjekte"" master=""Kunden"" detail=""Projekte""/><relation name=""ProjekteKunden"" master=""Projekte"" detail=""Kunden""/></relations></orgdb>");
+
+        await using (var controller = new Controllers.OrgDbController(odb, ExportOptionsInternal.Test))
+        {
+            controller.Open("ADMIN", "secret");
+            controller.CreateTableCache();
+            Interop.DbServer.Table[] masterTables = null;
+            controller.GetIndirectMasterTables(controller.Tables["Projekte"], ref masterTables);
+
+            Assert.Equal(new[] { "Projekte", "Kunden" }, masterTables.Select(t => t.Name));
+        }
+        File.Delete(odb);
+    }
 }
