@@ -126,6 +126,27 @@ public sealed class HtmlEMailsTests : IDisposable
     }
 
     [Fact]
+    public void Mailer_SendsAWordHtmlMail_WhoseHttpsImageStaysRemote()
+    {
+        using var smtp = new SmtpServer();
+        SetAccount("OSFM_Port", smtp.Port);
+        var db = Open();
+        var mailer = new Mailer();
+        string htm = Path.Combine(_dir, "Angebot.htm");
+        File.WriteAllText(htm, "<html><body><p>Guten Tag,</p><img width=120 src=\"https://www.example.test/logo.png\"></body></html>");
+
+        mailer.Init(db, db.Users.CurrentUser);
+        mailer.OpenSmtpConnection("SMTP", db.Users.CurrentUser);
+        mailer.CreateNewMail();
+        mailer.SendWordHTML("kunde@example.test", "Angebot 4711", htm, false);
+        mailer.CloseSmtpConnection();
+
+        Assert.Equal("", mailer.ErrorDescription);
+        var mail = Assert.Single(smtp.Received);
+        Assert.Contains("src=\"https://www.example.test/logo.png\"", mail.HtmlBody);
+    }
+
+    [Fact]
     public void SendTestMail_SendsWithTheGivenAccount()
     {
         using var smtp = new SmtpServer();
