@@ -51,6 +51,15 @@ namespace braraVio.Data.Contracts.Tests
         }
 
         [Fact]
+        public void DecimalMapsToDecimalAndBack()
+        {
+            var type = PropertyTypeToSystemTypeConverter.ConvertToSystemType(PropertyType.Decimal);
+
+            Assert.Equal(PropertyType.Decimal, PropertyTypeToSystemTypeConverter.ConvertToPropertyType(type));
+            Assert.Equal(PropertyType.Decimal, new PropertyTypeToSystemTypeConverter().ConvertTo(null, null, type, typeof(PropertyType)));
+        }
+
+        [Fact]
         public void UnlistedSystemTypeBecomesNothing()
         {
             Assert.Equal(PropertyType.Long, PropertyTypeToSystemTypeConverter.ConvertToPropertyType(typeof(long)));
