@@ -52,7 +52,8 @@ namespace braraVio.Common.ServiceModel
                 return JsonConvert.DeserializeObject<T>(jsonString,
                     new JsonSerializerSettings()
                     {
-                        TypeNameHandling = TypeNameHandling.Auto
+                        TypeNameHandling = TypeNameHandling.Auto,
+                        SerializationBinder = MessageTypeBinder.Instance
                     });
             }
             catch (Exception err)

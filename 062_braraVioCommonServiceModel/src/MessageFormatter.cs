@@ -73,7 +73,8 @@ namespace braraVio.Common.ServiceModel
                         return JsonConvert.DeserializeObject<T>(message,
                             new JsonSerializerSettings()
                             {
-                                TypeNameHandling = TypeNameHandling.Auto
+                                TypeNameHandling = TypeNameHandling.Auto,
+                                SerializationBinder = MessageTypeBinder.Instance
                             });
                     }
                     
