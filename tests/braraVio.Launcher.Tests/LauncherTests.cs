@@ -81,6 +81,20 @@ public sealed class LauncherTests : IDisposable
     }
 
     [Fact]
+    public void OpenFile_UnquotedRegistrationInAFolderWithASpace_StartsTheExecutable()
+    {
+        string started = Path.Combine(_dir, "started.txt");
+        string app = Path.Combine(Directory.CreateDirectory(Path.Combine(_dir, "org data")).FullName, "org.exe");
+        WriteScript(app, $"printf '%s\\n' \"$@\" > '{started}'");
+        Register(localServer32: app + " /Automation");
+        string file = Touch("Firma.odb");
+
+        Assert.Equal(0, Run(_progId, file));
+
+        Assert.Equal(new[] { file }, WaitForLines(started));
+    }
+
+    [Fact]
     public void OpenFile_UnknownProgIdOrMissingFile_EndsWithExitCode1()
     {
         string file = Touch("Firma.odb");
