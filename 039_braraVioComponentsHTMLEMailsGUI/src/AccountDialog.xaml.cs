@@ -163,6 +163,11 @@ namespace braraVio.Components.HTMLEMails.GUI
         {
             try
             {
+                // An unchanged password keeps the stored hash, not the placeholder's.
+                if (!_isPasswordChanged)
+                {
+                    _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
+                }
                 _account.Save();
                 MessageBox.Show("Daten wurden gespeichert!", _GlobalConst.TitlePrefix, MessageBoxButton.OK, MessageBoxImage.Information);
                 return true;
@@ -541,10 +546,6 @@ namespace braraVio.Components.HTMLEMails.GUI
                     if(MessageBox.Show("Die Einstellung wurde geändert. Wollen Sie es speichern?",
                                         _GlobalConst.TitlePrefix, MessageBoxButton.YesNo, MessageBoxImage.Question) == MessageBoxResult.Yes)
                     {
-                        if(!_isPasswordChanged)
-                        {
-                            _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
-                        }
                         SaveSetting();
                     }
                 }
@@ -569,10 +570,6 @@ namespace braraVio.Components.HTMLEMails.GUI
                 // OK saves without asking whenever the account is dirty.
                 if(IsAccountDirty())
                 {
-                    if(!_isPasswordChanged)
-                    {
-                        _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
-                    }
                     SaveSetting();
                 }
                 Close();
