@@ -222,15 +222,8 @@ namespace braraVio.Outlook.Connector
                 return recipients.OfType<Recipient>().OnlyTo().Select(x => GetDomain(x.Address.ToSmtpAddress(_mail.Application))).FirstOrDefault();
             });
 
-            Responses.Add("to.addresses", () =>
-            {
-                using var pool = new ComReleasePool();
-
-                var recipients = pool.Infuse(_mail.Recipients);
-                // The same addresses as to.address, joined with ";" into one string.
-                return string.Join(";", recipients.OfType<Recipient>().OnlyToAndCc().Select(x => x.Address.ToSmtpAddress(_mail.Application)?.Trim())
-                    .Where(s => !string.IsNullOrWhiteSpace(s)));
-            });
+            // The addresses of to.address, joined with ";" into one string.
+            Responses.Add("to.addresses", () => string.Join(";", (string[])Responses["to.address"]()));
             Responses.Add("subject", () => string.IsNullOrEmpty(_mail.Subject) ? "?" : _mail.Subject);
             // An unset ReceivedTime, such as on a draft or sent item, is replaced by the fixed
             // boundary date instead of a default DateTime.
