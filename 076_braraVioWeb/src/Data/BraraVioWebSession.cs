@@ -101,7 +101,7 @@ namespace braraVio.Web.Data {
 
         public string Username { get; set; }
 
-        private IDictionary<string, IOrgDataTypeValidator> _modelValidators = new ConcurrentDictionary<string, IOrgDataTypeValidator>();
+        private readonly IDictionary<string, IOrgDataTypeValidator> _modelValidators = new ConcurrentDictionary<string, IOrgDataTypeValidator>();
         /// <summary>
         /// Every read refreshes LastAccess. Entries are keyed by the type's short Name, so types
         /// with the same name in different namespaces share one entry.
@@ -109,7 +109,7 @@ namespace braraVio.Web.Data {
         public IDictionary<string, IOrgDataTypeValidator> ModelValidators {
             get {
                 LastAccess = DateTime.UtcNow;
-                return _modelValidators ?? (_modelValidators = new ConcurrentDictionary<string, IOrgDataTypeValidator>());
+                return _modelValidators;
             }
         }
 
