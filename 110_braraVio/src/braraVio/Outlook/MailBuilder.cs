@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using log4net;
 using Microsoft.Office.Interop.Outlook;
 using braraVio.Interop.DbServer;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using Exception = System.Exception;
 using Table = braraVio.Interop.DbServer.Table;
 
@@ -326,7 +327,7 @@ namespace braraVio.Outlook
                                                 // field expression minus '>' characters, plus the
                                                 // document's default extension.
                                                 tempPath = Path.Combine(Path.GetTempPath(),
-                                                    string.Join("_", Convert.ToString(docname).Split(Path.GetInvalidFileNameChars())) + attachmentDoc.get_DefaultExtension());
+                                                    Convert.ToString(docname).ReplaceInvalidPathChars('_') + attachmentDoc.get_DefaultExtension());
                                             }
                                             else
                                             {

@@ -8,6 +8,7 @@ using Microsoft.Office.Interop.Outlook;
 using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.Outlook;
+using braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.System;
 using braraVio.Outlook.Synchronisation.Common.Utilities.Parsers;
 using Exception = System.Exception;
 
@@ -270,7 +271,7 @@ namespace braraVio.Outlook.Synchronisation.Managers.Builders
 												// default extension.
 												tempFilePath = Path.Combine(
 													Path.GetTempPath(),
-													string.Join("_", Convert.ToString(expressionObject).Split(Path.GetInvalidFileNameChars())) + document.get_DefaultExtension());
+													Convert.ToString(expressionObject).ReplaceInvalidPathChars('_') + document.get_DefaultExtension());
 											}
 											else
 											{
