@@ -249,10 +249,11 @@ namespace braraVio.SqlExport.Engine.Controllers
                     LockTypeEnum.adLockBatchOptimistic, (int)CommandTypeEnum.adCmdTable);
 
                 var parser = SourceTable.Parent.Parent.Parser;
-                var descriptors = FieldNames.Where(p => { return parser.CheckExpression(p, out _) == -1; })
+                var isFieldValid = FieldNames.Select(p => parser.CheckExpression(p, out _) == -1).ToList();
+                var descriptors = FieldNames.Where((p, i) => isFieldValid[i])
                     .Select(s => parser.CreateRequest(s)).Cast<object>().ToList();
                 FieldNamesByRecordsetPosition = FieldNamesByRecordsetPosition
-                    .Where((k, i) => parser.CheckExpression(FieldNames.ElementAt(i), out _) == -1).ToArray();
+                    .Where((k, i) => isFieldValid[i]).ToArray();
 
                 // Calculate amount of records to fetch with each step
                 int recordsToFetch = _countRecordsToFetch + 1;
