@@ -159,8 +159,8 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
         /// <param name="context"></param>
         public static async Task DropAsync(this UserPermission userPermission, SecurityDataContext context)
         {
-            // Here the connection is opened directly on the DbConnection, not through the context,
-            // while it is closed through the context in the finally block.
+            // The connection is opened through the context, as it is closed through the context in
+            // the finally block.
             var closeOnExit = context.Database.GetDbConnection()?.State != ConnectionState.Open;
 
             try
@@ -174,7 +174,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
 
                 if (closeOnExit)
                 {
-                    await context.Database.GetDbConnection().OpenAsync();
+                    await context.Database.OpenConnectionAsync();
                     await context.Database.BeginTransactionAsync();
                 }
                 command.Transaction = context.Database.CurrentTransaction?.GetDbTransaction();

@@ -44,7 +44,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
                     // Null when the caller opened the connection without a transaction; the delete

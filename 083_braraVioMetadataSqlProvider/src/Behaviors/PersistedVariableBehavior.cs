@@ -47,7 +47,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
 

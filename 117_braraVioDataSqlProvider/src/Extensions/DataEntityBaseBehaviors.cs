@@ -35,7 +35,7 @@ namespace braraVio.Data.SqlProvider.Extensions
 
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
 

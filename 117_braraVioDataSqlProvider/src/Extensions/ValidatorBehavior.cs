@@ -41,7 +41,7 @@ public static class ValidatorBehavior
                 command.Parameters.Add(new SqlParameter("@objectId", descriptor.ObjectId));
                 if (closeOnExit)
                 {
-                    await context.Database.GetDbConnection().OpenAsync();
+                    await context.Database.OpenConnectionAsync();
                     // The transaction must exist before the next line reads CurrentTransaction,
                     // otherwise the command runs outside it.
                     await context.Database.BeginTransactionAsync();
