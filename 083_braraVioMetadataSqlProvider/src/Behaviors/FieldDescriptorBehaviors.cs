@@ -43,7 +43,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
                     command.Transaction = context.Database.CurrentTransaction?.GetDbTransaction();
