@@ -675,14 +675,9 @@ namespace braraVio.Security.Shared.SqlProvider
             }
             catch (Exception ex)
             {
-                // Any failure rolls back the current transaction, even one the caller began, and
-                // then reports false instead of throwing. A database error therefore reads as
+                // No transaction is begun here, so the caller's one is left to the caller. Any
+                // failure reports false instead of throwing. A database error therefore reads as
                 // permission denied.
-                if (Database.CurrentTransaction != null)
-                {
-                    await Database.CurrentTransaction.RollbackAsync();
-                }
-
                 _logger.Error(ex);
 
                 return false;
@@ -724,9 +719,8 @@ namespace braraVio.Security.Shared.SqlProvider
             }
             catch
             {
-                // The current transaction is rolled back on failure whatever its owner, and the
-                // exception is then rethrown.
-                Database.CurrentTransaction?.Rollback();
+                // No transaction is begun here, so the caller's one is left to the caller; the
+                // exception is rethrown.
                 throw;
             }
             finally

@@ -62,8 +62,8 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                // This also rolls back a transaction the caller began on a connection it opened.
-                if (context.Database.CurrentTransaction != null)
+                // Only a transaction this method began is rolled back, not one the caller began.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 typeof(AuthenticationBehavior).Logger().Error(ex);
                 throw;

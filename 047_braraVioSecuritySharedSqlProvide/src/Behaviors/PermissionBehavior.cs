@@ -132,9 +132,9 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                // Unlike the commit, the rollback is not limited to a transaction begun here, so a
-                // failure also rolls back a transaction the caller opened.
-                if (context.Database.CurrentTransaction != null)
+                // Like the commit, the rollback is limited to a transaction begun here; a caller's
+                // transaction is left to the caller.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -376,7 +376,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -507,7 +507,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -610,7 +610,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             catch (Exception ex)
             {
                 _logger.Error(ex);
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }

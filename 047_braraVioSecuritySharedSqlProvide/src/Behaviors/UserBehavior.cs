@@ -160,12 +160,12 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
 
-                if (authContext.Database.CurrentTransaction != null)
+                if (authContext.Database.CurrentTransaction != null && authCloseOnExit)
                 {
                     await authContext.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -268,7 +268,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -338,7 +338,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
@@ -409,7 +409,7 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }

@@ -49,7 +49,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
                    
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
 
@@ -143,9 +143,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                // Unlike the drop path, this rolls back any current transaction, including one
-                // started by the caller.
-                if (context.Database.CurrentTransaction != null)
+                // Like the drop path, this rolls back only a transaction this method began,
+                // leaving one started by the caller to the caller.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }
@@ -222,8 +222,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             catch
             {
                 // Any failure, in the delete or in a nested save, rolls back the whole replacement
-                // including any caller-owned transaction.
-                if (context.Database.CurrentTransaction != null)
+                // when this method began the transaction; a caller-owned one is left to the caller.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }

@@ -151,9 +151,9 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                // Any active transaction is rolled back, including one the caller started, before
-                // the error is logged and rethrown.
-                if (context.Database.CurrentTransaction != null)
+                // Only a transaction this method began is rolled back, not one the caller started,
+                // before the error is logged and rethrown.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync().ConfigureAwait(true);
                 }

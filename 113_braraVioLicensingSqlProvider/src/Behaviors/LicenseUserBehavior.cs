@@ -76,10 +76,9 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                // Rolls back any active transaction, including a caller's, then logs; the
-                // exception is not rethrown, so callers see the delete complete even when it
-                // failed.
-                if (context.Database.CurrentTransaction != null)
+                // Rolls back only a transaction this method began, then logs; the exception is not
+                // rethrown, so callers see the delete complete even when it failed.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync().ConfigureAwait(true);
                 }
@@ -163,7 +162,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
             {
                 // The exception is logged and swallowed after rollback, so callers get no failure
                 // signal; check UniqueId to see if the save took effect.
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync().ConfigureAwait(true);
                 }

@@ -70,9 +70,9 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                // Rolls back any active transaction, then logs and rethrows, so the caller sees
-                // the failure.
-                if (context.Database.CurrentTransaction != null)
+                // Rolls back only a transaction this method began, then logs and rethrows, so the
+                // caller sees the failure.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync().ConfigureAwait(true);
                 }
@@ -149,7 +149,7 @@ namespace braraVio.Licensing.SqlProvider.Behaviors
             }
             catch (Exception ex)
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync().ConfigureAwait(true);
                 }
