@@ -48,9 +48,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
           if (CloseOnExit)
           {
-            // Opens the raw connection directly instead of through the context, unlike the save
-            // methods.
-            await context.Database.GetDbConnection().OpenAsync();
+            // Opens the connection through the context, like the save methods.
+            await context.Database.OpenConnectionAsync();
             await context.Database.BeginTransactionAsync();
           }
 
