@@ -118,9 +118,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                // Unlike DropAsync, this rolls back even a transaction the caller started,
-                // whenever one is current.
-                if (context.Database.CurrentTransaction != null)
+                // Like DropAsync, this rolls back only a transaction this method began.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }

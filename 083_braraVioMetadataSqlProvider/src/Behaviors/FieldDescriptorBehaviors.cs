@@ -132,9 +132,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                // Rolls back any current transaction, including one the caller started on an open
-                // connection.
-                if (context.Database.CurrentTransaction != null)
+                // Rolls back only a transaction this method began; one the caller started on an
+                // open connection is left to the caller.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }
@@ -226,7 +226,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             {
                 // Rolls back the shift, the saves and the delete together, so a failure leaves the
                 // table's fields as they were when this call owns the transaction.
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }

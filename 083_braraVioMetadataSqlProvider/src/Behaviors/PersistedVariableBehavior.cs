@@ -164,9 +164,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                // Any current transaction is rolled back here, whether or not this method began
-                // it.
-                if (context.Database.CurrentTransaction != null)
+                // Only a transaction this method began is rolled back here.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }

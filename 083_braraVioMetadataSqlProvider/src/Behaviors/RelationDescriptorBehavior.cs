@@ -83,9 +83,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
       }
       catch (Exception)
       {
-        // This rolls back any current transaction, including one a caller started, so an outer
-        // unit of work is undone too.
-        if (context.Database.CurrentTransaction != null)
+        // Only a transaction this method began is rolled back; an outer unit of work is left to
+        // the caller.
+        if (context.Database.CurrentTransaction != null && CloseOnExit)
           await context.Database.CurrentTransaction.RollbackAsync();
 
         throw;
@@ -142,7 +142,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
       }
       catch
       {
-        if (context.Database.CurrentTransaction != null)
+        if (context.Database.CurrentTransaction != null && CloseOnExit)
           await context.Database.CurrentTransaction.RollbackAsync();
 
         throw;

@@ -63,7 +63,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
       }
       catch (Exception ex)
       {
-        // Unlike the save path, only a transaction this call started is rolled back, so a caller's
+        // Like the save path, only a transaction this call started is rolled back, so a caller's
         // transaction is left for the caller to handle.
         if (context.Database.CurrentTransaction != null && CloseOnExit)
           await context.Database.CurrentTransaction.RollbackAsync();
@@ -148,9 +148,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
       }
       catch (Exception)
       {
-        // Rolls back any current transaction, a caller's one included, then rethrows without
-        // logging.
-        if (context.Database.CurrentTransaction != null)
+        // Rolls back only a transaction this method began, then rethrows without logging.
+        if (context.Database.CurrentTransaction != null && CloseOnExit)
           await context.Database.CurrentTransaction.RollbackAsync();
 
         throw;

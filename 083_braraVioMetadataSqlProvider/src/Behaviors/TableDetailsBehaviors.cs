@@ -43,9 +43,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
                     if (closeOnExit)
                     {
-                        // Opened on the raw connection rather than through the context, yet closed
-                        // through the context in the finally block.
-                        await context.Database.GetDbConnection().OpenAsync();
+                        // Opened through the context, matching the close through the context in
+                        // the finally block.
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
 
@@ -194,9 +194,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
             catch (Exception)
             {
-                // Unlike DropAsync, this rolls back any current transaction, including one the
-                // caller started, before rethrowing.
-                if (context.Database.CurrentTransaction != null)
+                // Like DropAsync, this rolls back only a transaction this method began, before
+                // rethrowing.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }

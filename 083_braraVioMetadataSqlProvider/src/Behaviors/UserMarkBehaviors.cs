@@ -200,9 +200,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 			}
 			catch (Exception)
 			{
-				// Unlike DropAsync, this rolls back any current transaction, including one the
-				// caller began.
-				if (context.Database.CurrentTransaction != null)
+				// Like DropAsync, this rolls back only a transaction this method began.
+				if (context.Database.CurrentTransaction != null && closeOnExit)
 				{
 					await context.Database.CurrentTransaction.RollbackAsync();
 				}

@@ -188,9 +188,9 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 			}
 			catch (Exception)
 			{
-				// This rolls back any current transaction, even one the caller opened, before
-				// rethrowing. A caller's later work in that transaction is lost.
-				if (context.Database.CurrentTransaction != null)
+				// This rolls back only a transaction this method began, before rethrowing; one the
+				// caller opened is left to the caller.
+				if (context.Database.CurrentTransaction != null && closeOnExit)
 				{
 					await context.Database.CurrentTransaction.RollbackAsync();
 				}

@@ -116,9 +116,9 @@ namespace braraVio.Data.SqlProvider.Extensions
             }
             catch (System.Exception)
             {
-                // Unlike the delete paths, this rolls back any current transaction, including one
-                // the caller started, and nothing is logged before rethrowing.
-                if (context.Database.CurrentTransaction != null)
+                // Like the delete paths, this rolls back only a transaction this method began;
+                // nothing is logged before rethrowing.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }
@@ -199,8 +199,8 @@ namespace braraVio.Data.SqlProvider.Extensions
             }
             catch (System.Exception)
             {
-                // Any current transaction is rolled back, even one owned by the caller.
-                if (context.Database.CurrentTransaction != null)
+                // Only a transaction this method began is rolled back.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }

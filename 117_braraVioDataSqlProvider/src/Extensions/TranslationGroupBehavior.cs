@@ -83,9 +83,9 @@ public static class TranslationGroupBehavior
         }
         catch
         {
-            // Unlike the commit, rollback is not limited to a transaction started here, so a
-            // caller's transaction is also rolled back.
-            if (context.Database.CurrentTransaction != null)
+            // Like the commit, rollback is limited to a transaction started here; a caller's
+            // transaction is left to the caller.
+            if (context.Database.CurrentTransaction != null && closeOnExit)
             {
                 await context.Database.CurrentTransaction.RollbackAsync();
             }

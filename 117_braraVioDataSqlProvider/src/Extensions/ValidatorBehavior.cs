@@ -128,12 +128,7 @@ public static class ValidatorBehavior
         }
         catch (Exception exception)
         {
-            // Rolls back any current transaction, including one the caller began, before
-            // rethrowing.
-            if (context.Database.CurrentTransaction != null)
-            {
-                await context.Database.CurrentTransaction.RollbackAsync();
-            }
+            // No transaction is begun here, so the caller's one is left to the caller.
             typeof(DataValidator).Logger().Error(exception, $"FAILED saving the Validator '{validator.ObjectId.ToStringWithoutBraces().ToUpperInvariant()}'");
             throw;
         }
