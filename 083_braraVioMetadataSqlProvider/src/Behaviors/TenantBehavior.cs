@@ -42,7 +42,7 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
 
                     if (closeOnExit)
                     {
-                        await context.Database.GetDbConnection().OpenAsync();
+                        await context.Database.OpenConnectionAsync();
                         await context.Database.BeginTransactionAsync();
                     }
 
@@ -147,9 +147,8 @@ namespace braraVio.Metadata.SqlProvider.Behaviors
             }
             catch (Exception)
             {
-                // This rolls back any current transaction, including one the caller opened, before
-                // rethrowing.
-                if (context.Database.CurrentTransaction != null)
+                // Only a transaction begun in this method is rolled back here before rethrowing.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                 {
                     await context.Database.CurrentTransaction.RollbackAsync();
                 }
