@@ -44,9 +44,9 @@ namespace braraVio.Metadata.SqlProvider
         public int GetNextFreeTenantCookie()
         {
             var result = Tenants.Max(p => p.SqlCookie);
-            // A maximum of 1 yields 2; after that the value is squared, so the sequence runs 2, 4,
-            // 16, 256.
-            return result == 1 ? 2 : result * result;
+            // The cookie is the tenant's bit number (its mask is 2 to that power), so the next free
+            // one follows the highest: the sequence runs 2, 3, 4.
+            return result + 1;
         }
         /// <summary>
         /// ValueEntries are always loaded. fullGraph also loads the property group with its
