@@ -344,7 +344,15 @@ namespace braraVio.Metadata.SqlProvider
         /// <param name="setDefault"><c>true</c> if to place a default auth; <c>false</c> otherwise</param>
         public void ClearAccess(Guid? trustee, Guid? referenceObjectId, bool setDefault = true)
         {
-            CreateMetadataContext().ClearAccess(trustee, referenceObjectId, setDefault);
+            if (CurrentContext != null)
+            {
+                CurrentContext.ClearAccess(trustee, referenceObjectId, setDefault);
+
+                return;
+            }
+
+            using var context = CreateMetadataContext();
+            context.ClearAccess(trustee, referenceObjectId, setDefault);
         }
 
         /// <summary>
@@ -355,7 +363,15 @@ namespace braraVio.Metadata.SqlProvider
         /// <param name="setDefault"><c>true</c> if to place a default auth; <c>false</c> otherwise</param>
         public async Task ClearAccessAsync(Guid? trustee, Guid? referenceObjectId, bool setDefault = true)
         {
-            await CreateMetadataContext().ClearAccessAsync(trustee, referenceObjectId, setDefault);
+            if (CurrentContext != null)
+            {
+                await CurrentContext.ClearAccessAsync(trustee, referenceObjectId, setDefault);
+
+                return;
+            }
+
+            await using var context = CreateMetadataContext();
+            await context.ClearAccessAsync(trustee, referenceObjectId, setDefault);
         }
 
         /// <summary>
@@ -369,13 +385,13 @@ namespace braraVio.Metadata.SqlProvider
         {
             if (CurrentContext != null)
             {
-                CurrentContext.DenyAccess(trustee, referenceObjectId, accessMode, true);
+                CurrentContext.DenyAccess(trustee, referenceObjectId, accessMode, setDefault);
 
                 return;
             }
 
             using var context = CreateMetadataContext();
-            context.DenyAccess(trustee, referenceObjectId, accessMode, true);
+            context.DenyAccess(trustee, referenceObjectId, accessMode, setDefault);
         }
 
         /// <summary>
@@ -389,13 +405,13 @@ namespace braraVio.Metadata.SqlProvider
         {
             if (CurrentContext != null)
             {
-                await CurrentContext.DenyAccessAsync(trustee, referenceObjectId, accessMode, true);
+                await CurrentContext.DenyAccessAsync(trustee, referenceObjectId, accessMode, setDefault);
 
                 return;
             }
 
             await using var context = CreateMetadataContext();
-            await context.DenyAccessAsync(trustee, referenceObjectId, accessMode, true);
+            await context.DenyAccessAsync(trustee, referenceObjectId, accessMode, setDefault);
         }
 
         /// <summary>
