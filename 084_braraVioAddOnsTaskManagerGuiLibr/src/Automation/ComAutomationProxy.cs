@@ -277,26 +277,27 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
                                     Table        table,
                                     string       id)
     {
-      _createAndSaveTaskArgs = new CreateAndSaveTaskArgs(subject,
+      CreateAndSaveTaskArgs args = new CreateAndSaveTaskArgs(subject,
                                                          responsibleDbUser,
                                                          responsibleDbGroup,
                                                          linkToRecord,
                                                          table,
                                                          id);
 
-     // _createAndSaveTaskArgs is overwritten on every call, so a second call made before
-     // InitializationCompleted fires replaces the arguments the pending handler will use.
+     // _createAndSaveTaskArgs is only replaced when this call queues the task, so a second call
+     // made before InitializationCompleted fires keeps the arguments the pending handler will use.
      if (_initialized && !_taskCreatingAndSaving)
       {
        return _currentDispatcher.Invoke(() =>
         {
-          return _window.CreateAndSaveTask(_createAndSaveTaskArgs);
+          return _window.CreateAndSaveTask(args);
         });
       }
       else
       {
         if (!_initialized && !_initializing && !_taskCreatingAndSaving)
         {
+          _createAndSaveTaskArgs = args;
           InitializeMainWindow(InitializeActionEnum.CreateAndSaveTask);
           // During start-up the task is only queued; the returned text is a notice, and the result
           // of the later _window.CreateAndSaveTask call is discarded by the handler.
@@ -316,7 +317,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
                                     string taskType, 
                                     string linkDescription)
     {
-      _createOneNoteTaskArgs = new CreateAndSaveTaskArgs(subject,
+      CreateAndSaveTaskArgs args = new CreateAndSaveTaskArgs(subject,
                                                          responsible,
                                                          responsibleGroup,
                                                          oneNotePageId,
@@ -329,13 +330,14 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
       {
         return _currentDispatcher.Invoke(() =>
         {
-          return _window.CreateOneNoteTask(_createOneNoteTaskArgs);
+          return _window.CreateOneNoteTask(args);
        });
      }
       else
       {
         if (!_initialized && !_initializing && !_creatingOneNoteTask)
         {
+          _createOneNoteTaskArgs = args;
           InitializeMainWindow(InitializeActionEnum.CreateOneNoteTask);
           // As with CreateAndSaveTask, this text only announces the queued task, and the later
           // result is discarded.
@@ -343,8 +345,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
         }
       }
 
-      // Reached while initialization or a queued note-page task is pending; the arguments stored
-      // above may still be picked up by that pending handler.
+      // Reached while initialization or a queued note-page task is pending; the request is then
+      // not carried out.
       return string.Empty;
     }
 
@@ -425,11 +427,21 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
     private void _window_InitializationCompleted(object sender, EventArgs e)
     {
       _initialized = true;
+      _initializing = false;
     }
 
     private void _window_CloseRequested(object sender, EventArgs e)
     {
       Shutdown();
+    }
+
+    /// <summary>
+    /// A window that closes before its initialization completed (e.g. after a failed licence
+    /// check) lets the next call build a new one.
+    /// </summary>
+    private void _window_Closing(object sender, CancelEventArgs e)
+    {
+      _initializing = false;
     }
 
     #endregion Event calling of callee
@@ -452,9 +464,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
         _creatingOneNoteTask = true;
       }
 
-      // The window is built on the dispatcher captured above, not on this new thread; the thread
-      // only clears _initializing once that Invoke returns. _initialized is set later, by
-      // InitializationCompleted.
+      // The window is built on the dispatcher captured above, not on this new thread; _initializing
+      // stays set until InitializationCompleted sets _initialized, or the window closes before.
       var staThread = new Thread(() =>
       {
         _currentDispatcher.Invoke(() =>
@@ -462,6 +473,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
           _window = new MainWindow(_data.Database, _data);
           _window.InitializationCompleted += _window_InitializationCompleted;
           _window.CloseRequested += _window_CloseRequested;
+          _window.Closing += _window_Closing;
 
           switch (initializeAction)
           {
@@ -486,8 +498,6 @@ namespace braraVio.AddOns.TaskManager.Gui.Library.Automation
               break;
           }
         });
-
-        _initializing = false;
       });
 
       staThread.SetApartmentState(ApartmentState.STA);
