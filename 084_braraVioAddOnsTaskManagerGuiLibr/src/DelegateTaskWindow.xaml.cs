@@ -138,10 +138,15 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 
             try
             {
+                var oldResponsible = _task.Responsible;
                 _task.Responsible = ResponsibleUser;
                 Task defaultTask = _task as Task;
                 if (defaultTask != null)
                 {
+                    var oldGroup = defaultTask.ResponsibleGroup;
+                    var oldStatus = defaultTask.Status;
+                    var oldDoneInPercent = defaultTask.DoneInPercent;
+                    var oldUnRead = defaultTask.UnRead;
                     defaultTask.ResponsibleGroup = ResponsibleGroup;
                     defaultTask.Status = Status.NeedsAction.ToString();
                     defaultTask.DoneInPercent = 0;
@@ -151,10 +156,21 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                         defaultTask.UnRead = true;
                     }
                     TaskInsertUpdate(defaultTask);
+                    if (!Delegated)
+                    {
+                        defaultTask.ResponsibleGroup = oldGroup;
+                        defaultTask.Status = oldStatus;
+                        defaultTask.DoneInPercent = oldDoneInPercent;
+                        defaultTask.UnRead = oldUnRead;
+                    }
                 }
                 else
                 {
                     TaskInsertUpdate(_task);
+                }
+                if (!Delegated)
+                {
+                    _task.Responsible = oldResponsible;
                 }
 
                 // The window closes even when TaskInsertUpdate caught a conflict; Delegated then
