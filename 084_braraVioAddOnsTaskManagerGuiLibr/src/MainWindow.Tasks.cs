@@ -437,7 +437,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                             else
                             {
                                 var newTask = RefreshTask(CurrentTask);
-                                SelectLastSelectedTask(newTask.Id);
+                                SelectLastSelectedTask(newTask != null ? newTask.Id : Guid.Empty);
                             }
                         }
 
@@ -750,18 +750,28 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
             // The selected Id is remembered because removing and reinserting the refreshed task
             // can drop the grid selection; it is restored afterwards by Id.
             var currentTaskId = Guid.Empty;
+            var rowIndex = -1;
             if (CurrentTask != null)
             {
                 currentTaskId = CurrentTask.Id;
+                rowIndex = DataGridTasks.Items.IndexOf(DataGridTasks.SelectedItem);
             }
             var newTask = RefreshTask(oldtask, filter);
             if (currentTaskId != Guid.Empty)
             {
                 if (CurrentTask == null || CurrentTask.Id != currentTaskId)
                 {
-                    // First throws if the selected task was removed because it no longer matches
-                    // the filter.
-                    CurrentTask = _currentTasks.Where(p => p.Id == currentTaskId).First();
+                    // If the selected task was removed because it no longer matches the filter,
+                    // another row is selected instead.
+                    var selectedTask = _currentTasks.Where(p => p.Id == currentTaskId).FirstOrDefault();
+                    if (selectedTask != null)
+                    {
+                        CurrentTask = selectedTask;
+                    }
+                    else
+                    {
+                        SelectAnotherTask(rowIndex);
+                    }
                 }
             }
 
