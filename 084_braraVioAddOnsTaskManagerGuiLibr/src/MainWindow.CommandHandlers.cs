@@ -493,9 +493,9 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 			try
 			{
 				var item = e.OriginalSource as FrameworkElement;
-				// The cast to Border is null when the click source is neither a cell child nor a
-				// Border, and that case throws into the catch below.
-				if ((item.Parent is GridViewCell) || ((item as Border).ParentOfType<GridViewCell>() != null))
+				// A click source that is neither a cell child nor a Border inside a cell is
+				// ignored.
+				if ((item.Parent is GridViewCell) || ((item is Border) && (item as Border).ParentOfType<GridViewCell>() != null))
 				{
 					if (CurrentTask != null)
 					{
