@@ -235,12 +235,12 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         }
 
         // Reselects the row that moved into the old position. If the list got shorter than that
-        // index, the row before it is used: with 5 tasks, index 4 and two snoozed, 3 remain and
-        // index 3 is picked.
+        // index, the last row is used: with 5 tasks, index 4 and two snoozed, 3 remain and
+        // index 2 is picked.
         if (_currentTasks.Count > firstSelectedIndex)
           firstUnselectedTask = abstractTaskCollection[firstSelectedIndex];
         else if (_currentTasks.Count > 0)
-          firstUnselectedTask = abstractTaskCollection[firstSelectedIndex - 1];
+          firstUnselectedTask = abstractTaskCollection[_currentTasks.Count - 1];
 
         if (firstUnselectedTask != null)
         {
@@ -347,7 +347,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
     {
       FrameworkElement source = e.OriginalSource as FrameworkElement;
       // Reacts only to double-clicks on a cell's content, not on headers or empty grid space.
-      if (source.Parent is GridViewCell || (source as Border).ParentOfType<GridViewCell>() != null)
+      if (source.Parent is GridViewCell || (source is Border && (source as Border).ParentOfType<GridViewCell>() != null))
       {
         if (CurrentTask != null && SelectedTaskChanged != null)
           SelectedTaskChanged(sender, e);
