@@ -260,8 +260,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 				{
 					TextBlockRepeatTaskTitle.Text = Library.Resources.Globalization.Strings.Label_SettingsForRecurringTasks;
 					RepeatControl.Initialize((Model.ITask)CurrentTask);
-					// The handler is added again on every execution and is never removed here.
-					// Each run adds one more subscription.
+					// The handler is removed before it is added, so each run keeps one subscription.
+					RepeatControl.CreateRecurringTask -= RepeatControl_CreateRecurringTaskDefinition;
 					RepeatControl.CreateRecurringTask += RepeatControl_CreateRecurringTaskDefinition;
 					RepeatControl.Visibility = Visibility.Visible;
 				}
@@ -271,6 +271,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 
 					var recurringParentTask = _taskRepository.GetById(CurrentTask.RecurringParentId);
 					RepeatTaskEditControl.Initialize(recurringParentTask, _userRepository, _recordLinkService, _persistVarRepository);
+					RepeatTaskEditControl.UpdateRecurringTask -= RepeatTaskEditControl_UpdateRecurringTask;
 					RepeatTaskEditControl.UpdateRecurringTask += RepeatTaskEditControl_UpdateRecurringTask;
 					RepeatTaskEditControl.Visibility = Visibility.Visible;
 				}

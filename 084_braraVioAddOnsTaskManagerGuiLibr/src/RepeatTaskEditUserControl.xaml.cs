@@ -129,8 +129,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 
         private void InitializeRepeatUserControl()
         {
-            // Each call adds the two handlers again without removing the earlier ones, so repeated
-            // Initialize calls raise UpdateRecurringTask more than once per confirmation.
+            // Each call removes the two handlers before adding them, so repeated Initialize calls
+            // raise UpdateRecurringTask only once per confirmation.
             _repeatControl = null;
             _repeatControl = this.RepeatControl;
             // The repeat control keeps these tab buttons collapsed by default; they are shown only
@@ -140,6 +140,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
             _repeatControl.RepeatSettingsButton.Visibility = Visibility.Visible;
             _repeatControl.TaskSettingsButton.Visibility = Visibility.Visible;
             _repeatControl.Initialize(CurrentTask);
+            _repeatControl.CreateRecurringTask -= new EventHandler(RepeatControl_CreateRecurringTask);
+            _repeatControl.CloseRequest -= new EventHandler(_repeatControl_CloseRequest);
             _repeatControl.CreateRecurringTask += new EventHandler(RepeatControl_CreateRecurringTask);
             _repeatControl.CloseRequest += new EventHandler(_repeatControl_CloseRequest);
         }
