@@ -68,10 +68,17 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
     public Guid SelectedTask { get; set; }
     public string RemindWindowGeometry { get; set; }
     /// <summary>
-    /// GridLength is a WPF struct, so its XML form depends on how XmlSerializer treats its public
-    /// members rather than on the "Auto"/"*" text used in XAML.
+    /// GridLength is a WPF struct with no writable public members, so its XML form is the
+    /// "Auto"/"*" text used in XAML, written through TaskDetailsHeightText.
     /// </summary>
+    [System.Xml.Serialization.XmlIgnore]
     public GridLength TaskDetailsHeight { get; set; }
+    [System.Xml.Serialization.XmlElement("TaskDetailsHeight")]
+    public string TaskDetailsHeightText
+    {
+      get { return new GridLengthConverter().ConvertToInvariantString(TaskDetailsHeight); }
+      set { if(!string.IsNullOrEmpty(value)) TaskDetailsHeight = (GridLength)new GridLengthConverter().ConvertFromInvariantString(value); }
+    }
     public bool CompactAlarmDetails { get; set; }
     public string NormalWindowGeometry { get; set; }
     public string CompactWindowGeometry { get; set; }
