@@ -29,33 +29,33 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 
       if (windowState == "Normal")
       {
-        int left, top, width, height;
+        double left, top, width, height;
 
-        // A field that does not parse falls back to its default. Doubles such as "100.5" do not
-        // parse as int, so they also fall back.
-        if (!int.TryParse(geomAr[0], out left))
+        // A field that does not parse falls back to its default. Doubles such as "100.5" are
+        // parsed with the current culture, as they are written by GeometryToString.
+        if (!double.TryParse(geomAr[0], out left))
         {
           left = 193;
         }
 
-        if (!int.TryParse(geomAr[1], out top))
+        if (!double.TryParse(geomAr[1], out top))
         {
           top = 125;
         }
 
-        if (!int.TryParse(geomAr[2], out width))
+        if (!double.TryParse(geomAr[2], out width) || double.IsNaN(width))
         {
           width = 342;
         }
 
-        if (!int.TryParse(geomAr[3], out height))
+        if (!double.TryParse(geomAr[3], out height) || double.IsNaN(height))
         {
           height = 600;
         }
 
         // If no part of the saved area is on any monitor, nothing is set and the window keeps its
         // own startup placement.
-        if (IsVisibleOnAnyScreen(left, top, width, height))
+        if (IsVisibleOnAnyScreen((int)left, (int)top, (int)width, (int)height))
         {
           windowIn.Left = left;
           windowIn.Top = top;
@@ -82,8 +82,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
     /// <returns>Returns the geometry string.</returns>
     public static string GeometryToString(Window window)
     {
-      // Doubles are formatted with the current culture, so a culture using a comma as decimal
-      // separator writes values that fail int.TryParse on restore.
+      // Doubles are formatted with the current culture, which is also used to parse them on
+      // restore.
       string geomString = $"{window.Left}|{window.Top}|{window.Width}|{window.Height}|{window.WindowState}";
 
       return geomString;
