@@ -106,9 +106,12 @@ namespace braraVio.CRM.OSWFG
             {
                 Index sourceActiveIndex = _processSourceTable.Indexes.ActiveIndex;
                 _processSourceTable.Indexes.SetActiveIndex("ID", OrgDbNavEnum.dbWrongRecordAction);
-                // The result of Find is not checked; if the ID is missing, the template fields are
-                // read from whatever record is current.
-                _processSourceTable.Find(processSourceTableId, OrgDbNavEnum.dbWrongRecordAction);
+                // If the ID is missing, the index is restored and no template field is read.
+                if (!_processSourceTable.Find(processSourceTableId, OrgDbNavEnum.dbWrongRecordAction))
+                {
+                    _processSourceTable.Indexes.SetActiveIndex(sourceActiveIndex, OrgDbNavEnum.dbWrongRecordAction);
+                    throw new ArgumentException("template process not found", "processSourceTableId");
+                }
 
                 var process = GetProcess();
                 var activities = GetWorkflowActivities();
@@ -161,9 +164,8 @@ namespace braraVio.CRM.OSWFG
 
                 if (!string.IsNullOrEmpty(userName))
                 {
-                    // First throws when the stored name matches no database user, so a template
-                    // naming a deleted user fails here rather than returning null.
-                    responsibleUser = GetUsers().Where(user => user.Name == userName).First();
+                    // When the stored name matches no database user, null is returned.
+                    responsibleUser = GetUsers().Where(user => user.Name == userName).FirstOrDefault();
                 }
             }
 
