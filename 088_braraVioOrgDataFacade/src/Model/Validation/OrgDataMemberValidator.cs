@@ -51,7 +51,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
         {
             try
             {
-                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.All };
+                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.None };
                 return JsonConvert.DeserializeObject<OrgDataMemberValidator>(jsonString, serializerSettings);
             }
             catch (Exception ex)
