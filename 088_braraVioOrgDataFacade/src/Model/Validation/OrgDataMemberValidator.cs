@@ -36,7 +36,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
         {
             try
             {
-                var formatter = new BinaryFormatter();
+                var formatter = new BinaryFormatter { Binder = new Public.Model.ListQueryResult.ModelTypeBinder() };
                 using (var stream = new MemoryStream(array))
                     return formatter.Deserialize(stream) as IOrgDataMemberValidator;
             }

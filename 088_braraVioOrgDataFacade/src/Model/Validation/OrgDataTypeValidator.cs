@@ -46,7 +46,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
 
         public static IOrgDataTypeValidator CreateFrom(byte[] array)
         {
-            var formatter = new BinaryFormatter();
+            var formatter = new BinaryFormatter { Binder = new ListQueryResult.ModelTypeBinder() };
 
             try
             {

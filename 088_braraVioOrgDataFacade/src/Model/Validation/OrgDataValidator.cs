@@ -65,7 +65,7 @@ namespace braraVio.OrgDataFacade.Model.Validation
         {
             try
             {
-                var formatter = new BinaryFormatter();
+                var formatter = new BinaryFormatter { Binder = new ListQueryResult.ModelTypeBinder() };
                 using (var stream = new MemoryStream(array))
                     return formatter.Deserialize(stream) as OrgDataValidator;
             }

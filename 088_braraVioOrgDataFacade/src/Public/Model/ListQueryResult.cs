@@ -30,9 +30,7 @@ namespace braraVio.OrgDataFacade.Public.Model
         {
             try
             {
-                var formatter = new BinaryFormatter();
-                using (var stream = new MemoryStream(byteArray))
-                    return formatter.Deserialize(stream) as ListQueryResult<T>;
+                return ListQueryResult.CreateFrom(byteArray) as ListQueryResult<T>;
             }
             catch (Exception ex)
             {
@@ -79,6 +77,34 @@ namespace braraVio.OrgDataFacade.Public.Model
     {
         private static readonly ILog _logger = LoggerExtensions.Logger(typeof(ListQueryResult));
 
+        internal sealed class ModelTypeBinder : SerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                var type = Type.GetType(string.IsNullOrEmpty(assemblyName) ? typeName : typeName + ", " + assemblyName, true);
+                if (!IsAllowed(type))
+                    throw new SerializationException("Type is not permitted: " + typeName);
+                return type;
+            }
+
+            private static bool IsAllowed(Type type)
+            {
+                if (type.IsArray)
+                    return IsAllowed(type.GetElementType());
+                if (type.IsGenericType && !type.IsGenericTypeDefinition)
+                    return IsAllowed(type.GetGenericTypeDefinition()) && type.GetGenericArguments().All(IsAllowed);
+                return type.IsPrimitive || type.IsEnum || type == typeof(string) || type == typeof(decimal)
+                    || type == typeof(DateTime) || type == typeof(DateTimeOffset) || type == typeof(TimeSpan)
+                    || type == typeof(Guid) || type == typeof(Nullable<>)
+                    || type.FullName == "System.UnitySerializationHolder"
+                    || type.Assembly == typeof(ListQueryResult).Assembly
+                    || type.Assembly == typeof(IOrgDataIdentification).Assembly
+                    || type.GetInterfaces().Any(i => i.Assembly == typeof(IOrgDataIdentification).Assembly)
+                    || (type.Assembly == typeof(object).Assembly && (type.Namespace == "System.Collections.Generic"
+                        || type.Namespace == "System.Collections.ObjectModel" || type.Namespace == "System.Globalization"));
+            }
+        }
+
         [DataMember]
         public int CurrentRecord { get; set; }
         [DataMember]
@@ -103,6 +129,7 @@ namespace braraVio.OrgDataFacade.Public.Model
             try
             {
                 var formatter = new BinaryFormatter();
+                formatter.Binder = new ModelTypeBinder();
                 using (var stream = new MemoryStream(byteArray))
                     return formatter.Deserialize(stream) as ListQueryResult;
             }
@@ -117,7 +144,7 @@ namespace braraVio.OrgDataFacade.Public.Model
         {
             try
             {
-                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.Objects };
+                var serializerSettings = new JsonSerializerSettings { TypeNameHandling = TypeNameHandling.Objects, Binder = new ModelTypeBinder() };
                 return JsonConvert.DeserializeObject<ListQueryResult>(jsonString, serializerSettings);
             }
             catch(Exception ex)
