@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
 using System.ServiceModel;
@@ -22,6 +23,7 @@ namespace braraVio.PortalConnector.Service.Model
     {
         private static readonly ILog _logger = LoggerExtensions.Logger(typeof(ConnectorProviderPoolItem));
         private IDictionary<Guid, RemoteDataProviderAdapter> _activeAdapters;
+        private readonly object _adaptersLock = new object();
         private bool _isDisposed;
 
         #region Constructor
@@ -42,7 +44,7 @@ namespace braraVio.PortalConnector.Service.Model
         /// The dictionary is created on first use; the close and dispose paths check the field so
         /// they never create it.
         /// </summary>
-        public IDictionary<Guid, RemoteDataProviderAdapter> ActiveAdapters => _activeAdapters ?? (_activeAdapters = new Dictionary<Guid, RemoteDataProviderAdapter>());
+        public IDictionary<Guid, RemoteDataProviderAdapter> ActiveAdapters => _activeAdapters ?? (_activeAdapters = new ConcurrentDictionary<Guid, RemoteDataProviderAdapter>());
 
         public string Domain { get; set; }
 
@@ -102,6 +104,7 @@ namespace braraVio.PortalConnector.Service.Model
                     // ErrorCode.
                     if (connectError != 0)
                     {
+                        portalOdbProvider.Dispose();
                         return new UserConnectResult { ResultValue = ServiceConnectResult.eFailed, ReasonCode = ServiceConnectErrorCode.ePasswordInvalid, ErrorCode = connectError };
                     }
                 }
@@ -152,7 +155,10 @@ namespace braraVio.PortalConnector.Service.Model
                     adapter.UserHostAddress = connectUserResponse.HostAddress;
 
                     // Begin tracking this user
-                    ActiveAdapters.Add(webSessionId, adapter);
+                    lock (_adaptersLock)
+                    {
+                        ActiveAdapters.Add(webSessionId, adapter);
+                    }
 
                     NotifyPortalConnectorManager("ActiveAdapters,PoolInfo");
 
@@ -174,10 +180,13 @@ namespace braraVio.PortalConnector.Service.Model
                 try
                 {
                     // Remove the adapter from the collection if it is already added
-                    if (ActiveAdapters.ContainsKey(webSessionId))
+                    lock (_adaptersLock)
                     {
-                        ActiveAdapters.Remove(webSessionId);
-                        NotifyPortalConnectorManager("ActiveAdapters");
+                        if (ActiveAdapters.ContainsKey(webSessionId))
+                        {
+                            ActiveAdapters.Remove(webSessionId);
+                            NotifyPortalConnectorManager("ActiveAdapters");
+                        }
                     }
 
                     // Dispose the adapter
@@ -206,15 +215,19 @@ namespace braraVio.PortalConnector.Service.Model
 
             // An unknown or already removed session is ignored, so a Faulted event followed by
             // Closed disposes the adapter only once.
-            if (_activeAdapters == null || !_activeAdapters.Any() || !_activeAdapters.ContainsKey(args.WebSessionId))
+            RemoteDataProviderAdapter adapter;
+            lock (_adaptersLock)
             {
-                return;
-            }
+                if (_activeAdapters == null || !_activeAdapters.Any() || !_activeAdapters.ContainsKey(args.WebSessionId))
+                {
+                    return;
+                }
 
-            var adapter = _activeAdapters[args.WebSessionId];
-            // The entry is removed before disposal, so code running during disposal no longer
-            // finds it.
-            _activeAdapters.Remove(args.WebSessionId);
+                adapter = _activeAdapters[args.WebSessionId];
+                // The entry is removed before disposal, so code running during disposal no longer
+                // finds it.
+                _activeAdapters.Remove(args.WebSessionId);
+            }
 
             _logger.Debug("Disposing adaper for webSessionId '{0}'...", args.WebSessionId);
             adapter.Dispose();
