@@ -478,7 +478,7 @@ namespace braraVio.PortalConnector.Service.Model
               __constr = _constrParts.Aggregate(__constr, (current, part) => current + (part + ";"));
 
 
-              _logger.Debug("Using connection string '{0}'", __constr);
+              _logger.Debug("Using the instance's connection string");
 
               // The permission script runs only when the process runs as the local
               // "orgPortalService" account; other identities skip straight to writing the
@@ -494,9 +494,9 @@ namespace braraVio.PortalConnector.Service.Model
                   throw new InvalidOperationException();
 
                 _logger.Debug("Splitting the user script...");
-                var reGo = new Regex(@"[gG][oO]");
-                // Splits the script on every "go" in any letter case, trims each piece and drops
-                // empty pieces, so each batch is sent as its own SqlCommand.
+                var reGo = new Regex(@"^\s*[gG][oO]\s*$", RegexOptions.Multiline);
+                // Splits the script on every line holding only "go" in any letter case, trims each
+                // piece and drops empty pieces, so each batch is sent as its own SqlCommand.
                 var __commands = reGo.Split(__script).Select(s => s.Trim()).Where(p => !string.IsNullOrEmpty(p)).ToArray();
 
                 using (var __conn = new SqlConnection(__constr))
@@ -526,7 +526,7 @@ namespace braraVio.PortalConnector.Service.Model
             }
             catch (SqlException __ex)
             {
-              _logger.Error(__ex, string.Format("FAILED executing the SQL command [{0}]!", __constr));
+              _logger.Error(__ex, "FAILED executing the SQL command!");
               // This HResult maps to CONNECTOR_ODB_UNKNOWN; every other SqlException is reported
               // as access denied.
               if (__ex.HResult == -2146232060)
