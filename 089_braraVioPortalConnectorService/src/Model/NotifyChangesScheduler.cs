@@ -20,19 +20,28 @@ namespace braraVio.PortalConnector.Service.Model
         {
             // Null and already-registered callbacks are ignored, so each subscriber is notified at
             // most once per change.
-            if (callback == null || _callbackSubsriber.Contains(callback))
+            lock (_callbackSubsriber)
             {
-                return;
-            }
+                if (callback == null || _callbackSubsriber.Contains(callback))
+                {
+                    return;
+                }
 
-            _callbackSubsriber.Add(callback);
+                _callbackSubsriber.Add(callback);
+            }
         }
 
         public async void NotifyPropertyChanged(string property)
         {
             using (var faultedChannels = new BlockingCollection<IInteractionServiceCallback>())
             {
-                foreach (var callback in _callbackSubsriber)
+                List<IInteractionServiceCallback> subscribers;
+                lock (_callbackSubsriber)
+                {
+                    subscribers = new List<IInteractionServiceCallback>(_callbackSubsriber);
+                }
+
+                foreach (var callback in subscribers)
                 {
                     var callme = callback;
 
@@ -66,9 +75,12 @@ namespace braraVio.PortalConnector.Service.Model
 
                 // Faulted subscribers are removed only after the loop, so they are not called
                 // again on later changes.
-                foreach (var o in faultedChannels)
+                lock (_callbackSubsriber)
                 {
-                    _callbackSubsriber.Remove(o);
+                    foreach (var o in faultedChannels)
+                    {
+                        _callbackSubsriber.Remove(o);
+                    }
                 }
             }
         }
