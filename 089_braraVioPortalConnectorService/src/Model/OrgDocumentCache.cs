@@ -31,7 +31,10 @@ namespace braraVio.PortalConnector.Service.Model
 
         public bool ContainsKey(Guid key)
         {
-            return _dictionary.ContainsKey(key);
+            lock (_dictionary)
+            {
+                return _dictionary.ContainsKey(key);
+            }
         }
 
         private void TimerElapsed(object state)
@@ -39,19 +42,25 @@ namespace braraVio.PortalConnector.Service.Model
             // An entry survives until its last access is more than _timerInterval minutes old, so
             // a file can live up to about two minutes. ToList takes a snapshot first because
             // removing from the dictionary while enumerating it would throw.
-            _dictionary.Where(x => DateTime.Now - x.Value.Time > TimeSpan.FromMinutes(_timerInterval))
-                       .ToList().ForEach(x =>
-                       {
-                           // Clean-Up File on HDD
-                           x.Value.CleanUp();
-                           // Then remove from cache
-                           _dictionary.Remove(x.Key);
-                       });
+            lock (_dictionary)
+            {
+                _dictionary.Where(x => DateTime.Now - x.Value.Time > TimeSpan.FromMinutes(_timerInterval))
+                           .ToList().ForEach(x =>
+                           {
+                               // Clean-Up File on HDD
+                               x.Value.CleanUp();
+                               // Then remove from cache
+                               _dictionary.Remove(x.Key);
+                           });
+            }
         }
 
         public int GetBlockCount(Guid docOid)
         {
-            return _dictionary[docOid].BlockCount;
+            lock (_dictionary)
+            {
+                return _dictionary[docOid].BlockCount;
+            }
         }
 
         public Guid Add(IOrgDataDocumentInfo document)
@@ -63,7 +72,10 @@ namespace braraVio.PortalConnector.Service.Model
                 // Rounds up so a partial last block counts, e.g. 100000 bytes / 40960 gives 2.44,
                 // so 3 blocks; an empty file gives 0 blocks.
                 wrapper.BlockCount = (int)Math.Ceiling((double)wrapper.Size / Blocksize);
-                _dictionary.Add(guid, wrapper);
+                lock (_dictionary)
+                {
+                    _dictionary.Add(guid, wrapper);
+                }
                 return guid;
             }
             catch (Exception)
@@ -76,12 +88,15 @@ namespace braraVio.PortalConnector.Service.Model
 
         public IOrgDataDocumentInfo GetDocumentPart(Guid docOid, int block)
         {
-            var document = _dictionary[docOid];
-            document.UpdateTime();    
-            // The returned object is the same cached instance each time, so its DocData holds only
-            // the most recent block read.
-            document.Document.DocData = GetBytes(docOid, block);
-            return document.Document;
+            lock (_dictionary)
+            {
+                var document = _dictionary[docOid];
+                document.UpdateTime();    
+                // The returned object is the same cached instance each time, so its DocData holds
+                // only the most recent block read.
+                document.Document.DocData = GetBytes(docOid, block);
+                return document.Document;
+            }
         }
 
         private byte[] GetBytes(Guid reqGuid, int block)
@@ -168,7 +183,7 @@ namespace braraVio.PortalConnector.Service.Model
             {
                 if (File.Exists(document.LinkName))
                 {
-                    File.Copy(document.LinkName, _filePath);    
+                    File.Copy(document.LinkName, _filePath, true);    
                 }
                 else
                 {
