@@ -133,7 +133,8 @@ namespace braraVio.PortalConnector.Service.Model
                         else
                             ci.Abort();
                     }
-                    catch (TimeoutException) { }
+                    catch (TimeoutException) { ci.Abort(); }
+                    catch (CommunicationException) { ci.Abort(); }
                 }
             }
 
