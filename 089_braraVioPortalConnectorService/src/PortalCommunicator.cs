@@ -27,6 +27,7 @@ namespace braraVio.PortalConnector.Service
         private readonly PortalConnectorService _localService;
         private readonly object _synclock = new object();
         private readonly Timer _resetTimer;
+        private bool _heartbeatActive;
 
         private event EventHandler _connectionFaulted;
 
@@ -733,8 +734,8 @@ namespace braraVio.PortalConnector.Service
                 try
                 {
                     // A faulted channel cannot be closed gracefully, so it is aborted instead. If
-                    // Close throws a protocol or timeout error, the cached channel is kept and
-                    // IsOpened is left as it was.
+                    // Close throws a communication or timeout error, the channel is aborted and
+                    // the cache is dropped as well.
                     if (channel.State == CommunicationState.Faulted)
                     {
                         channel.Abort();
@@ -746,11 +747,17 @@ namespace braraVio.PortalConnector.Service
                     _currentChannel = null;
                     IsOpened = false;
                 }
-                catch (ProtocolException)
+                catch (CommunicationException)
                 {
+                    channel.Abort();
+                    _currentChannel = null;
+                    IsOpened = false;
                 }
                 catch (TimeoutException)
                 {
+                    channel.Abort();
+                    _currentChannel = null;
+                    IsOpened = false;
                 }
             }
             // Caches and the provider pool are cleared even when no channel existed. Errors here
@@ -819,7 +826,13 @@ namespace braraVio.PortalConnector.Service
                 PortalConnectorService.IoCContainer.Resolve<NotifyChangesScheduler>().NotifyPropertyChanged("IsPortalConnected");
                 // The interval is read again on each run, so a changed HeartbeatInterval applies
                 // from the next beat.
-                _heartbeatTimer.Change(TimeSpan.FromSeconds(_localService.HeartbeatInterval), Timeout.InfiniteTimeSpan);
+                lock (_synclock)
+                {
+                    if (_heartbeatActive)
+                    {
+                        _heartbeatTimer.Change(TimeSpan.FromSeconds(_localService.HeartbeatInterval), Timeout.InfiniteTimeSpan);
+                    }
+                }
             }
         }
 
@@ -898,12 +911,20 @@ namespace braraVio.PortalConnector.Service
 
         private void ResumeHeartbeat()
         {
-            _heartbeatTimer.Change(TimeSpan.FromSeconds(_localService.HeartbeatInterval), Timeout.InfiniteTimeSpan);
+            lock (_synclock)
+            {
+                _heartbeatActive = true;
+                _heartbeatTimer.Change(TimeSpan.FromSeconds(_localService.HeartbeatInterval), Timeout.InfiniteTimeSpan);
+            }
         }
 
         private void SuspendHeartbeat()
         {
-            _heartbeatTimer.Change(Timeout.Infinite, Timeout.Infinite);
+            lock (_synclock)
+            {
+                _heartbeatActive = false;
+                _heartbeatTimer.Change(Timeout.Infinite, Timeout.Infinite);
+            }
         }
 
         private bool ValidateConnection()
