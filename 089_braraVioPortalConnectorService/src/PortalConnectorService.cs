@@ -233,7 +233,9 @@ namespace braraVio.PortalConnector.Service
                     ReadProperties();
                 }
 
-                return (FormatterMode)Enum.Parse(typeof(FormatterMode), _formatterMode);
+                return string.IsNullOrEmpty(_formatterMode)
+                    ? MessageFormatter.CurrentFormat
+                    : (FormatterMode)Enum.Parse(typeof(FormatterMode), _formatterMode);
             }
             set
             {
@@ -344,7 +346,7 @@ namespace braraVio.PortalConnector.Service
         {
             get
             {
-                if (_serviceVersion.Major == 0)
+                if (_serviceVersion == null || _serviceVersion.Major == 0)
                 {
                     ReadProperties();
                 }
@@ -708,6 +710,7 @@ namespace braraVio.PortalConnector.Service
                 localProperty = properties.FirstOrDefault(p => p.PropertyName == FormatterModeTag);
                 if (localProperty != null)
                 {
+                    _formatterMode = localProperty.PropertyValue;
                     MessageFormatter.CurrentFormat = (FormatterMode)Enum.Parse(typeof(FormatterMode), localProperty.PropertyValue);
                 }
 
@@ -906,7 +909,7 @@ namespace braraVio.PortalConnector.Service
             // Interaction host
             builder.Register(context =>
                 new ServiceHost(typeof(InteractionService))).Named<ServiceHost>("InteractionServiceHost")
-                .SingleInstance();
+                .InstancePerDependency().ExternallyOwned();
 
             // PortalCommunicator instance
             builder.RegisterType<PortalCommunicator>().SingleInstance();
