@@ -21,6 +21,18 @@ namespace braraVio.PortalConnector.ComponentModel {
             }
         }
 
+        private static bool ValueMatches(object value, object templateValue) {
+            try {
+                return value.Equals(Convert.ChangeType(templateValue, value.GetType()));
+            } catch(InvalidCastException) {
+                return false;
+            } catch(FormatException) {
+                return false;
+            } catch(OverflowException) {
+                return false;
+            }
+        }
+
         public override DataTemplate SelectTemplate(object item, DependencyObject container) {
             if(item is IPortalDomain) {
                 var s = (IPortalDomain)item;
@@ -31,9 +43,9 @@ namespace braraVio.PortalConnector.ComponentModel {
                     var property = s.GetType().GetProperty(template.Selector);
                     // Value, often a XAML string, is converted to the property's runtime type
                     // before comparing, e.g. "True" becomes true for a bool property. A null
-                    // property value throws here, and an unconvertible Value throws from
-                    // ChangeType.
-                    if(property != null && property.GetValue(s).Equals(Convert.ChangeType(template.Value, property.GetValue(s).GetType()))) {
+                    // property value or an unconvertible Value skips the template.
+                    var value = property != null ? property.GetValue(s) : null;
+                    if(value != null && ValueMatches(value, template.Value)) {
                         return template.DataTemplate;
                     }
                 }
