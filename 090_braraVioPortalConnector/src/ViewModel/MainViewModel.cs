@@ -84,7 +84,7 @@ namespace braraVio.PortalConnector.ViewModel
             DeleteEntryCommand = new RelayCommand(ExecuteDeleteEntry, o => IsInteractionChannelConnected && SelectedOrgDbInstance != null);
             ModifyEntryCommand = new RelayCommand(ExecuteModifyEntry, o => IsInteractionChannelConnected && SelectedOrgDbInstance != null);
             LockAllOrgDbInstances = new RelayCommand(ExecuteLockAllOrgDbInstances, CanExecuteLockAllOrgDbInstances);
-            LockOrgDbEntry = new RelayCommand(ExecuteLockOrgDbEntry, o => true);
+            LockOrgDbEntry = new RelayCommand(ExecuteLockOrgDbEntry, o => SelectedOrgDbInstance != null);
             UnlockAllOrgDbInstances = new RelayCommand(ExecuteUnlockAllOrgDbInstances, CanExecuteUnlockAllOrgDbInstances);
         }
 
