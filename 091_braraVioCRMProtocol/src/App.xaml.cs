@@ -85,6 +85,10 @@ namespace braraVio.CRM.Protocol
             // skipped by its id below.
             ManagementObjectSearcher searcher = new ManagementObjectSearcher(string.Format("Select * from Win32_Process Where Name Like '{0}%'", processName));
             ManagementObjectCollection retObjcol = searcher.Get();
+            // Only processes started before this one count, with the lower id first on equal
+            // start times, so processes started together don't count each other.
+            var current = Process.GetCurrentProcess();
+            var currentStart = ManagementDateTimeConverter.ToDateTime(ManagementDateTimeConverter.ToDmtfDateTime(current.StartTime));
             foreach (ManagementObject obj in retObjcol)
             {
                 string[] owner = new string[2];
@@ -92,7 +96,9 @@ namespace braraVio.CRM.Protocol
                 // the domain. Processes whose owner can't be read are skipped.
                 if (Convert.ToInt32(obj.InvokeMethod("GetOwner", owner)) == 0)
                 {
-                    if ((uint)obj["PROCESSID"] != Process.GetCurrentProcess().Id)
+                    uint pid = (uint)obj["PROCESSID"];
+                    var started = ManagementDateTimeConverter.ToDateTime((string)obj["CreationDate"]);
+                    if (pid != current.Id && (started < currentStart || (started == currentStart && pid < current.Id)))
                     {
                         var processOwner = owner[1] + "\\" + owner[0];
                         var currentUser = WindowsIdentity.GetCurrent().Name;
