@@ -41,6 +41,7 @@ namespace braraVio.Preview
             // The host's stream is copied into a field so Unload can dispose it after the viewer.
             _ms = new MemoryStream();
             ((ComStream)stream).ManagedStream.CopyTo(_ms);
+            _ms.Position = 0;
             pdfViewer.Load(_ms);
         }
 
