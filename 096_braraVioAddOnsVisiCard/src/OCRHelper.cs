@@ -237,25 +237,26 @@ namespace braraVio.AddOns.VisiCard{
             if (_AutoDrew)
             {
                 // Each step adds 90 degrees to the clone, and the label passed is the clone's
-                // total rotation measured from the original. With _Drew90 set, every label is 90
-                // degrees short of the clone's real state.
+                // total rotation measured from the original. With _Drew90 set, the labels include
+                // the clone's first 90 degree turn.
                 obj.Rotate(LoadedImageID, RotateFlipType.Rotate90FlipNone);
                 GdPictureHelper.CheckStatus(obj);
-                MaxV = FindRotation(MaxV, LoadedImageID, RotateFlipType.Rotate90FlipNone);
+                MaxV = FindRotation(MaxV, LoadedImageID, _Drew90 ? RotateFlipType.Rotate180FlipNone : RotateFlipType.Rotate90FlipNone);
 
                 obj.Rotate(LoadedImageID, RotateFlipType.Rotate90FlipNone);
                 GdPictureHelper.CheckStatus(obj);
-                MaxV = FindRotation(MaxV, LoadedImageID, RotateFlipType.Rotate180FlipNone);
+                MaxV = FindRotation(MaxV, LoadedImageID, _Drew90 ? RotateFlipType.Rotate270FlipNone : RotateFlipType.Rotate180FlipNone);
                 
                 obj.Rotate(LoadedImageID, RotateFlipType.Rotate90FlipNone);
                 GdPictureHelper.CheckStatus(obj);
-                MaxV = FindRotation(MaxV, LoadedImageID, RotateFlipType.Rotate270FlipNone);
+                MaxV = FindRotation(MaxV, LoadedImageID, _Drew90 ? RotateFlipType.RotateNoneFlipNone : RotateFlipType.Rotate270FlipNone);
                
                 // This fourth turn brings the clone back to its starting orientation after 360
                 // degrees.
                 obj.Rotate(LoadedImageID, RotateFlipType.Rotate90FlipNone);
                 GdPictureHelper.CheckStatus(obj);
             }
+            obj.ReleaseGdPictureImage(LoadedImageID);
             //rotate the picture with the new value
             obj.Rotate(_documentID, MaxV.Rotation);
             GdPictureHelper.CheckStatus(obj);
@@ -340,7 +341,7 @@ namespace braraVio.AddOns.VisiCard{
                 int iWidth = OcrDetail.CRight - OcrDetail.CLeft;
 
                 //error correcure for - and .
-                if (OcrDetail.CCode > 123 && OcrDetail.CCode != 196 && OcrDetail.CCode != 200 && OcrDetail.CCode != 201 && OcrDetail.CCode != 220
+                if (OcrDetail.CCode > 123 && OcrDetail.CCode != 196 && OcrDetail.CCode != 200 && OcrDetail.CCode != 201 && OcrDetail.CCode != 214 && OcrDetail.CCode != 220
                             && OcrDetail.CCode != 223 && OcrDetail.CCode != 228 && OcrDetail.CCode != 246 && OcrDetail.CCode != 252)
                 {  //if character not found change to - or .or space
                     // A box wider than it is tall becomes '-'. For example, 4 high and 12 wide
