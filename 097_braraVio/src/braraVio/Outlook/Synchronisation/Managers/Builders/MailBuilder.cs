@@ -86,10 +86,14 @@ namespace braraVio.Outlook.Synchronisation.Managers.Builders
 
 			//Wenn kein PlainText Teil in den Optionen hinterlegt ist, nimm die Signatur aus der Outlook Emailaccount Konfiguration
 			if (string.IsNullOrWhiteSpace(signature))
+			{
 				signature = signatureText;
+				mail.Body = string.Empty;
+			}
 			
 			// The existing plain body is kept and the template text is appended after it, so a
-			// body already holding a signature keeps it in front.
+			// body already holding a signature keeps it in front, unless that signature is
+			// taken as the fallback signature above.
 			mail.Body = mail.Body + customBody + Environment.NewLine + signature;
 		}
 
