@@ -130,9 +130,8 @@ namespace braraVio.Core.Interop.IO
               break;
 
             localStream.Write(buffer, 0, bytesRead);
-            // The flush task is not awaited; the Close call below flushes the remaining data
-            // synchronously.
-            localStream.FlushAsync();
+            // Each chunk is flushed synchronously before the next write.
+            localStream.Flush();
 
             DocumentInfo.TotalSize += bytesRead;
           }
