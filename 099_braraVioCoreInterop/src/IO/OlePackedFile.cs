@@ -133,10 +133,9 @@ namespace braraVio.Core.Interop.IO
         stream.Read(cbuf, (int)length, pointer);
 
         var matchingBytePosition = SearchBinaryPatternInArray(cbuf, matchingMediaType.Value);
-        // A match at position 0 needs no seek. The 4096-byte read above has already moved the
-        // stream forward, though, so the copy then continues from there rather than from the
-        // signature.
-        if (matchingBytePosition > 0)
+        // Any match, including one at position 0, needs a seek, because the 4096-byte read above
+        // has already moved the stream forward past the signature.
+        if (matchingBytePosition >= 0)
         {
           // seek to the given byte location
           stream.Seek(matchingBytePosition, 0 /*seek start*/, IntPtr.Zero);
@@ -263,7 +262,7 @@ namespace braraVio.Core.Interop.IO
             if (bytesRead <= 0) break;
 
             localStream.Write(buffer, 0, bytesRead);
-            localStream.FlushAsync();
+            localStream.Flush();
 
             DocumentInfo.TotalSize += bytesRead;
           }
@@ -323,7 +322,7 @@ namespace braraVio.Core.Interop.IO
             if (bytesRead <= 0) break;
 
             localStream.Write(buffer, 0, bytesRead);
-            localStream.FlushAsync();
+            localStream.Flush();
 
             DocumentInfo.TotalSize += bytesRead;
           }
