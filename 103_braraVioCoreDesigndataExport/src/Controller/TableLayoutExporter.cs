@@ -863,9 +863,13 @@ public class TableLayoutExporter : ExporterBase2
             }
         }
 
-        // The same identifier is then also applied to the element's design-time translations. This
-        // replaces that group's key and values with the tooltip's.
-        ParseDesignTranslationsGroup(context, element, identifier);
+        // When the element has no translated expression of its own, the same identifier is then
+        // also applied to the element's design-time translations.
+        if (string.IsNullOrEmpty(element.Expression) ||
+            !element.Expression.StartsWith("translation", StringComparison.OrdinalIgnoreCase))
+        {
+            ParseDesignTranslationsGroup(context, element, identifier);
+        }
     }
 
     /// <summary>
