@@ -104,6 +104,7 @@ namespace braraVio.Core.DesigndataExport.Controller
           {
             _logger.Error(e);
             context.Database.CurrentTransaction?.Rollback();
+            throw;
           }
           finally
           {
