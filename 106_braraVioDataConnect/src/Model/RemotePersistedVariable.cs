@@ -1,6 +1,7 @@
 using System;
 using System.IO;
 using System.Linq;
+using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using log4net;
 using Newtonsoft.Json;
@@ -81,7 +82,7 @@ namespace braraVio.DataConnect.Model
       {
          try
          {
-            var bf = new BinaryFormatter();
+            var bf = new BinaryFormatter { Binder = new VariableTypeBinder() };
             using (var ms = new MemoryStream(binaryData))
             {
                var obj = bf.Deserialize(ms) as RemotePersistedVariable;
@@ -123,7 +124,8 @@ namespace braraVio.DataConnect.Model
                                                                                            //    e.g. ValueCountVariable
                                                                                            TypeNameHandling =
                                                                                               TypeNameHandling
-                                                                                                 .All
+                                                                                                 .All,
+                                                                                           Binder = new VariableTypeBinder()
                                                                                         });
 
             // if this is an array then convert the loaded strings to a string array
@@ -145,6 +147,27 @@ namespace braraVio.DataConnect.Model
          {
             _logger.Error(ex, "FAILED de-serializing from JSON string!");
             throw;
+         }
+      }
+
+      private static bool IsAllowedType(Type type)
+      {
+         while (type.IsArray)
+            type = type.GetElementType();
+         return type.IsPrimitive || type.IsEnum || type == typeof(string) || type == typeof(decimal) ||
+                type == typeof(DateTime) || type == typeof(Guid) || type == typeof(TimeSpan) || type == typeof(object) ||
+                typeof(RemotePersistedVariable).IsAssignableFrom(type) ||
+                (type.IsGenericType && type.Namespace == "System.Collections.Generic" && type.GetGenericArguments().All(IsAllowedType));
+      }
+
+      private sealed class VariableTypeBinder : SerializationBinder
+      {
+         public override Type BindToType(string assemblyName, string typeName)
+         {
+            var type = System.Type.GetType(string.IsNullOrEmpty(assemblyName) ? typeName : typeName + ", " + assemblyName, false);
+            if (type == null || !IsAllowedType(type))
+               throw new SerializationException("Type not permitted: " + typeName);
+            return type;
          }
       }
    }
