@@ -71,7 +71,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                          string pdfTitle , string pdfAuthor , string pdfTheme , string pdfKeyWords , string pdfCreator , string FontName,
                          bool ocrDirChanged,TiffCompression ptiffCompression,int pQuality)
         {
-            // All parameters are copied into fields because SaveExtern runs later on a thread-pool
+            // All parameters are copied into fields because SaveExtern runs later on a worker
             // thread. A second Save on the same instance before the first finishes overwrites
             // these values.
             _GDPI = _gdpictureImaging;
@@ -91,7 +91,20 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
             _tiffCompression = ptiffCompression;
             _Quality = pQuality;
             //Threaded callback ausführen
-            ThreadPool.QueueUserWorkItem(new WaitCallback(SaveExtern));
+            Thread t = new Thread(delegate()
+            {
+                try
+                {
+                    SaveExtern(null);
+                }
+                catch (Exception ex)
+                {
+                    MessageBox.Show(ex.Message, "braraVio DirektScan", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            });
+            t.SetApartmentState(ApartmentState.STA);
+            t.IsBackground = true;
+            t.Start();
         }
 
         /// <summary>
@@ -135,8 +148,8 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                     case ".TIFF":
                     case ".TIF":
                         Debug.Print("TIFF Datei speichern.");
-                        // A multipage TIFF that is not editable is skipped. gdpIstat stays OK, so
-                        // success is reported even though no file was written.
+                        // A multipage TIFF that is not editable is skipped and reported as an
+                        // error, since no file was written.
                         if (_GDPI.TiffGetPageCount(imageId) > 1)
                         {
                             //save tiff multipage
@@ -145,6 +158,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                             } else
                             {
                                 Debug.Print("TIFF ist nicht editierbar!.");
+                                gdpIstat = GdPictureStatus.GenericError;
                             }
                         }
                         else
@@ -205,8 +219,8 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                         break;
 
                     default:
-                        // The exception escapes the thread-pool callback without a handler in this
-                        // method.
+                        // The exception leaves this method and is reported by the handler set up
+                        // in Save.
                         throw new ApplicationException("Das Format " + Filext + " wird zum Speichern nicht unterstützt.");
                 }
 
@@ -274,7 +288,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
             _pS.Reload();
 
             // The loop repeats until check.jpg exists in dictpath. If the dialog is cancelled,
-            // fd.FileName keeps its previous value, so the prompt can repeat indefinitely.
+            // the search ends with an exception.
             while (!File.Exists(dictpath + @"\check.jpg"))
             {
                 MessageBox.Show("Suchen Sie im folgenden Dateidialogfenster.\n" +
@@ -284,7 +298,10 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
 
                 fd.Filter = "Prüfdatei (check.jpg)|*.JPG";
                 fd.FileName = "check.jpg";
-                fd.ShowDialog();
+                if (fd.ShowDialog() != DialogResult.OK)
+                {
+                    throw new ApplicationException("Die Suche nach der Datei 'check.jpg' wurde abgebrochen.");
+                }
                 CheckFile = fd.FileName;
 
                 fi = new FileInfo(CheckFile);
