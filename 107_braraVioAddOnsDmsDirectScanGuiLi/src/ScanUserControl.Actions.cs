@@ -561,7 +561,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                 Debug.Print("Zustand:" + _gdpictureImaging.TiffIsMultiPage(_documentID).ToString());
                 statustext.Text = "Geradedrehen ausgeführt";
                 this.DisplayThumbnails(_documentID);
-                listView1.Items[_aktPage - 1].Selected = true;
+                listView1.Items[Math.Max(_aktPage, 1) - 1].Selected = true;
             }
             else
             {
@@ -814,7 +814,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
 
                     if (result != GdPictureStatus.OK)
                     {
-                        j = 1;
+                        Debug.WriteLine("TiffSelectPage " + j.ToString() + ": " + result.ToString());
                     }
 
                     miniatureId = _gdpictureImaging.CreateThumbnailHQ(imageId, 100, 100, backroundcolor);
@@ -1100,21 +1100,21 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
             if (miScanGrauToolStrip.Checked)
             {
                 _gdpictureImaging.TwainSetPixelType(TwainPixelType.TWPT_GRAY);
-                _gdpictureImaging.TwainSetBitDepth(256);
+                _gdpictureImaging.TwainSetBitDepth(8);
             }
 
             // Farbe1-Scan (256)
             if (miScanFarbig1ToolStrip.Checked)
             {
                 _gdpictureImaging.TwainSetPixelType(TwainPixelType.TWPT_RGB);
-                _gdpictureImaging.TwainSetBitDepth(256);
+                _gdpictureImaging.TwainSetBitDepth(8);
             }
 
             // Farbe2-Scan (65536/1mb)
             if (miScanFarbig2ToolStrip.Checked)
             {
                 _gdpictureImaging.TwainSetPixelType(TwainPixelType.TWPT_RGB);
-                _gdpictureImaging.TwainSetBitDepth(65536);
+                _gdpictureImaging.TwainSetBitDepth(16);
             }
 
         }

@@ -637,7 +637,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                 statustext.Text = "Umwandlung beginnt...";
                 _gdpictureImaging.ConvertTo8BppGrayScale(_documentID);
                 gdViewer1.DisplayPage(_bildNr);
-                DisplayThumbnail(_gdpictureImaging.TiffGetCurrentPage(_documentID));
+                DisplayThumbnail(Math.Max(_gdpictureImaging.TiffGetCurrentPage(_documentID), 1));
                 statustext.Text = "Einzelbild in Graustufen gewandelt";
             }
             else
@@ -656,7 +656,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                 _gdpictureImaging.SetContrast(_documentID, 100);
                 _gdpictureImaging.ConvertTo1Bpp(_documentID);
                 gdViewer1.DisplayPage(_bildNr);
-                DisplayThumbnail(_gdpictureImaging.TiffGetCurrentPage(_documentID));
+                DisplayThumbnail(Math.Max(_gdpictureImaging.TiffGetCurrentPage(_documentID), 1));
                 statustext.Text = "Einzelbild in Schwarz/Weiß gewandelt";
             }
             else
