@@ -266,6 +266,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                             // in step with the viewer.
                             this.listView1.Items[listView1.Items.Count - 1].Selected = true;
                             this.listView1.Refresh();
+                            _gdpictureImaging.ReleaseGdPictureImage(imageID);
                             Weldaria.EZTwain.EZTwain.DIB_Free(mydib);
                         }
 
@@ -648,9 +649,13 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
 
                 fd.Filter = "Prüfdatei (check.jpg)|*.JPG";
                 fd.FileName = "check.jpg";
-                // The dialog result is ignored, so cancelling asks again; the loop only ends once
+                // Cancelling the dialog stops the save; otherwise the loop only ends once
                 // check.jpg exists.
-                fd.ShowDialog();
+                if (fd.ShowDialog() != DialogResult.OK)
+                {
+                    fd.InitialDirectory = x;
+                    throw new ApplicationException("Die Datei 'check.jpg' wurde nicht gewählt. Speichern abgebrochen.");
+                }
                 check = fd.FileName;
 
                 FileInfo fi = new FileInfo(check);
@@ -756,7 +761,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                             Debug.Print("TIFF Datei speichern.");
 
                             // Several pages need the multipage writer. A document that is not
-                            // editable is skipped, so status stays OK and no file is written.
+                            // editable is skipped and reported as an error.
                             if (_gdpictureImaging.TiffGetPageCount(imageId) > 1)
                             {
                                 if (_gdpictureImaging.TiffIsEditableMultiPage(imageId))
@@ -766,6 +771,7 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                                 else
                                 {
                                     Debug.Print("TIFF ist nicht editierbar!.");
+                                    status = GdPictureStatus.GenericError;
                                 }
                             }
                             else
@@ -788,8 +794,8 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                             {
                                 _dictpath = GetWorkdirectory();
 
-                                // OCR output is only written when _PDFCompression is 99; with any
-                                // other value status stays OK and no file is written.
+                                // OCR output is only written when _PDFCompression is 99; any
+                                // other value is reported as an error.
                                 if (_PDFCompression == 99)
                                 {
                                     Debug.Print("PdfDatei mit OCR Erkennung speichern.");
@@ -807,6 +813,10 @@ namespace braraVio.AddOns.Dms.DirectScan.GuiLibrary
                                         _gdpictureImaging.PdfOCRCreateFromMultipageTIFF(imageId, GdPicture.TesseractDictionary.TesseractDictionaryEnglish, _dictpath, "", fileName, _Pdfa, _pdfTitle, _pdfAuthor, _pdfTheme, _pdfKeyWords, _pdfCreator);
                                         status = _gdpictureImaging.GetStat();
                                     }
+                                }
+                                else
+                                {
+                                    status = GdPictureStatus.GenericError;
                                 }
                             }
                             else
