@@ -775,7 +775,8 @@ namespace braraVio.CRM.Dashboard
         {
             e.Cancel = true;
 
-            if (!Uri.TryCreate(e.Hyperlink, UriKind.Absolute, out var hyperlinkUri) || hyperlinkUri.IsFile || hyperlinkUri.IsUnc)
+            if (!Uri.TryCreate(e.Hyperlink, UriKind.Absolute, out var hyperlinkUri) || hyperlinkUri.IsFile || hyperlinkUri.IsUnc
+                || (hyperlinkUri.Scheme != Uri.UriSchemeHttp && hyperlinkUri.Scheme != Uri.UriSchemeHttps && hyperlinkUri.Scheme != Uri.UriSchemeMailto))
             {
                 _logger.Warn("Hyperlink not opened: " + e.Hyperlink);
                 return;
