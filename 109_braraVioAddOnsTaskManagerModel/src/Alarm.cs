@@ -635,7 +635,7 @@ namespace braraVio.AddOns.TaskManager.Model
                             EndDate = value;
                         }
                     }
-                    else if ((EndDate - value) != null && ((EndDate - value).Value.TotalHours >= 24))
+                    else if (!IsRemindDateEnabled && (EndDate - value) != null && ((EndDate - value).Value.TotalHours >= 24))
                     {
                         // If end date is more than 24 hours, set remind time to it is round 24 hours before.
                         // Also, if User wants to reminded eahrlier, he/she can enable reminder settings.
@@ -1126,14 +1126,14 @@ namespace braraVio.AddOns.TaskManager.Model
             // Importance is compared only when this side is non-null, so a null Importance on this
             // alarm matches any value on the other.
             if (Importance != null && !Importance.Equals(other.Importance)) return false;
-            // Responsible, CreatedBy and LinkedRecord are called without null checks, so comparing
-            // an alarm where any of them is unset throws.
-            if (!Responsible.Equals(other.Responsible)) return false;
-            if (!CreatedBy.Equals(other.CreatedBy)) return false;
+            // Responsible, CreatedBy and LinkedRecord are compared null-safely, so an unset value
+            // equals only another unset value.
+            if (!object.Equals(Responsible, other.Responsible)) return false;
+            if (!object.Equals(CreatedBy, other.CreatedBy)) return false;
             if (Status != other.Status) return false;
             if (TaskType != other.TaskType) return false;
             if (Category != other.Category) return false;
-            if (!LinkedRecord.Equals(other.LinkedRecord)) return false;
+            if (!object.Equals(LinkedRecord, other.LinkedRecord)) return false;
             if (!Remind.Equals(other.Remind)) return false;
             if (!RemindTime.Equals(other.RemindTime)) return false;
             if (!IsOverdue.Equals(other.IsOverdue)) return false;
