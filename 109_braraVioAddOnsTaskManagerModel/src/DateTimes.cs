@@ -33,16 +33,16 @@ namespace braraVio.AddOns.TaskManager.Model
                                         23, 59, 59);
 
             // LastWeekStart
-            LastWeekStart = DateTime.Now.AddDays((-(int)(DateTime.Now.DayOfWeek) - 6)).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
+            LastWeekStart = DateTime.Now.AddDays((-(((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 6)).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
 
             // CurrentWeekStart
-            CurrentWeekStart = DateTime.Now.AddDays((-((int)DateTime.Now.DayOfWeek - 1))).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
+            CurrentWeekStart = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 1))).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
 
             // CurrentWeekEnd
-            CurrentWeekEnd = DateTime.Now.AddDays((-((int)DateTime.Now.DayOfWeek - 7))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
+            CurrentWeekEnd = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 7))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
 
             // NextWeekEnd
-            NextWeekEnd = DateTime.Now.AddDays((-((int)DateTime.Now.DayOfWeek - 14))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
+            NextWeekEnd = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 14))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
         }
 
         #endregion
