@@ -18,10 +18,12 @@ namespace braraVio.AddOns.TaskManager.Model
         /// Raised after a value has actually changed and was not cancelled by a FilterChanging
         /// listener.
         /// </summary>
+        [field: NonSerialized]
         public event EventHandler<EventArgs> FilterChanged;
         /// <summary>
         /// Raised before each real change; a listener can set Cancel to keep the old value.
         /// </summary>
+        [field: NonSerialized]
         public event EventHandler<FilterChangingEventArgs> FilterChanging;
  
         /// <summary>
@@ -285,6 +287,7 @@ namespace braraVio.AddOns.TaskManager.Model
 
         #region INotifyPropertyChanged Members
  
+        [field: NonSerialized]
         public event PropertyChangedEventHandler PropertyChanged;
  
         /// <summary>
