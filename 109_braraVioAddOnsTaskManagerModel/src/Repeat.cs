@@ -112,9 +112,11 @@ namespace braraVio.AddOns.TaskManager.Model
 
                 _repeatEndDate = value;
                 OnPropertyChanged("RepeatEndDate");
-                // The backing field is cleared without notification, so RepeatEnd and bound views
-                // are not told that the count was dropped.
+                // The count is cleared and RepeatCount and RepeatEnd are raised so bound views
+                // see that it was dropped.
                 _repeatCount = 0;
+                OnPropertyChanged("RepeatCount");
+                OnPropertyChanged("RepeatEnd");
             }
         }
 
@@ -461,7 +463,9 @@ namespace braraVio.AddOns.TaskManager.Model
                     break;
                 case RepeatType.Every_week:
                     // Steps back to the nearest selected weekday, so that is the position the loop
-                    // continues from. If SelectedWeekdays is empty, this loop never ends.
+                    // continues from. If SelectedWeekdays is empty, there is no next date.
+                    if (!RepeatOn.SelectedWeekdays.Any())
+                        return null;
                     while (RepeatOn.SelectedWeekdays.IndexOf(lastTaskDate.DayOfWeek) < 0)
                         lastTaskDate = lastTaskDate.AddDays(-1);
                     // From the last selected day of the week, jump RepeatEvery weeks ahead to the
