@@ -5,7 +5,7 @@ using System.Xml.Serialization;
 namespace braraVio.AddOns.TaskManager.Model
 {
     /// <summary>
-    /// Seven weekday flags; every setter except Saturday refuses to clear the last remaining
+    /// Seven weekday flags; every setter refuses to clear the last remaining
     /// selected day.
     /// </summary>
     public class Weekdays : INotifyPropertyChanged
@@ -195,7 +195,9 @@ namespace braraVio.AddOns.TaskManager.Model
             {
                 if (value != _saturday)
                 {
-                    // Saturday has no last-day guard, so clearing it can leave no day selected.
+                    //If there is only one day selected, the value cannot be set to false
+                    if (SelectedWeekdays.Count == 1 && !value) return;
+
                     _saturday = value;
                     OnPropertyChanged("Saturday");
                 }
