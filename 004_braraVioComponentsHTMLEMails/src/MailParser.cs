@@ -458,6 +458,11 @@ namespace braraVio.Components.HTMLEMails
                 {
                     fileName = tmpDocPath;
                 }
+                // A document-field entry that produced no document is skipped.
+                else if (item.StartsWith("%%") && item.EndsWith("%%"))
+                {
+                    continue;
+                }
                 else if (!Path.IsPathRooted(item))
                 {
                     fileName = Path.Combine(template.Path, @"Bilder und Anhänge", item);

@@ -114,9 +114,8 @@ namespace braraVio.Outlook
                 // No signature in Template so use the one that was provided
                 newSignatureText = signatureText;
             }
-            // The existing body is kept and the new text is appended to it, so the old signature
-            // text appears before the template text as well as possibly after it.
-            mail.Body = mail.Body + customBody + Environment.NewLine + newSignatureText;
+            // The existing body is replaced by the template text followed by the signature.
+            mail.Body = customBody + Environment.NewLine + newSignatureText;
 
             if (Log.IsInfoEnabled) Log.InfoFormat("Text mail body successfully set: {0}", mail.Body);
             if (Log.IsDebugEnabled) Log.Debug("Leaving...");
@@ -451,6 +450,8 @@ namespace braraVio.Outlook
                 }
                 else
                 {
+                    // A document-field entry that produced no document is skipped.
+                    if (templateAttachment.StartsWith("%%") && templateAttachment.EndsWith("%%")) continue;
                     //The path it is a relative path so we need to parse it relative to the location where the
                     //template comes from
                     if (!Path.IsPathRooted(templateAttachment))

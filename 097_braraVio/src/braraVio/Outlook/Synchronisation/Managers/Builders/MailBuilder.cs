@@ -392,6 +392,11 @@ namespace braraVio.Outlook.Synchronisation.Managers.Builders
 				{
 					attachPath = tempFilePath;
 				}
+				// A document-field entry that produced no document is skipped.
+				else if (attach.StartsWith("%%") && attach.EndsWith("%%"))
+				{
+					continue;
+				}
 				else if (!Path.IsPathRooted(attach))
 				{
 					attachPath = Path.Combine(template.TemplatePath, "Bilder und Anhänge", attach);
