@@ -40,6 +40,7 @@ namespace braraVio.CRM.AttributeFilterWizard
 		/// </summary>
 		private static Database _database;
 		private static Application _orgData;
+		private static bool _languageInitialized;
 		private TreeViewFilterWindow _uiWindow;
 		private readonly ILog _log = LogManager.GetLogger(System.Reflection.MethodBase.GetCurrentMethod()?.DeclaringType);
 		#endregion
@@ -76,6 +77,7 @@ namespace braraVio.CRM.AttributeFilterWizard
 			if (_uiWindow == null)
 			{
 				_uiWindow = new TreeViewFilterWindow();
+				_uiWindow.Closed += (sender, args) => _uiWindow = null;
 				_uiWindow.Show();
 			}
 			_uiWindow.Activate();
@@ -105,10 +107,11 @@ namespace braraVio.CRM.AttributeFilterWizard
 			// The UI culture follows the thread culture.
 			Thread.CurrentThread.CurrentUICulture = Thread.CurrentThread.CurrentCulture;
 
-			if (FrameworkElement.LanguageProperty == null)
+			if (!_languageInitialized)
 			{
 				FrameworkElement.LanguageProperty.OverrideMetadata(typeof(FrameworkElement),
 					new FrameworkPropertyMetadata(XmlLanguage.GetLanguage(CultureInfo.CurrentCulture.IetfLanguageTag)));
+				_languageInitialized = true;
 			}
 		}
 

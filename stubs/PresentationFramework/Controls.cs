@@ -20,8 +20,9 @@ namespace System.Windows
     public class FrameworkElement : UIElement
     {
         public static readonly DependencyProperty DefaultStyleKeyProperty = DependencyProperty.Register("DefaultStyleKey", typeof(object), typeof(FrameworkElement));
-        // Registered, so 111's Server leaves the language as it is (it overrides it only when WPF has none).
-        public static readonly DependencyProperty LanguageProperty = DependencyProperty.Register("Language", typeof(object), typeof(FrameworkElement));
+        // Owned by DependencyObject: Mono's WindowsBase refuses an override for the owner type, which WPF takes
+        // once, as 111's Server does (a second override throws in both).
+        public static readonly DependencyProperty LanguageProperty = DependencyProperty.Register("Language", typeof(object), typeof(DependencyObject));
         private object _dataContext;
 
         public string Name { get; set; }
