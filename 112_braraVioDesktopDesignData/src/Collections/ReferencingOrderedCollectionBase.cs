@@ -123,9 +123,9 @@ public abstract class
             using TContext context = CreateSafeDataContext();
             {
                 DbSet<T> set = context.Set<T>();
-                // Unlike the name and position lookups, this query is not limited to
-                // ReferenceObjectId.
-                obj = set.FirstOrDefault(p => p.ObjectId == objectId);
+                obj = set.FirstOrDefault(p =>
+                    p.ReferenceObjectId == ReferenceObjectId &&
+                    p.ObjectId == objectId);
                 if (obj == null)
                 {
                     throw new EntityNotFoundException(
@@ -163,7 +163,9 @@ public abstract class
                 DbSet<T> set = context.Set<T>();
                 // The database match uses the provider's string comparison, which may differ from
                 // the ordinal case-insensitive match used on memory.
-                obj = set.FirstOrDefault(p => p.Name == name);
+                obj = set.FirstOrDefault(p =>
+                    p.ReferenceObjectId == ReferenceObjectId &&
+                    p.Name == name);
                 if (obj == null)
                 {
                     throw new EntityNotFoundException(
@@ -225,11 +227,13 @@ public abstract class
             {
                 var set = context.Set<T>();
 
-                // The stored row count, plus unsaved elements (UniqueId 0), minus pending
-                // deletions. Example: 5 stored rows, 2 new elements and 1 removed element give 5 +
+                // The stored rows not pending deletion, plus unsaved elements (UniqueId 0).
+                // Example: 5 stored rows, 2 new elements and 1 removed stored element give 5 +
                 // 2 - 1 = 6.
-                return set.Count(p => p.ReferenceObjectId == ReferenceObjectId)
-                    + Elements.Count(p => p.UniqueId == 0) - (DeletedElements?.Count ?? 0);
+                var deletedIds = DeletedElements.Select(p => p.ObjectId).ToList();
+                return set.Count(p => p.ReferenceObjectId == ReferenceObjectId &&
+                        !deletedIds.Contains(p.ObjectId))
+                    + Elements.Count(p => p.UniqueId == 0);
             }
         }
     }
@@ -297,7 +301,7 @@ public abstract class
             IsReadOnly = true;
 
             // Re-adding an element that was removed before saving cancels its pending deletion.
-            var i = DeletedElements?.FirstOrDefault(p => p.ObjectId == item.ObjectId);
+            var i = DeletedElements.FirstOrDefault(p => p.ObjectId == item.ObjectId);
             if (i != null)
             {
                 DeletedElements?.Remove(i);
@@ -458,13 +462,13 @@ public abstract class
         using TContext context = CreateSafeDataContext();
         {
             DbSet<T> set = context.Set<T>();
-            // Except against Elements is translated into the query, so only rows missing from
-            // memory are loaded; the ObjectId check still prevents duplicates when instances
+            // The parent's rows are loaded and Except against Elements runs in memory; the
+            // ObjectId check still prevents duplicates when instances
             // differ.
             foreach (
                 T property in
                 set.Where(p => p.ReferenceObjectId == ReferenceObjectId)
-                    .Except(Elements))
+                    .ToList().Except(Elements))
             {
                 if (!Elements.Any(p => p.ObjectId == property.ObjectId))
                 {
