@@ -167,6 +167,7 @@ namespace braraVio.Desktop.Design.Data
         /// </summary>
         public Workspace GetWorkspaceForUser(Workspace workspace, Guid userObjectId)
         {
+            bool closeOnExit = Database.Connection.State != ConnectionState.Open;
             using (DbCommand command = Database.Connection.CreateCommand())
             {
                 command.CommandType = CommandType.StoredProcedure;
@@ -186,9 +187,9 @@ namespace braraVio.Desktop.Design.Data
 
                 try
                 {
-                    // Whatever state the connection was in, the finally block closes it once it is
-                    // open, so callers should not rely on an open connection after this call.
-                    Database.Connection.Open();
+                    // The connection is opened only when it was closed on entry, so the finally
+                    // block closes only what this method opened.
+                    if (closeOnExit) Database.Connection.Open();
                     HashSet<LayoutFrame> frames = new HashSet<LayoutFrame>();
                     HashSet<LayoutElement> elements = new HashSet<LayoutElement>();
                     using (var reader = command.ExecuteReader())
@@ -303,7 +304,7 @@ namespace braraVio.Desktop.Design.Data
                 finally
                 {
                     // Checking the state lets this run even when Open itself threw.
-                    if (Database.Connection.State == ConnectionState.Open) Database.Connection.Close();
+                    if (closeOnExit && Database.Connection.State == ConnectionState.Open) Database.Connection.Close();
                 }
             }
         }
@@ -358,6 +359,7 @@ namespace braraVio.Desktop.Design.Data
             {
                 _scope?.Dispose();
             }
+            base.Dispose(disposing);
         }
         protected override void OnModelCreating(DbModelBuilder modelBuilder)
         {
