@@ -61,7 +61,7 @@ namespace braraVio.Desktop.Design.Data.Model
             command.Parameters.AddRange(new[]
             {
                 new SqlParameter("@useShortcutKey", UseShortcutKey),
-                new SqlParameter("@macro", Macro)
+                new SqlParameter("@macro", (object)Macro ?? DBNull.Value)
             });
             return command;
         }
