@@ -65,7 +65,7 @@ namespace braraVio.Desktop.Design.Data.Model
 		[NotMapped]
 		public byte[] CustomProperties
 		{
-			get => Convert.FromBase64String(_axProperties.CustomProperties);
+			get => _axProperties.CustomProperties == null ? null : Convert.FromBase64String(_axProperties.CustomProperties);
 			set
 			{
 				_axProperties.CustomProperties = Convert.ToBase64String(value);
