@@ -68,7 +68,7 @@ namespace braraVio.Desktop.Design.Data.Model
 
 			command.Parameters.AddRange(
 				new[] {
-					new SqlParameter("@mode", ModeValue)
+					new SqlParameter("@mode", (object)ModeValue ?? DBNull.Value)
 				});
 
 			return command;
