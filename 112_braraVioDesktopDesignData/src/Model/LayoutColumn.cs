@@ -370,8 +370,8 @@ namespace  braraVio.Desktop.Design.Data.Model
         }
 
         /// <summary>
-        /// The caller owns the returned command and must dispose it. Nullable values such as
-        /// FieldObjectId are passed as they are.
+        /// The caller owns the returned command and must dispose it. Null values such as an
+        /// unset FieldObjectId are passed as database nulls.
         /// </summary>
         private DbCommand CreateCommand<TContext>(TContext context) where TContext : DbContext
         {
@@ -386,18 +386,18 @@ namespace  braraVio.Desktop.Design.Data.Model
                 new SqlParameter("@objectId", this.ObjectId),
                 new SqlParameter("@frameObjectId", FrameObjectId),
                 new SqlParameter("@position", Position),
-                new SqlParameter("@name", this.Name),
-                new SqlParameter("@expression", Expression),
-                new SqlParameter("@staticTitle", StaticTitle),
-                new SqlParameter("@headerExpression", HeaderExpression),
-                new SqlParameter("@headerTranslationsObjectId", HeaderTranslationsObjectId),
+                new SqlParameter("@name", (object)this.Name ?? DBNull.Value),
+                new SqlParameter("@expression", (object)Expression ?? DBNull.Value),
+                new SqlParameter("@staticTitle", (object)StaticTitle ?? DBNull.Value),
+                new SqlParameter("@headerExpression", (object)HeaderExpression ?? DBNull.Value),
+                new SqlParameter("@headerTranslationsObjectId", (object)HeaderTranslationsObjectId ?? DBNull.Value),
                 new SqlParameter("@decimalDigits", DecimalDigits),
-                new SqlParameter("@fieldObjectId", FieldObjectId),
+                new SqlParameter("@fieldObjectId", (object)FieldObjectId ?? DBNull.Value),
                 new SqlParameter("@horizontalAlignment", HorizontalAlignmentValue),
                 new SqlParameter("@useStandardFont", UseStandardFont),
                 new SqlParameter("@useSymbol", UseSymbol),
-                new SqlParameter("@fontExpression", FontExpression),
-                new SqlParameter("@fontObjectId", FontObjectId),
+                new SqlParameter("@fontExpression", (object)FontExpression ?? DBNull.Value),
+                new SqlParameter("@fontObjectId", (object)FontObjectId ?? DBNull.Value),
                 new SqlParameter("@width", Width),
                 new SqlParameter("@uniqueId", UniqueId) { Direction = ParameterDirection.Output }
             });
