@@ -82,7 +82,7 @@ namespace braraVio.Desktop.Design.Data.Model
 		
 		public bool IsReadOnly
 		{
-			get { return _readOnly == 0; }
+			get { return _readOnly != 0; }
 		}
 
 		protected override ILog Logger
@@ -218,7 +218,8 @@ namespace braraVio.Desktop.Design.Data.Model
 			using (var ctx = CreateSafeDataContext<DesignDataContext>())
 			{
 				if (DeletedItems.Any(p => p.ObjectId == objectId)) return false;
-				return ctx.Elements.Any(p => p.ObjectId == objectId);
+				var ownerId = ObjectId;
+				return ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).Any(p => p.ObjectId == objectId);
 			}
 		}
 
@@ -229,7 +230,8 @@ namespace braraVio.Desktop.Design.Data.Model
 			{
 				// Names are compared without regard to case, as in the other name lookups.
 				if (DeletedItems.Any(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase))) return false;
-				return ctx.Elements.Any(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase));
+				var ownerId = ObjectId;
+				return ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).Any(p => p.Name == name);
 			}
 		}
 
@@ -420,9 +422,9 @@ namespace braraVio.Desktop.Design.Data.Model
 			{
 				throw new EntityNotFoundException(objectId);
 			}
-			// Contains may succeed through the database alone, and then the lookup here yields
-			// null.
-			return Remove(_childElements.FirstOrDefault(p => p.ObjectId == objectId));
+			// Contains may succeed through the database alone, so the element is looked up with
+			// Find, which also falls back to the database.
+			return Remove(Find(objectId));
 		}
 
 		public bool Remove(string name)
@@ -431,7 +433,17 @@ namespace braraVio.Desktop.Design.Data.Model
 			{
 				throw new EntityNotFoundException(name);
 			}
-			return Remove(_childElements.FirstOrDefault(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase)));
+			// Contains may succeed through the database alone, so the element is then read from there.
+			var element = ChildElements.FirstOrDefault(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase));
+			if (element == null)
+			{
+				using (var ctx = CreateSafeDataContext<DesignDataContext>())
+				{
+					var ownerId = ObjectId;
+					element = ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).FirstOrDefault(p => p.Name == name);
+				}
+			}
+			return Remove(element);
 		}
 
 		public override void Save()
@@ -460,6 +472,7 @@ namespace braraVio.Desktop.Design.Data.Model
 						Save(context);
 
 						context.SaveChanges();
+						ClearDeletedItems();
 
 						// The flag is set only when this method began the transaction itself. A
 						// transaction that was already open is left for its owner to commit.
@@ -593,6 +606,16 @@ namespace braraVio.Desktop.Design.Data.Model
 			foreach(var o in ChildElements.Where(p => p.Position >= position).OrderByDescending(o => o.Position))
 			{
 				o.Position++;
+			}
+		}
+
+		private void ClearDeletedItems()
+		{
+			_deletedItems?.Clear();
+			if (_childElements == null) return;
+			foreach (var child in _childElements.OfType<LayoutContainer>())
+			{
+				child.ClearDeletedItems();
 			}
 		}
 
