@@ -116,8 +116,8 @@ namespace braraVio.Desktop.Design.Data.Model
 
 			command.Parameters.AddRange(
 				new[] {
-					new SqlParameter("@fieldObjectId", FieldObjectId),
-					new SqlParameter("@dataType", DataTypeValue)
+					new SqlParameter("@fieldObjectId", (object)FieldObjectId ?? DBNull.Value),
+					new SqlParameter("@dataType", (object)DataTypeValue ?? DBNull.Value)
 				});
 
 			return command;

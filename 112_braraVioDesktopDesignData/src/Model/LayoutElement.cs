@@ -424,6 +424,15 @@ namespace braraVio.Desktop.Design.Data.Model
 				new SqlParameter("@verticalAlignment", VerticalAlignmentValue),
 				uniqueIdOut
 			});
+
+			foreach (DbParameter parameter in command.Parameters)
+			{
+				if (parameter.Direction == ParameterDirection.Input && parameter.Value == null)
+				{
+					parameter.Value = DBNull.Value;
+				}
+			}
+
 			return command;
 		}
 
