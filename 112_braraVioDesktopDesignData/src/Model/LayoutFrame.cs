@@ -57,13 +57,13 @@ namespace braraVio.Desktop.Design.Data.Model
                 new SqlParameter("@currentUser", CurrentUser.ObjectId),
                 new SqlParameter("@objectId", ObjectId),
                 new SqlParameter("@name", Name),
-                new SqlParameter("@staticTitle", StaticTitle),
-                new SqlParameter("@titleExpression", TitleExpression),
-                new SqlParameter("@titleObjectId", TitleObjectId) { IsNullable = true },
-                new SqlParameter("@backgroundImageObjectId", BackgroundImageObjectId),
-                new SqlParameter("@defaultHeight", DefaultHeight),
+                new SqlParameter("@staticTitle", (object)StaticTitle ?? DBNull.Value),
+                new SqlParameter("@titleExpression", (object)TitleExpression ?? DBNull.Value),
+                new SqlParameter("@titleObjectId", (object)TitleObjectId ?? DBNull.Value) { IsNullable = true },
+                new SqlParameter("@backgroundImageObjectId", (object)BackgroundImageObjectId ?? DBNull.Value),
+                new SqlParameter("@defaultHeight", (object)DefaultHeight ?? DBNull.Value),
                 new SqlParameter("@isVisibleWithoutTable", IsVisibleWithoutTable),
-                new SqlParameter("@tableObjectId", TableObjectId),
+                new SqlParameter("@tableObjectId", (object)TableObjectId ?? DBNull.Value),
                 new SqlParameter("@layoutVersion", SqlDbType.Int) {Direction = ParameterDirection.Output},
                 new SqlParameter("@uniqueId", SqlDbType.Int) {Direction = ParameterDirection.Output}
             });
@@ -577,6 +577,11 @@ namespace braraVio.Desktop.Design.Data.Model
                     LayoutVersion = command.Parameters["@layoutVersion"]?.Value?.To<int>() ?? 0;
                     UniqueId = command.Parameters["@uniqueId"]?.Value?.To<int>() ?? 0;
 
+                    if (dataContext is DesignDataContext designContext)
+                    {
+                        designContext.SaveTranslationGroup(TitleTranslations.Translations);
+                    }
+
                     InternalDataProperties?.Save(dataContext);
                     // The frame row is written by the stored procedure first. The EF changes, the
                     // deletions and then the children follow, so the frame's row already exists in
@@ -655,7 +660,7 @@ namespace braraVio.Desktop.Design.Data.Model
                     LayoutVersion = command.Parameters["@layoutVersion"]?.Value?.To<int>() ?? 0;
                     UniqueId = command.Parameters["@uniqueId"]?.Value?.To<int>() ?? 0;
 
-                    // Unlike the synchronous Save, this path also writes the title translations.
+                    // Like the synchronous Save, this path also writes the title translations.
                     // It skips context.SaveChanges and only saves InternalDataProperties when it
                     // is not null.
                     await dataContext.SaveTranslationGroupAsync(TitleTranslations.Translations);
