@@ -359,7 +359,7 @@ public abstract class
             T obj = set.FirstOrDefault(p =>
                 p.ReferenceObjectId == ReferenceObjectId &&
                 p.ObjectId == objectId);
-            if (obj == null)
+            if (obj == null || DeletedElements.Any(p => p.ObjectId == objectId))
             {
                 return false;
             }
@@ -387,7 +387,7 @@ public abstract class
             T obj = set.FirstOrDefault(p =>
                 p.ReferenceObjectId == ReferenceObjectId &&
                 p.Name == name);
-            if (obj == null)
+            if (obj == null || DeletedElements.Any(p => p.ObjectId == obj.ObjectId))
             {
                 return false;
             }
@@ -470,7 +470,8 @@ public abstract class
                 set.Where(p => p.ReferenceObjectId == ReferenceObjectId)
                     .ToList().Except(Elements))
             {
-                if (!Elements.Any(p => p.ObjectId == property.ObjectId))
+                if (!Elements.Any(p => p.ObjectId == property.ObjectId) &&
+                    !DeletedElements.Any(p => p.ObjectId == property.ObjectId))
                 {
                     Elements.Add(property);
                 }

@@ -126,11 +126,11 @@ namespace braraVio.Desktop.Design.Data.Model
                 using (var context = this.CreateSafeDataContext())
                 {
                     // The count is the database rows for this element, plus unsaved entries
-                    // (UniqueId 0), minus removed ones. Example: 5 rows, 2 new, 1 removed gives 6.
+                    // (UniqueId 0), minus removed stored ones. Example: 5 rows, 2 new, 1 removed gives 6.
                     return context.Set<DataProperty>()
                                .Count(p => p.ReferenceObjectId == ReferenceObjectId) +
                            this.PropertyElements.Count(p => p.UniqueId == 0) -
-                           (DeletedElements?.Count ?? 0);
+                           (DeletedElements?.OfType<DataProperty>().Count(p => p.UniqueId != 0) ?? 0);
                 }
             }
         }
@@ -244,9 +244,9 @@ namespace braraVio.Desktop.Design.Data.Model
                 // which ignores case.
                 var property = context.Set<DataProperty>()
                     .FirstOrDefault(p => p.ReferenceObjectId == ReferenceObjectId && p.Name == name);
-                // Unlike Contains by id, this does not look at the deleted set, so a removed entry
-                // can be loaded again by name.
-                if (property == null)
+                // Like Contains by id, this looks at the deleted set, so a removed entry
+                // is not loaded again by name.
+                if (property == null || this.DeletedElements?.Any(p => p.ObjectId == property.ObjectId) == true)
                     return false;
                 this.PropertyElements.Add(property);
                 return true;
@@ -307,13 +307,16 @@ namespace braraVio.Desktop.Design.Data.Model
             
             using (var context = this.CreateSafeDataContext())
             {
-                // Except runs against the database query and the in-memory list, so the id check
-                // below is what actually stops duplicates.
+                // Except compares the loaded rows with the in-memory list by instance, so the id
+                // checks below are what stop duplicates and keep removed rows out.
                 foreach (var property in context.Set<DataProperty>()
                              .Where(p => p.ReferenceObjectId == ReferenceObjectId)
+                             .ToList()
                              .Except(this.PropertyElements))
                 {
                     if (this.PropertyElements.Any(p => p.ObjectId == property.ObjectId))
+                        continue;
+                    if (this._deletedElements?.Any(p => p.ObjectId == property.ObjectId) == true)
                         continue;
                     this.PropertyElements.Add(property);
                 }
@@ -397,9 +400,12 @@ namespace braraVio.Desktop.Design.Data.Model
             }
 
             // With saveChanges false the caller owns the context and must save it; the deleted set
-            // is not cleared here in either case.
+            // is cleared here only after a save succeeds.
             if (saveChanges)
+            {
                 context.SaveChanges();
+                this._deletedElements?.Clear();
+            }
         }
 
         public Task SaveAsync()
