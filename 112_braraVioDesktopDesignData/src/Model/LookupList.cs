@@ -126,13 +126,12 @@ namespace braraVio.Desktop.Design.Data.Model
         protected override DbCommand CreateCommand<TContext>(TContext context)
         {
             var command = base.CreateCommand(context);
-            // The nullable values are passed as they stand. A null StringLengthValue or
-            // LookupValuesObjectId gives a parameter whose value is null, not DBNull, which
-            // ADO.NET treats differently when the command runs.
+            // A null StringLengthValue or LookupValuesObjectId is passed as DBNull, so the
+            // parameter is still supplied when the command runs.
             command.Parameters.AddRange(new SqlParameter[]
             {
-                new SqlParameter("@lookupValuesObjectId", LookupValuesObjectId), 
-                new SqlParameter("@stringLength", StringLengthValue)
+                new SqlParameter("@lookupValuesObjectId", (object)LookupValuesObjectId ?? DBNull.Value), 
+                new SqlParameter("@stringLength", (object)StringLengthValue ?? DBNull.Value)
             });
             return command;
         }
