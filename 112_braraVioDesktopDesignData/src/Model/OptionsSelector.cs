@@ -186,11 +186,11 @@ namespace braraVio.Desktop.Design.Data.Model
          var command = base.CreateCommand(context);
          // These parameters are added to those made by the base element command, so the names must
          // match the ones the persisting command expects. Null foreign key and length values are
-         // passed as null parameter values.
+         // passed as DBNull parameter values.
          command.Parameters.AddRange(new[]
          {
-            new SqlParameter("@lookupValuesObjectId", LookupValuesObjectId),
-            new SqlParameter("@stringLength", StringLengthValue),
+            new SqlParameter("@lookupValuesObjectId", (object)LookupValuesObjectId ?? DBNull.Value),
+            new SqlParameter("@stringLength", (object)StringLengthValue ?? DBNull.Value),
             new SqlParameter("@useShortcutKey", UseShortcutKey),
 
          });
