@@ -266,6 +266,7 @@ namespace braraVio.Desktop.Design.Data.Model
             command.CommandText = "[org].[spInsertLayoutSymbol]";
             command.Parameters.Add(new SqlParameter("@objectId", ((DataEntity)this).ObjectId));
             command.Parameters.Add(new SqlParameter("@name", ((DataEntity)this).Name));
+            ImageObjectId = ImageElement.ObjectId;
             command.Parameters.Add(new SqlParameter("@imageObjectId", this.ImageObjectId));
             command.Parameters.Add(new SqlParameter("@stretchOption", this.StretchOptionValue));
             command.Parameters.Add(new SqlParameter("@currentUser", this.CurrentUser.ObjectId));
