@@ -127,7 +127,8 @@ namespace braraVio.Desktop.Design.Data.Model
         {            
             using (var db = ComponentFactory.CurrentScope.Resolve<DesignDataContext>())
             {
-                var entry = db.Set<SymbolGroup>().Include(i => i.GroupMap).FirstOrDefault(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase));
+                var loweredName = name?.ToLowerInvariant();
+                var entry = db.Set<SymbolGroup>().Include(i => i.GroupMap).FirstOrDefault(p => p.Name.ToLower() == loweredName);
                 entry?.Refresh(true);
                 return entry;
             }
