@@ -255,10 +255,9 @@ namespace braraVio.Desktop.Design.Data.Model {
         }
 
         public IWorkspace LoadFromDatastore() {
-            // Loads recursively into this instance and returns it even when the load returns
-            // another instance.
-            Load(ObjectId, true);
-            return this;
+            // Loads recursively and returns the loaded instance, or this instance when no row
+            // matches.
+            return Load(ObjectId, true) ?? this;
         }
 
         /// <summary>
@@ -289,6 +288,7 @@ namespace braraVio.Desktop.Design.Data.Model {
                     }
                     innerContext.SaveChanges();
                 }
+                _deletedColumns.Clear();
             }
             // A UniqueId of 0 marks a workspace never stored, so it and every column it holds are
             // inserted.
@@ -380,6 +380,7 @@ namespace braraVio.Desktop.Design.Data.Model {
                         }
                         await innerContext.SaveChangesAsync();
                     }
+                    _deletedColumns.Clear();
                 }
                 if(IsModified) {
                     context.Entry(this).State = EntityState.Modified;
