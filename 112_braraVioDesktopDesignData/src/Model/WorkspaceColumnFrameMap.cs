@@ -159,7 +159,7 @@ namespace braraVio.Desktop.Design.Data.Model
               new SqlParameter("@currentUser", CurrentUser.ObjectId),
               new SqlParameter("@objectId", ObjectId),
               new SqlParameter("@columnObjectId", ColumnObjectId),
-              new SqlParameter("@frameObjectId", FrameObjectId),
+              new SqlParameter("@frameObjectId", (object)FrameObjectId ?? DBNull.Value),
               new SqlParameter("@position", Position),
               new SqlParameter("@height", Height),
               new SqlParameter("@uniqueId", SqlDbType.Int) { Direction = ParameterDirection.Output }
@@ -181,7 +181,9 @@ namespace braraVio.Desktop.Design.Data.Model
       catch (Exception ex)
       {
         _logger.Error(ex, "FAILED saving a WorkspaceColumnFrameMap");
-        context.Database.CurrentTransaction?.Rollback();
+        if (mustCommit)
+          context.Database.CurrentTransaction?.Rollback();
+        throw;
       }
       finally
       {
