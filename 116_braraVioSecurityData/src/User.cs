@@ -94,7 +94,7 @@ namespace braraVio.Security.Data
 		/// case-insensitively; a permission whose name is null counts as no match.
 		/// </summary>
 		public bool IsAdministrator => UserPermissionInstances
-			.Any(p => p.PermissionInstance.Name?.Equals("Administratoren", StringComparison.InvariantCultureIgnoreCase) ?? false);
+			.Any(p => p.PermissionInstance?.Name?.Equals("Administratoren", StringComparison.InvariantCultureIgnoreCase) ?? false);
 
 		public bool IsBuiltIn
 		{
@@ -181,6 +181,8 @@ namespace braraVio.Security.Data
 				{
 					_privatePropertiesInstances = LoadProperties(PrivatePropertiesId);
 					((ObservableCollection<DataProperty>)_privatePropertiesInstances).CollectionChanged += OnCollectionChanged;
+					foreach (var item in _privatePropertiesInstances)
+						item.PropertyChanged += ElementOnPropertyChanged;
 				}
 				return _privatePropertiesInstances;
 			}
@@ -213,6 +215,8 @@ namespace braraVio.Security.Data
 				{
 					_publicPropertiesInstances = LoadProperties(PublicPropertiesId);
 					((ObservableCollection<DataProperty>)_publicPropertiesInstances).CollectionChanged += OnCollectionChanged;
+					foreach (var item in _publicPropertiesInstances)
+						item.PropertyChanged += ElementOnPropertyChanged;
 				}
 				return _publicPropertiesInstances;
 			}
@@ -241,8 +245,8 @@ namespace braraVio.Security.Data
 			switch (args.Action)
 			{
 				case NotifyCollectionChangedAction.Add:
-					// Items that came from the store are not subscribed here, so edits to those
-					// items alone do not set IsModified; only items added later are watched.
+					// Items that came from the store are subscribed when they are loaded; items
+					// added later are subscribed here.
 					foreach (var item in args.NewItems.OfType<DataProperty>())
 						item.PropertyChanged += ElementOnPropertyChanged;
 					IsModified = true;
