@@ -50,8 +50,9 @@ namespace braraVio.Data.SqlProvider.Extensions
             }
             catch
             {
-                if (context.Database.CurrentTransaction != null)
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
+                throw;
             }
             finally
             {
@@ -125,9 +126,9 @@ namespace braraVio.Data.SqlProvider.Extensions
             }
             catch
             {
-                // Any current transaction is rolled back, even one the caller began, and the
-                // exception is rethrown.
-                if( context.Database.CurrentTransaction != null )
+                // Only a transaction this method began is rolled back, and the exception is
+                // rethrown.
+                if (context.Database.CurrentTransaction != null && closeOnExit)
                     await context.Database.CurrentTransaction.RollbackAsync();
                 throw;
             }
