@@ -20,6 +20,8 @@ namespace braraVio.PrivacyCenter.View
 
         MainViewModel _mainViewModel;
 
+        private bool _settingChangesDeclined;
+
         public MainWindow(MainViewModel mainViewModel)
         {
             InitializeComponent();
@@ -69,14 +71,18 @@ namespace braraVio.PrivacyCenter.View
             {
                 // An enabled Apply button means the settings fields differ from the saved values,
                 // so the user is asked before leaving the settings tab. Answering No leaves the
-                // typed values in the fields without writing them.
-                if (pgeSetting.IsSelected == false && btnSettingApply.IsEnabled)
+                // typed values in the fields without writing them, and the question is not asked
+                // again until the settings are edited once more. Cancel returns to the settings tab.
+                if (pgeSetting.IsSelected == false && btnSettingApply.IsEnabled && !_settingChangesDeclined)
                 {
-                    MessageBoxResult result = MessageBox.Show("Wollen Sie die Änderungen der Einstellungen übernehmen?", "Einstellungen", MessageBoxButton.YesNo, MessageBoxImage.Question);
+                    MessageBoxResult result = MessageBox.Show("Wollen Sie die Änderungen der Einstellungen übernehmen?", "Einstellungen", MessageBoxButton.YesNoCancel, MessageBoxImage.Question);
                     switch (result)
                     {
                         case MessageBoxResult.Yes:
                             _mainViewModel.WriteSettings();
+                            break;
+                        case MessageBoxResult.No:
+                            _settingChangesDeclined = true;
                             break;
                         case MessageBoxResult.Cancel:
                             pgeSetting.IsSelected = true;
@@ -266,6 +272,7 @@ namespace braraVio.PrivacyCenter.View
         /// </summary>
         private void ValidateSettingApplyIsEnabled()
         {
+            _settingChangesDeclined = false;
             this.btnSettingApply.IsEnabled = !(this.txtDeleteAddressActiMonths.Text == this._mainViewModel.PersisVarPrivacyDeleteAddressActiMonthsSaved.ToString() &&
                 this.txtDeleteAddressInvoMonths.Text == this._mainViewModel.PersisVarPrivacyDeleteAddressInvoMonthsSaved.ToString() &&
                 this.txtDeleteAddressPrjIMonths.Text == this._mainViewModel.PersisVarPrivacyDeleteAddressPrjIMonthsSaved.ToString() &&
