@@ -425,8 +425,8 @@ namespace braraVio.PrivacyCenter.ViewModel
             }
         }
         /// <summary>
-        /// Lists processes whose end date and latest activity date are both at least N months in
-        /// the past. The latest activity date is the later of the maximum Datum and the maximum
+        /// Lists processes whose end date and latest activity date, if any, are both at least N
+        /// months in the past. The latest activity date is the later of the maximum Datum and the maximum
         /// DatumBis.
         /// </summary>
         public void DeleteVorgaenge(object obj)
@@ -434,14 +434,14 @@ namespace braraVio.PrivacyCenter.ViewModel
             string strCmd = @"SELECT 'Vorgaenge' AS Tablename, v.__Org_RecordOID, v.ID, v.Betreff, v.EndDatum AS [Enddatum], v.Abgeschlossen " +
                            @"FROM Vorgaenge v " +
                            @"LEFT JOIN (SELECT(CASE " +
-                                                @"WHEN MAX(a.Datum) > MAX(a.DatumBis) THEN MAX(a.Datum) " +
+                                                @"WHEN MAX(a.DatumBis) IS NULL OR MAX(a.Datum) > MAX(a.DatumBis) THEN MAX(a.Datum) " +
                                                 @"ELSE MAX(a.DatumBis) " +
                                            @"END) AS DatumMax, a.VorgangID " +
                                       @"FROM Aktivitaeten a " +
                                       @"GROUP BY a.VorgangID " +
                                      @") a ON a.VorgangID = v.ID " +
                             @"WHERE (v.EndDatum<=DATEADD(MONTH, -" + _persisVarPrivacyDeleteProcessMonths.ToString() + ", GETDATE())) AND " +
-                                  @"(a.DatumMax<=DATEADD(MONTH, -" + _persisVarPrivacyDeleteProcessMonths.ToString() + ", GETDATE())) " +
+                                  @"(a.DatumMax IS NULL OR a.DatumMax<=DATEADD(MONTH, -" + _persisVarPrivacyDeleteProcessMonths.ToString() + ", GETDATE())) " +
                             @"ORDER BY Betreff";
             DisplayInfo =
                 @"Für die Einhaltung der Datenschutzbestimmungen sollten ältere Vorgänge gelöscht werden. Es werden Vorgänge aufgelistet, die die folgenden Eigenschaften aufweisen:" + Environment.NewLine +
@@ -962,7 +962,7 @@ namespace braraVio.PrivacyCenter.ViewModel
                             RemoveRecordsDocLink(filePath);
                             tempResult = "OK";
                         }
-                        catch (IOException ex)
+                        catch (Exception ex) when (ex is IOException || ex is UnauthorizedAccessException)
                         {
                             // The path and quotes are removed from the message because the log
                             // line and the grid already show the path. Doubled spaces left by the
