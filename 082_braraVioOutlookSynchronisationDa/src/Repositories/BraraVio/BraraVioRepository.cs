@@ -462,9 +462,9 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
             {
                 if (val.StartsWith("http://") || val.StartsWith("https://"))
                 {
-                    // An http or https address replaces an existing link only when the stored
-                    // document is a URL whose LinkName differs from it.
-                    if (field.Value is Document document && document.IsUrl && !object.Equals(document.LinkName, val))
+                    // An http or https address is written unless the stored document is already a
+                    // URL with this LinkName.
+                    if (!(field.Value is Document document && document.IsUrl && object.Equals(document.LinkName, val)))
                     {
                         field.Value = table.Parent.Parent.Documents.CreateLink(val);
                     }

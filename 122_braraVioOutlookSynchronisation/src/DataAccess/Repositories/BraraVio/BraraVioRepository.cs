@@ -319,6 +319,10 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                         if (!Equals(document.LinkName, value))
                             field.Value = table.Parent.Parent.Documents.CreateLink(value);
                     }
+                    else
+                    {
+                        field.Value = table.Parent.Parent.Documents.CreateLink(value);
+                    }
                 }
                 else
                 {
