@@ -15,9 +15,8 @@ using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Br
 namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 {
     /// <summary>
-    /// Repository for organiser activity records. Every public read and write path except
-    /// ExecuteSingleAsync goes through one semaphore, so only one of them talks to the database
-    /// server at a time.
+    /// Repository for organiser activity records. Every public read and write path goes
+    /// through one semaphore, so only one of them talks to the database server at a time.
     /// </summary>
     internal class OrgActivityRepository : OrgBaseRepository, IOrgActivityRepository
     {
@@ -41,8 +40,18 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
             var table = _braraVioRepository.Table;
 
             // Takes the ID of the table's current record, so the result depends on where the
-            // shared table is positioned when this runs.
-            var value = _braraVioRepository.GetFieldValue(table, "ID")?.ToString();
+            // shared table is positioned when this runs; the read waits for the semaphore, so no
+            // guarded call moves it meanwhile.
+            string value;
+            await _semaphore.WaitAsync(token);
+            try
+            {
+                value = _braraVioRepository.GetFieldValue(table, "ID")?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
 
             var pair = new KeyValuePair<string, string>(fieldMappingsPair.Key, value);
 
@@ -55,14 +64,22 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
         }
 
         /// <summary>
-        /// Unlike the other members this path never takes the semaphore, so it can overlap a
-        /// running read or batch save.
+        /// Like the other members this path takes the semaphore, so it cannot overlap a running
+        /// read or batch save.
         /// </summary>
         async Task<string> IOrgActivityRepository.ExecuteSingleAsync(object[] record, KeyValuePair<string, string[,]> fieldMappingsPair, CancellationToken token)
         {
             var table = _braraVioRepository.Table;
 
-            return (await SaveRecord(table, record, fieldMappingsPair.Value, token))?.ToString();
+            await _semaphore.WaitAsync(token);
+            try
+            {
+                return (await SaveRecord(table, record, fieldMappingsPair.Value, token))?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
         }
 
         #region Private Members

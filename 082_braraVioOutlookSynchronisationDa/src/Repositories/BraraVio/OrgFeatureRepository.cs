@@ -55,7 +55,16 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
             Table table = _braraVioRepository.Table;
             // The ID comes from the repository's current Table row. When there is no value, id is
             // null and the lookup below filters on a null ID.
-            string id = _braraVioRepository.GetFieldValue(table, "ID")?.ToString();
+            string id;
+            await _semaphore.WaitAsync(token);
+            try
+            {
+                id = _braraVioRepository.GetFieldValue(table, "ID")?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
             KeyValuePair<string, string> idPair = new(fieldMappingsPair.Key,
                                                       id);
 

@@ -40,7 +40,16 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
             // The key is the table's own name, so GetRecordAsync returns an empty array unless the
             // mapping key names this same table.
             var key = Table.Name;
-            var value = GetFieldValue(Table, "ID")?.ToString();
+            string value;
+            await _semaphore.WaitAsync();
+            try
+            {
+                value = GetFieldValue(Table, "ID")?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
 
             var idPair = new KeyValuePair<string, string>(key, value);
 
@@ -52,9 +61,17 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
         }
         async Task<string> IOrgActivityRepository.ExecuteSingleAsync(object[] record, KeyValuePair<string, string[,]> fieldMappingsPair, CancellationToken token)
         {
-            // Not guarded by the semaphore, unlike ExecuteAsync, so it can run alongside a guarded
+            // Guarded by the semaphore, like ExecuteAsync, so it cannot run alongside a guarded
             // read or write.
-            return (await SaveRecord(Table, record, fieldMappingsPair.Value, token))?.ToString();
+            await _semaphore.WaitAsync();
+            try
+            {
+                return (await SaveRecord(Table, record, fieldMappingsPair.Value, token))?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
         }
 
         private async Task<IEnumerable<object[]>> GetRecordsAsync(KeyValuePair<string, string[,]> fieldMappingsPair, bool isStartedSyncOnOutlook, CancellationToken token)

@@ -56,7 +56,16 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
             // The ID is taken from the current row of Table, so Table must be positioned on the
             // wanted record before this call.
             string key = Table.Name;
-            string value = GetFieldValue(Table, "ID")?.ToString();
+            string value;
+            await _semaphore.WaitAsync();
+            try
+            {
+                value = GetFieldValue(Table, "ID")?.ToString();
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
             KeyValuePair<string, string> idPair = new KeyValuePair<string, string>(key, value);
             return await GetRecordAsync(fieldMappingsPair, idPair, isStartedSyncOnOutlook, token);
         }
