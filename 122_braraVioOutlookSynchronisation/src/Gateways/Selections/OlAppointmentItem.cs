@@ -363,8 +363,16 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
 
             List<object[]> olItems = new List<object[]> { olItem };
 
-            // This update takes no semaphore, unlike the other loaders.
-            OlItems = OlItems.Concat(olItems);
+            // Like the other loaders, this update waits for the semaphore.
+            await _semaphore.WaitAsync(token);
+            try
+            {
+                OlItems = OlItems.Concat(olItems);
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
         }
 
         /// <summary>

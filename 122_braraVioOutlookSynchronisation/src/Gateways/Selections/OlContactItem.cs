@@ -129,8 +129,16 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Selections
             if (olItem == null)
                 return;
             List<object[]> olItems = new List<object[]> { olItem };
-            // This append does not wait for the semaphore, unlike the other loaders.
-            OlItems = OlItems.Concat(olItems);
+            // Like the other loaders, this append waits for the semaphore.
+            await _semaphore.WaitAsync(token);
+            try
+            {
+                OlItems = OlItems.Concat(olItems);
+            }
+            finally
+            {
+                _semaphore.Release();
+            }
         }
 
         /// <summary>
