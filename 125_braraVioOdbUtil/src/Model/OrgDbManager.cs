@@ -28,6 +28,7 @@ namespace braraVio.OdbUtil.Model
         {
             Server server = null;
             Database database = null;
+            bool rolledBack = false;
 
            // The server class is resolved from its registered CLSID at run time.
            Type type = Type.GetTypeFromCLSID(new Guid("0AD0BB7F-3E3B-416F-B252-1A916BC5CB52"));
@@ -66,6 +67,7 @@ namespace braraVio.OdbUtil.Model
                     // The rollback runs only if the open succeeded; a failure before that leaves
                     // database null.
                     database.Rollback(OrgDbTransactionTypesEnum.ORGDB_XTYPE_ALL);
+                    rolledBack = true;
                 }
 
                 switch (ex.HResult)
@@ -86,10 +88,13 @@ namespace braraVio.OdbUtil.Model
             {
                 if (database != null)
                 {
+                    // Commit runs only when the database was opened and the catch block did not
+                    // roll back.
+                    if (!rolledBack)
+                    {
 									_logger.Info("Committing changes to database file '{0}'", Filename);
-                    // Commit runs whenever the database was opened, including after the rollback
-                    // in the catch block.
-                    database.Commit(OrgDbTransactionTypesEnum.ORGDB_XTYPE_ALL);
+                        database.Commit(OrgDbTransactionTypesEnum.ORGDB_XTYPE_ALL);
+                    }
                     database.Close();
                     database.ReleaseIfComObject();
                 }
