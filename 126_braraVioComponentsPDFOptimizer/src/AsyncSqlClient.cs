@@ -26,11 +26,11 @@ namespace braraVio.Components.PDF_Optimizer {
             // throws before this check.
             if (string.IsNullOrEmpty(usr.ToString()) || string.IsNullOrEmpty(pwd.ToString()))
             {
-                _asyncConnString = "Persist Security Info=False;Integrated Security=true; Initial Catalog = " + conn.Database + "; Server = " + conn.DataSource;
+                _asyncConnString = new SqlConnectionStringBuilder { PersistSecurityInfo = false, IntegratedSecurity = true, InitialCatalog = conn.Database, DataSource = conn.DataSource }.ConnectionString;
             }
             else
             {
-                _asyncConnString = "Persist Security Info=False;User ID=" + usr + ";Password=" + pwd + ";Initial Catalog=" + conn.Database + ";Server=" + conn.DataSource;
+                _asyncConnString = new SqlConnectionStringBuilder { PersistSecurityInfo = false, UserID = usr.ToString(), Password = pwd.ToString(), InitialCatalog = conn.Database, DataSource = conn.DataSource }.ConnectionString;
             }
         }
 
