@@ -16,6 +16,7 @@ namespace braraVio.Components.PDF_Optimizer.ViewModels
     {
         private List<OrgTableViewModel> _tablesWithDocuments;
         private bool _treeViewLoaded;
+        private bool _isLoadingTables;
         private bool _allRecords;
         private string _currentlyProcessedTable;
         private CancellationTokenSource _convertCancellationTokenSource;
@@ -160,16 +161,31 @@ namespace braraVio.Components.PDF_Optimizer.ViewModels
         {
             // Clearing the flag disables reload, Select all and Convert while the tables load.
             // Setting the list to null first empties the tree before the new result arrives.
+            _isLoadingTables = true;
             TreeViewLoaded = false;
-            var dataAccess = new DataAccess();
-            TablesWithDocuments = null;
-            TablesWithDocuments = await dataAccess.GetTablesWithPdfOleDocuments();
-            TreeViewLoaded = true;
+            GetDocTablesCommand.InvalidateCanExecute();
+            try
+            {
+                var dataAccess = new DataAccess();
+                TablesWithDocuments = null;
+                TablesWithDocuments = await dataAccess.GetTablesWithPdfOleDocuments();
+                TreeViewLoaded = true;
+            }
+            catch (Exception ex)
+            {
+                _logger.Error(ex);
+                MessageBox.Show(ex.AllMessages(), "braraVio PDF-Optimizer", MessageBoxButton.OK, MessageBoxImage.Warning);
+            }
+            finally
+            {
+                _isLoadingTables = false;
+                GetDocTablesCommand.InvalidateCanExecute();
+            }
         }
 
         private bool CanGetDocTables(object obj)
         {
-            if (!TreeViewLoaded)
+            if (_isLoadingTables)
             {
                 return false;
             }
@@ -289,8 +305,8 @@ namespace braraVio.Components.PDF_Optimizer.ViewModels
                 // the UI thread, so ConvertPercent may be set directly. Example: 250 of 1000
                 // records gives 25; 50 of 1000 gives 5, which is raised to 10, so the bar never
                 // shows below 10 while running. When the checked tables hold no records,
-                // totalRecordsToConvert is 0 and the division throws.
-                int convertPercent = counter * 100 / totalRecordsToConvert;
+                // totalRecordsToConvert is 0 and the bar shows 100.
+                int convertPercent = totalRecordsToConvert > 0 ? counter * 100 / totalRecordsToConvert : 100;
                 if (convertPercent > 100)
                     convertPercent = 100;
                 else if (convertPercent < 10)
