@@ -38,7 +38,8 @@ namespace braraVio.ServiceModel
             {
                 return JsonConvert.DeserializeObject<T>(jsonString, new JsonSerializerSettings
                 {
-                    TypeNameHandling = TypeNameHandling.All
+                    TypeNameHandling = TypeNameHandling.All,
+                    SerializationBinder = MessageTypeBinder.Instance
                 });
             }
             catch (Exception ex)
