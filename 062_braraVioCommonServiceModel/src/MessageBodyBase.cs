@@ -33,7 +33,7 @@ namespace braraVio.Common.ServiceModel
             {
                 using var ms = new MemoryStream(binaryData);
 
-                return (T)new BinaryFormatter().Deserialize(ms);
+                return (T)new BinaryFormatter { Binder = MessageTypeBinder.Instance }.Deserialize(ms);
             }
             catch (Exception err)
             {

@@ -52,7 +52,7 @@ namespace braraVio.Common.ServiceModel
                     else
                     {
                         var message = responseMessage.GetBody<byte[]>();
-                        var formatter = new BinaryFormatter();
+                        var formatter = new BinaryFormatter { Binder = MessageTypeBinder.Instance };
 
                         using var inStream = new MemoryStream(message);
 

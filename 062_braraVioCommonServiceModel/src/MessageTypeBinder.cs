@@ -5,7 +5,7 @@ using System.Linq;
 
 namespace braraVio.Common.ServiceModel
 {
-    /// <summary>Resolves the type names of received JSON only to types that the product's messages carry.</summary>
+    /// <summary>Resolves the type names of received JSON and binary data only to types that the product's messages carry.</summary>
     internal sealed class MessageTypeBinder : DefaultSerializationBinder
     {
         /// <summary>Shared, so the base class's cache of resolved names lasts.</summary>
@@ -38,11 +38,17 @@ namespace braraVio.Common.ServiceModel
             }
 
             // Allowed are the product's own types (assemblies braraVio.*), the generic collections
-            // of System.Collections.Generic, primitives, enums, string, decimal, DateTime and Guid.
+            // of System.Collections.Generic and System.Collections.ObjectModel, primitives, enums, string,
+            // decimal, DateTime and Guid. Binary data also carries object (List<object>), Version, the
+            // string comparers of dictionaries, CultureInfo with its parts, and Type and DBNull values
+            // (as UnitySerializationHolder).
             return type.Assembly.GetName().Name.StartsWith("braraVio.", StringComparison.Ordinal) ||
-                (type.IsGenericType && type.Namespace == "System.Collections.Generic") ||
+                (type.IsGenericType && (type.Namespace == "System.Collections.Generic" || type.Namespace == "System.Collections.ObjectModel")) ||
                 type.IsPrimitive || type.IsEnum || type == typeof(string) || type == typeof(decimal) ||
-                type == typeof(DateTime) || type == typeof(Guid);
+                type == typeof(DateTime) || type == typeof(Guid) || type == typeof(object) ||
+                type == typeof(Version) || typeof(StringComparer).IsAssignableFrom(type) ||
+                (type.Assembly == typeof(object).Assembly && type.Namespace == "System.Globalization") ||
+                type.FullName == "System.UnitySerializationHolder";
         }
     }
 }

@@ -18,7 +18,7 @@ namespace braraVio.ServiceModel
         {
             try
             {
-                var binaryFormatter = new BinaryFormatter();
+                var binaryFormatter = new BinaryFormatter { Binder = braraVio.Common.ServiceModel.MessageTypeBinder.Instance };
                 using (var stream = new MemoryStream(binaryData))
                 {
                     return (T)binaryFormatter.Deserialize(stream);
@@ -39,7 +39,7 @@ namespace braraVio.ServiceModel
                 return JsonConvert.DeserializeObject<T>(jsonString, new JsonSerializerSettings
                 {
                     TypeNameHandling = TypeNameHandling.All,
-                    SerializationBinder = MessageTypeBinder.Instance
+                    SerializationBinder = braraVio.Common.ServiceModel.MessageTypeBinder.Instance
                 });
             }
             catch (Exception ex)

@@ -56,7 +56,7 @@ namespace braraVio.ServiceModel
                         else
                         {
                             var data = responseMessage.GetBody<byte[]>();
-                            var binaryFormatter = new BinaryFormatter();
+                            var binaryFormatter = new BinaryFormatter { Binder = braraVio.Common.ServiceModel.MessageTypeBinder.Instance };
                             using (var stream = new MemoryStream(data))
                             {
                                 return binaryFormatter.Deserialize(stream) as T;
@@ -72,7 +72,8 @@ namespace braraVio.ServiceModel
                         {
                             return JsonConvert.DeserializeObject<T>(responseMessage.GetBody<string>(), new JsonSerializerSettings
                             {
-                                TypeNameHandling = TypeNameHandling.All
+                                TypeNameHandling = TypeNameHandling.All,
+                                SerializationBinder = braraVio.Common.ServiceModel.MessageTypeBinder.Instance
                             });
                         }
 

@@ -25,13 +25,7 @@ namespace braraVio.DataConnect.Model
       {
          try
          {
-            var bf = new BinaryFormatter();
-
-            using (var ms = new MemoryStream(binaryArray))
-            {
-               return
-                  (RemoteOperationResult<T>) bf.Deserialize(ms);
-            }
+            return (RemoteOperationResult<T>) Common.ServiceModel.MessageBodyBase<RemoteOperationResult>.CreateFrom(binaryArray);
          }
          catch (Exception ex)
          {
