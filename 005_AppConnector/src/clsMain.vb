@@ -170,12 +170,14 @@ Imports Microsoft.Win32
   ''' <remarks></remarks>
   Private Sub QueueOutProcedure(ByVal bAdd As Boolean, ByRef sMsg As String)
     Try
+      SyncLock oQueueOut
       If bAdd Then
         oQueueOut.Enqueue(sMsg)
       Else
         ' With an empty queue, sMsg keeps the value it had.
         If oQueueOut.Count > 0 Then sMsg = oQueueOut.Dequeue()
       End If
+      End SyncLock
     Catch ex As System.Exception
       Call ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
     End Try
@@ -186,11 +188,13 @@ Imports Microsoft.Win32
   ''' <remarks></remarks>
   Private Sub QueueInProcedure(ByVal bAdd As Boolean, ByRef sMsg As String)
     Try
+      SyncLock oQueueIn
       If bAdd Then
         oQueueIn.Enqueue(sMsg)
       Else
         If oQueueIn.Count > 0 Then sMsg = oQueueIn.Dequeue()
       End If
+      End SyncLock
     Catch ex As System.Exception
       Call ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
     End Try
