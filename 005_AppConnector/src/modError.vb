@@ -53,9 +53,11 @@ Module modError
 				If _bModal = True Then
 
 					oForm.ShowDialog()
+					oForm.Dispose()
 
 				Else
 
+					AddHandler oForm.VisibleChanged, AddressOf MessageForm_VisibleChanged
 					oForm.Show()
 
 				End If
@@ -81,6 +83,14 @@ Module modError
 		End Try
 
 	End Function
+
+	' Releases a modeless message form once it has been hidden.
+	Private Sub MessageForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+		Dim oFrm As System.Windows.Forms.Form = DirectCast(sender, System.Windows.Forms.Form)
+		If Not oFrm.Visible AndAlso Not oFrm.IsDisposed AndAlso oFrm.IsHandleCreated Then
+			oFrm.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf oFrm.Dispose))
+		End If
+	End Sub
 
 #End Region
 

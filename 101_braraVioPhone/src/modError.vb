@@ -104,6 +104,7 @@ Public Module modError
             Dim _oErrorObject As ErrorObject = TryCast(RefObjects, ErrorObject)
             Dim oFrmError As New frmMessage(_oErrorObject.nType, _oErrorObject._sShortMessage, _oErrorObject._sLongMessage)
             oFrmError.ShowDialog()
+            oFrmError.Dispose()
         Catch ex As Exception
             OutputDebugString(System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & ": " & csErrMsg02 & "(ShowDialog) ")
         End Try
@@ -156,6 +157,7 @@ Public Module modError
                     ' non-empty.
                     Dim oFrmError As New frmMessage(enErrType.enError, CStr(IIf(_sInfoText2 <> "", _sInfoText1 & vbNewLine & _sInfoText2, _sInfoText1)), _sLongMessage & _sExtendedText)
                     oFrmError.ShowDialog()
+                    oFrmError.Dispose()
                 Else
                     ' Non-modal: the dialog gets its own thread so the caller is not blocked. As a
                     ' background thread, an open dialog does not keep the process alive at exit.
