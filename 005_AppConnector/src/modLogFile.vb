@@ -56,7 +56,7 @@ Module modLogFile
          Dim csAbsoluteFile As String = IO.Path.Combine(csFilePath, csFileName)
 
 			'''''''' create logstring
-			sbLog.Append(DateTime.Now.ToString("yyyy.MM.dd HH:mm:ss:") & Format(DateTime.Now.Millisecond, "00#"))
+			sbLog.Append(DateTime.Now.ToString("yyyy.MM.dd HH:mm:ss:fff"))
 
 			sbLog.Append("; " & _sPrefix & "; ")
 

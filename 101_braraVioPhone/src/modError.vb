@@ -193,8 +193,8 @@ Public Module modError
         Dim oStringBuilder As StringBuilder = New StringBuilder()
         Try
             ' Line layout: "timestamp; prefix; module function; info; extended" plus a newline.
-            ' "00#" pads milliseconds to three digits, so 7 becomes "007".
-            oStringBuilder.Append(DateTime.Now.ToString("yyyy.MM.dd HH:mm:ss:") & Format(DateTime.Now.Millisecond, "00#"))
+            ' "fff" writes milliseconds with three digits, so 7 becomes "007".
+            oStringBuilder.Append(DateTime.Now.ToString("yyyy.MM.dd HH:mm:ss:fff"))
             oStringBuilder.Append("; " & _sPrefix & "; ")
             oStringBuilder.Append(_sModule)
             oStringBuilder.Append(" ")
