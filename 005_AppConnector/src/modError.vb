@@ -85,7 +85,7 @@ Module modError
 	End Function
 
 	' Releases a modeless message form once it has been hidden.
-	Private Sub MessageForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+	Friend Sub MessageForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 		Dim oFrm As System.Windows.Forms.Form = DirectCast(sender, System.Windows.Forms.Form)
 		If Not oFrm.Visible AndAlso Not oFrm.IsDisposed AndAlso oFrm.IsHandleCreated Then
 			oFrm.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf oFrm.Dispose))

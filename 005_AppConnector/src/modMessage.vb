@@ -46,9 +46,11 @@ Module modMessage
             If _bDialog = True Then
 
                oForm.ShowDialog()
+               oForm.Dispose()
 
             Else
 
+               AddHandler oForm.VisibleChanged, AddressOf MessageForm_VisibleChanged
                oForm.Show()
 
             End If
