@@ -76,7 +76,7 @@ Public Class frmMessage
     ''' <summary>
     ''' OK ignores cbType here and returns Yes or No, depending on the checkbox.
     ''' </summary>
-    Public Sub New(ByVal _nType As Integer, ByVal _sShortMessage As String, ByVal _sLongMessage As String, ByVal _sDoNotShowMessage As String, Optional ByVal _bSpecialCaption As Boolean = False)
+    Public Sub New(ByVal _nType As Integer, ByVal _sShortMessage As String, ByVal _sLongMessage As String, ByVal _sDoNotShowMessage As String, ByVal _bSpecialCaption As Boolean)
         InitializeComponent()
         Try
             cChbDontShow.Visible = True
