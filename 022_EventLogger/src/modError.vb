@@ -83,8 +83,9 @@ Public Module modError
     Private Sub ShowDialog(ByVal RefObjects As Object)
         Try
             Dim oErrorObject As ErrorObject = TryCast(RefObjects, ErrorObject)
-            Dim oFrmMessage As New frmMessage(oErrorObject.nType, oErrorObject._sShortMessage, oErrorObject._sLongMessage)
+            Dim oFrmMessage As New frmMessage(oErrorObject.nType, oErrorObject._sShortMessage, oErrorObject._sLongMessage, oErrorObject._sCaption)
             oFrmMessage.ShowDialog()
+            oFrmMessage.Dispose()
         Catch ex As Exception
             OutputDebugString(Reflection.Assembly.GetExecutingAssembly().GetName().Name & ": " & csErrMsg02 & "(ShowDialog) ")
         End Try
@@ -151,6 +152,7 @@ Public Module modError
                     ' alone. Otherwise the two texts go on separate lines.
                     Dim oFrmMessage As New frmMessage(enErrType.enError, IIf(_sInfoText2 <> "", _sInfoText1 & vbCrLf & _sInfoText2, _sInfoText1), sExtendedText & _sExtendedText, oNewEvent.Message_AssemblyName)
                     oFrmMessage.ShowDialog()
+                    oFrmMessage.Dispose()
                 Else
                     Dim oThread As New System.Threading.Thread(New System.Threading.ParameterizedThreadStart(AddressOf ShowDialog))
                     oThread.IsBackground = True
