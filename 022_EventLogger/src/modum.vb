@@ -173,11 +173,11 @@ Friend Module modReflection
 			If oVersion IsNot Nothing Then
 				sRes &= oVersion.Major
 				sRes &= "."
-				sRes &= oVersion.MajorRevision
-				sRes &= "."
 				sRes &= oVersion.Minor
 				sRes &= "."
-				sRes &= oVersion.MinorRevision
+				sRes &= oVersion.Build
+				sRes &= "."
+				sRes &= oVersion.Revision
 			End If
 		Catch oEx As Exception
 			modError.OutputDebugString(Assembly.GetExecutingAssembly().GetName().Name & ": " & oEx.ToString())
