@@ -70,8 +70,13 @@ Public Class ScanForm
                               "braraVio DMS DirectScan")
                 Select Case msgboxresult
                     Case MsgBoxResult.Yes
-                        ScanUserControl1.Save2Database(_filename, _saveLocation)
-                        e.Cancel = False
+                        Try
+                            ScanUserControl1.Save2Database(_filename, _saveLocation)
+                            e.Cancel = False
+                        Catch saveEx As Exception
+                            MsgBox(saveEx.Message, MsgBoxStyle.OkOnly, "braraVio DMS DirectScan")
+                            e.Cancel = True
+                        End Try
                     Case MsgBoxResult.No
                         e.Cancel = False
                     Case MsgBoxResult.Cancel
