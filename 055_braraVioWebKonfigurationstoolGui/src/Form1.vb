@@ -71,7 +71,7 @@ Public Class Form1
                 Dim FormDefaultHeight As String = "100%"
                 Dim Height As String = "100%"
                 Dim Table As String = String.Empty
-                Dim TableLayout As braraVio.Interop.Data.TableLayout
+                Dim TableLayout As braraVio.Interop.Data.TableLayout = Nothing
                 Try
                     TableLayout = currentFrame.TableLayout
                 Catch ex As Exception
@@ -104,7 +104,7 @@ Public Class Form1
                 XMLStartElement("WorkSpaceColumnFrame")
 
                 XMLAttribute("Height", Height)
-                XMLAttribute("TableLayout", workSpaceFrame.TableLayout.Name)
+                XMLAttribute("TableLayout", If(TableLayout IsNot Nothing, TableLayout.Name, String.Empty))
                 XMLAttribute("Table", Table)
                 XMLAttribute("FormDefaultHeight", FormDefaultHeight)
 
@@ -112,7 +112,7 @@ Public Class Form1
                 XMLEndElement()
 
                 'TableLayout Hashset erweitern
-                _table_layouts.Add(workSpaceFrame.TableLayout.Name)
+                If TableLayout IsNot Nothing Then _table_layouts.Add(TableLayout.Name)
             ElseIf currentFrame.Type = braraVio.Interop.Data.OrgDataWorkspaceFrameTypesEnum.orgDataWorkspaceFrameTypeStaticColumns Then
                 XMLStartElement("WorkSpaceColumns")
                 For Each Column As braraVio.Interop.Data.WorkspaceColumn In currentFrame.Columns
@@ -276,20 +276,20 @@ Public Class Form1
             ' twips / 15 gives "101.333333333333px". Zero or negative values keep the defaults
             ' "0px" and "100%".
             Dim top_twipps As Double = frmControl.Top / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Top = top_twipps.ToString & "px"
+            Top = top_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
 
         If frmControl.Left > 0 Then
             Dim top_twipps As Double = frmControl.Left / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Left = top_twipps.ToString & "px"
+            Left = top_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
         If frmControl.Width > 0 Then
             Dim width_twipps As Double = frmControl.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Width = width_twipps.ToString & "px"
+            Width = width_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
         If frmControl.Height > 0 Then
             Dim height_twipps As Double = frmControl.Height / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Height = height_twipps.ToString & "px"
+            Height = height_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
 
         ' Decimals is taken only for these types and only when positive. Every other control
@@ -429,7 +429,7 @@ Public Class Form1
             If Not frmControl.MacroName Is Nothing Then
                 controlIconName = controlIconName & "_" & frmControl.MacroName.ToString
             Else
-                controlIconName = controlIconName & "_" & DateTime.Now.Ticks.ToString
+                controlIconName = controlIconName & "_" & Guid.NewGuid().ToString("N")
             End If
             Dim controlIconPath As String = IO.Path.Combine(_outputPath, "Icons\TblLayout_" & controlIconName & ".ico")
             Icon = "TblLayout_" & controlIconName & ".png"
@@ -556,7 +556,7 @@ Public Class Form1
                     ViewStatePrq = subForm.ViewStatePrq.Expression
                 End If
 
-                For Each [property] As braraVio.Interop.DbServer.Property In frmControl.Properties
+                For Each [property] As braraVio.Interop.DbServer.Property In subForm.Properties
                     properties &= [property].Name & "=" & [property].Value & ";"
                 Next
 
@@ -622,6 +622,7 @@ Public Class Form1
                         ' so the config.xml writer must already be closed, which ReadODB does at
                         ' its end.
                         XMLInit(IO.Path.Combine(_outputPath, "TableLayouts\" & TempTableLayout.Name.ToString & ".xml"))
+                        Try
 
                         Dim Options As String = String.Empty
                         Dim CustomOptions As String = String.Empty
@@ -711,7 +712,7 @@ Public Class Form1
 
                                 If lstColumn.Width > 0 Then
                                     Dim width_twipps As Double = lstColumn.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-                                    Width = width_twipps.ToString & "px"
+                                    Width = width_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
                                 End If
 
                                 If Not lstColumn.Field Is Nothing Then
@@ -753,14 +754,18 @@ Public Class Form1
 
                             XMLEndElement()
                         End If
-                        XMLClose()
+                        Catch ex As Exception
+                            WriteLog("Exception:" & vbCrLf & ex.Message.ToString & vbCrLf & ex.StackTrace.ToString)
+                        Finally
+                            XMLClose()
+                        End Try
 
                     End If
 
                 Next
             Catch ex As Exception
-                ' An exception ends the whole loop, so the remaining layouts of this pass are not
-                ' written.
+                ' An exception before a layout's file is opened ends the whole loop, so the remaining
+                ' layouts of this pass are not written.
                 WriteLog("Exception:" & vbCrLf & ex.Message.ToString & vbCrLf & ex.Source.ToString & vbCrLf & ex.StackTrace.ToString)
             End Try
         Else
@@ -1208,10 +1213,16 @@ Public Class Form1
             For Each language As String In languageList
                 WriteLog("Erstelle Template für Sprache: " & language)
                 If SetLanguageForUser(language) = False Then
+                    If Not String.IsNullOrWhiteSpace(languageToReset) Then SetLanguageForUser(languageToReset)
+                    Me.Cursor = Cursors.Default
+                    Me.lblProgressBar.Style = ProgressBarStyle.Blocks
                     Schließen()
                     Return
                 End If
                 If CreateOutputDirectories(language) = False Then
+                    If Not String.IsNullOrWhiteSpace(languageToReset) Then SetLanguageForUser(languageToReset)
+                    Me.Cursor = Cursors.Default
+                    Me.lblProgressBar.Style = ProgressBarStyle.Blocks
                     Schließen()
                     Return
                 End If
@@ -1255,6 +1266,8 @@ Public Class Form1
                 On Error GoTo Fehler2
                 If _debug Then WriteLog("Fehler beim erstellen der Ausgangsordner.")
                 WriteLog(Err.Number & vbCrLf & Err.Description)
+                Me.Cursor = Cursors.Default
+                Me.lblProgressBar.Style = ProgressBarStyle.Blocks
                 Schließen()
                 Exit Sub
             End If
@@ -1278,8 +1291,8 @@ Public Class Form1
         Me.lblProgressBar.Value = 0
         WriteLogFile()
         MsgBox(My.Resources.Strings.noticeDone, MsgBoxStyle.Information, "braraVio Web - Konfigurationstool")
-        ' Skips the Fehler block. Fehler itself falls through into cleanup, while Fehler2 exits
-        ' without resetting the progress bar style.
+        ' Skips the Fehler block. Fehler itself falls through into cleanup, while Fehler2 resets
+        ' the progress bar style itself and exits.
         GoTo cleanup
 
 Fehler:
@@ -1307,6 +1320,9 @@ Fehler2:
         If _debug Then WriteLog("Es ist ein schwerwiegender Fehler aufgetreten. " & Err.Number.ToString & " -> " & Err.Description)
         WriteLogFile()
         MsgBox("Es ist ein schwerwiegender Fehler aufgetreten." & vbCrLf & vbCrLf & Err.Number.ToString & vbCrLf & Err.Description)
+        Me.Cursor = Cursors.Default
+        Me.lblProgressBar.Style = ProgressBarStyle.Blocks
+        Schließen()
         Exit Sub
     End Sub
 
@@ -1400,18 +1416,21 @@ Fehler2:
         Dim ic As System.IO.FileStream = Nothing
         Dim result As System.Drawing.Bitmap = Nothing
         Try
-            Dim icon As System.Drawing.Icon
+            Dim icon As System.Drawing.Icon = Nothing
             Try
                 icon = New System.Drawing.Icon(strFile)
                 result = icon.ToBitmap()
             Catch ex As Exception
                 result = CType(System.Drawing.Image.FromFile(strFile), System.Drawing.Bitmap)
             End Try
+            If icon IsNot Nothing Then icon.Dispose()
 
             result.MakeTransparent()
             ' The overload without a size passes 0, 0, which skips the resize.
             If x > 0 And y > 0 Then
-                result = New System.Drawing.Bitmap(result, New Size(x, y))
+                Dim original As System.Drawing.Bitmap = result
+                result = New System.Drawing.Bitmap(original, New Size(x, y))
+                original.Dispose()
             End If
             result.RotateFlip(System.Drawing.RotateFlipType.RotateNoneFlipNone)
             ' Replace changes every ".ico" in the whole path, not only the extension.
@@ -1434,7 +1453,7 @@ Fehler2:
 
     ''' <summary>
     ''' Drops the COM references and forces a collection so they are released, then re-enables
-    ''' btnGo. Every exit path of StartImport except Fehler2 goes through here.
+    ''' btnGo. Every exit path of StartImport goes through here.
     ''' </summary>
     Private Sub Schließen()
         _data = Nothing
@@ -1619,10 +1638,9 @@ Fehler2:
 
                     XMLStartElement("WorkSpaceGroup")
                     ' A blank title falls back to the group name.
+                    Dim Title As String = WorkspaceGroup.Name
                     If Not String.IsNullOrWhiteSpace(WorkspaceGroup.Title) Then
-                        XMLAttribute("Title", WorkspaceGroup.Title)
-                    Else
-                        XMLAttribute("Title", WorkspaceGroup.Name)
+                        Title = WorkspaceGroup.Title
                     End If
 
                     Dim Permission As String = ""
@@ -1633,10 +1651,10 @@ Fehler2:
 
                     If Not WorkspaceGroup.TitlePrq Is Nothing Then
                         TitlePrq = WorkspaceGroup.TitlePrq.Expression
-                        ' Here the evaluated translation replaces the Name attribute, while Title
-                        ' keeps what was written above.
+                        ' Here the evaluated translation replaces the Title attribute, while Name
+                        ' keeps the group's identifier.
                         If Not String.IsNullOrWhiteSpace(TitlePrq) AndAlso (TitlePrq.StartsWith(TRANSLATION_PREFIX)) Then
-                            Name = WorkspaceGroup.TitlePrq.Evaluate(braraVio.Interop.DbServer.OrgDbFieldEvalModesEnum.orgDbFieldEvalModeUseAngela)
+                            Title = WorkspaceGroup.TitlePrq.Evaluate(braraVio.Interop.DbServer.OrgDbFieldEvalModesEnum.orgDbFieldEvalModeUseAngela)
                             TitlePrq = String.Empty
                         End If
                     End If
@@ -1650,6 +1668,7 @@ Fehler2:
                     If Not WorkspaceGroup.Permission Is Nothing Then
                         Permission = WorkspaceGroup.Permission.Name
                     End If
+                    XMLAttribute("Title", Title)
                     XMLAttribute("Name", Name)
                     XMLAttribute("Permission", Permission)
                     XMLAttribute("TitlePrq", TitlePrq)
