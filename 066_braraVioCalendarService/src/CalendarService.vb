@@ -197,19 +197,20 @@ Public Class CalendarService
 
                 ' The filter keeps a record whose span overlaps the requested range: it lies
                 ' inside the range, ends inside it, starts inside it, or covers it. Both
-                ' bounds become whole OLE day numbers through CLng, which rounds to the
-                ' nearest day, so a bound of day 45000 at 18:00 (45000.75) is compared as
-                ' 45001.
+                ' bounds are compared as OLE date numbers including the time of day, so a
+                ' bound of day 45000 at 18:00 is compared as 45000.75.
                 strCalcField = String.Empty
+                Dim strStart As String = "DateToDouble(DateTimeSerial(" & startDate.Value.Year & "," & startDate.Value.Month & "," & startDate.Value.Day & "," & startDate.Value.Hour & "," & startDate.Value.Minute & "," & startDate.Value.Second & "))"
+                Dim strEnd As String = "DateToDouble(DateTimeSerial(" & enddate.Value.Year & "," & enddate.Value.Month & "," & enddate.Value.Day & "," & enddate.Value.Hour & "," & enddate.Value.Minute & "," & enddate.Value.Second & "))"
 
                 'start
-                strCalcField = strCalcField + "((DateToDouble(" & fldStartTime & ") >= " & CStr(CLng(startDate.Value.ToOADate)) & " And DateToDouble(" & fldEndTime & ") <= " & CStr(CLng(enddate.Value.ToOADate)) & ")"
+                strCalcField = strCalcField + "((DateToDouble(" & fldStartTime & ") >= " & strStart & " And DateToDouble(" & fldEndTime & ") <= " & strEnd & ")"
                 'end
-                strCalcField = strCalcField + " OR " + "(" & CStr(CLng(startDate.Value.ToOADate)) & " >= DateToDouble(" & fldStartTime & ") And DateToDouble(" & fldEndTime & ") <= " & CStr(CLng(enddate.Value.ToOADate)) & " And DateToDouble(" & fldEndTime & ") >= " & CStr(CLng(startDate.Value.ToOADate)) & ")"
+                strCalcField = strCalcField + " OR " + "(" & strStart & " >= DateToDouble(" & fldStartTime & ") And DateToDouble(" & fldEndTime & ") <= " & strEnd & " And DateToDouble(" & fldEndTime & ") >= " & strStart & ")"
                 'enclose start , end
-                strCalcField = strCalcField + " OR " + "(DateToDouble(" & fldStartTime & ") >= " & CStr(CLng(startDate.Value.ToOADate)) & " And DateToDouble(" & fldStartTime & ") <= " & CStr(CLng(enddate.Value.ToOADate)) & " And DateToDouble(" & fldEndTime & ") >= " & CStr(CLng(enddate.Value.ToOADate)) & ")"
+                strCalcField = strCalcField + " OR " + "(DateToDouble(" & fldStartTime & ") >= " & strStart & " And DateToDouble(" & fldStartTime & ") <= " & strEnd & " And DateToDouble(" & fldEndTime & ") >= " & strEnd & ")"
                 'enclose end, end
-                strCalcField = strCalcField + " OR " + "(" & CStr(CLng(startDate.Value.ToOADate)) & " >= DateToDouble(" & fldStartTime & ") And DateToDouble(" & fldEndTime & ") >= " & CStr(CLng(enddate.Value.ToOADate)) & ")"
+                strCalcField = strCalcField + " OR " + "(" & strStart & " >= DateToDouble(" & fldStartTime & ") And DateToDouble(" & fldEndTime & ") >= " & strEnd & ")"
 
                 ' Closes the outer parenthesis opened by the first date clause, so the
                 ' responsible-user condition added below is ANDed with the whole date test
@@ -332,16 +333,24 @@ Public Class CalendarService
                     End If
 
                     'update fields 
-                    .Fields("Betreff").Value = entry.Subject
-                    ' The field names written here are the ones read in the Case Else branch
-                    ' of WriteDefaultValues; OSTM_Tasks entries are read from Subject,
-                    ' StartDate, EndDate and Description instead.
-                    .Fields("Datum").Value = entry.StartDate
-                    .Fields("DatumBis").Value = entry.EndDate
-                    .Fields("Memo").Value = entry.Memo
-                    .Fields("Typ").Value = entry.Type
-                    .Fields("Erledigt").Value = entry.Done
-                    .Fields("Verantwortlich").Value = entry.Responsible
+                    ' The field names written here are the ones read by WriteDefaultValues
+                    ' for the same table.
+                    Select Case .Name
+                        Case "OSTM_Tasks"
+                            .Fields("Subject").Value = entry.Subject
+                            .Fields("StartDate").Value = entry.StartDate
+                            .Fields("EndDate").Value = entry.EndDate
+                            .Fields("Description").Value = entry.Memo
+                            .Fields("Responsible").Value = entry.Responsible
+                        Case Else
+                            .Fields("Betreff").Value = entry.Subject
+                            .Fields("Datum").Value = entry.StartDate
+                            .Fields("DatumBis").Value = entry.EndDate
+                            .Fields("Memo").Value = entry.Memo
+                            .Fields("Typ").Value = entry.Type
+                            .Fields("Erledigt").Value = entry.Done
+                            .Fields("Verantwortlich").Value = entry.Responsible
+                    End Select
 
                     .Write(DbServer.OrgDbNavEnum.orgDbNavCurRecs)
                 End With
