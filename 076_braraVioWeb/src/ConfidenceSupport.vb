@@ -50,7 +50,7 @@ Public Class ConfidenceSupport
 
             ' The message is only sent when the caller explicitly approves it.
             options.Approve = approve
-            options.Testmode = True
+            options.Testmode = False
 
             Dim resp As Web.CCAPI.CreateSms_Response = Client.CreateSms(New Web.CCAPI.Credential() With {.Username = username, .Password = password}, options)
 
