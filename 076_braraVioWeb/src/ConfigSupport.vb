@@ -20,7 +20,7 @@ Public Class ConfigSupport
         navigator = document.CreateNavigator()
         nodeIterator = navigator.Select("/braraVioWebClient/" & path & "/" & value)
         isNode = nodeIterator.MoveNext()
-        GetConfigValue = nodeIterator.Current.Value
+        If isNode Then GetConfigValue = nodeIterator.Current.Value Else GetConfigValue = Nothing
         nodeIterator = Nothing
         navigator = Nothing
         document = Nothing
