@@ -204,9 +204,9 @@ Public Class DataSupport
         entryName = detailTable.Name
         If Not coll.Contains(entryName) Then
           coll.Add(entryName)
-        End If
-        If detailTable.DetailRelations.Count > 0 Then
-          AddDetailTables(coll, detailTable.DetailRelations)
+          If detailTable.DetailRelations.Count > 0 Then
+            AddDetailTables(coll, detailTable.DetailRelations)
+          End If
         End If
       Next
     Catch ex As Exception
@@ -228,9 +228,9 @@ Public Class DataSupport
         entryName = masterTable.Name
         If Not coll.Contains(entryName) Then
           coll.Add(entryName)
-        End If
-        If masterTable.MasterRelations.Count > 0 Then
-          AddMasterTables(coll, masterTable.MasterRelations)
+          If masterTable.MasterRelations.Count > 0 Then
+            AddMasterTables(coll, masterTable.MasterRelations)
+          End If
         End If
       Next
     Catch ex As Exception
@@ -410,6 +410,7 @@ Public Class DataSupport
           Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
           ch.MoveNext()
           Workspace = StepUpWrk(ch)
+          Exit Do
         Loop
       Catch ex As Exception
       End Try
@@ -420,6 +421,7 @@ Public Class DataSupport
           Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
           ch.MoveNext()
           WorkspaceGroup = StepUpWrkGrp(ch)
+          Exit Do
         Loop
       Catch ex As Exception
       End Try
