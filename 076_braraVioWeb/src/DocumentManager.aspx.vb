@@ -11,7 +11,11 @@ Namespace braraVio.Web
                 doc1.FieldName = Request.QueryString("field")
                 doc1.RecordOID = Request.QueryString("recordoid")
                 If Not String.IsNullOrEmpty(Request.QueryString("download")) Then
-                    doc1.IsDownload = CType(Request.QueryString("download"), Boolean)
+                    Try
+                        doc1.IsDownload = CType(Request.QueryString("download"), Boolean)
+                    Catch ex As InvalidCastException
+                        doc1.IsDownload = False
+                    End Try
                 Else
                     doc1.IsDownload = False
                 End If
