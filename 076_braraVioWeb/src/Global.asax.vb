@@ -46,11 +46,11 @@ Public Class Global_asax
         If _logger.IsDebugEnabled Then
             _logger.Debug("Session ended")
         End If
+        Application.Lock()
         If Not Application.Item("User") Is Nothing And Application.Item("User") > 0 Then
-            Application.Lock()
             Application.Item("User") = Application.Item("User") - 1
-            Application.UnLock()
         End If
+        Application.UnLock()
     End Sub
 
     Sub Application_End(ByVal sender As Object, ByVal e As EventArgs)
