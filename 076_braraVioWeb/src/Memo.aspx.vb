@@ -127,6 +127,8 @@ Namespace braraVio.Web
                 If _logger.IsFatalEnabled Then
                     _logger.Fatal("Exception while saving new value", ex)
                 End If
+
+                ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "error", "alert('" & Resources.ErrorString.FatalError & "');", True)
             End Try
 
         End Sub
