@@ -248,11 +248,14 @@ Partial Class ctl_Calendar
             If Not String.IsNullOrEmpty(uTableName) AndAlso _
                     Not String.IsNullOrEmpty(recordOid) Then
 
-                ' Failures here are ignored, and the info text below is still evaluated.
+                ' On a failure the info text below is not evaluated, and the label shows a blank.
                 Try
-                    _database.Tables(CObj(uTableName)).FindOid(recordOid)
+                    If Not _database.Tables(CObj(uTableName)).FindOid(recordOid) Then infoPrq = Nothing
                 Catch ex As Exception
-
+                    If _logger.IsWarnEnabled Then
+                        _logger.Warn(String.Format("exception while finding record => {0}", recordOid), ex)
+                    End If
+                    infoPrq = Nothing
                 End Try
 
             End If
@@ -634,9 +637,14 @@ Partial Class ctl_Calendar
     End Sub
 
     Private Sub schedule_PreRender(ByVal sender As Object, ByVal e As EventArgs) Handles schedule.PreRender
-        ' The label text serves as the format string; for example, "{0} entries" with 12
+        ' The label's first text serves as the format string; for example, "{0} entries" with 12
         ' appointments becomes "12 entries".
-        Me.lblAppEntries.Text = String.Format(lblAppEntries.Text, Me.schedule.Appointments.Count)
+        Dim entriesFormat As String = CType(ViewState("AppEntriesFormat"), String)
+        If entriesFormat Is Nothing Then
+            entriesFormat = lblAppEntries.Text
+            ViewState("AppEntriesFormat") = entriesFormat
+        End If
+        Me.lblAppEntries.Text = String.Format(entriesFormat, Me.schedule.Appointments.Count)
     End Sub
 
     Private Sub ShowError(ByVal ex As Exception)
