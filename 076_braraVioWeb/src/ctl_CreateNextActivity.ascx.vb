@@ -81,6 +81,7 @@ Public Class ctl_CreateNextActivity
                 End SyncLock
             End If
 
+            If Page.IsPostBack AndAlso Not String.IsNullOrEmpty(Request.QueryString("table")) Then _activeTable = Request.QueryString("table")
             If Not Page.IsPostBack Then GetOldActivity()
 
             'Check for under control parameters 
