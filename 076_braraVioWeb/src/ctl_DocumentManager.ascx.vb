@@ -95,6 +95,7 @@ Partial Public Class ctl_DocumentManager
         ' GetTempFileName creates an empty file on disk. SaveAs then fills it, so the length read
         ' below is taken after the save.
         Dim tempFilename As String = Path.GetTempFileName()
+        Try
         document.SaveAs(tempFilename, OrgDbDocSaveAsEnum.dbDSAPacked)
         Dim fileInfo As New FileInfo(tempFilename)
 
@@ -114,12 +115,15 @@ Partial Public Class ctl_DocumentManager
         ' Verzenden
         System.Web.HttpContext.Current.Response.Clear()
         ' Without a stored name, the generated temp-based name is used here.
-        System.Web.HttpContext.Current.Response.AddHeader("Content-Disposition", String.Format("attachment; filename={0}", originalFilename))
+        System.Web.HttpContext.Current.Response.AddHeader("Content-Disposition", String.Format("attachment; filename=""{0}""; filename*=UTF-8''{1}", originalFilename.Replace("""", "'"), Uri.EscapeDataString(originalFilename)))
         System.Web.HttpContext.Current.Response.AddHeader("Content-Length", fileInfo.Length.ToString)
         System.Web.HttpContext.Current.Response.ContentType = "application/octet-stream"
-        System.Web.HttpContext.Current.Response.WriteFile(fileInfo.FullName)
-        ' Response.End stops the request here, so nothing after this line runs.
+        System.Web.HttpContext.Current.Response.WriteFile(fileInfo.FullName, True)
+        ' Response.End stops the request here, so only the Finally block runs after this line.
         System.Web.HttpContext.Current.Response.End()
+        Finally
+            File.Delete(tempFilename)
+        End Try
         table = Nothing
     End Sub
     
