@@ -32,8 +32,10 @@ Partial Class ctl_MarkAssistent
             Else
                 InitDatabase()
             End If
-            ' This overwrites on every load any TableName the host page set earlier.
-            _tableName = "Adressen"
+            ' Falls back to "Adressen" only when the host page did not set TableName.
+            If String.IsNullOrEmpty(_tableName) Then
+                _tableName = "Adressen"
+            End If
 
             FillFirstRun()
         Catch ex As Exception
@@ -86,10 +88,12 @@ Partial Class ctl_MarkAssistent
             table = Nothing
 
         Catch ex As Exception
-
+            If _logger.IsErrorEnabled Then _logger.Error("Exception", ex)
+            dt.Rows.Clear()
+            WebSupport.ShowError(ex.Message, Page, False, False)
         Finally
-            ' Binding in Finally means both lists are filled even if reading the marks fails, with
-            ' whatever rows were added before the failure.
+            ' Binding in Finally means both lists are bound even if reading the marks fails; they
+            ' are then left empty.
             lbMarks.DataSource = dt
             lbMarks.DataBind()
 
@@ -129,6 +133,9 @@ Partial Class ctl_MarkAssistent
         Dim table As Table
         table = _database.Tables(TableName)
         Dim value As Integer
+        If lbMarks.SelectedItem Is Nothing Then
+            Return
+        End If
         value = lbMarks.SelectedItem.DataKey
         Dim mark As braraVio.Interop.DbServer.UserMarkExpression = table.UserMarkExpressions(value)
         Dim mrksCount As Integer
