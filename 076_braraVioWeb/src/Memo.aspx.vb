@@ -113,6 +113,9 @@ Namespace braraVio.Web
         Private Sub btnSave_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnSave.Click
             Try
                 With _database.Tables(_table)
+                    If Not .FindOid(_recordOid) Then
+                        Throw New ApplicationException(String.Format(Resources.ErrorString.RecordNotFound, _recordOid))
+                    End If
                     ' Check if value is changed (just for faster access in database)
                     If .Fields(_field).Value <> txtMemo.Text Then
                         .Fields(_field).Value = txtMemo.Text

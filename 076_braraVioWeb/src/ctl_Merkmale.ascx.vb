@@ -71,6 +71,7 @@ Public Class ctl_Merkmale
             If _logger.IsErrorEnabled = True Then
                 _logger.Error("Exception while loading page", ex)
             End If
+            WebSupport.ShowError(ErrorString.FatalError, Me.Page, False, True)
         End Try
     End Sub
 
@@ -108,7 +109,11 @@ Public Class ctl_Merkmale
 
                 txtMemo.Text = .Fields("Beschreibung").Value
                 cboGroup.ClearSelection()
-                cboGroup.FindItemByText(.Fields("Gruppe").Value).Selected = True
+                If String.IsNullOrEmpty(.Fields("Gruppe").Value) Then
+                    cboGroup.SelectedIndex = 0
+                Else
+                    cboGroup.FindItemByText(.Fields("Gruppe").Value).Selected = True
+                End If
                 cboGroup_SelectedIndexChanged(Me, Nothing)
 
                 lstAttributes.ClearChecked()
@@ -248,6 +253,7 @@ Public Class ctl_Merkmale
 
             With _database.Access
                 .BeginTransaction(False)
+                Try
                 With _tblValues
                     Dim row As DataRow
                     Dim wert As String
@@ -271,7 +277,9 @@ Public Class ctl_Merkmale
                             End While
                     End Select
                 End With
+                Finally
                 .Commit()
+                End Try
             End With
 
             lstValue.DataSource = tbl
@@ -313,7 +321,7 @@ Public Class ctl_Merkmale
             Dim recordOid As String
 
             ' Also called from FillCurrentRecord with a Nothing event argument, which is never
-            ' used. Any exception here is swallowed and the attribute list stays as it was.
+            ' used. Any exception here is logged and reported, and the attribute list stays as it was.
             recordOid = cboGroup.SelectedValue
             With _database.Access()
                 .BeginRead()
@@ -324,7 +332,11 @@ Public Class ctl_Merkmale
             End With
             LoadAttributes()
         Catch ex As Exception
-            'Nix machen außer ausfiltern
+            'Protokollieren und melden
+            If _logger.IsErrorEnabled = True Then
+                _logger.Error("Exception while changing group", ex)
+            End If
+            WebSupport.ShowError(ErrorString.FatalError, Me.Page, False, True)
             Dim sTmp As String = ""
         End Try
     End Sub
@@ -336,9 +348,16 @@ Public Class ctl_Merkmale
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
         Try
             With _table
-                ' Starts from a default record. Attribute, value and dates are set only when
-                ' chosen, while a missing group selection throws and is shown as an error.
-                .Record = .DefaultRecord()
+                ' New entries start from a default record, edits from the stored record. Attribute,
+                ' value and dates are set only when chosen, the group only when it is not the
+                ' "<Alle>" entry, while a missing group selection throws and is shown as an error.
+                If String.IsNullOrEmpty(_recordOid) = False Then
+                    If Not .FindOid(_recordOid) Then
+                        Throw New ApplicationException(ErrorString.RecordNotFound)
+                    End If
+                Else
+                    .Record = .DefaultRecord()
+                End If
                 If lstAttributes.SelectedItem IsNot Nothing Then
                     .Fields("Merkmal").Value = lstAttributes.SelectedItem.Text
                 End If
@@ -352,7 +371,9 @@ Public Class ctl_Merkmale
                 If dtTo.SelectedDate.HasValue = True Then
                     .Fields("GültigBis").Value = dtTo.SelectedDate
                 End If
-                .Fields("Gruppe").Value = cboGroup.SelectedItem.Text
+                If cboGroup.SelectedIndex <> 0 Then
+                    .Fields("Gruppe").Value = cboGroup.SelectedItem.Text
+                End If
                 ' An existing OID updates the record; otherwise a new one is inserted.
                 If String.IsNullOrEmpty(_recordOid) = False Then
                     .Write()
