@@ -134,6 +134,7 @@ Partial Public Class ctl_OSWFG_FAutoVorgaenge
             End While
             osWfgVorgaenge = Nothing
         Catch ex As Exception
+            If _logger.IsErrorEnabled Then _logger.Error("Exception while loading workflow records", ex)
         End Try
 
         ' This runs even if reading failed, so the grid binds to whatever rows were collected,
