@@ -587,7 +587,7 @@ DoError:
                                 doc.Load(fl.FullName)
                                 If doc.DocumentElement.Attributes("TableName").Value.ToString() = tableName Then
                                     Dim tableLayout = doc.DocumentElement.Attributes("TableLayout").Value.ToString()
-                                    Dim reader As New XmlTextReader(configXmlPath)
+                                    Using reader As New XmlTextReader(configXmlPath)
                                     reader.XmlResolver = Nothing
                                     Dim root = reader
                                     Dim currentWorkspaceGroupName As String = ""
@@ -624,6 +624,7 @@ DoError:
                                         End Select
 
                                     End While
+                                    End Using
                                 End If
 
                             End If

@@ -169,6 +169,7 @@ Partial Public Class ctl_SendMailAdressen
             'und hier auch
         Finally
             'just be sure
+            If Not xmlDoc Is Nothing Then xmlDoc.Close()
         End Try
 
     End Sub
@@ -318,8 +319,11 @@ Partial Public Class ctl_SendMailAdressen
 
                 Try
                     '---- send from system account
-                    Dim smtp As New System.Net.Mail.SmtpClient(_mailHost, _mailPort)
-                    Dim mail As New MailMessage(mailSender, _database.Tables(Table).Fields("Email").Value)
+                    Using smtp As New System.Net.Mail.SmtpClient(_mailHost, _mailPort)
+                    If Not String.IsNullOrEmpty(_mailUsername) Then
+                        smtp.Credentials = New System.Net.NetworkCredential(_mailUsername, _mailPassword)
+                    End If
+                    Using mail As New MailMessage(mailSender, _database.Tables(Table).Fields("Email").Value)
 
                     mail.SubjectEncoding = Text.Encoding.UTF8
                     mail.BodyEncoding = Text.Encoding.UTF8
@@ -333,6 +337,8 @@ Partial Public Class ctl_SendMailAdressen
                     ' True here means the SMTP send succeeded, so the mailto fallback is skipped.
                     ' On failure the error is shown and the mail program opens anyway.
                     useMailClient = True
+                    End Using
+                    End Using
                 Catch ex As Exception
                     If _logger.IsErrorEnabled Then _logger.Error("Exception while sending email", ex)
                     ShowError(String.Format(ErrorString.ErrorEmail, ex.Message), Page, False, False)
@@ -341,7 +347,7 @@ Partial Public Class ctl_SendMailAdressen
 
             If Not useMailClient Then
                 '---- send email from outlook or thunderbird
-                ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "sendemail", "location.href='mailto:" & HttpUtility.JavaScriptStringEncode(CStr(_database.Tables(Table).Fields("Email").Value)) & "?subject=" & HttpUtility.UrlEncode(txtSubject.Text) & "&body=" & HttpUtility.UrlEncode(txtMessage.Text) & "';", True)
+                ScriptManager.RegisterClientScriptBlock(Page, GetType(String), "sendemail", "location.href='mailto:" & HttpUtility.JavaScriptStringEncode(CStr(_database.Tables(Table).Fields("Email").Value)) & "?subject=" & HttpUtility.UrlEncode(txtSubject.Text).Replace("+", "%20") & "&body=" & HttpUtility.UrlEncode(txtMessage.Text).Replace("+", "%20") & "';", True)
             End If
 
             '---- parent window should reload itself
