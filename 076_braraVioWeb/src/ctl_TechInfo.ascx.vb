@@ -28,6 +28,7 @@ Public Class ctl_TechInfo
             FillInfo(tblName)
         Catch ex As Exception
             If (_logger.IsErrorEnabled) Then _logger.Error("Exception while loading page", ex)
+            WebSupport.ShowError(Resources.ErrorString.FatalError, Me.Page, False, False)
         End Try
     End Sub
 
