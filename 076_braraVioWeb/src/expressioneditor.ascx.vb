@@ -118,7 +118,9 @@ Public Class ctl_ExpressionEditor
                 dt.Rows.Add(dr)
             Next
         Catch ex As Exception
-
+            If (_logger.IsErrorEnabled) Then
+                _logger.Error("Exception", ex)
+            End If
         Finally
             lbCustomFunctions.DataSource = dt
             lbCustomFunctions.DataBind()
@@ -142,7 +144,9 @@ Public Class ctl_ExpressionEditor
                 dt.Rows.Add(dr)
             Next
         Catch ex As Exception
-
+            If (_logger.IsErrorEnabled) Then
+                _logger.Error("Exception", ex)
+            End If
         Finally
             lbPersistVars.DataSource = dt
             lbPersistVars.DataBind()
@@ -183,7 +187,9 @@ Public Class ctl_ExpressionEditor
                 dt.Rows.Add(dr)
             Next
         Catch ex As Exception
-
+            If (_logger.IsErrorEnabled) Then
+                _logger.Error("Exception", ex)
+            End If
         Finally
             lbCoreFunctions.DataSource = dt
             lbCoreFunctions.DataBind()
