@@ -368,6 +368,7 @@ Partial Public Class generateFramePage
             End If
 
         Catch ex As ApplicationException
+            If _logger.IsErrorEnabled Then _logger.Error("Layout or configuration could not be loaded", ex)
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception", ex)
         End Try
