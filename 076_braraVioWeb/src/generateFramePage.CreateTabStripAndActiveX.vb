@@ -49,7 +49,9 @@ Partial Public Class generateFramePage
                 _dynamicRadioButton = True
             End If
         Catch ex As Exception
-
+            If _logger.IsErrorEnabled Then
+                _logger.Error("Exception while handling radio button selection change", ex)
+            End If
         End Try
     End Sub
 
@@ -128,9 +130,9 @@ Partial Public Class generateFramePage
             tabStrip.ScrollChildren = True
             tabStrip.PerTabScrolling = True
             tabStrip.ScrollPosition = 2
-            ' The session ID plus the running counter keeps every generated ID distinct within the
+            ' The running counter keeps every generated ID distinct within the
             ' page. The counter advances after each use.
-            multipage.ID = "tabContainer_" & Session.SessionID & "_" & _controlCount
+            multipage.ID = "tabContainer_" & _controlCount
             tabStrip.MultiPageID = multipage.ID
             _controlCount = _controlCount + 1
             multipage.Style.Add("POSITION", "absolute")
@@ -158,7 +160,7 @@ Partial Public Class generateFramePage
             ' without a Title attribute aborts the whole strip, and nothing is added.
             For Each tabNodes In node.ChildNodes(node.ChildNodes.Count - 1)
                 tabPage = New Telerik.Web.UI.RadPageView()
-                tabPage.ID = "tab_" & Session.SessionID & "_" & _controlCount
+                tabPage.ID = "tab_" & _controlCount
                 _controlCount = _controlCount + 1
                 tabPage.Style.Add("background-color", "#F4F3EE")
                 multipage.PageViews.Add(tabPage)
