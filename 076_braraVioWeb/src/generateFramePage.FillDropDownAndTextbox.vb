@@ -90,7 +90,7 @@ Partial Public Class generateFramePage
                         ' text and the value of an item.
                         cmd.CommandText = sqlcommand.Replace("""", "")
                         Dim rs As ADODB.Recordset = cmd.Execute()
-                        rs.MoveFirst()
+                        If Not (rs.EOF And rs.BOF) Then rs.MoveFirst()
                         Do While rs.EOF = False And rs.BOF = False
                             Dim _value As String = rs.Fields("value").Value.ToString()
                             prop.Items.Add(New ListItem(_value, _value))
@@ -123,17 +123,14 @@ Partial Public Class generateFramePage
                                 'fill list with lookup values
                                 prop.Items.Add(New ListItem(li, li))
 
-                                ' VB And binds tighter than Or, and neither short-circuits, so
-                                ' this reads as (AutoPostBack and first load) or (override and
-                                ' nothing selected yet). The first half fires for every item. Only
-                                ' the override half stops after one item, through the selected
-                                ' flag. CInt(li) needs a numeric entry; otherwise the exception
-                                ' ends the whole fill in the outer handler.
-                                If prop.AutoPostBack = True And Me.Page.IsPostBack = False Or [override] And selected = False Then
+                                ' This fires on (AutoPostBack and first load) or on override, and
+                                ' only for the first entry, through the selected flag. An entry
+                                ' that is not numeric selects nothing, since CInt(li) needs a number.
+                                If (prop.AutoPostBack = True AndAlso Me.Page.IsPostBack = False OrElse [override]) AndAlso selected = False Then
                                     'find out if the current value of lookup array can be found in list
                                     'and set selectedindex if found
                                     selected = True
-                                    .Fields(fieldName).LookupValues.SelectIndex(CInt(li))
+                                    If IsNumeric(li) Then .Fields(fieldName).LookupValues.SelectIndex(CInt(li))
                                     Err.Clear()
                                 End If
                             Next
@@ -195,15 +192,15 @@ Partial Public Class generateFramePage
 
                 If Me.Page.IsPostBack = True Then
                     ' After a radio postback or on a new record the selection is cleared, unless a
-                    ' new record has a database default, which is kept. Otherwise, in write mode,
-                    ' the value captured before the refill is put back.
+                    ' new record has a database default, which is kept. Otherwise, in write mode
+                    ' without override, the value captured before the refill is put back.
                     If Me._radioPostback = True OrElse _newRecord = True Then
                         If _newRecord = True AndAlso Not Me._table.Fields(fieldName).DefaultValuePrq Is Nothing Then
                             'selecte default value for new records (set in database)
                         Else
                             prop.SelectedIndex = -1
                         End If
-                    ElseIf Me._write = True Then
+                    ElseIf Me._write = True AndAlso Not [override] Then
                         prop.SelectedValue = preSelectedValue
                     End If
                 End If
@@ -442,9 +439,8 @@ Partial Public Class generateFramePage
                 End If
 
                 'set default value for new record
-                If [override] OrElse (Not Me.Page.IsPostBack AndAlso (Not Me._newRecord OrElse Me._newRecord = True)) Then
-                    ' The inner _newRecord test is always true, so this reduces to override or
-                    ' first load. On a first load the default replaces the value loaded above.
+                If [override] OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
+                    ' This applies on override, or on the first load of a new record.
                     If Not Me._table.Fields(fieldid).DefaultValuePrq Is Nothing Then
                         Dim _default As String = Me._table.Fields(fieldid).DefaultValuePrq.Expression
                         If Not String.IsNullOrEmpty(_default) Then
@@ -554,9 +550,9 @@ Partial Public Class generateFramePage
                 End If
 
                 'set default value for new record
-                If [override] = True OrElse (Not Me.Page.IsPostBack AndAlso (Not Me._newRecord OrElse Me._newRecord = True)) Then
-                    ' As in the textbox, this reduces to override or first load, and the default
-                    ' replaces the value loaded above.
+                If [override] = True OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
+                    ' As in the textbox, this applies on override, or on the first load of a new
+                    ' record.
                     If Not Me._table.Fields(fieldid).DefaultValuePrq Is Nothing Then
                         Dim _default As String = Me._table.Fields(fieldid).DefaultValuePrq.Expression
                         If Not String.IsNullOrEmpty(_default) Then
