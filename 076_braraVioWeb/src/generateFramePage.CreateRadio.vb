@@ -60,7 +60,7 @@ Partial Public Class generateFramePage
             Dim controlsCreated As Boolean = False
 
             Dim radioPanel As New Panel
-            radioPanel.ID = String.Format("radiopanel_{0}_{1}", Session.SessionID, _controlCount)
+            radioPanel.ID = String.Format("radiopanel_{0}", _controlCount)
             _controlCount += 1
 
             ' Without a frame the group moves up 11 px. This happens only for "px" values; other
@@ -221,9 +221,9 @@ Partial Public Class generateFramePage
                             ' across all columns, mutually exclusive in the browser.
                             radio.GroupName = strId
                             radio.Attributes.Add("viewStateParserRequest", viewStateParserRequest)
-                            ' IDs combine the session id with the page-wide counter. The counter
+                            ' IDs combine a fixed prefix with the page-wide counter. The counter
                             ' must advance after each use to keep IDs unique within the page.
-                            radio.ID = String.Format("rdb_{0}_{1}", Session.SessionID, _controlCount)
+                            radio.ID = String.Format("rdb_{0}", _controlCount)
                             _controlCount += 1
 
                             ' Postback and the change handler are attached only when DOPOSTBACK_
@@ -383,7 +383,7 @@ Partial Public Class generateFramePage
 
                             radio.Text = radItem.value
                             radio.GroupName = strId
-                            radio.ID = String.Format("rdb_{0}_{1}", Session.SessionID, _controlCount)
+                            radio.ID = String.Format("rdb_{0}", _controlCount)
                             _controlCount += 1
 
                             If isDynamicRadio Then
@@ -436,7 +436,7 @@ Partial Public Class generateFramePage
 
                         radio.GroupName = strId
                         radio.Text = radItem
-                        radio.ID = String.Format("rdb_{0}_{1}", Session.SessionID, _controlCount)
+                        radio.ID = String.Format("rdb_{0}", _controlCount)
                         _controlCount += 1
 
                         If isDynamicRadio Then
@@ -495,7 +495,7 @@ Partial Public Class generateFramePage
                 radioButtons.RepeatLayout = RepeatLayout.Table
             End If
 
-            radioButtons.ID = String.Format("rbl_{0}_{1}", Session.SessionID, _controlCount)
+            radioButtons.ID = String.Format("rbl_{0}", _controlCount)
             _controlCount += 1
 
             radioButtons.Attributes.Add("controlName", controlName)
