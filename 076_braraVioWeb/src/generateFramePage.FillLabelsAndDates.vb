@@ -86,16 +86,14 @@ Partial Public Class generateFramePage
                     If .Eof And ViewState("isNew").ToString = "False" Then
                         control.Enabled = False
                         control.SelectedDate = Nothing
-                    Else
+                    ElseIf .Eof OrElse ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
                         control.Enabled = True
                     End If
 
                 End With
 
-                ' DateTime.Parse uses the current culture, so this day.month.year literal only
-                ' matches under a culture with that order. A value equal to it is shown as an
-                ' empty picker.
-                If control.SelectedDate = DateTime.Parse("30.12.1899") Then
+                ' A value equal to 30 December 1899 is shown as an empty picker.
+                If control.SelectedDate = New DateTime(1899, 12, 30) Then
                     control.SelectedDate = Nothing
                 End If
             End With
@@ -191,15 +189,15 @@ Partial Public Class generateFramePage
                     If .Eof And ViewState("isNew").ToString = "False" Then
                         control.Enabled = False
                         control.SelectedDate = Nothing
-                    Else
+                    ElseIf .Eof OrElse ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
                         control.Enabled = True
                     End If
 
                 End With
 
-                ' Same culture rule as the date picker: the literal parses as day.month.year only
-                ' under a matching culture.
-                If control.SelectedDate = DateTime.Parse("30.12.1899 00:00:00") Then
+                ' As in the date picker, a value equal to 30 December 1899 is shown as an empty
+                ' picker.
+                If control.SelectedDate = New DateTime(1899, 12, 30, 0, 0, 0) Then
                     control.SelectedDate = Nothing
                 End If
 
@@ -343,7 +341,7 @@ Partial Public Class generateFramePage
                             ' "Templates/<rest>/ImageLists/flags_3.png". The template image is
                             ' preferred over the library image.
                             imagePath = path & v & ".png"
-                            sysImagePath = "Library/Images/ImageList/" & oldpath(1) & "_" & v & ".png"
+                            sysImagePath = "Library/Images/ImageList/" & iml & "_" & v & ".png"
                         End If
 
                         If Not String.IsNullOrEmpty(imagePath) AndAlso IO.File.Exists(Server.MapPath(imagePath)) Then
