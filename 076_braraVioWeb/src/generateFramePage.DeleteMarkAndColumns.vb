@@ -418,9 +418,9 @@ Partial Public Class generateFramePage
                 xDoc = LoadXmlDocumentFromFile(_tableLayoutFile)
             Else
                 xDoc = New System.Xml.XmlDocument
-                ' This branch reads the Static2 global resource under _activeLayout; tableLayout
-                ' is used only for the file path.
-                xDoc.LoadXml(GetGlobalResourceObject("Static2", _activeLayout))
+                ' This branch reads the Static2 global resource under tableLayout instead of the
+                ' file path.
+                xDoc.LoadXml(GetGlobalResourceObject("Static2", tableLayout))
             End If
 
             If xDoc IsNot Nothing Then
