@@ -267,7 +267,7 @@ Partial Public Class generateFramePage
                 If Not TypeOf addToControl Is Panel Then
                     ' Unit.Parse accepts the "px" suffix, so no string stripping is needed here.
                     Dim internalValue As Unit = Unit.Parse(strLeft) ' translates in pixels
-                    Dim internalNumber As Double = internalValue.Value - 4
+                    Dim internalNumber As Double = internalValue.Value + 4
                     strLeft = internalNumber.ToString + "px"
                 End If
                 outerPanel.Style.Add("position", "absolute")
