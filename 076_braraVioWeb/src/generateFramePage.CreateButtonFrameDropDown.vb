@@ -252,12 +252,12 @@ Partial Public Class generateFramePage
                     AddDefaultFont(editableDropdownlist)
                 End If
 
-                ' The ID combines the session ID with a counter shared with plain lists. Controls
+                ' The ID combines a fixed prefix with a counter shared with plain lists. Controls
                 ' must be created in the same order on every request. Otherwise the IDs differ on
                 ' postback, and SelectedIndexChanged and view state do not reach the recreated
                 ' control.
-                outerPanel.ID = "pnlcbo_" + Session.SessionID + "_" + _controlCount.ToString()
-                editableDropdownlist.ID = "radcbo_" + Session.SessionID + "_" + _controlCount.ToString()
+                outerPanel.ID = "pnlcbo_" + _controlCount.ToString()
+                editableDropdownlist.ID = "radcbo_" + _controlCount.ToString()
                 _controlCount += 1
                 editableDropdownlist.Attributes.Add("fieldId", strType + "_" + strId)
                 editableDropdownlist.Attributes.Add("controlName", controlName)
@@ -311,7 +311,7 @@ Partial Public Class generateFramePage
 
                 ' This uses the same counter as the editable branch, so the two kinds of list
                 ' never share an ID within one page build.
-                dropDown.ID = "a_" + Session.SessionID + "_" + _controlCount.ToString()
+                dropDown.ID = "a_" + _controlCount.ToString()
                 _controlCount += 1
 
                 dropDown.Attributes.Add("fieldId", strType + "_" + strId)

@@ -70,9 +70,9 @@ Partial Public Class generateFramePage
                 AddDefaultFont(box)
             End If
 
-            ' The session id and the running counter keep ids unique within the page. The counter
+            ' The running counter keeps ids unique within the page. The counter
             ' is shared by all control types.
-            box.ID = "a_" & Session.SessionID & "_" & _controlCount.ToString
+            box.ID = "a_" & _controlCount.ToString
             box.Attributes.Add("fieldId", strId)
             box.Attributes.Add("fontPrq", fontPrq)
             box.Attributes.Add("controlName", controlName)
@@ -142,7 +142,7 @@ Partial Public Class generateFramePage
             Dim button As New Button
             button.EnableViewState = False
             button.Enabled = False
-            button.ID = "doc_" & Session.SessionID & "_" & _controlCount
+            button.ID = "doc_" & _controlCount
             _controlCount += 1
             button.Attributes.Add("fontPrq", fontPrq)
             button.Attributes.Add("fieldId", strId)
@@ -233,7 +233,7 @@ Partial Public Class generateFramePage
             picker.MinDate = Date.MinValue
             ' The full Date range means the picker never rejects an entered value as out of range.
             picker.MaxDate = Date.MaxValue
-            picker.ID = "dt_" + Session.SessionID + "_" + _controlCount.ToString
+            picker.ID = "dt_" + _controlCount.ToString
             picker.Skin = "braraVio2010"
             ' Embedded skins are turned off, so the site itself has to provide the named skin.
             picker.EnableEmbeddedSkins = False

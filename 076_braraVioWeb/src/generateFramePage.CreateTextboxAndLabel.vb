@@ -46,7 +46,7 @@ Partial Public Class generateFramePage
             ' For mask textboxes, a telerik rad mask control is created
             If (controlName.StartsWith("Mask_")) Then
                 Dim maskPanel As New Panel()
-                maskPanel.ID = "pnl_" & Session.SessionID & "_" & CStr(_controlCount)
+                maskPanel.ID = "pnl_" & CStr(_controlCount)
                 maskPanel.Style.Add("left", strLeft)
                 maskPanel.Style.Add("position", "absolute")
                 maskPanel.Style.Add("top", strTop)
@@ -83,7 +83,7 @@ Partial Public Class generateFramePage
                 ' For all other controls, a textbox is created
             Else
                 Dim newTextBox As New TextBox
-                newTextBox.ID = "a_" & Session.SessionID & "_" & _controlCount.ToString
+                newTextBox.ID = "a_" & _controlCount.ToString
                 newTextBox.Attributes.Add("fieldId", strId)
                 newTextBox.Attributes.Add("controlName", controlName)
                 newTextBox.Attributes.Add("fontPrq", fontPrq)
@@ -141,7 +141,7 @@ Partial Public Class generateFramePage
                 SetCurrentTable(newTextBox)
             End If
             ' The counter advances only after a control is built without an exception. The counter
-            ' and SessionID keep generated IDs unique within the page.
+            ' keeps generated IDs unique within the page.
             _controlCount = _controlCount + 1
         Catch ex As Exception
             If (_logger.IsErrorEnabled) Then _logger.Error("Exception while creating textbox control", ex)
@@ -243,7 +243,7 @@ Partial Public Class generateFramePage
     Private Sub AddUserFontForFormControl(ByVal obj As Object, ByVal valueMode As Interop.DbServer.OrgDbFieldEvalModesEnum)
         Try
             If _logger.IsDebugEnabled Then _logger.DebugFormat("Checking user font for control => {0} ", obj.GetType().ToString())
-            ' obj is late-bound; any exception in this method is swallowed, leaving the control
+            ' obj is late-bound; any exception in this method is logged, leaving the control
             ' with its earlier font.
             Dim fontPrq As String = CStr(obj.Attributes("fontPrq"))
             If String.IsNullOrEmpty(fontPrq) Then
@@ -277,7 +277,7 @@ Partial Public Class generateFramePage
                         _label.Font.Italic = userFont.Italic
                         _label.Font.Underline = userFont.Underline
                         ' userFont.Size must parse as a FontUnit; if it fails, the styles set
-                        ' above remain and the exception is swallowed.
+                        ' above remain and the exception is logged.
                         _label.Font.Size = System.Web.UI.WebControls.FontUnit.Parse(userFont.Size)
                         userFont = Nothing
                     Case TypeOf obj Is TextBox
@@ -321,7 +321,7 @@ Partial Public Class generateFramePage
                 End If
             End If
         Catch ex As Exception
-
+            If _logger.IsErrorEnabled Then _logger.Error("Exception while applying user font", ex)
         End Try
     End Sub
     ''' <summary>

@@ -105,7 +105,7 @@ Partial Class generateFramePage
                 iBtn.Style.Add("cursor", "pointer")
                 iBtn.ToolTip = ""
 
-                iBtn.ID = "docBtn_" & Session.SessionID & "_" & _controlCount.ToString()
+                iBtn.ID = "docBtn_" & _controlCount.ToString()
                 _controlCount += 1
 
                 Dim arrowHeight As String = myButton.Style.Item("height")
@@ -121,7 +121,7 @@ Partial Class generateFramePage
 
                 myButton.Parent.Controls.Add(iBtn)
                 Dim cmenu As New Telerik.Web.UI.RadContextMenu()
-                cmenu.ID = "docContext_" & Session.SessionID & "_" & _controlCount.ToString()
+                cmenu.ID = "docContext_" & _controlCount.ToString()
                 _controlCount += 1
                 Dim arrowTarget As New Telerik.Web.UI.ContextMenuControlTarget()
                 arrowTarget.ControlID = iBtn.ID
