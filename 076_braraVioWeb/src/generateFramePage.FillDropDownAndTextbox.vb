@@ -90,12 +90,16 @@ Partial Public Class generateFramePage
                         ' text and the value of an item.
                         cmd.CommandText = sqlcommand.Replace("""", "")
                         Dim rs As ADODB.Recordset = cmd.Execute()
-                        If Not (rs.EOF And rs.BOF) Then rs.MoveFirst()
-                        Do While rs.EOF = False And rs.BOF = False
-                            Dim _value As String = rs.Fields("value").Value.ToString()
-                            prop.Items.Add(New ListItem(_value, _value))
-                            rs.MoveNext()
-                        Loop
+                        Try
+                            If Not (rs.EOF And rs.BOF) Then rs.MoveFirst()
+                            Do While rs.EOF = False And rs.BOF = False
+                                Dim _value As String = rs.Fields("value").Value.ToString()
+                                prop.Items.Add(New ListItem(_value, _value))
+                                rs.MoveNext()
+                            Loop
+                        Finally
+                            If rs.State = ADODB.ObjectStateEnum.adStateOpen Then rs.Close()
+                        End Try
                     ElseIf lookupType = "lkn" Then
                         'combo box contains customized lookup values
                         If Not .Fields(fieldName).LookupValues Is Nothing Then

@@ -97,7 +97,7 @@ Partial Public Class generateFramePage
                             If isDynamicArray Then
                                 ' This keeps the table's lookup selection in step with the control
                                 ' for dynamic arrays.
-                                If control.SelectedIndex >= 0 Then _table.Fields(fieldId).LookupValues.SelectIndex(control.SelectedIndex)
+                                If control.SelectedIndex >= 0 Then _table.Fields(fieldId).LookupValues.SelectIndex(LookupIndexOf(fieldId, control.SelectedValue))
                             End If
                         End Try
                     End If
@@ -107,13 +107,13 @@ Partial Public Class generateFramePage
                     control.AutoPostBack = True
                 End If
 
-                ' A configured default replaces the record value chosen above. Without a default,
-                ' a new record starts with nothing selected.
-                If Page.IsPostBack = False Or [override] = True Or _newRecord Then
+                ' On override or for a new record, a configured default replaces the record value
+                ' chosen above. Without a default, a new record starts with nothing selected.
+                If [override] = True Or _newRecord Then
                     If Not _table.Fields(fieldId).DefaultValuePrq Is Nothing Then
                         Dim defvalue As String = HttpUtility.HtmlEncode(_table.Fields(fieldId).DefaultValuePrq.Evaluate(valueMode).ToString)
                         control.SelectedValue = defvalue
-                        _table.Fields(fieldId).LookupValues.SelectIndex(control.SelectedIndex)
+                        _table.Fields(fieldId).LookupValues.SelectIndex(LookupIndexOf(fieldId, control.SelectedValue))
                     Else
                         If _newRecord Then
                             control.SelectedIndex = -1
@@ -199,6 +199,19 @@ Partial Public Class generateFramePage
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Returns the lookup position of an encoded item value, counting blank lookup values.
+    ''' </summary>
+    Private Function LookupIndexOf(fieldId As String, itemValue As String) As Integer
+        If String.IsNullOrEmpty(itemValue) Then Return -1
+        Dim position As Integer = 0
+        For Each value As String In _table.Fields(fieldId).LookupValues.Value
+            If HttpUtility.HtmlEncode(value) = itemValue Then Return position
+            position += 1
+        Next
+        Return -1
+    End Function
+
     Private Sub FillControlDropDownListEditable(control As RadComboBox, [override] As Boolean, valueMode As OrgDbFieldEvalModesEnum, objectWithControls As Object)
         Try
             With _table
@@ -260,13 +273,17 @@ Partial Public Class generateFramePage
                         command.CommandText = sqlValues.Replace("""", "")
 
                         Dim rResults As ADODB.Recordset = command.Execute()
-                        rResults.MoveFirst()
+                        Try
+                            If Not (rResults.BOF AndAlso rResults.EOF) Then rResults.MoveFirst()
 
-                        While rResults.EOF = False And rResults.BOF = False
-                            Dim value As String = rResults.Fields("value").Value.ToString
-                            rCombo.Items.Add(New RadComboBoxItem(value, value))
-                            rResults.MoveNext()
-                        End While
+                            While rResults.EOF = False And rResults.BOF = False
+                                Dim value As String = rResults.Fields("value").Value.ToString
+                                rCombo.Items.Add(New RadComboBoxItem(value, value))
+                                rResults.MoveNext()
+                            End While
+                        Finally
+                            If rResults.State = ADODB.ObjectStateEnum.adStateOpen Then rResults.Close()
+                        End Try
 
                     ElseIf shortStartId = "lke" Then
                         Dim initialArraySetPerformed As Boolean = False
@@ -277,8 +294,8 @@ Partial Public Class generateFramePage
                                     If Not initialArraySetPerformed Then
                                         initialArraySetPerformed = True
                                         ' The first lookup value is converted to an integer and
-                                        ' used as the index. A non-numeric value throws.
-                                        _table.Fields(shortFieldId).LookupValues.SelectIndex(CInt(value))
+                                        ' used as the index. A non-numeric value selects nothing.
+                                        If IsNumeric(value) Then _table.Fields(shortFieldId).LookupValues.SelectIndex(CInt(value))
                                         Err.Clear()
                                     End If
                                 End If
