@@ -237,13 +237,15 @@ Partial Public Class generateFramePage
                 End If
                 If hasPermission = False Then Exit Sub
 
-                ' The record gets the box's Text but the cached row gets SelectedValue; the two
-                ' differ whenever an item's text and value differ or the text was typed.
-                WriteValueToField(fieldId, acomboBox.Text)
+                ' The record and the cached row get the selected item's value; typed text with no
+                ' selected item is stored as it was entered.
+                Dim internalValue As String = acomboBox.Text
+                If acomboBox.SelectedItem IsNot Nothing Then internalValue = acomboBox.SelectedValue
+                WriteValueToField(fieldId, internalValue)
 
                 Try
                     If dr IsNot Nothing AndAlso dr.Item(.Name + "_" + fieldId) IsNot Nothing Then
-                        dr.Item(.Name + "_" + fieldId) = acomboBox.SelectedValue
+                        dr.Item(.Name + "_" + fieldId) = internalValue
                     End If
                 Catch ex As Exception
                     If _logger.IsWarnEnabled Then _logger.Warn("Exception while saving value to dataset", ex)
