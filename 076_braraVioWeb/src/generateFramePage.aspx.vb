@@ -317,7 +317,7 @@ Partial Public Class generateFramePage
                 _showList = False
             End If
         Catch ex As Exception
-            'mach nix jetzt
+            If _logger.IsWarnEnabled Then _logger.Warn("Exception while reading list columns of tablelayout", ex)
         End Try
     End Sub
 
