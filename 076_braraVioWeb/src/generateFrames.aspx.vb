@@ -48,6 +48,7 @@ Public Class generateFrames
                     Select Case workspace
                         Case "org_Alarm"
                             Response.Write("alarme")
+                            Response.End()
                         Case Else
                             strHTML = strHTML & XMLtoHTML(workspace)
                     End Select
@@ -110,8 +111,8 @@ Public Class generateFrames
         End If
         If _isGeneric Then
             Try
-                width = ConfigSupport.GetConfigValue(_fullConfigFile, "Config", "SelectViewWidth")
-                width = (CInt(width) + 5).ToString()
+                Dim configuredWidth As String = ConfigSupport.GetConfigValue(_fullConfigFile, "Config", "SelectViewWidth")
+                If Not configuredWidth Is Nothing Then width = (CInt(configuredWidth) + 5).ToString()
             Catch ex As Exception
             End Try
         End If
