@@ -47,7 +47,7 @@ Public Class Global_asax
             _logger.Debug("Session ended")
         End If
         Application.Lock()
-        If Not Application.Item("User") Is Nothing And Application.Item("User") > 0 Then
+        If CBool(Session("Login")) And Not Application.Item("User") Is Nothing And Application.Item("User") > 0 Then
             Application.Item("User") = Application.Item("User") - 1
         End If
         Application.UnLock()

@@ -124,9 +124,11 @@ Partial Public Class login
             _logger.Debug("Logging out current user")
         End If
         ' Any failure while closing or releasing moves on to the next statement, so the session is
-        ' always cleared and the counter always decremented.
+        ' always cleared and the counter decremented for a logged-in session.
         On Error Resume Next
+        Dim wasLoggedIn As Boolean = False
         SyncLock Session.SyncRoot
+            wasLoggedIn = CBool(Session("Login"))
             _server = CType(Session("mServer"), braraVio.Interop.DbServer.VersionIndependentServer)
             _database = CType(Session("mDatabase"), braraVio.Interop.DbServer.Database)
         End SyncLock
@@ -161,7 +163,9 @@ Partial Public Class login
 
         ' The counter must be decremented before the redirect, because nothing after
         ' Response.Redirect runs.
-        RemoveUser()
+        If wasLoggedIn Then
+            RemoveUser()
+        End If
         'Umleiten auf Anmeldeseite
         Response.Redirect("login.aspx")
     End Sub
@@ -596,10 +600,16 @@ Partial Public Class login
             Response.Cookies.Add(aCookieUsername)
 
         Else
-            ' This only drops the cookies from this response; cookies already stored in the
-            ' browser keep their values until they expire.
+            ' The cookies are dropped from this response and sent again already expired, so the
+            ' browser discards any stored values.
             Response.Cookies.Remove("OSWEBCL_Database")
             Response.Cookies.Remove("OSWEBCL_Username")
+            Dim expiredDatabase As New HttpCookie("OSWEBCL_Database")
+            expiredDatabase.Expires = DateTime.Now.AddDays(-1)
+            Response.Cookies.Add(expiredDatabase)
+            Dim expiredUsername As New HttpCookie("OSWEBCL_Username")
+            expiredUsername.Expires = DateTime.Now.AddDays(-1)
+            Response.Cookies.Add(expiredUsername)
         End If
 
         'Get default fonts
