@@ -276,7 +276,7 @@ Public Class tablenavibar
                 If Not Script.Contains(quotedName) Then
                     If tableName = selectedTable.Value Then
                         ' add the active parameter
-                        Script &= "if (top.frames[" & quotedName & "]) { var m = top.frames[" & quotedName & "].location; m = m + '&active=true'; top.frames[" & quotedName & "].location = m; }"
+                        Script &= "if (top.frames[" & quotedName & "]) { var m = top.frames[" & quotedName & "].location.href; m = m.replace(/&active=true/g,""""); m = m + '&active=true'; top.frames[" & quotedName & "].location = m; }"
                     Else
                         'remove the active parameter
                         Script &= "if (top.frames[" & quotedName & "]) { var m = top.frames[" & quotedName & "].location.href; m = m.replace(/active=true/,""""); top.frames[" & quotedName & "].location = m; }"
@@ -480,7 +480,6 @@ Public Class tablenavibar
 
         Catch nr As NullReferenceException
             ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "exception", "alert('" & Resources.ErrorString.NoTableSelected & "');", True)
-            Throw
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while calling save ds", ex)
         End Try
@@ -499,7 +498,6 @@ Public Class tablenavibar
 
         Catch nr As NullReferenceException
             ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "exception", "alert('" & Resources.ErrorString.NoTableSelected & "');", True)
-            Throw
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while calling new ds", ex)
         End Try
@@ -518,7 +516,6 @@ Public Class tablenavibar
 
         Catch nr As NullReferenceException
             ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "exception", "alert('" & Resources.ErrorString.NoTableSelected & "');", True)
-            Throw
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while calling mark ds", ex)
         End Try
@@ -537,7 +534,6 @@ Public Class tablenavibar
 
         Catch nr As NullReferenceException
             ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "exception", "alert('" & Resources.ErrorString.NoTableSelected & "');", True)
-            Throw
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while calling del ds", ex)
         End Try
@@ -566,7 +562,6 @@ Public Class tablenavibar
             Session("TableNavibarLoaded") = Nothing
         Catch nr As NullReferenceException
             ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "exception", "alert('" & Resources.ErrorString.NoTableSelected & "');", True)
-            Throw
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception while calling cboIndex changed", ex)
         End Try
@@ -595,6 +590,9 @@ Public Class tablenavibar
             Dim button = DirectCast(e.Item, RadToolBarButton)
             Select Case button.CommandName
                 Case "SwitchShowTenants"
+                    If _database Is Nothing Then
+                        Exit Sub
+                    End If
                     _database.Tables().ShowRecordsForAllTenants = Not _database.Tables().ShowRecordsForAllTenants
                     ReloadTargetTable()
 
@@ -716,6 +714,7 @@ Public Class tablenavibar
             End If
         Catch ex As Exception
             Dim t = String.Empty
+            If _logger.IsErrorEnabled Then _logger.Error("Exception while preparing toolbar buttons", ex)
         End Try
     End Sub
 
