@@ -249,6 +249,7 @@ Partial Public Class DbAlarmRepository
     ''' </summary>
     Public Sub RemoveHandlers() Implements IAlarmRepository.RemoveHandlers
         For Each alarmDef In _alarmDefinitions
+            If alarmDef.TableWithEvents Is Nothing Then Continue For
             alarmDef.TableWithEvents.RemoveHandlers()
             RemoveHandler alarmDef.TableWithEvents.TableChanged, AddressOf OnAlarmTableChanged
         Next
@@ -293,7 +294,7 @@ Partial Public Class DbAlarmRepository
         Dim modifiedDate As Date = Date.Now
         If alarmDefinition.Table.Fields.IsItem("ModifiziertAm") Then
             ' Without a ModifiziertAm field, the modification date is the current time.
-            modifiedDate = GetValueAsNullableDate(CDate(alarmDefinition.Table.Fields.Item("ModifiziertAm").Value)).Value
+            modifiedDate = GetValueAsNullableDate(CDate(alarmDefinition.Table.Fields.Item("ModifiziertAm").Value)).GetValueOrDefault(modifiedDate)
         End If
 
         Dim result As New Alarm(alarmDefinition.CanUserUpdate, alarmDefinition.CanUserDelegate,
@@ -1073,7 +1074,7 @@ Partial Public Class DbAlarmRepository
                     Next
 
                     'remove last " Or "
-                    conditionUser = conditionUser.Substring(0, conditionUser.Length - 4) & ")"
+                    conditionUser = If(conditionUser.Length > 1, conditionUser.Substring(0, conditionUser.Length - 4), "(False") & ")"
                 Else
                     conditionUser = "LCase(" & alarmDefinition.ResponsibleExp & ") = LCase(""" & Replace(filter.ShowForResponsibleUser.Name, """", """""") & """)"
                 End If
