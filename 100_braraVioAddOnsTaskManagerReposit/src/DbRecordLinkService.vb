@@ -159,8 +159,9 @@ Public Class DbRecordLinkService
             ' Values that do not parse as a GUID are looked up as a record ID through the "ID"
             ' index.
             Guid.TryParse(linkedRecord.RecordIdOrOid, localOid)
+            Dim bFound As Boolean
             If localOid <> Guid.Empty Then
-                tbl.FindOid(linkedRecord.RecordIdOrOid)
+                bFound = tbl.FindOid(linkedRecord.RecordIdOrOid)
             Else
                 ' The active index is saved so that switching to "ID" for the search can be
                 ' undone at 154.
@@ -173,7 +174,7 @@ Public Class DbRecordLinkService
                 End Try
 
                 Try
-                    tbl.Find(linkedRecord.RecordIdOrOid)
+                    bFound = tbl.Find(linkedRecord.RecordIdOrOid)
                 Catch ex As Exception
                     If _logger.IsWarnEnabled Then _logger.WarnFormat(My.Resources.Strings.ErrCannotFindRecordId,
                                                                      linkedRecord.RecordIdOrOid)
@@ -182,6 +183,12 @@ Public Class DbRecordLinkService
                                                    ex)
                 End Try
                 tbl.Indexes.SetActiveIndex(iActiveIndexName)
+            End If
+            If Not bFound Then
+                If _logger.IsWarnEnabled Then _logger.WarnFormat(My.Resources.Strings.ErrCannotFindRecordId,
+                                                                 linkedRecord.RecordIdOrOid)
+                Throw New ApplicationException(String.Format(My.Resources.Strings.ErrCannotFindRecordId,
+                                                             linkedRecord.RecordIdOrOid))
             End If
         Catch ex As Exception
             _logger.Error("Exception in ShowInApplication", ex)
@@ -192,7 +199,7 @@ Public Class DbRecordLinkService
         Try
             _orgData.Activate()
         Catch ex As Exception
-            If _logger.IsInfoEnabled Then _logger.Error("Failed to _orgData.Activate()")
+            If _logger.IsErrorEnabled Then _logger.Error("Failed to _orgData.Activate()", ex)
         End Try
 
         If _logger.IsDebugEnabled Then _logger.Debug("Executed ShowInApplication(linkedRecord).")
