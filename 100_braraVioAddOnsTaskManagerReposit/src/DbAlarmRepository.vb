@@ -291,10 +291,10 @@ Partial Public Class DbAlarmRepository
             Throw New KeyNotFoundException("RecordOid was not found in table " + alarmDefinition.Table.Name)
         End If
 
-        Dim modifiedDate As Date = Date.Now
+        Dim modifiedDate As Date? = Date.Now
         If alarmDefinition.Table.Fields.IsItem("ModifiziertAm") Then
             ' Without a ModifiziertAm field, the modification date is the current time.
-            modifiedDate = GetValueAsNullableDate(CDate(alarmDefinition.Table.Fields.Item("ModifiziertAm").Value)).GetValueOrDefault(modifiedDate)
+            modifiedDate = GetValueAsNullableDate(CDate(alarmDefinition.Table.Fields.Item("ModifiziertAm").Value))
         End If
 
         Dim result As New Alarm(alarmDefinition.CanUserUpdate, alarmDefinition.CanUserDelegate,

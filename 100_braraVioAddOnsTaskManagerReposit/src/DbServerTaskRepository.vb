@@ -541,7 +541,7 @@ Public Class DbServerTaskRepository
                     For Each user As Model.User In filter.ShowForResponsibleGroup.Users
                         expressionPart += "OSTM_Tasks->Responsible = """ & user.Name & """ Or "
                     Next
-                    expressionPart = expressionPart.Substring(0, expressionPart.Length - 4) + ")" 'Remove last " Or ", and bracket
+                    expressionPart = If(expressionPart.Length > 1, expressionPart.Substring(0, expressionPart.Length - 4), "(False") + ")" 'Remove last " Or ", and bracket
                 End If
 
                 If filter.ShowGroupTasks Then
@@ -555,8 +555,8 @@ Public Class DbServerTaskRepository
             End If
 
 
-            ' This branch and the one below read filter.ShowForResponsibleUser.Name, so a
-            ' responsible user must be set whenever delegated or user tasks are requested.
+            ' This branch reads filter.ShowForResponsibleUser.Name, so a responsible user must
+            ' be set whenever delegated tasks are requested.
             If filter.ShowDelegatedTasks Then
                 If expressionPart <> "" Then
                     expressionPart = "(" + expressionPart + " Or OSTM_Tasks->CreatedBy = """ & filter.ShowForResponsibleUser.Name & """)"
@@ -572,12 +572,13 @@ Public Class DbServerTaskRepository
                 If filter.ShowCompletedTasks Then
                     expressionPart = expressionPart + " And " + "OSTM_Tasks->IsRecurring = False"
                 Else
+                    Dim responsibleUserName As String = If(filter.ShowForResponsibleUser IsNot Nothing, filter.ShowForResponsibleUser.Name, "")
                     expressionPart = expressionPart +
                         " And " +
                         "Not (" +
-                        "OSTM_Tasks->Responsible = " & Chr(34) & filter.ShowForResponsibleUser.Name & Chr(34) & " And " +
+                        "OSTM_Tasks->Responsible = " & Chr(34) & responsibleUserName & Chr(34) & " And " +
                         "(OSTM_Tasks->Status = " & statusCompleted & " Or OSTM_Tasks->Status = " & statusAccepted & ")" +
-                        ") And Not (OSTM_Tasks->CreatedBy = " & Chr(34) & filter.ShowForResponsibleUser.Name & Chr(34) & " And OSTM_Tasks->Status = " & statusCompleted & ")"
+                        ") And Not (OSTM_Tasks->CreatedBy = " & Chr(34) & responsibleUserName & Chr(34) & " And OSTM_Tasks->Status = " & statusCompleted & ")"
                 End If
 
             End If
@@ -626,8 +627,8 @@ Public Class DbServerTaskRepository
     Private Sub CheckCreateRecurringTasks()
         Dim recurringTasks As IList(Of ITask) = GetAll(PrqRepeatCondition)
 
-        _taskTable.Indexes.SetActiveIndex("RecurringParentIdDone")
         For Each recurringTaskDefinition As ITask In recurringTasks
+            _taskTable.Indexes.SetActiveIndex("RecurringParentIdDone")
             Dim found As Boolean = _taskTable.Find(recurringTaskDefinition.Id.ToString & "0", OrgDbNavEnum.OrgDbSeekFirst)
 
             If Not found Then CreateRecurringTask(recurringTaskDefinition)
@@ -862,7 +863,7 @@ Public Class DbServerTaskRepository
 
             End With
 
-            Dim currentUserName As String = _dbUserRepository.GetCurrentUser.Name
+            Dim currentUserName As String = _dbUserRepository.GetCurrentUser.Name.ToLower
 
             Dim isInResponsibleUserGroup As Boolean = Not String.IsNullOrEmpty(tempTask.ResponsibleGroup.Name) AndAlso _dbUserRepository.GetCurrentUser.Groups.Contains(tempTask.ResponsibleGroup)
             ' The task counts as delegated when the current user created it, someone else is
