@@ -3,6 +3,8 @@ Imports braraVio.AddOns.TaskManager.Model.EventArguments
 
 Public Class TableWithEvents
 
+    Private Shared ReadOnly _logger As log4net.ILog = log4net.LogManager.GetLogger(GetType(TableWithEvents))
+
     Public Event TableChanged(sender As Object, e As AlarmTableChangedEventArgs)
 
     Protected Overridable Sub OnTableChanged(ByVal changedAspect As OrgDbTableChangedEnum)
@@ -19,6 +21,7 @@ Public Class TableWithEvents
                 RaiseEvent TableChanged(Me, New AlarmTableChangedEventArgs(Table.Name, Table.RecordOid))
             End If
         Catch ex As Exception
+            _logger.Error("Exception at OnTableChanged", ex)
 
         End Try
     End Sub
