@@ -1058,6 +1058,7 @@ Imports System.Runtime.InteropServices
                 Else
                     bResult = False
                 End If
+                noteForm.Dispose()
                 noteForm = Nothing
                 FreeMemory()
             Else
@@ -1164,8 +1165,8 @@ Imports System.Runtime.InteropServices
             ' The search is asked to open the matching contact (_bTryOpen is True). It yields ""
             ' when no search object exists.
             sSearchResult = Search_And_Try_Open_For_CTI_Client(_sNumber)
-            If sSearchResult = "" Then
-
+            If sSearchResult <> "" Then
+                _result = True
             End If
             WriteDebugLog(System.Reflection.MethodBase.GetCurrentMethod.Name & "; _sNumber=" & _sNumber & "; sSearchResult=" & sSearchResult)
         Catch ex As Exception
