@@ -647,7 +647,7 @@ Partial Class frmOptions
         Me.cbOutExNr.Name = "cbOutExNr"
         Me.cbOutExNr.Size = New System.Drawing.Size(93, 21)
         Me.cbOutExNr.TabIndex = 13
-        Me.cbOutExNr.Text = "PnoneNo*"
+        Me.cbOutExNr.Text = "PhoneNo*"
         '
         'cbOutInNr
         '
