@@ -451,7 +451,7 @@ Friend Class frmOptions
         If lvSearch.SelectedItems.Count < 1 Then
             SearchListUp_Button.Enabled = False
             SearchListDown_Button.Enabled = False
-            SearchNew_Button.Enabled = False
+            SearchNew_Button.Enabled = m_DbAdmin
             SearchEdit_Button.Enabled = False
             SearchDelete_Button.Enabled = False
         Else
@@ -498,6 +498,7 @@ Friend Class frmOptions
     Private Sub OK_Button_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OK_Button.Click
 
         Try
+            If Not CheckConfiguration() Then Exit Sub
             ' DialogResult is set before any saving, so a modal caller receives OK even if a later
             ' step throws and is only reported.
             DialogResult = System.Windows.Forms.DialogResult.OK
@@ -742,6 +743,7 @@ Friend Class frmOptions
                     lvSearch.Items(index).Selected = True
                 End If
             End If
+            oPres.Dispose()
 
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
@@ -923,6 +925,7 @@ Friend Class frmOptions
                 rTmp = frm.m_rSaveTable
                 SaveAddTable(rTmp)
             End If
+            frm.Dispose()
 
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
@@ -960,6 +963,7 @@ Friend Class frmOptions
                     rTmp = frm.m_rSaveTable
                     SaveReWriteTable(rTmp)
                 End If
+                frm.Dispose()
             End If
 
 
