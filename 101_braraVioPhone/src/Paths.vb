@@ -31,7 +31,7 @@ Module Paths
 	End Function
 	Friend Function GetDatLanguageDbPath() As String
 		Dim targetPath = Path.Combine(GetWorkingDir(), "peldeVexLang.dat")
-		Dim sourcePath = Path.Combine(My.Application.Info.DirectoryPath, "peldeVex.dat")
+		Dim sourcePath = Path.Combine(My.Application.Info.DirectoryPath, "peldeVexLang.dat")
 		' Replaced whenever missing or older than the shipped file, so local edits are lost
 		' after an update.
 		If Not File.Exists(targetPath) OrElse File.GetLastWriteTime(targetPath) < File.GetLastWriteTime(sourcePath) Then
