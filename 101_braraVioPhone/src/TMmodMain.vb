@@ -96,13 +96,14 @@ Friend Module TMmodMain
 
         On Error GoTo Wait_E
 
-        Dim start As Single
+        Dim start As Double
 
-        start = CSng(DateAndTime.Timer)
+        start = DateAndTime.Timer
 
         ' Pumping messages keeps the window responsive, but it lets other event handlers run
         ' before this returns.
         Do Until DateAndTime.Timer - start >= sec
+            If DateAndTime.Timer < start Then start -= 86400
             If bdoEvents = True Then System.Windows.Forms.Application.DoEvents()
         Loop
         Exit Sub
