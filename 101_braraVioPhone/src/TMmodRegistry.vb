@@ -240,6 +240,8 @@ Module TMmodRegistry
                 ElseIf hKey = eRegistryRootKey.HKEY_USERS Then
                     bolmustflushUsers = True
                 End If
+            Else
+                RegistrySave = ReturnCode
             End If
 
             'close key
@@ -269,11 +271,12 @@ Module TMmodRegistry
     End Function
 
     ''' <summary>
-    ''' Deletes the value sValue under sKey. No return value is assigned, so callers always receive
-    ''' 0 (ERROR_NONE).
+    ''' Deletes the value sValue under sKey. Returns the result of opening the key or of deleting
+    ''' the value.
     ''' </summary>
     Friend Function DeleteRegValue1(ByVal hKey As eRegistryRootKey, ByVal sKey As String, ByVal sValue As String) As eRegistryErrorCodes
         Dim Varhandle As Integer
+        Dim ReturnCode As eRegistryErrorCodes
 
         If Microsoft.VisualBasic.Right(sKey, 1) = "\" Then
             sKey = Microsoft.VisualBasic.Left(sKey, Len(sKey) - 1)
@@ -293,12 +296,14 @@ Module TMmodRegistry
             MsgBox("Sourcecode-Error: modRegistry.GetRegValue")
         End If
 
-        ' If the key cannot be opened, nothing is deleted and nothing is reported. The
-        ' RegDeleteValue result is ignored as well.
-        If RegOpenKeyEx(hKey, sKey, 0, eKeyRights.KEY_WRITE, Varhandle) = 0 Then
-            RegDeleteValue(Varhandle, sValue)
+        ' If the key cannot be opened, nothing is deleted and the open error is returned.
+        ' Otherwise the RegDeleteValue result is returned.
+        ReturnCode = CType(RegOpenKeyEx(hKey, sKey, 0, eKeyRights.KEY_WRITE, Varhandle), eRegistryErrorCodes)
+        If ReturnCode = 0 Then
+            ReturnCode = CType(RegDeleteValue(Varhandle, sValue), eRegistryErrorCodes)
             RegCloseKey(Varhandle)
         End If
+        Return ReturnCode
 
     End Function
 
