@@ -115,8 +115,8 @@ Public Class clsCTI_Client_DataExchange
             sContactNumberFromRegistry = Contact_Open_Param_Get()
             ' The empty check stops the self-made clear from looping back into another open.
             If sContactNumberFromRegistry <> String.Empty Then
-                Contact_Open(sContactNumberFromRegistry)
                 Contact_Open_Param_Clear()
+                Contact_Open(sContactNumberFromRegistry)
             End If
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
