@@ -1287,6 +1287,7 @@ Friend Class clsConfiguration
 				sValue = GetConfigValueOld("PELDEVEX_UserSettings.PELDEVEX_PrefixToAdd", "")
 				SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_PrefixToAdd", sValue)
 			Else
+				SetConfigValueD("PELDEVEX_UserSettings.PELDEVEX_SaveInDBFlag", sValue)
 				sValue = GetConfigValueOld("PELDEVEX_UserSettings.PELDEVEX_PBXFlag", "0")
 				SetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_PBXFlag", sValue)
 				sValue = GetConfigValueOld("PELDEVEX_UserSettings.PELDEVEX_LenInternalNum", "3")
