@@ -263,14 +263,14 @@ Imports System.Runtime.InteropServices
             Dim itm As Table
             bRet = False
             If IsDb() Then
-                ' Each name fills the current last slot before the array grows by one, so three
-                ' tables give four elements with the last one Nothing.
+                ' Each name fills the current last slot before the array grows by one, and the
+                ' spare last slot is cut off after the loop.
                 ReDim tb(0)
                 For Each itm In mDatabase.Tables
                     tb(UBound(tb)) = itm.Name
                     ReDim Preserve tb(tb.Length)
                 Next
-                ReDim Preserve tb(UBound(tb))
+                ReDim Preserve tb(UBound(tb) - 1)
                 bRet = True
             End If
             itm = Nothing
