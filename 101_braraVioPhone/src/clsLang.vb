@@ -140,7 +140,9 @@ Imports System.Data.OleDb
                     If myReader1.Read() Then
                         s = "" & myReader1(0)
                     End If
+                    myReader1.Dispose()
                     myReader1 = Nothing
+                    l.Dispose()
                     l = Nothing
                 Catch ex As Exception
                     ' After a failed query the connection is closed, so later calls return only
@@ -251,7 +253,8 @@ Imports System.Data.OleDb
                 If t.Items(i).Name <> "" Then
                     col.Add(t.Items(i))
                 End If
-                tt = t.Items(i)
+                tt = TryCast(t.Items(i), ToolStripMenuItem)
+                If tt Is Nothing Then Continue For
                 Dim j As Integer
                 ' Only one submenu level is collected; deeper entries keep their text.
                 For j = 0 To tt.DropDownItems.Count - 1
@@ -300,9 +303,9 @@ Imports System.Data.OleDb
         If contr Is Nothing Then Exit Sub
         If col Is Nothing Then Exit Sub
         If col.Count < 1 Then Exit Sub
-        ' A name missing from the table yields Nothing, which CStr turns into "", so the control
-        ' keeps its text.
-        Dim caption As String = CStr(col.Item(contr.Name))
+        ' A name missing from the table yields Nothing and an empty cell DBNull; both concatenate
+        ' to "", so the control keeps its text.
+        Dim caption As String = "" & col.Item(contr.Name)
         If caption <> "" Then
 
             If TypeOf contr Is ToolStripComboBox Then
@@ -346,6 +349,7 @@ Imports System.Data.OleDb
                     ' untranslated.
                     col.Add((dr.Item(0)), (dr.Item(1)))
                 Loop
+                dr.Dispose()
 
             End If
 
