@@ -319,9 +319,7 @@ Imports SolsaNor
 		Try
 			Dim nLineId As Long = GetLineIdByName(sName)
 
-			GetLineInfoById(nLineId)
-
-			GetLineInfoByName = True
+			GetLineInfoByName = GetLineInfoById(nLineId)
 		Catch ex As Exception
 			ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
 
@@ -336,9 +334,7 @@ Imports SolsaNor
 	Private Function GetLineInfo() As Boolean
 		GetLineInfo = False
 		Try
-			GetLineInfoById(sctLine.nId)
-
-			GetLineInfo = True
+			GetLineInfo = GetLineInfoById(sctLine.nId)
 		Catch ex As Exception
 			ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
 
@@ -752,7 +748,6 @@ Imports SolsaNor
                            End If
 
                        End If
-					CallStruct.sCalledPhoneNum = TMCall.Address
 					CallStruct.nStatus = TMCall.etmCallState.etmcsConferenced
 					CallStruct.sId = TMCall.Key
 					CallStruct.bCanConference = TMCall.CanConference
@@ -777,7 +772,6 @@ Imports SolsaNor
                                CallStruct.sCalledPhoneNum = sLastPhoneNumberClip
                            End If
                        End If
-					CallStruct.sCalledPhoneNum = TMCall.Address
 					CallStruct.nStatus = TMCall.etmCallState.etmcsDisconnected
 					CallStruct.sId = TMCall.Key
 					CallStruct.bCanConference = TMCall.CanConference
@@ -803,7 +797,6 @@ Imports SolsaNor
                            End If
 
                        End If
-					CallStruct.sCalledPhoneNum = TMCall.Address
 					CallStruct.nStatus = TMCall.etmCallState.etmcsProceeding
 					CallStruct.sId = TMCall.Key
 					CallStruct.bCanConference = TMCall.CanConference
@@ -829,7 +822,6 @@ Imports SolsaNor
                            End If
 
                        End If
-					CallStruct.sCalledPhoneNum = TMCall.Address
 					CallStruct.nStatus = TMCall.etmCallState.etmcsRingBack
 					CallStruct.sId = TMCall.Key
 					CallStruct.bCanConference = TMCall.CanConference
