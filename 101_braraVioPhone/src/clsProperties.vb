@@ -213,7 +213,9 @@ Imports braraVio.Phone.modMain
             End While
 
             ' add any table settings to database.
-            Call TablePropertiesSave(cConfiguration)
+            If Not TablePropertiesSave(cConfiguration) Then
+                TableSaveRecordPropertiesSave = False
+            End If
         Catch ex As Exception
             Call ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message)
             TableSaveRecordPropertiesSave = False
@@ -524,8 +526,8 @@ Imports braraVio.Phone.modMain
                     ' example, "A<tab>B<tab>C" is stored as "B[->]C[->]A" and read back as
                     ' "A<tab>B<tab>C".
                     sProperties = sProperties & vParts(1) & "[->]" & vParts(2) & "[->]" & vParts(0) & vbNewLine
-                    nIndex = nIndex + 1
                 End If
+                nIndex = nIndex + 1
             End While
             myApp.oDatabase.WriteProperties(sProperties, "", PropertyTypeEnum.PROP_DBINCOMING)
         Catch ex As Exception
