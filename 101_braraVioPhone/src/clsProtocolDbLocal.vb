@@ -32,8 +32,8 @@ Imports System.Data.OleDb
 
         Dim tmpErgString As String
         ' Left at the default Date. The connected duration is stored as this base plus the span,
-        ' so a 90 second call becomes base + 00:01:30. GetRecordAsObject subtracts the same
-        ' default Date, so both sides must keep this base.
+        ' so a 90 second call becomes base + 00:01:30. Only the time part reaches the database,
+        ' which stores it on its own base day; GetRecordAsObject subtracts that base day.
         Dim tmpDbDateString As Date
 
         tmpErgString = "INSERT INTO Protocol " & _
@@ -42,7 +42,7 @@ Imports System.Data.OleDb
                         "VALUES (" & _
                             "'" & CStr(oCall.EX_BeginTime) & "'," & _
                             "'" & SqlText(oCall.EX_CallerName) & "'," & _
-                            CStr(oCall.EX_Charges) & "," & _
+                            Convert.ToString(oCall.EX_Charges, System.Globalization.CultureInfo.InvariantCulture) & "," & _
                             "'" & SqlText(oCall.EX_ChargeUnits) & "'," & _
                             "'" & CStr(tmpDbDateString + oCall.EX_ConnectedTime) & "'," & _
                             "'" & SqlText(oCall.EX_ExternalPhoneNo) & "'," & _
@@ -76,7 +76,7 @@ Imports System.Data.OleDb
         tmpErgString = "UPDATE Protocol SET " & _
                             "BeginTime='" & CStr(oCall.EX_BeginTime) & "'," & _
                             "CallerName='" & SqlText(oCall.EX_CallerName) & "'," & _
-                            "Charges=" & Convert.ToDouble(oCall.EX_Charges) & "," & _
+                            "Charges=" & Convert.ToDouble(oCall.EX_Charges).ToString(System.Globalization.CultureInfo.InvariantCulture) & "," & _
                             "ChargeUnits='" & SqlText(oCall.EX_ChargeUnits) & "'," & _
                             "ConnectedTime='" & CStr(tmpDbDateString + oCall.EX_ConnectedTime) & "'," & _
                             "ExternalPhoneNo='" & SqlText(oCall.EX_ExternalPhoneNo) & "'," & _
@@ -177,10 +177,11 @@ Imports System.Data.OleDb
                 End While
 
             Finally
-                ' Releases the enumerator even when a statement throws.
+                ' Releases the enumerator and the connection even when a statement throws.
                 If TypeOf oEnumerator Is IDisposable Then
                     TryCast(oEnumerator, IDisposable).Dispose()
                 End If
+                oConnection.Close()
             End Try
 
             coCommand.Connection.Close()
@@ -206,9 +207,9 @@ Imports System.Data.OleDb
         oCall.EX_ProtocolListKey = sKey
         oCall.EX_ListViewKey = sKey
         oCall.EX_BeginTime = oReader.GetDateTime(1)
-        Dim dumDate As Date
-        ' Inverse of the write side: subtracting the default Date turns the stored value back into
-        ' the connected duration.
+        Dim dumDate As Date = Date.FromOADate(0)
+        ' Inverse of the write side: subtracting the database's base day turns the stored value
+        ' back into the connected duration.
         oCall.EX_ConnectedTime = oReader.GetDateTime(5) - dumDate
         oCall.EX_ExternalPhoneNo = oReader.GetString(6)
         oCall.EX_Inbound = oReader.GetBoolean(7)
@@ -239,12 +240,12 @@ Imports System.Data.OleDb
     Friend Function ReadRecords(ByRef oCollection As Collection, ByVal sUsername As String) As Boolean
         '   Liste der aktuellen Anrufe mit OLE-Datenbank synchronisieren
         '   TheCall ListView gets the protocol data
+        Dim oConnection As OleDbConnection = Nothing
+        Dim reader As OleDbDataReader = Nothing
         Try
             Dim sCurrentConnectionString As String
             Dim sDbPath As String
-            Dim oConnection As OleDbConnection
             Dim coCommand As OleDbCommand
-            Dim reader As OleDbDataReader
             Dim oCall As TheCall
 
             sDbPath = GetLocalDbPath()
@@ -285,6 +286,8 @@ Imports System.Data.OleDb
             Return True
         Catch ex As Exception
             ErrorAction(GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
+            If reader IsNot Nothing Then reader.Close()
+            If oConnection IsNot Nothing Then oConnection.Close()
             Return False
         End Try
     End Function
