@@ -24,8 +24,6 @@ Option Explicit On
         oCall = New TheCall
         GetRecordAsObject = Nothing
 
-        Dim DestHour As Date
-
         Dim sListViewKey As String
         ' The same key serves as the collection key and the list view key.
         sListViewKey = "P_" & GetProtocolListKey()
@@ -39,10 +37,10 @@ Option Explicit On
 
         oCall.EX_BeginTime = CDate(aValues(orgFieldName.orgBeginTime, i).ToString)
 
-        ' DestHour is never assigned, so it holds the default Date. The difference of two Dates is
-        ' a TimeSpan, so the stored date turns back into a duration. For example, a stored
-        ' 00:01:30 on that base date reads back as 90 seconds.
-        oCall.EX_ConnectedTime = CDate(aValues(orgFieldName.orgConnectedTime, i).ToString) - DestHour
+        ' The duration is written as a time on the default Date, which the database server keeps
+        ' on its own base day (a COM DATE puts it on 30.12.1899), so only the time of day turns
+        ' back into the duration. For example, a stored 00:01:30 reads back as 90 seconds.
+        oCall.EX_ConnectedTime = CDate(aValues(orgFieldName.orgConnectedTime, i).ToString).TimeOfDay
 
         oCall.EX_ExternalPhoneNo = CStr(aValues(orgFieldName.orgExternalPhoneNo, i).ToString)
         oCall.EX_Inbound = CBool(aValues(orgFieldName.orgInbound, i).ToString)
@@ -140,7 +138,11 @@ Option Explicit On
                         ' Adding each call before position 1 reverses the read order, so the last
                         ' row read ends up first. A duplicate key raises an error, which
                         ' ReadRecords catches and reports as False.
-                        oCollection.Add(oCall, oCall.EX_ProtocolListKey, 1)
+                        If oCollection.Count = 0 Then
+                            oCollection.Add(oCall, oCall.EX_ProtocolListKey)
+                        Else
+                            oCollection.Add(oCall, oCall.EX_ProtocolListKey, 1)
+                        End If
 
 
                         iRecordCounter = iRecordCounter + 1
@@ -191,8 +193,8 @@ Exit_Function:
             oTable.Fields("CallerName").Value = oCall.EX_CallerName
             oTable.Fields("Charges").Value = CDbl(oCall.EX_Charges)
             oTable.Fields("ChargeUnits").Value = oCall.EX_ChargeUnits
-            ' Stores the duration as a Date on the same default base that GetRecordAsObject
-            ' subtracts. For example, 90 seconds is written as 00:01:30 on that date.
+            ' Stores the duration as a time on the default Date; GetRecordAsObject reads back its
+            ' time of day. For example, 90 seconds is written as 00:01:30 on that date.
             oTable.Fields("ConnectedTime").Value = DestHour + oCall.EX_ConnectedTime
             oTable.Fields("ExternalPhoneNo").Value = oCall.EX_ExternalPhoneNo
             oTable.Fields("Inbound").Value = oCall.EX_Inbound
@@ -370,7 +372,10 @@ Exit_Function:
             ' False.
             oTable = oDB.Tables(cTable)
 
-            InsertRecord(oCall, oTable)
+            If InsertRecord(oCall, oTable) = False Then
+                Insert = False
+                Exit Function
+            End If
 
             ' Clearing the flag keeps a later WriteRecords from inserting the same call a second
             ' time.
