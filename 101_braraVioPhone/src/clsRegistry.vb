@@ -28,10 +28,12 @@ Imports Microsoft.Win32
 			''  Create the registry key
 			k = Registry.CurrentUser.OpenSubKey(PHONE_REG_KEY, True)
 			If Not k Is Nothing Then
-				' Deleting and recreating the key means the saved set is exactly the non-empty
+				' Deleting every value of the key means the saved set is exactly the non-empty
 				' pairs in colConf. Names missing from colConf, or with an empty value, do not
-				' survive the save.
-				Registry.CurrentUser.DeleteSubKey(PHONE_REG_KEY)
+				' survive the save. The typed subkeys are kept.
+				For Each sOldName As String In k.GetValueNames()
+					k.DeleteValue(sOldName)
+				Next
 				If Not k Is Nothing Then
 					k.Close()
 				End If
