@@ -4,7 +4,7 @@ Friend Class frmAbout
     Private Sub frmAbout_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyUp
         ' Reaches the form because KeyPreview is set; otherwise the focused control would get the
         ' key.
-        If e.KeyCode = Keys.Execute Then
+        If e.KeyCode = Keys.Escape Then
             Me.Close()
         End If
     End Sub
