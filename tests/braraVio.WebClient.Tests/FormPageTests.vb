@@ -3,7 +3,7 @@ Imports System.Net.Http
 Imports System.Text.RegularExpressions
 
 ''' <summary>
-''' The site on a template whose address form has, beside its text boxes (Telefon1 added), a lookup list (Kategorie)
+''' The site on a template whose address form has, beside its text boxes (Telefon1 added, with a default), a lookup list (Kategorie)
 ''' and two tab pages: the users (Betreuer) and a date (Geburtstag); a radio list (Status), radio buttons in two columns
 ''' (Stufe, from the list Stufen) and a document (Angebot). Its Adressen have an index on Vorname: Schmidt (Kunde,
 ''' MUELLER, aktiv, born 14.03.1975, level 3) and Weber (Lieferant, ADMIN, inaktiv, level 1, an offer); its contacts
@@ -16,7 +16,7 @@ Public Class FormSite
         Dim file As String = Path.Combine(Root, "App_Data", "crm.odb")
         Dim database As XDocument = XDocument.Load(file)
         Dim adressen As XElement = database...<table>.Single(Function(t) t.@name = "Adressen")
-        adressen.<field>.Last().AddAfterSelf(<field name="Telefon1" type="BSTR"/>, <field name="Kategorie" type="BSTR" lookupValues="Kategorie"/>,
+        adressen.<field>.Last().AddAfterSelf(<field name="Telefon1" type="BSTR" default="'0000'"/>, <field name="Kategorie" type="BSTR" lookupValues="Kategorie"/>,
                                              <field name="Betreuer" type="BSTR"/>, <field name="Status" type="BSTR" lookupValues="Status"/>,
                                              <field name="Geburtstag" type="DATE"/>, <field name="Stufe" type="LONG" lookupValues="Stufen"/>, <field name="Angebot" type="DOCUMENT"/>)
         adressen.<index>.Last().AddAfterSelf(<index name="Vorname" field="Vorname"/>)
@@ -63,7 +63,8 @@ End Class
 
 ''' <summary>
 ''' The address form page of the web client and the navigation bar above it: the bar's index choice orders
-''' the form's list; a row click or Markieren shows the record's lists, which a save then keeps; Neu empties
+''' the form's list; a text box shows the stored value, not its field's default; a row click or Markieren shows the
+''' record's lists, which a save then keeps; Neu empties
 ''' the form; Kopieren inserts the copy once; the date and the radio buttons in columns show the stored value and
 ''' save the one entered; "Detaildatensatz löschen" deletes the address's contacts; after a row click the document
 ''' button's menu downloads the clicked record's document.
@@ -137,6 +138,15 @@ Public Class FormPageTests
 
         names = list()
         Assert.True(names.IndexOf("Weber") >= 0 AndAlso names.IndexOf("Weber") < names.IndexOf("Schmidt"))
+    End Sub
+
+    <Fact>
+    Public Sub TextBox_ShowsTheStoredValue_NotTheFieldsDefault()
+        Dim client As HttpClient = _site.LoggedInClient()
+
+        Dim page As String = TestSite.GetPage(client, Form)
+
+        Assert.Equal({"Schmidt", "040 123"}, Values(page, "Name", "Telefon1"))
     End Sub
 
     <Fact>
