@@ -135,6 +135,35 @@ Public Class PhoneTests
     End Sub
 
     <Fact>
+    Public Sub LegacySettings_KeptOnTheMachine_KeepTheirLineAfterTheConversion()
+        ' The settings of an older version: plain values under the phone's key and no TypeD key
+        ' yet; the connection settings were kept on the machine (SaveInDBFlag 0).
+        Dim oTypeD As RegistryKey = Registry.CurrentUser.OpenSubKey(clsRegistry.PHONE_REG_KEY_D)
+        Dim oSaved As Dictionary(Of String, Object) = oTypeD.GetValueNames().ToDictionary(Function(n) n, Function(n) oTypeD.GetValue(n))
+        oTypeD.Close()
+        Registry.CurrentUser.DeleteSubKey(clsRegistry.PHONE_REG_KEY_D)
+        Dim oRoot As RegistryKey = Registry.CurrentUser.CreateSubKey(clsRegistry.PHONE_REG_KEY)
+        Dim oConfiguration As New clsConfiguration
+        Try
+            oRoot.SetValue("PELDEVEX_UserSettings.PELDEVEX_SaveInDBFlag", "0")
+            oRoot.SetValue("PELDEVEX_UserSettings.PELDEVEX_LineName", "SolsaNor line 2")
+            oConfiguration.Read()
+        Finally
+            oRoot.DeleteValue("PELDEVEX_UserSettings.PELDEVEX_SaveInDBFlag")
+            oRoot.DeleteValue("PELDEVEX_UserSettings.PELDEVEX_LineName")
+            oRoot.Close()
+            oTypeD = Registry.CurrentUser.CreateSubKey(clsRegistry.PHONE_REG_KEY_D)
+            For Each oValue As KeyValuePair(Of String, Object) In oSaved
+                oTypeD.SetValue(oValue.Key, oValue.Value)
+            Next
+            oTypeD.Close()
+        End Try
+
+        ' The line that the options dialog and the start read back.
+        Assert.Equal("SolsaNor line 2", oConfiguration.GetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_LineName", ""))
+    End Sub
+
+    <Fact>
     Public Sub Forward_OnATransferLine_HandsTheConnectedCallOverToTheNumberGiven()
         ' What the window's Forward does for a connected call, after the number dialog: a call to the
         ' number given (the device holds the first one for the transfer), then the transfer.
