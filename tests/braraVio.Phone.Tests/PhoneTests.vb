@@ -164,6 +164,21 @@ Public Class PhoneTests
     End Sub
 
     <Fact>
+    Public Sub Options_LetTheAdminAddASearchRule_WithNoRuleSelected()
+        Dim oForm As New frmOptions With {.m_Db = True, .m_DbAdmin = True}
+        oForm.Show()
+        Try
+            ' On the search tab the admin selects a rule, then clicks an empty area of the list.
+            oForm.OptionTabControl.SelectedTab = oForm.tpSearch
+            oForm.lvSearch.Items(0).Selected = True
+            oForm.lvSearch.Items(0).Selected = False
+            Assert.True(oForm.SearchNew_Button.Enabled)
+        Finally
+            oForm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Forward_OnATransferLine_HandsTheConnectedCallOverToTheNumberGiven()
         ' What the window's Forward does for a connected call, after the number dialog: a call to the
         ' number given (the device holds the first one for the transfer), then the transfer.
