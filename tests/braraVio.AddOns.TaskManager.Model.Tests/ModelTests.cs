@@ -1,3 +1,4 @@
+using System;
 using System.Collections.Generic;
 using System.Linq;
 using braraVio.AddOns.TaskManager.Model;
@@ -53,6 +54,14 @@ namespace braraVio.AddOns.TaskManager.Model.Tests
             Assert.Equal("Vertrieb; Messe", loaded.ShowForSpecifiedCategories);
             Assert.Equal(7, loaded.ShowUpcomingTasks);
             Assert.True(loaded.UpcomingTasksNextWeek);
+        }
+
+        [Fact]
+        public void Alarm_KeepsAChosenRemindTimeDaysBeforeItsEnd()
+        {
+            var alarm = new Alarm(true, true, true, true, true, true, true, true, true, true, true, true, true, null) { EndDate = new DateTime(2030, 3, 14, 10, 0, 0) };
+            alarm.RemindTime = new DateTime(2030, 3, 11, 9, 0, 0);
+            Assert.Equal(new DateTime(2030, 3, 11, 9, 0, 0), alarm.RemindTime);
         }
     }
 }
