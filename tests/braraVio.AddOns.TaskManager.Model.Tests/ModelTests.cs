@@ -63,5 +63,12 @@ namespace braraVio.AddOns.TaskManager.Model.Tests
             alarm.RemindTime = new DateTime(2030, 3, 11, 9, 0, 0);
             Assert.Equal(new DateTime(2030, 3, 11, 9, 0, 0), alarm.RemindTime);
         }
+
+        [Fact]
+        public void WeeklyRepeat_WithNoWeekdayYet_HasNoNextTask()
+        {
+            var repeat = new Repeat { RepeatType = RepeatType.Every_week, RepeatEvery = 1, RepeatEndDate = new DateTime(2030, 3, 14) };
+            Assert.Equal("", repeat.NextTask);
+        }
     }
 }
