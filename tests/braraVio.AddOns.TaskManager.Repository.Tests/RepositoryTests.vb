@@ -82,6 +82,37 @@ Public Class RepositoryTests
     End Sub
 
     <Fact>
+    Public Sub RecurringTasks_EachKeepOneOpenOccurrence_WhenAnEarlierOneIsMissingItsOwn()
+        Dim db As Database = OpenCopy()
+        Dim admin As Model.User = New DbUserRepository(db).GetCurrentUser()
+        Dim repository As New DbServerTaskRepository(db)
+        Dim definitions As New List(Of Task)
+        For Each subject As String In {"Wochenbericht", "Kassenbuch"}
+            Dim definition As New Task(admin, admin) With {
+                .Subject = subject, .IsRecurring = True,
+                .RepeatPeriod = New Repeat With {.RepeatType = RepeatType.Daily, .RepeatEvery = 1, .RepeatStartDate = New Date(2030, 3, 14)},
+                .RepeatInfo = New RepeatInfo()}
+            repository.Insert(definition)
+            definitions.Add(definition)
+        Next
+
+        ' Making a repository creates the open occurrences; then the first one is completed as 094's
+        ' OneNote add-in does it (DoneInPercent 100, Status 5), so it lacks an open one at the next start.
+        repository = New DbServerTaskRepository(db)
+        Dim tasks As Table = db.Tables("OSTM_Tasks")
+        tasks.Indexes.SetActiveIndex("RecurringParentIdDone")
+        Assert.True(tasks.Find(definitions(0).Id.ToString() & "0"))
+        tasks.Fields("DoneInPercent").Value = 100
+        tasks.Fields("Status").Value = 5
+        tasks.Write()
+
+        repository = New DbServerTaskRepository(db)
+        For Each definition As Task In definitions
+            Assert.Single(repository.GetAll().Where(Function(t) t.RecurringParentId = definition.Id AndAlso t.DoneInPercent < 100))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub Alarms_AreReadFromTheAlarmPropertyOfATable()
         ' The task manager's own session of the client's database, beside the client.
         Dim client As New braraVio.Interop.Data.ApplicationClass()
