@@ -44,6 +44,16 @@ Public Class RepositoryTests
     End Sub
 
     <Fact>
+    Public Sub TaskForAnotherUser_IsReadBackAsDelegatedByItsCreator()
+        Dim db As Database = OpenCopy()
+        Dim users As New DbUserRepository(db)
+        Dim task As New Task(users.GetUserByName("MEIER"), users.GetCurrentUser()) With {.Subject = "Muster anfragen"}
+        Dim repository As New DbServerTaskRepository(db)
+        repository.Insert(task)
+        Assert.True(repository.GetById(task.Id).IsDelegated)
+    End Sub
+
+    <Fact>
     Public Sub GroupTask_IsReadBackWithTheGroupsMembers_AndTheCategoriesComeFromTheListVariable()
         Dim db As Database = OpenCopy()
         Dim users As New DbUserRepository(db)
