@@ -166,6 +166,15 @@ Public Class RepositoryTests
     End Sub
 
     <Fact>
+    Public Sub AGroupWithoutMembers_FiltersTasksAndAlarmsWithoutError()
+        Dim db As Database = OpenCopy()
+        ' As the user picks the group in the task manager's filter, in place of the current user.
+        Dim filter As New Filter With {.ShowForResponsibleUser = New DbUserRepository(db).GetCurrentUser(), .ShowForResponsibleGroup = New Group("Messe", New List(Of Model.User)())}
+        Assert.Empty(New DbAlarmRepository(db, Nothing).GetAlarms(filter))
+        Assert.Empty(New DbServerTaskRepository(db).GetTasks(filter))
+    End Sub
+
+    <Fact>
     Public Sub Alarm_IsCompleted()
         Dim db As Database = OpenCopy()
         Dim alarms As New DbAlarmRepository(db, Nothing)
