@@ -123,6 +123,19 @@ public sealed class RemoteDataProviderTests : IDisposable
     }
 
     [Fact]
+    public void DocumentCache_ServesALinkedDocumentFromItsFile()
+    {
+        var linked = Path.Combine(_dir, "angebot.txt");
+        File.WriteAllText(linked, "Angebot");
+        using var cache = new OrgDocumentCache();
+
+        var key = cache.Add(new OrgDataDocumentInfo { DocType = 1, LinkName = linked });
+
+        Assert.NotEqual(Guid.Empty, key);
+        Assert.Equal("Angebot", System.Text.Encoding.ASCII.GetString(cache.GetDocumentPart(key, 0).DocData));
+    }
+
+    [Fact]
     public void RemoteDataProvider_AnswersAListRequestThroughTheOrgDataProvider()
     {
         // The service's constructor builds its container, whose OrgDataProvider the factory resolves.
