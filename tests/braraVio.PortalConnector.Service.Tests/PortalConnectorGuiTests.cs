@@ -69,4 +69,11 @@ public sealed class PortalConnectorGuiTests : IDisposable
 
         Assert.True(SpinWait.SpinUntil(() => _vm.Messages?.StartsWith(Resources.Message_FailedStartService + "\n") == true, 10000), _vm.Messages);
     }
+
+    [Fact]
+    public void LockingAnEntry_IsOfferedOnlyWithASelectedInstance()
+    {
+        Assert.Null(_vm.SelectedOrgDbInstance);
+        Assert.False(_vm.LockOrgDbEntry.CanExecute(true));
+    }
 }
