@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Xml.Linq
 Imports braraVio.Calendar.Model
 Imports braraVio.Calendar.Service
 Imports braraVio.Interop.DbServer
@@ -54,6 +55,40 @@ Public Class CalendarServiceTests
         Dim reread As Entry = service.GetEntry(_database, "calA_Termine", entry.RecordOid)
         Assert.Equal("Besprechung verschoben", reread.Subject)
         Assert.Equal(New DateTime(2024, 12, 18, 9, 0, 0), reread.StartDate)
+    End Sub
+
+    <Fact>
+    Public Sub GetEntries_ComparesTheBoundsWithTheirTimeOfDay()
+        ' An afternoon range on the 17th holds the call from 14:00 to 14:30.
+        Dim entries As IList(Of Entry) = New CalendarService().GetEntries(_database, New DateTime(2024, 12, 17, 14, 15, 0), New DateTime(2024, 12, 17, 18, 0, 0))
+
+        Assert.Equal("Rückruf Weber", entries.Single().Subject)
+    End Sub
+
+    <Fact>
+    Public Sub UpdateEntry_WritesATaskToTheTasksFields()
+        _database.Close()
+        Dim doc As XDocument = XDocument.Load(_file)
+        doc.Root.Element("tables").Add(XElement.Parse(
+            "<table name=""OSTM_Tasks""><field name=""ID"" type=""LONG"" counter=""true"" /><field name=""StartDate"" type=""DATE"" />" &
+            "<field name=""EndDate"" type=""DATE"" /><field name=""Subject"" type=""BSTR"" /><field name=""Description"" type=""BSTR"" />" &
+            "<field name=""Responsible"" type=""BSTR"" /><field name=""AngelegtDurch"" type=""BSTR"" /><index name=""ID"" field=""ID"" />" &
+            "<record oid=""{4e5f6071-8293-4a4b-b5c6-d7e8f90a1b2c}""><value field=""ID"">1</value><value field=""StartDate"">2024-12-18T08:00:00</value>" &
+            "<value field=""EndDate"">2024-12-18T09:00:00</value><value field=""Subject"">Angebot schreiben</value><value field=""Description""></value>" &
+            "<value field=""Responsible"">ADMIN</value><value field=""AngelegtDurch"">ADMIN</value></record></table>"))
+        doc.Save(_file)
+        Dim database As Database = New Server().Open(_file, "ADMIN", "secret")
+        Dim service As New CalendarService()
+        Dim entry As Entry = service.GetEntry(database, "OSTM_Tasks", "{4e5f6071-8293-4a4b-b5c6-d7e8f90a1b2c}")
+        entry.Subject = "Angebot verschickt"
+        entry.Responsible = "MUELLER"
+
+        service.UpdateEntry(database, entry)
+
+        Dim reread As Entry = service.GetEntry(database, "OSTM_Tasks", entry.RecordOid)
+        database.Close()
+        Assert.Equal("Angebot verschickt", reread.Subject)
+        Assert.Equal("MUELLER", reread.Responsible)
     End Sub
 
     <Fact>
