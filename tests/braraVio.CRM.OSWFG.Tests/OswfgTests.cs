@@ -84,6 +84,29 @@ public sealed class OswfgTests : IDisposable
     }
 
     [Fact]
+    public void CreateWorkflow_WritesNothingForAnUnknownTemplate()
+    {
+        Assert.Throws<ArgumentException>(() => new DbRepository(_db).CreateWorkflow("NO-SUCH", null));
+
+        Assert.Empty(Records(_dbFile, "Vorgaenge"));
+        Assert.Empty(Records(_dbFile, "Aktivitaeten"));
+    }
+
+    [Fact]
+    public void GetWorkflowResponsibility_GivesNoUserWhenTheTemplatesResponsibleWasDeleted()
+    {
+        _db.Close();
+        var doc = XDocument.Load(_dbFile);
+        doc.Root.Descendants("record").Single(r => (string)r.Attribute("oid") == "w1").Elements("value").Single(v => (string)v.Attribute("field") == "Verantwortlich").Value = "FORMER";
+        doc.Save(_dbFile);
+        var db = new ServerClass().Open(_dbFile, "ADMIN", "secret");
+
+        Assert.Null(new DbRepository(db).GetWorkflowResponsibility("W1", out bool changeable, out _));
+        Assert.True(changeable);
+        db.Close();
+    }
+
+    [Fact]
     public void GetWorkflowResponsibility_ReadsTheTemplateAndKnowsNoUnknownTemplate()
     {
         var repository = new DbRepository(_db);
