@@ -72,6 +72,22 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub ReadODB_WritesTheWholeConfigWhenAFramesLayoutIsGone()
+        File.WriteAllText(_database, File.ReadAllText(_database).Replace("<frame layout=""Adressliste"" height=""1515""/>", "<frame layout=""Entfernt""/><frame layout=""Adressliste"" height=""1515""/>"))
+        Dim form1 As Form1 = Form()
+        Dim app As New braraVio.Interop.Data.ApplicationClass()
+        app.OpenDatabase(_database, "ADMIN", "secret")
+        GetType(Form1).GetField("_data", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(form1, app)
+        Assert.True(CBool([Call](form1, "CreateOutputDirectories", "Deutsch")))
+
+        [Call](form1, "ReadODB", True)
+
+        Dim config As XElement = XDocument.Load(Path.Combine(_folder, "Vorlagen", "Web (Deutsch)", "config.xml")).Root
+        Dim frames As XElement() = config.Descendants("WorkSpaceColumnFrame").ToArray()
+        Assert.Equal({"", "Adressliste", "Kontaktliste"}, frames.Select(Function(f) f.@TableLayout).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub Export_StopsAtTheRefusedWebLicence()
         Dim form1 As Form1 = Form()
         Dim export As New Thread(Sub() [Call](form1, "btnGo_Click", form1.btnGo, EventArgs.Empty)) With {.IsBackground = True}
