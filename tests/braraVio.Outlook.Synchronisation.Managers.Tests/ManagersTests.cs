@@ -62,6 +62,27 @@ namespace braraVio.Outlook.Synchronisation.Managers.Tests
         }
 
         /// <summary>
+        /// A text template without a signature of its own takes the account's signature that
+        /// Outlook put into the new mail: once, after the template text.
+        /// </summary>
+        [Fact]
+        public void A_text_template_without_signature_takes_the_account_signature_once()
+        {
+            Assert.True(_db.Tables["Adressen"].FindOid("a2"));
+            var template = new Template { Body = new List<string> { "Guten Tag %%Adressen->Name%%," }, Type = BodyType.Text };
+            var mail = (MailItem)new Application().CreateItem(OlItemType.olMailItem);
+            mail.BodyFormat = OlBodyFormat.olFormatPlain;
+            mail.Body = "Viele Grüße, Anna";
+
+            var builder = _provider.GetRequiredService<IMailBuilder>();
+            builder.Init(_db);
+            builder.BuildMail(template, mail, false);
+
+            Assert.StartsWith("Guten Tag Berg,", mail.Body);
+            Assert.EndsWith("Viele Grüße, Anna", mail.Body);
+        }
+
+        /// <summary>
         /// The CRM's GetValues rows become one object row per record: the fields, then the record's
         /// OID (row -2 of the array) and the table's name.
         /// </summary>
