@@ -83,6 +83,33 @@ namespace braraVio.Outlook.Synchronisation.Managers.Tests
         }
 
         /// <summary>
+        /// A %%document field%% entry that yields no document is skipped; the template's other
+        /// attachments still go into the mail.
+        /// </summary>
+        [Fact]
+        public void A_document_field_entry_without_a_document_is_skipped()
+        {
+            Assert.True(_db.Tables["Adressen"].FindOid("a2"));
+            var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".txt");
+            File.WriteAllText(file, "Preisliste");
+            var template = new Template { Attachments = new List<string> { "%%Adressen->Gibtsnicht%%", file }, Type = BodyType.Text, TemplatePath = Path.GetTempPath() };
+            var mail = (MailItem)new Application().CreateItem(OlItemType.olMailItem);
+
+            var builder = _provider.GetRequiredService<IMailBuilder>();
+            builder.Init(_db);
+            try
+            {
+                builder.BuildMail(template, mail, false);
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+
+            Assert.Equal(Path.GetFileName(file), mail.Attachments.Cast<Attachment>().Single().FileName);
+        }
+
+        /// <summary>
         /// The CRM's GetValues rows become one object row per record: the fields, then the record's
         /// OID (row -2 of the array) and the table's name.
         /// </summary>
