@@ -22,4 +22,13 @@ public class UserTests
         Assert.False(UserHolding("Benutzer").IsAdministrator);
         Assert.False(new User().IsAdministrator);
     }
+
+    [Fact]
+    public void IsAdministrator_AfterAssigningAPermissionByItsId()
+    {
+        var user = new User(Guid.NewGuid(), "bob", false);
+        user.AssignPermission(Guid.NewGuid());
+
+        Assert.False(user.IsAdministrator);
+    }
 }
