@@ -118,6 +118,18 @@ Public Class CalendarTests
     End Sub
 
     <Fact>
+    Public Sub EntryCount_AfterTheNextWeekIsPicked_CountsThatWeek()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Dim page As String = TestSite.GetPage(client, Url)
+        Assert.Contains("<span id=""orgCalA_lblAppEntries"">2 Termine</span>", page)
+
+        page = TestSite.PostBack(client, Url, page, New Dictionary(Of String, String) From {
+            {"__EVENTTARGET", "orgCalA$calendar"}, {"__EVENTARGUMENT", Date.Today.AddDays(7).ToString("yyyy-MM-dd")}})
+
+        Assert.Contains("<span id=""orgCalA_lblAppEntries"">0 Termine</span>", page)
+    End Sub
+
+    <Fact>
     Public Sub Update_OfAnAppointmentNoLongerInTheWeek_SavesNothing()
         Dim before As String = Record(Aktivitaet).ToString()
         Dim client As HttpClient = _site.LoggedInClient()
