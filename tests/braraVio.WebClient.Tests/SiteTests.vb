@@ -176,4 +176,59 @@ Public Class SiteTests
         Assert.Matches("<select name=""merkmal1\$lstValue""[^>]*>\s*<option value=""B1"" selected=""selected"">\s*gut\s*</option><option value=""B2"">\s*mittel\s*</option>", page)
     End Sub
 
+    ''' <summary>Contact attributes in the served copy's database (added once for the tests that share the site), with one stored entry.</summary>
+    Private Function AddContactAttributes() As String
+        Dim file As String = Path.Combine(_site.Root, "App_Data", "crm.odb")
+        SyncLock _site
+            Dim database As XDocument = XDocument.Load(file)
+            If Not database...<table>.Any(Function(t) t.@name = "AnsprechpartnerMerkmale") Then
+                database.Root.Element("tables").Add(
+                    <table name="AnsprechpartnerMerkmale"><field name="ID" type="LONG"/><field name="Gruppe" type="BSTR"/><field name="Merkmal" type="BSTR"/><field name="Wert" type="BSTR"/><field name="Beschreibung" type="BSTR"/>
+                        <record oid="a1"><value field="ID">7</value><value field="Gruppe">Freizeit</value><value field="Merkmal">Hobby</value><value field="Wert">Lesen</value><value field="Beschreibung">seit 2010</value></record></table>,
+                    <table name="MerkmalgruppeAnsprechpartner"><field name="Gruppe" type="BSTR"/><record oid="g1"><value field="Gruppe">Freizeit</value></record></table>,
+                    <table name="MerkmallisteAnsprechpartner"><field name="Merkmal" type="BSTR"/><index name="Merkmal" field="Merkmal"/>
+                        <record oid="h1"><value field="Merkmal">Hobby</value></record></table>,
+                    <table name="WerteMerkmalAnsprechpartner"><field name="ID" type="BSTR"/><field name="Wert" type="BSTR"/>
+                        <record oid="w1"><value field="ID">L1</value><value field="Wert">Lesen</value></record>
+                        <record oid="w2"><value field="ID">S1</value><value field="Wert">Segeln</value></record></table>)
+                database.Save(file)
+            End If
+        End SyncLock
+        Return file
+    End Function
+
+    ''' <summary>The oid, ID, group, attribute and value of the contact attribute with the description.</summary>
+    Private Shared Function ContactAttribute(file As String, description As String) As String()
+        Dim entry As XElement = XDocument.Load(file)...<table>.Single(Function(t) t.@name = "AnsprechpartnerMerkmale").<record>.Single(Function(r) r.<value>.Any(Function(v) v.@field = "Beschreibung" AndAlso v.Value = description))
+        Return {entry.@oid}.Concat({"ID", "Gruppe", "Merkmal", "Wert"}.Select(Function(f) If(entry.<value>.SingleOrDefault(Function(v) v.@field = f)?.Value, ""))).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Merkmale_Edited_IsSavedOnTheEditedEntry()
+        Dim file As String = AddContactAttributes()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "Library/Plugin/Merkmale.aspx?table=AnsprechpartnerMerkmale&recordoid=a1"
+
+        TestSite.PostBack(client, url, TestSite.GetPage(client, url), New Dictionary(Of String, String) From {
+            {"merkmal1$lstAttributes", "h1"}, {"merkmal1$lstValue", "S1"}, {"merkmal1$txtMemo", "seit 2012"}, {"merkmal1$btnOk", "Aktualisieren"}})
+
+        Assert.Equal({"a1", "7", "Freizeit", "Hobby", "Segeln"}, ContactAttribute(file, "seit 2012"))
+    End Sub
+
+    <Fact>
+    Public Sub Merkmale_New_WithAllGroupsShown_IsSavedWithoutAGroup()
+        Dim file As String = AddContactAttributes()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "Library/Plugin/Merkmale.aspx?table=AnsprechpartnerMerkmale"
+        Dim page As String = TestSite.GetPage(client, url)
+        Assert.Matches("<option value="""" selected=""selected"">\s*&lt;Alle&gt;\s*</option>", page)
+
+        TestSite.PostBack(client, url, page, New Dictionary(Of String, String) From {
+            {"merkmal1$lstAttributes", "h1"}, {"merkmal1$lstValue", "L1"}, {"merkmal1$txtMemo", "Jolle"}, {"merkmal1$btnOk", "OK"}})
+
+        Assert.Equal({"", "Hobby", "Lesen"}, ContactAttribute(file, "Jolle").Skip(2))
+        ' The entry without a group opens again for editing.
+        Assert.DoesNotContain("Es ist ein Fehler aufgetreten", TestSite.GetPage(client, url & "&recordoid=" & ContactAttribute(file, "Jolle")(0)))
+    End Sub
+
 End Class
