@@ -171,13 +171,7 @@ Friend Module modReflection
 			End If
 			Dim oVersion As System.Version = _oAssembly.GetName().Version()
 			If oVersion IsNot Nothing Then
-				sRes &= oVersion.Major
-				sRes &= "."
-				sRes &= oVersion.Minor
-				sRes &= "."
-				sRes &= oVersion.Build
-				sRes &= "."
-				sRes &= oVersion.Revision
+				sRes &= oVersion.ToString()
 			End If
 		Catch oEx As Exception
 			modError.OutputDebugString(Assembly.GetExecutingAssembly().GetName().Name & ": " & oEx.ToString())

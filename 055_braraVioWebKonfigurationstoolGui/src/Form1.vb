@@ -1212,15 +1212,9 @@ Public Class Form1
             Dim templateBasePath As String = _outputPath
             For Each language As String In languageList
                 WriteLog("Erstelle Template für Sprache: " & language)
-                If SetLanguageForUser(language) = False Then
-                    If Not String.IsNullOrWhiteSpace(languageToReset) Then SetLanguageForUser(languageToReset)
-                    Me.Cursor = Cursors.Default
-                    Me.lblProgressBar.Style = ProgressBarStyle.Blocks
-                    Schließen()
-                    Return
-                End If
-                If CreateOutputDirectories(language) = False Then
-                    If Not String.IsNullOrWhiteSpace(languageToReset) Then SetLanguageForUser(languageToReset)
+                If SetLanguageForUser(language) = False OrElse CreateOutputDirectories(language) = False Then
+                    ' A blank languageToReset is skipped by SetLanguageForUser itself.
+                    SetLanguageForUser(languageToReset)
                     Me.Cursor = Cursors.Default
                     Me.lblProgressBar.Style = ProgressBarStyle.Blocks
                     Schließen()

@@ -405,24 +405,18 @@ Public Class DataSupport
       Dim TableLayout As String = ni.Current.GetAttribute("TableLayout", "")
       Dim Workspace As String = String.Empty
       Try
-        Do While String.IsNullOrEmpty(Workspace)
-          ' The search starts one level above the frame; StepUpWrk keeps climbing from there.
-          Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
-          ch.MoveNext()
-          Workspace = StepUpWrk(ch)
-          Exit Do
-        Loop
+        ' The search starts one level above the frame; StepUpWrk keeps climbing from there.
+        Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
+        ch.MoveNext()
+        Workspace = StepUpWrk(ch)
       Catch ex As Exception
       End Try
       Dim WorkspaceGroup As String = String.Empty
       Try
-        Do While String.IsNullOrEmpty(WorkspaceGroup)
-          ' The group is searched from the frame again, independently of the workspace search.
-          Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
-          ch.MoveNext()
-          WorkspaceGroup = StepUpWrkGrp(ch)
-          Exit Do
-        Loop
+        ' The group is searched from the frame again, independently of the workspace search.
+        Dim ch As XPath.XPathNodeIterator = ni.Current.Select("..")
+        ch.MoveNext()
+        WorkspaceGroup = StepUpWrkGrp(ch)
       Catch ex As Exception
       End Try
       result.Table = tableName

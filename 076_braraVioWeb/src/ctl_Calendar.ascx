@@ -86,7 +86,7 @@
           <asp:ListItem Text="30 Minuten" Value="30" Selected="True" />
           <asp:ListItem Text="60 Minuten" Value="60" />
         </asp:RadioButtonList>
-        <asp:Label ID="lblAppEntries" runat="server" Text="{0} Termine" />
+        <asp:Label ID="lblAppEntries" runat="server" Text="{0} Termine" EnableViewState="false" />
         <asp:Label ID="lblCalendarVersion" runat="server" Text="braraVio Kalender" />
       </telerik:RadPane>
     </telerik:RadSplitter>

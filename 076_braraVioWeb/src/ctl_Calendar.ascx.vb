@@ -637,14 +637,10 @@ Partial Class ctl_Calendar
     End Sub
 
     Private Sub schedule_PreRender(ByVal sender As Object, ByVal e As EventArgs) Handles schedule.PreRender
-        ' The label's first text serves as the format string; for example, "{0} entries" with 12
-        ' appointments becomes "12 entries".
-        Dim entriesFormat As String = CType(ViewState("AppEntriesFormat"), String)
-        If entriesFormat Is Nothing Then
-            entriesFormat = lblAppEntries.Text
-            ViewState("AppEntriesFormat") = entriesFormat
-        End If
-        Me.lblAppEntries.Text = String.Format(entriesFormat, Me.schedule.Appointments.Count)
+        ' The label text serves as the format string; for example, "{0} entries" with 12
+        ' appointments becomes "12 entries". The label keeps no view state, so every request
+        ' starts again from the markup's format.
+        Me.lblAppEntries.Text = String.Format(lblAppEntries.Text, Me.schedule.Appointments.Count)
     End Sub
 
     Private Sub ShowError(ByVal ex As Exception)

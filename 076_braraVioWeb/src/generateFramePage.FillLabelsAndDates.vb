@@ -86,7 +86,7 @@ Partial Public Class generateFramePage
                     If .Eof And ViewState("isNew").ToString = "False" Then
                         control.Enabled = False
                         control.SelectedDate = Nothing
-                    ElseIf .Eof OrElse ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
+                    ElseIf ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
                         control.Enabled = True
                     End If
 
@@ -189,7 +189,7 @@ Partial Public Class generateFramePage
                     If .Eof And ViewState("isNew").ToString = "False" Then
                         control.Enabled = False
                         control.SelectedDate = Nothing
-                    ElseIf .Eof OrElse ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
+                    ElseIf ViewState("isNew").ToString <> "False" OrElse Not (.Fields(fieldId).NoInput OrElse .Fields(fieldId).NoUpdate) Then
                         control.Enabled = True
                     End If
 
