@@ -744,21 +744,17 @@ namespace braraVio.PortalConnector.Service
                     {
                         channel.Close();
                     }
-                    _currentChannel = null;
-                    IsOpened = false;
                 }
                 catch (CommunicationException)
                 {
                     channel.Abort();
-                    _currentChannel = null;
-                    IsOpened = false;
                 }
                 catch (TimeoutException)
                 {
                     channel.Abort();
-                    _currentChannel = null;
-                    IsOpened = false;
                 }
+                _currentChannel = null;
+                IsOpened = false;
             }
             // Caches and the provider pool are cleared even when no channel existed. Errors here
             // are ignored.

@@ -3,6 +3,7 @@ using System.Collections.Concurrent;
 using System.Collections.Generic;
 using System.Linq;
 using System.ServiceModel;
+using System.Threading;
 using System.Threading.Tasks;
 using Autofac;
 using log4net;
@@ -22,8 +23,7 @@ namespace braraVio.PortalConnector.Service.Model
     public class ConnectorProviderPoolItem : IConnectorProviderPoolItem, IDisposable
     {
         private static readonly ILog _logger = LoggerExtensions.Logger(typeof(ConnectorProviderPoolItem));
-        private IDictionary<Guid, RemoteDataProviderAdapter> _activeAdapters;
-        private readonly object _adaptersLock = new object();
+        private ConcurrentDictionary<Guid, RemoteDataProviderAdapter> _activeAdapters;
         private bool _isDisposed;
 
         #region Constructor
@@ -44,7 +44,7 @@ namespace braraVio.PortalConnector.Service.Model
         /// The dictionary is created on first use; the close and dispose paths check the field so
         /// they never create it.
         /// </summary>
-        public IDictionary<Guid, RemoteDataProviderAdapter> ActiveAdapters => _activeAdapters ?? (_activeAdapters = new ConcurrentDictionary<Guid, RemoteDataProviderAdapter>());
+        public IDictionary<Guid, RemoteDataProviderAdapter> ActiveAdapters => LazyInitializer.EnsureInitialized(ref _activeAdapters);
 
         public string Domain { get; set; }
 
@@ -155,10 +155,7 @@ namespace braraVio.PortalConnector.Service.Model
                     adapter.UserHostAddress = connectUserResponse.HostAddress;
 
                     // Begin tracking this user
-                    lock (_adaptersLock)
-                    {
-                        ActiveAdapters.Add(webSessionId, adapter);
-                    }
+                    ActiveAdapters.Add(webSessionId, adapter);
 
                     NotifyPortalConnectorManager("ActiveAdapters,PoolInfo");
 
@@ -180,13 +177,9 @@ namespace braraVio.PortalConnector.Service.Model
                 try
                 {
                     // Remove the adapter from the collection if it is already added
-                    lock (_adaptersLock)
+                    if (ActiveAdapters.Remove(webSessionId))
                     {
-                        if (ActiveAdapters.ContainsKey(webSessionId))
-                        {
-                            ActiveAdapters.Remove(webSessionId);
-                            NotifyPortalConnectorManager("ActiveAdapters");
-                        }
+                        NotifyPortalConnectorManager("ActiveAdapters");
                     }
 
                     // Dispose the adapter
@@ -215,18 +208,11 @@ namespace braraVio.PortalConnector.Service.Model
 
             // An unknown or already removed session is ignored, so a Faulted event followed by
             // Closed disposes the adapter only once.
-            RemoteDataProviderAdapter adapter;
-            lock (_adaptersLock)
+            // The entry is removed before disposal, so code running during disposal no longer
+            // finds it.
+            if (_activeAdapters == null || !_activeAdapters.TryRemove(args.WebSessionId, out var adapter))
             {
-                if (_activeAdapters == null || !_activeAdapters.Any() || !_activeAdapters.ContainsKey(args.WebSessionId))
-                {
-                    return;
-                }
-
-                adapter = _activeAdapters[args.WebSessionId];
-                // The entry is removed before disposal, so code running during disposal no longer
-                // finds it.
-                _activeAdapters.Remove(args.WebSessionId);
+                return;
             }
 
             _logger.Debug("Disposing adaper for webSessionId '{0}'...", args.WebSessionId);

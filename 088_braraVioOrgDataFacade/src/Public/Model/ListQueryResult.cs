@@ -98,7 +98,6 @@ namespace braraVio.OrgDataFacade.Public.Model
                     || type == typeof(Guid) || type == typeof(Nullable<>)
                     || type.FullName == "System.UnitySerializationHolder"
                     || type.Assembly == typeof(ListQueryResult).Assembly
-                    || type.Assembly == typeof(IOrgDataIdentification).Assembly
                     || type.GetInterfaces().Any(i => i.Assembly == typeof(IOrgDataIdentification).Assembly)
                     || (type.Assembly == typeof(object).Assembly && (type.Namespace == "System.Collections.Generic"
                         || type.Namespace == "System.Collections.ObjectModel" || type.Namespace == "System.Globalization"));
