@@ -270,7 +270,6 @@ namespace braraVio.Components.HTMLEMails
         /// <param name="mail"></param>
         private void AddMailAttachments(Template template, Database odb, Mail mail, bool createdTempFiles = true)
         {
-            FileInfo file = null;
             var fileName = string.Empty;
             //odf has to be used since the parser after expanding and basic settings we get expanded fields if variables are not set
             Database parserOdb = odb.NewSession(OrgDbNewSessionEnum.OrgDbNewSessionParserPurpose);
@@ -472,7 +471,7 @@ namespace braraVio.Components.HTMLEMails
                     fileName = item;
                 }
 
-                file = new FileInfo(fileName);
+                var file = new FileInfo(fileName);
                 try
                 {
                     _logger.DebugFormat("Final attachment path: {0}", fileName);
@@ -481,13 +480,9 @@ namespace braraVio.Components.HTMLEMails
                 }
                 catch (Exception ex)
                 {
-                    // file holds the attachment path, so a failing attachment aborts the request.
-                    if (file != null)
-                    {
-                        _logger.FatalFormat("Exception while adding attachment: \"{0}\" - aborting request: {1} ",file.FullName, ex);
-                        throw new Exception($"Es ist ein Problem beim Hinzufügen des Anhangs: {file.Name} aufgetreten.", ex);
-                    }
-                    
+                    // A failing attachment aborts the request.
+                    _logger.FatalFormat("Exception while adding attachment: \"{0}\" - aborting request: {1} ",file.FullName, ex);
+                    throw new Exception($"Es ist ein Problem beim Hinzufügen des Anhangs: {file.Name} aufgetreten.", ex);
                 }
 
             }

@@ -491,15 +491,11 @@ namespace braraVio.Components.HTMLEMails.GUI
             try
             {
                 #region //Passwordを更新
-                // If the password was not edited, the starting hash is put back. This way the
-                // placeholder from the password box is never saved.
+                // If the password was not edited, SaveSetting puts the starting hash back. This way
+                // the placeholder from the password box is never saved.
                 if (_isPasswordChanged)
                 {
                     _account.OSFM_PasswordHash = Setting.StringCipher.Encrypt(TxtPassword.Password);
-                }
-                else
-                {
-                    _account.OSFM_PasswordHash = _startAccount.OSFM_PasswordHash;
                 }
                 #endregion
 

@@ -184,8 +184,6 @@ Imports System.Data.OleDb
                 oConnection.Close()
             End Try
 
-            coCommand.Connection.Close()
-
             Return True
         Catch ex As Exception
             ErrorAction(GetCurrentMethod, ex.ToString, ex.Message, "", False, True)

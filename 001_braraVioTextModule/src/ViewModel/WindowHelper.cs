@@ -3,8 +3,6 @@ using braraVio.TextModule.Model;
 using braraVio.TextModule.ViewModel;
 using braraVio.Interop.DbServer;
 using System;
-using System.Net;
-using System.Text.RegularExpressions;
 using System.Windows;
 using braraVio.TextModule.Returns;
 
@@ -56,8 +54,7 @@ namespace braraVio.TextModule.ViewModel
                     // Ohne FeatureCode wird nur Klartext zurückgegeben
                     // Durchsucht den HTML-Code nach HTML-Tags und entfernt diese
                     // Ursache: Nicht alle Email-Server verkraften auch nur ein HTML-Tag im Body
-                    returnValue = Regex.Replace(returnValue, "<[^>]*>", String.Empty);
-                    returnValue = WebUtility.HtmlDecode(returnValue);
+                    returnValue = viewModel.PlainText;
                 }
 
                 return returnValue;

@@ -312,14 +312,8 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                 if (value.StartsWith("http://") ||
                     value.StartsWith("https://"))
                 {
-                    // Check that is exists.
-                    if (field.Value is Document document && document.IsUrl)
-                    {
-                        // Update only.
-                        if (!Equals(document.LinkName, value))
-                            field.Value = table.Parent.Parent.Documents.CreateLink(value);
-                    }
-                    else
+                    // Written unless the stored document is already a URL with this LinkName.
+                    if (!(field.Value is Document document && document.IsUrl && Equals(document.LinkName, value)))
                     {
                         field.Value = table.Parent.Parent.Documents.CreateLink(value);
                     }
