@@ -666,60 +666,36 @@ namespace braraVio.CRM.StaffTimes
             return employeeList;
         }
         
+        // A failure is shown and logged by GetDataSet, which then returns an empty table.
         private string GetTableName(string sqlFunction)
         {
-            string tblName = string.Empty;
-            try
+            // GROUP BY collapses duplicates, but ExecuteScalar returns only the first row. If
+            // the function yields several table names, only one is used.
+            string statement = "SELECT TableName FROM " + sqlFunction + " GROUP BY TableName";
+            using (SqlConnection sqlConnection = new SqlConnection(ConnectionString))
             {
-                // GROUP BY collapses duplicates, but ExecuteScalar returns only the first row. If
-                // the function yields several table names, only one is used.
-                string statement = "SELECT TableName FROM " + sqlFunction + " GROUP BY TableName";
-                using (SqlConnection sqlConnection = new SqlConnection(ConnectionString))
-                {
-                    sqlConnection.Open();
-                    // A NULL or empty result gives null or an empty string, and GetDataSet then
-                    // skips the read condition.
-                    tblName = new SqlCommand(statement, sqlConnection).ExecuteScalar()?.ToString();
-                }
+                sqlConnection.Open();
+                // A NULL or empty result gives null or an empty string, and GetDataSet then
+                // skips the read condition.
+                return new SqlCommand(statement, sqlConnection).ExecuteScalar()?.ToString();
             }
-            catch (Exception exception)
-            {
-                // write error in log file
-                ShowErrorLog(exception.Message);
-                _logger.Error(exception);
-                throw;
-            }
-
-            return tblName;
         }
 
+        // A failure is shown and logged by GetDataSet, so no unfiltered query runs.
         private string GetReadCondition(string tableName)
         {
-            string readCondition = string.Empty;
-            try
+            // All values are sent as parameters. A null user name or a null permission list is
+            // sent as an empty string.
+            string statement = "SELECT [org].[GenerateSQLReadCondition] (@tableName, @userName, @userPermissions)";
+            using (SqlConnection sqlConnection = new SqlConnection(ConnectionString))
             {
-                // All values are sent as parameters. A null user name or a null permission list is
-                // sent as an empty string.
-                string statement = "SELECT [org].[GenerateSQLReadCondition] (@tableName, @userName, @userPermissions)";
-                using (SqlConnection sqlConnection = new SqlConnection(ConnectionString))
-                {
-                    sqlConnection.Open();
-                    SqlCommand command = new SqlCommand(statement, sqlConnection);
-                    command.Parameters.AddWithValue("@tableName", tableName ?? string.Empty);
-                    command.Parameters.AddWithValue("@userName", UserName ?? string.Empty);
-                    command.Parameters.AddWithValue("@userPermissions", _userPermissions ?? string.Empty);
-                    readCondition = command.ExecuteScalar()?.ToString();
-                }
+                sqlConnection.Open();
+                SqlCommand command = new SqlCommand(statement, sqlConnection);
+                command.Parameters.AddWithValue("@tableName", tableName ?? string.Empty);
+                command.Parameters.AddWithValue("@userName", UserName ?? string.Empty);
+                command.Parameters.AddWithValue("@userPermissions", _userPermissions ?? string.Empty);
+                return command.ExecuteScalar()?.ToString();
             }
-            catch (Exception exception)
-            {
-                // write error in log file
-                ShowErrorLog(exception.Message);
-                _logger.Error(exception);
-                throw;
-            }
-
-            return readCondition;
         }
 
         /// <summary>

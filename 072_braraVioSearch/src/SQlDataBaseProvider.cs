@@ -1572,7 +1572,6 @@ where LinkedTable = '{tbl.Name}'
                     sw.Start();
                     var result = new List<object>();
                     var sqlQuery = GeneratePrimaryKeyToRecordQuery(tbl);
-                    var targetColumns = tbl.Columns.GetSelectableColumns().ToList();
                     using (SqlConnection connection = GetConnection())
                     {
                         connection.Open();

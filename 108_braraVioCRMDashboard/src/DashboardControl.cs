@@ -398,54 +398,33 @@ namespace braraVio.CRM.Dashboard
             return whereClause;
         }
 
+        // A failure is shown and logged by GetReportDataSet, which skips the entity.
         private string GetTableName(string sqlFunction)
         {
-            var result = string.Empty;
-            try
-            {
-                var sqlCommandText = "SELECT TableName FROM " + sqlFunction + " GROUP BY TableName";
+            var sqlCommandText = "SELECT TableName FROM " + sqlFunction + " GROUP BY TableName";
 
-                using (var connection = new SqlConnection(ConnectionString))
-                {
-                    connection.Open();
-                    result = new SqlCommand(sqlCommandText, connection).ExecuteScalar()?.ToString();
-                }
-            }
-            catch (Exception exception)
+            using (var connection = new SqlConnection(ConnectionString))
             {
-                ShowErrorLog(exception.Message);
-                _logger.Error(exception);
-                throw;
+                connection.Open();
+                return new SqlCommand(sqlCommandText, connection).ExecuteScalar()?.ToString();
             }
-
-            return result;
         }
 
+        // A failure is shown and logged by GetReportDataSet, which skips the entity, so no
+        // unfiltered query runs.
         private string GetReadCondition(string tableName)
         {
-            var result = string.Empty;
-            try
-            {
-                var sqlCommandText = "SELECT [org].[GenerateSQLReadCondition] (@TableName, @UserName, @UserPermissions)";
+            var sqlCommandText = "SELECT [org].[GenerateSQLReadCondition] (@TableName, @UserName, @UserPermissions)";
 
-                using (var connection = new SqlConnection(ConnectionString))
-                {
-                    connection.Open();
-                    var command = new SqlCommand(sqlCommandText, connection);
-                    command.Parameters.AddWithValue("@TableName", tableName ?? string.Empty);
-                    command.Parameters.AddWithValue("@UserName", UserName ?? string.Empty);
-                    command.Parameters.AddWithValue("@UserPermissions", _userPermissions ?? string.Empty);
-                    result = command.ExecuteScalar()?.ToString();
-                }
-            }
-            catch (Exception exception)
+            using (var connection = new SqlConnection(ConnectionString))
             {
-                ShowErrorLog(exception.Message);
-                _logger.Error(exception);
-                throw;
+                connection.Open();
+                var command = new SqlCommand(sqlCommandText, connection);
+                command.Parameters.AddWithValue("@TableName", tableName ?? string.Empty);
+                command.Parameters.AddWithValue("@UserName", UserName ?? string.Empty);
+                command.Parameters.AddWithValue("@UserPermissions", _userPermissions ?? string.Empty);
+                return command.ExecuteScalar()?.ToString();
             }
-
-            return result;
         }
 
         private bool ConsistsOfFunctionQueries(string sqlFunctionName)

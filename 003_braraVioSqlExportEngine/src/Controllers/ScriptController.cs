@@ -135,8 +135,7 @@ namespace braraVio.SqlExport.Engine.Controllers
           }
 
           SqlTransaction trans = conn.BeginTransaction();
-          var r = new Regex(@"^\s*GO\s*(?:--.*)?$", RegexOptions.Multiline | RegexOptions.IgnoreCase);
-          var statements = r.Split(script).Select(s => s.Trim()).Where(p => !string.IsNullOrEmpty(p)).ToArray();
+          var statements = SplitSqlStatements(script).ToArray();
 
           try
           {
@@ -186,10 +185,10 @@ namespace braraVio.SqlExport.Engine.Controllers
       // Split by "GO" statements
       return Regex.Split(
         sqlScript,
-        @"^\s*GO\s* ($ | \-\- .*$)",
+        @"^\s*GO\s* (?: $ | \-\- .*$)",
         RegexOptions.Multiline | RegexOptions.IgnorePatternWhitespace | RegexOptions.IgnoreCase)
         // Remove empties, trim
-        .Where(x => !string.IsNullOrWhiteSpace(x)).Select(x => x.Trim('\r', '\n', ' '));
+        .Where(x => !string.IsNullOrWhiteSpace(x)).Select(x => x.Trim());
     }
 
     private static bool CheckCertificate(string fileText)

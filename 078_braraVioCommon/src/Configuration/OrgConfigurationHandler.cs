@@ -36,10 +36,10 @@ namespace braraVio.Common.Configuration
 
         protected override void DeserializeSection(XmlReader reader)
         {
-            XmlConfiguration = XDocument.Load(reader).Root;
+            // DeserializeElement below keeps the section's XML.
             try
             {
-                base.DeserializeSection(XmlConfiguration.CreateReader());
+                base.DeserializeSection(reader);
             }
             catch (ConfigurationErrorsException)
             {
