@@ -32,17 +32,20 @@ namespace braraVio.AddOns.TaskManager.Model
                                         new DateTime(DateTime.Now.AddMonths(2).Year, DateTime.Now.AddMonths(2).Month,1).AddDays(-1).Day,
                                         23, 59, 59);
 
+            // Day of the week counted from Monday (1) to Sunday (7).
+            int dayOfWeek = ((int)DateTime.Now.DayOfWeek + 6) % 7 + 1;
+
             // LastWeekStart
-            LastWeekStart = DateTime.Now.AddDays((-(((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 6)).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
+            LastWeekStart = DateTime.Now.AddDays((-dayOfWeek - 6)).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
 
             // CurrentWeekStart
-            CurrentWeekStart = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 1))).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
+            CurrentWeekStart = DateTime.Now.AddDays((-(dayOfWeek - 1))).AddHours(-DateTime.Now.Hour).AddMinutes(-DateTime.Now.Minute).AddSeconds(-DateTime.Now.Second);
 
             // CurrentWeekEnd
-            CurrentWeekEnd = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 7))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
+            CurrentWeekEnd = DateTime.Now.AddDays((-(dayOfWeek - 7))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
 
             // NextWeekEnd
-            NextWeekEnd = DateTime.Now.AddDays((-((((int)DateTime.Now.DayOfWeek + 6) % 7 + 1) - 14))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
+            NextWeekEnd = DateTime.Now.AddDays((-(dayOfWeek - 14))).AddHours(-DateTime.Now.Hour + 23).AddMinutes(-DateTime.Now.Minute + 59).AddSeconds(-DateTime.Now.Second + 59);
         }
 
         #endregion

@@ -179,21 +179,19 @@ Public Class SiteTests
     ''' <summary>Contact attributes in the served copy's database (added once for the tests that share the site), with one stored entry.</summary>
     Private Function AddContactAttributes() As String
         Dim file As String = Path.Combine(_site.Root, "App_Data", "crm.odb")
-        SyncLock _site
-            Dim database As XDocument = XDocument.Load(file)
-            If Not database...<table>.Any(Function(t) t.@name = "AnsprechpartnerMerkmale") Then
-                database.Root.Element("tables").Add(
-                    <table name="AnsprechpartnerMerkmale"><field name="ID" type="LONG"/><field name="Gruppe" type="BSTR"/><field name="Merkmal" type="BSTR"/><field name="Wert" type="BSTR"/><field name="Beschreibung" type="BSTR"/>
-                        <record oid="a1"><value field="ID">7</value><value field="Gruppe">Freizeit</value><value field="Merkmal">Hobby</value><value field="Wert">Lesen</value><value field="Beschreibung">seit 2010</value></record></table>,
-                    <table name="MerkmalgruppeAnsprechpartner"><field name="Gruppe" type="BSTR"/><record oid="g1"><value field="Gruppe">Freizeit</value></record></table>,
-                    <table name="MerkmallisteAnsprechpartner"><field name="Merkmal" type="BSTR"/><index name="Merkmal" field="Merkmal"/>
-                        <record oid="h1"><value field="Merkmal">Hobby</value></record></table>,
-                    <table name="WerteMerkmalAnsprechpartner"><field name="ID" type="BSTR"/><field name="Wert" type="BSTR"/>
-                        <record oid="w1"><value field="ID">L1</value><value field="Wert">Lesen</value></record>
-                        <record oid="w2"><value field="ID">S1</value><value field="Wert">Segeln</value></record></table>)
-                database.Save(file)
-            End If
-        End SyncLock
+        Dim database As XDocument = XDocument.Load(file)
+        If Not database...<table>.Any(Function(t) t.@name = "AnsprechpartnerMerkmale") Then
+            database.Root.Element("tables").Add(
+                <table name="AnsprechpartnerMerkmale"><field name="ID" type="LONG"/><field name="Gruppe" type="BSTR"/><field name="Merkmal" type="BSTR"/><field name="Wert" type="BSTR"/><field name="Beschreibung" type="BSTR"/>
+                    <record oid="a1"><value field="ID">7</value><value field="Gruppe">Freizeit</value><value field="Merkmal">Hobby</value><value field="Wert">Lesen</value><value field="Beschreibung">seit 2010</value></record></table>,
+                <table name="MerkmalgruppeAnsprechpartner"><field name="Gruppe" type="BSTR"/><record oid="g1"><value field="Gruppe">Freizeit</value></record></table>,
+                <table name="MerkmallisteAnsprechpartner"><field name="Merkmal" type="BSTR"/><index name="Merkmal" field="Merkmal"/>
+                    <record oid="h1"><value field="Merkmal">Hobby</value></record></table>,
+                <table name="WerteMerkmalAnsprechpartner"><field name="ID" type="BSTR"/><field name="Wert" type="BSTR"/>
+                    <record oid="w1"><value field="ID">L1</value><value field="Wert">Lesen</value></record>
+                    <record oid="w2"><value field="ID">S1</value><value field="Wert">Segeln</value></record></table>)
+            database.Save(file)
+        End If
         Return file
     End Function
 

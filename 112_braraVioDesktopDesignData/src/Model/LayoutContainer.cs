@@ -219,7 +219,7 @@ namespace braraVio.Desktop.Design.Data.Model
 			{
 				if (DeletedItems.Any(p => p.ObjectId == objectId)) return false;
 				var ownerId = ObjectId;
-				return ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).Any(p => p.ObjectId == objectId);
+				return ctx.Elements.Any(p => p.ParentObjectId == ownerId && p.ObjectId == objectId);
 			}
 		}
 
@@ -231,7 +231,7 @@ namespace braraVio.Desktop.Design.Data.Model
 				// Names are compared without regard to case, as in the other name lookups.
 				if (DeletedItems.Any(p => p.Name.Equals(name, StringComparison.OrdinalIgnoreCase))) return false;
 				var ownerId = ObjectId;
-				return ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).Any(p => p.Name == name);
+				return ctx.Elements.Any(p => p.ParentObjectId == ownerId && p.Name == name);
 			}
 		}
 
@@ -440,7 +440,7 @@ namespace braraVio.Desktop.Design.Data.Model
 				using (var ctx = CreateSafeDataContext<DesignDataContext>())
 				{
 					var ownerId = ObjectId;
-					element = ctx.Elements.OfType<LayoutContainer>().Where(c => c.ObjectId == ownerId).SelectMany(c => c.ChildElements).FirstOrDefault(p => p.Name == name);
+					element = ctx.Elements.FirstOrDefault(p => p.ParentObjectId == ownerId && p.Name == name);
 				}
 			}
 			return Remove(element);
