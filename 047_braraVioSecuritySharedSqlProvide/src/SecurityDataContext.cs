@@ -717,12 +717,6 @@ namespace braraVio.Security.Shared.SqlProvider
                 // results such as 0 or 1 also convert.
                 return command.ExecuteScalar().To<bool>();
             }
-            catch
-            {
-                // No transaction is begun here, so the caller's one is left to the caller; the
-                // exception is rethrown.
-                throw;
-            }
             finally
             {
                 if (closeOnExit)

@@ -66,8 +66,7 @@ namespace braraVio.Metadata.Entity
 
         public void ClearProperties()
         {
-            _ = Properties;
-            InternalDataProperties.Clear();
+            Properties.Clear();
         }
 
         public void RemoveProperty(IDataProperty property) => throw new NotImplementedException();

@@ -566,15 +566,9 @@ namespace braraVio.Data.Common.Entity
             }
             DropDeletedProperties();
 
-            // Try again; we may have refreshed the record via the context
-            entity = this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
-            if (entity != null && this.DeletedProperties.All(p => p.ObjectId != objectId))
-            {
-                return entity;
-            }
-
-            // Returns null instead of throwing, unlike the indexers.
-            return null;
+            // Try again; we may have refreshed the record via the context. Returns null instead of
+            // throwing, unlike the indexers.
+            return this.InternalProperties.FirstOrDefault(p => p.ObjectId == objectId);
         }
 
         public T Refresh<T>() where T : IDataCollection
