@@ -108,7 +108,7 @@ Partial Class frmFieldAlloc
         'Help_Button
         '
         Me.Help_Button.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
-        Me.Help_Button.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.Help_Button.DialogResult = System.Windows.Forms.DialogResult.None
         Me.Help_Button.Location = New System.Drawing.Point(8, 110)
         Me.Help_Button.Name = "Help_Button"
         Me.Help_Button.Size = New System.Drawing.Size(70, 20)

@@ -132,6 +132,10 @@ Partial Friend Class frmFieldAlloc
         End Try
     End Sub
 
+    Private Sub Help_Button_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Help_Button.Click
+        ShowHelp()
+    End Sub
+
     Private Function IsFieldAllocated() As Boolean
         Try
             ' The field this entry already holds is not a conflict, so saving an unchanged field
