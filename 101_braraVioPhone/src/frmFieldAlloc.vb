@@ -95,13 +95,14 @@ Partial Friend Class frmFieldAlloc
         Try
             sExp = tbExpression.Text
             sTitle = myApp.Lang.Text(102, "Expression")
-            ' Any error here is swallowed, and the textbox keeps its text.
+            ' An error is reported, and the textbox keeps its text.
             Call ExprEdit.ShowDialog(Me.Handle.ToInt32, _
                                     sExp, myApp.Database, Nothing, sTitle, False, False, False, False)
             If (sExp <> tbExpression.Text) Then
                 tbExpression.Text = sExp
             End If
-        Catch
+        Catch e2 As Exception
+            ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), e2.ToString, e2.Message, "", False, True)
         End Try
     End Sub
 
@@ -257,7 +258,7 @@ Partial Friend Class frmFieldAlloc
                 Case "SAR_10"
                     Return (myApp.Lang.Text(59, "Boolean (Yes/No)"))
                 Case Else
-                    Return (GetFieldTTyp() = "NULL")
+                    Return ("NULL")
             End Select
         Catch e As Exception
             ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), e.ToString, e.Message, "", False, True)
