@@ -28,6 +28,7 @@ Friend Class frmIncomingDef
         Me.tbNumber.Text = Me.m_sNumber
         Me.tbName.Text = Me.m_sName
         Me.chbActiv.Checked = Me.m_bActive
+        Me.KeyPreview = True
         myApp.Lang.TranslateForm(Me)
     End Sub
 

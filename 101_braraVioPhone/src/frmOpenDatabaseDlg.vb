@@ -13,6 +13,7 @@ Friend Class frmOpenDatabaseDlg
             Handles MyBase.Load
 
         modMain.myApp.Lang.TranslateForm(Me)
+        Me.KeyPreview = True
 
         ' The caller sets m_sPath, m_sUser and m_sPwd before showing the form. They are copied in
         ' after translation.
