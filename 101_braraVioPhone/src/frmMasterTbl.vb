@@ -274,14 +274,14 @@ Friend Class frmMasterTbl
                         Else
                             ' A table that has saved fields but is missing from the combo falls
                             ' back to the first entry.
-                            cbMasterTable.SelectedIndex = 0
+                            If cbMasterTable.Items.Count > 0 Then cbMasterTable.SelectedIndex = 0
                         End If
                     End If
                 Else
-                    cbMasterTable.SelectedIndex = 0
+                    If cbMasterTable.Items.Count > 0 Then cbMasterTable.SelectedIndex = 0
                 End If
             Else
-                cbMasterTable.SelectedIndex = 0
+                If cbMasterTable.Items.Count > 0 Then cbMasterTable.SelectedIndex = 0
             End If
 
         Catch ex As System.Exception
