@@ -66,6 +66,7 @@ Friend Class frmOpenDatabaseDlg
         End If
 
         ' This is only reached when the open succeeded.
+        m_bResult = True
         Me.Close()
 
     End Sub
@@ -99,7 +100,7 @@ Friend Class frmOpenDatabaseDlg
         ByVal e As System.EventArgs) _
             Handles btnPath.Click
 
-        OpenFileDialog1.Filter = modMain.myApp.Lang.Text(86, "braraVio 3.0 Databases (*.odb)|*.odb|")
+        OpenFileDialog1.Filter = modMain.myApp.Lang.Text(86, "braraVio 3.0 Databases (*.odb)|*.odb|").TrimEnd("|"c)
 
         If OpenFileDialog1.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtPath.Text = OpenFileDialog1.FileName
