@@ -153,9 +153,12 @@ Friend Class frmSaveCall
                         myApp.oDatabase.LoadResultToList(lbRecords, r.table, r.displayexp, r.displayrecmax, m_cOidCollection)
                         If lbRecords.Items.Count > 0 Then
                             ' Selecting row 0 raises lbRecords_SelectedIndexChanged, which sets
-                            ' the display value and OID. With an empty list they keep their
-                            ' earlier values.
+                            ' the display value and OID. Emptying the list raises no change, so an
+                            ' empty list clears them here.
                             lbRecords.SelectedIndex = 0
+                        Else
+                            m_sDisplayVal = Nothing
+                            m_sDisplayOid = Nothing
                         End If
                         ' A new record can only be added when a master table is configured for
                         ' this save table.
@@ -221,8 +224,8 @@ Friend Class frmSaveCall
             DialogResult = Windows.Forms.DialogResult.Cancel
             Close()
         End If
-        ' Because KeyPreview is on, Enter confirms the dialog from any control.
-        If e.KeyCode = Keys.Enter Then
+        ' Because KeyPreview is on, Enter confirms the dialog from any control while OK is enabled.
+        If e.KeyCode = Keys.Enter AndAlso OK_Button.Enabled Then
             ' OK
             DialogResult = Windows.Forms.DialogResult.OK
             Close()
