@@ -370,6 +370,7 @@ Friend Class frmSaveConf
                 SaveListViewToRecord()
             End If
         Catch ex As Exception
+            ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
     End Sub
     Private Sub SelectedItemChanged()
@@ -776,6 +777,7 @@ ExitLine:
                 m_HiddendField_oMasterForm = oEditForm.m_oMasterTableFormCollection
                 SaveListViewToRecord()
             End If
+            oEditForm.Dispose()
             oEditForm = Nothing
         Catch ex As Exception
             ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
