@@ -103,7 +103,7 @@ Friend Class frmSearchConf
                 Me.tbDisplay.Text = sExpr
             End If
         Catch ex As Exception
-
+            Call ErrorAction(MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
         End Try
     End Sub
 
