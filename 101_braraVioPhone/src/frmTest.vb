@@ -66,7 +66,7 @@ Friend Class frmTest
     ''' stops the timer.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
-        If nCounter < nMax Then
+        If nCounter < nMax OrElse bCallFlag Then
             ' bCallFlag is never reset on stop, so a run stopped after a call begins with a
             ' hang-up tick.
             If bCallFlag = True Then
@@ -108,8 +108,11 @@ Friend Class frmTest
     ''' it, so this can be called from other threads once the form handle exists.
     ''' </summary>
     Friend Sub LogLine(ByVal sMsg As String)
-        sLogMsg = sMsg
-        Me.Invoke(New System.Windows.Forms.MethodInvoker(AddressOf Log))
+        Me.Invoke(New Action(Of String)(AddressOf LogText), sMsg)
+    End Sub
+    Private Sub LogText(ByVal sText As String)
+        sLogMsg = sText
+        Log()
     End Sub
     Private Sub Log()
         ' The list is emptied after more than 100 lines, so it never holds more than 101, with the
@@ -174,7 +177,9 @@ Friend Class frmTest
 
     Private Sub btnRegWrite_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRegWrite.Click
         ' oCTIClientReg is Nothing unless cbTestCTIClient is checked.
-        oCTIClientReg.WriteRegistry(cobRegWrite.Text)
+        If oCTIClientReg IsNot Nothing Then
+            oCTIClientReg.WriteRegistry(cobRegWrite.Text)
+        End If
     End Sub
 
     Private Sub btnReadReg_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReadReg.Click
