@@ -130,11 +130,10 @@ Module modPhoneNum
         GetCountryNodeXml = Nothing
         Try
             If (Not xDoc Is Nothing) Then
-                ' xDoc.FirstChild is taken as the root element, so numberlist.xml must begin with
-                ' it. A leading XML declaration or comment would be FirstChild instead, and it has
-                ' no children, so no country would be found. Each child of the root is one country
+                ' xDoc.DocumentElement is taken as the root element, so a leading XML declaration
+                ' or comment in numberlist.xml is skipped. Each child of the root is one country
                 ' and needs a countrynum element.
-                ii = xDoc.FirstChild.FirstChild
+                ii = xDoc.DocumentElement.FirstChild
                 While Not ii Is Nothing
                     ' A country node without countrynum makes this index return Nothing and throw.
                     ' The catch then returns Nothing, also for countries listed after it.
@@ -184,7 +183,7 @@ Module modPhoneNum
             If sLocString <> "" Then
 
                 ' Getchild nodes of FirstNode.
-                nn = xDoc.FirstChild
+                nn = xDoc.DocumentElement
                 ii = nn.FirstChild
 
                 ' Teste die maximale Telefonnummer
@@ -210,7 +209,7 @@ Module modPhoneNum
             End If
 
         Catch ex As System.Exception
-            ' When LoadNumberListXml failed, xDoc is Nothing and reading its FirstChild throws.
+            ' When LoadNumberListXml failed, xDoc is Nothing and reading its DocumentElement throws.
             ' This catch then returns "", so every foreign code counts as unknown.
             sCheck = ""
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, , False, True)
@@ -1599,7 +1598,8 @@ Module modPhoneNum
             ' and 89.
             sCheck = Mid(sLocNumber, 1, 2 + Len(getCountryCode()) + Len(getAreaCode()))
             ' Wenn CountryAreaCode vorhanden, abschneiden bis lokale Vorwahl vorhanden ist
-            If sCheck = "00" & getCountryCode() & getAreaCode() Then
+            ' An empty area code matches no number.
+            If getAreaCode() <> "" AndAlso sCheck = "00" & getCountryCode() & getAreaCode() Then
                 IsMyCountryAndCityAreaPrefix = True
                 Exit Function
             End If
@@ -1624,8 +1624,8 @@ Module modPhoneNum
             sCheck = getAreaCode()
             nAreaLen = Len(sCheck)
             ' The caller has already seen a leading "0", so the comparison starts at position 2.
-            ' With an empty area code Mid returns "" and every national number matches.
-            If Mid(sLocNumber, 2, nAreaLen) = sCheck Then
+            ' An empty area code matches no number.
+            If nAreaLen > 0 AndAlso Mid(sLocNumber, 2, nAreaLen) = sCheck Then
                 IsMyCityAreaPrefix = True
                 Exit Function
             End If
@@ -2003,8 +2003,7 @@ Module modPhoneNum
         Try
             braraVio_AreaCode_Get = myApp.oConfiguration.GetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", "")
             ' There is no fixed fallback for the area code. With neither a setting nor a Windows
-            ' location value it is empty, and IsMyCityAreaPrefix then matches every national
-            ' number.
+            ' location value it is empty, and IsMyCityAreaPrefix then matches no number.
             If braraVio_AreaCode_Get = "" Then
                 braraVio_AreaCode_Get = getWinAreaCode()
             End If
