@@ -11,8 +11,9 @@ Public Module modRegistry
                 ' GetValue returns Object and is converted implicitly: a DWORD comes back as its
                 ' decimal text, and a type that cannot become a String throws and yields the
                 ' default.
-                GetRegValue = regkey.GetValue(sName, sDefault)
+                Dim oRaw As Object = regkey.GetValue(sName, sDefault)
                 regkey.Close()
+                GetRegValue = oRaw
             Else
                 GetRegValue = sDefault
             End If
@@ -97,8 +98,9 @@ Public Module modRegistry
             If regkey IsNot Nothing Then
                 ' A string holding digits converts, e.g. "42" gives 42; text like "abc" throws and
                 ' yields the default.
-                GetRegValueLng = regkey.GetValue(sName, nDefault)
+                Dim oRaw As Object = regkey.GetValue(sName, nDefault)
                 regkey.Close()
+                GetRegValueLng = oRaw
             Else
                 GetRegValueLng = nDefault
             End If
@@ -202,19 +204,26 @@ Public Module modRegistry
 
     Friend Function CopyKey_HKCU_HKLM(ByVal _sHKCUSrc As String, ByVal _sHKLMDest As String) As Boolean
         Dim bResult As Boolean = True
+        Dim rKeyOrg As RegistryKey = Nothing
+        Dim rKeyDest As RegistryKey = Nothing
         Try
-            Dim rKeyOrg As RegistryKey = Registry.CurrentUser.OpenSubKey(_sHKCUSrc)
+            rKeyOrg = Registry.CurrentUser.OpenSubKey(_sHKCUSrc)
             ' Creating a key under LocalMachine needs administrative rights; a refusal throws and
             ' the result is False.
-            Dim rKeyDest As RegistryKey = Registry.LocalMachine.CreateSubKey(_sHKLMDest)
+            rKeyDest = Registry.LocalMachine.CreateSubKey(_sHKLMDest)
 
             If rKeyOrg IsNot Nothing AndAlso rKeyDest IsNot Nothing Then
-                CopyKey(rKeyOrg, rKeyDest)
+                bResult = CopyKey(rKeyOrg, rKeyDest)
+            Else
+                bResult = False
             End If
 
         Catch ex As Exception
             ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message)
             bResult = False
+        Finally
+            If rKeyOrg IsNot Nothing Then rKeyOrg.Close()
+            If rKeyDest IsNot Nothing Then rKeyDest.Close()
         End Try
 
         Return bResult
@@ -231,9 +240,9 @@ Public Module modRegistry
         Try
             For Each sValueName As String In _oKeySource.GetValueNames()
                 sName = sValueName
-                ' GetValue without options expands environment variables, so an expandable string
-                ' arrives with the expanded text while its kind stays ExpandString.
-                oValue = _oKeySource.GetValue(sValueName)
+                ' GetValue is told not to expand environment variables, so an expandable string
+                ' keeps its unexpanded text along with its ExpandString kind.
+                oValue = _oKeySource.GetValue(sValueName, Nothing, RegistryValueOptions.DoNotExpandEnvironmentNames)
                 oValueKind = _oKeySource.GetValueKind(sValueName)
                 _oKeyDest.SetValue(sValueName, oValue, oValueKind)
             Next
@@ -276,16 +285,15 @@ Public Module modRegistry
             rKey = _oRootKey.OpenSubKey(_sKey, True)
 
             If rKey IsNot Nothing Then
-                oValue = rKey.GetValue(_sValueName)
+                oValue = rKey.GetValue(_sValueName, Nothing, RegistryValueOptions.DoNotExpandEnvironmentNames)
                 oNewValue = rKey.GetValue(_sNewValueName)
 
                 ' Renames only when the old name exists and the new one is free, so an existing
                 ' value is never overwritten.
                 If oValue IsNot Nothing AndAlso oNewValue Is Nothing Then
-                    ' Without an explicit kind, the kind follows the .NET type: Integer becomes
-                    ' DWord, String becomes String, so an expandable string is rewritten as plain
-                    ' text.
-                    rKey.SetValue(_sNewValueName, oValue)
+                    ' The kind is taken from the old value, so an expandable string stays
+                    ' expandable with its unexpanded text.
+                    rKey.SetValue(_sNewValueName, oValue, rKey.GetValueKind(_sValueName))
                     ' Writing before deleting leaves the old value in place if the write throws.
                     rKey.DeleteValue(_sValueName)
                     bResult = True
@@ -384,13 +392,23 @@ Public Module modRegistry
             sErrInfo = String.Format("Root from: {0}, root to: {1}, key from: {2},  key to: {3}, value name: {4}.", _oRootKeyFrom.ToString, _oRootKeyTo.ToString, _sKeyFrom, _sKeyTo, _sValueName)
 
             If RegValue_Exist(_oRootKeyFrom, _sKeyFrom, _sValueName) Then
-                ' The value goes through the string helpers, so the destination always holds
+                ' The value is converted to text, so the destination always holds
                 ' REG_SZ; a DWORD 5 arrives as "5".
-                oValue = GetRegValue(_oRootKeyFrom, _sKeyFrom, _sValueName, "")
-                WriteRegValue(_oRootKeyTo, _sKeyTo, _sValueName, oValue)
+                Dim rKeyFrom As RegistryKey = _oRootKeyFrom.OpenSubKey(_sKeyFrom)
+                Try
+                    oValue = CStr(rKeyFrom.GetValue(_sValueName, ""))
+                Finally
+                    rKeyFrom.Close()
+                End Try
+                Dim rKeyTo As RegistryKey = _oRootKeyTo.CreateSubKey(_sKeyTo)
+                Try
+                    rKeyTo.SetValue(_sValueName, oValue)
+                Finally
+                    rKeyTo.Close()
+                End Try
                 DelRegValue(_oRootKeyFrom, _sKeyFrom, _sValueName)
-                ' True means the source value existed at the start; the write and delete helpers
-                ' log or swallow their own failures.
+                ' True means the value was read and written; the delete helper swallows its own
+                ' failures.
                 bResult = True
             End If
 
