@@ -5,7 +5,7 @@ Public Module modRegularExpressions
   ''' IgnoreCase, which all callers here get through the default option.
   ''' </summary>
   Public Const RegExPattern_EmailAddress As String = "\b[A-Z0-9._%-]+@[A-Z0-9.-]+\.[A-Z]{2,}\b"
-  Public Const RegExPattern_IPv4Address As String = "^(?:[0-9]{1,3}\.){3}[0-9]{1,3}$"
+  Public Const RegExPattern_IPv4Address As String = "^(?:(?:25[0-5]|2[0-4][0-9]|[01]?[0-9]{1,2})\.){3}(?:25[0-5]|2[0-4][0-9]|[01]?[0-9]{1,2})$"
   Public Const sRegExPattern_FaxNumberFromEmailAddress As String = "[\+]?[0-9#*/()\- ]+(?=@)"
   ''' <summary>
   ''' The lookbehind needs "FAX:" and optional spaces before the digits, and only the digits are
