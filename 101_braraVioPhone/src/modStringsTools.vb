@@ -546,8 +546,7 @@ Public Module modStringsTools
         'trouvée dans la chaine _sString
         Dim sRetourne As String = String.Empty
         Try
-            ' An empty pattern returns the input unchanged here. IndexOf finds "" at position 0,
-            ' so without this guard ReplaceAll would loop forever.
+            ' An empty pattern returns the input unchanged here, as IndexOf finds "" at position 0.
             If String.IsNullOrEmpty(_sString) OrElse String.IsNullOrEmpty(_sPattern) Then Return _sString
             sRetourne = _sString
             If Contains(sRetourne, _sPattern, _eStringComparison) Then
@@ -568,12 +567,17 @@ Public Module modStringsTools
         Try
             If String.IsNullOrEmpty(_sString) OrElse String.IsNullOrEmpty(_sPattern) Then Return _sString
             sRetourne = _sString
-            ' Each pass rescans from the start, so text produced by a replacement can match again:
-            ' "aab" with "ab" replaced by "b" gives "b", not "ab". _sReplacement must not contain
-            ' _sPattern under the given comparison, or this loop never ends.
-            Do While Contains(sRetourne, _sPattern, _eStringComparison)
-                sRetourne = ReplaceFirst(sRetourne, _sPattern, _sReplacement, _eStringComparison)
+            ' The search moves forward past each replacement, so text produced by a replacement is
+            ' never matched again: "aab" with "ab" replaced by "b" gives "ab".
+            Dim sb As StringBuilder = New StringBuilder()
+            Dim iStart As Integer = 0
+            Dim i As Integer = sRetourne.IndexOf(_sPattern, iStart, _eStringComparison)
+            Do While i >= 0
+                sb.Append(sRetourne, iStart, i - iStart).Append(_sReplacement)
+                iStart = i + _sPattern.Length
+                i = sRetourne.IndexOf(_sPattern, iStart, _eStringComparison)
             Loop
+            sRetourne = sb.Append(sRetourne, iStart, sRetourne.Length - iStart).ToString()
         Catch ex As Exception : Call ErrorAction(MethodBase.GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
         End Try
         Return sRetourne
