@@ -95,6 +95,17 @@ Public Class PhoneTests
         Assert.Equal("1234", modPhoneNum.GetNumber_TapiFromClip("+49 (89) 1234"))
         Assert.Equal("0301234567", modPhoneNum.GetNumber_TapiFromClip("+49 (30) 1234567"))
         Assert.Equal("004315551234", modPhoneNum.GetNumber_TapiFromClip("+43 (1) 5551234"))
+
+        ' Without an area code of the user's own, a national number keeps its area code.
+        Dim sArea As String = f.App.oConfiguration.GetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", "")
+        f.App.oConfiguration.SetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", "")
+        Try
+            Assert.Equal("+49 (30) 1234567", f.App.CompleteNumber("030 1234567"))
+            Assert.Equal("+49 (30) 1234567", f.App.CompleteNumber("0049 30 1234567"))
+            Assert.Equal("0301234567", modPhoneNum.GetNumber_TapiFromClip("+49 (30) 1234567"))
+        Finally
+            f.App.oConfiguration.SetConfigValueB("PELDEVEX_UserSettings.PELDEVEX_AreaLocalCode", sArea)
+        End Try
     End Sub
 
     <Fact>
