@@ -1590,16 +1590,18 @@ Module modPhoneNum
     Private Function IsMyCountryAndCityAreaPrefix(ByVal sNumber As String) As Boolean
         Dim sLocNumber As String = sNumber
         Dim sCheck As String
+        Dim sArea As String
 
         IsMyCountryAndCityAreaPrefix = False
 
         Try
             ' The same test for "00", country code and area code together, e.g. "004989" for 49
             ' and 89.
-            sCheck = Mid(sLocNumber, 1, 2 + Len(getCountryCode()) + Len(getAreaCode()))
+            sArea = getAreaCode()
+            sCheck = Mid(sLocNumber, 1, 2 + Len(getCountryCode()) + Len(sArea))
             ' Wenn CountryAreaCode vorhanden, abschneiden bis lokale Vorwahl vorhanden ist
             ' An empty area code matches no number.
-            If getAreaCode() <> "" AndAlso sCheck = "00" & getCountryCode() & getAreaCode() Then
+            If sArea <> "" AndAlso sCheck = "00" & getCountryCode() & sArea Then
                 IsMyCountryAndCityAreaPrefix = True
                 Exit Function
             End If
