@@ -564,9 +564,9 @@ WHERE " + B("TableOid") + " NOT IN (" + tableOidList + @")
                 string sCommand = "";
                 do
                 {
-                    if (!(((ADODB.Fields) rs.Fields)["constraint_type"].Value).ToString().StartsWith("PRIMARY KEY ", StringComparison.OrdinalIgnoreCase))
+                    if (!rs.Fields["constraint_type"].Value.ToString().StartsWith("PRIMARY KEY ", StringComparison.OrdinalIgnoreCase))
                     {
-                        object objTmp = ((ADODB.Fields)rs.Fields)["constraint_name"].Value;
+                        object objTmp = rs.Fields["constraint_name"].Value;
                         var sConstraintName = objTmp.ToString();
                         if (!sConstraintName.StartsWith("repl_identity_range_", StringComparison.OrdinalIgnoreCase))
                         {
@@ -1230,19 +1230,19 @@ FROM " + B(tableInfo.Name) + @"
                 OnUserMessage("Interne Tabelle für die Dokumentablage (__Org_Documents) wird geprüft.", UserMessageSeverity.Info);
                 Recordset rs = ExecuteCommandWithRecordset(@"sp_columns '__Org_Documents', @column_name = 'DocData'",
                     OrgSqlExecuteOptionsEnum.CantIgnoreErrors);
-                if (Convert.ToInt32(((Fields) rs.Fields)["SS_DATA_TYPE"].Value) != 37)
+                if (Convert.ToInt32(rs.Fields["SS_DATA_TYPE"].Value) != 37)
                     ExecuteCommand(@"ALTER TABLE dbo." + B("__Org_Documents") + @" ALTER COLUMN " + B("DocData") + @" varbinary(max)");
                 rs.Close();
                 Recordset rs2 = ExecuteCommandWithRecordset(@"sp_columns '__Org_Documents', @column_name = 'DocLink'",
                     OrgSqlExecuteOptionsEnum.CantIgnoreErrors);
-                if (Convert.ToInt32(((Fields) rs2.Fields)["SS_DATA_TYPE"].Value) != 39)
+                if (Convert.ToInt32(rs2.Fields["SS_DATA_TYPE"].Value) != 39)
                     ExecuteCommand(@"ALTER TABLE dbo." + B("__Org_Documents") + @" ALTER COLUMN " + B("DocLink") + @" nvarchar(max)");
                 rs2.Close();
                 Recordset rs3 = ExecuteCommandWithRecordset(@"sp_columns '__Org_Documents', @column_name = 'DocText'",
                     OrgSqlExecuteOptionsEnum.CantIgnoreErrors);
                 if (!rs3.EOF)
                 {
-                    if (Convert.ToInt32(((Fields) rs3.Fields)["SS_DATA_TYPE"].Value) != 39)
+                    if (Convert.ToInt32(rs3.Fields["SS_DATA_TYPE"].Value) != 39)
                         ExecuteCommand(@"ALTER TABLE dbo." + B("__Org_Documents") + @" ALTER COLUMN " + B("DocText") + @" nvarchar(max)");
                     rs3.Close();
                 }
