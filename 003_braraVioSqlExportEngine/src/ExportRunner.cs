@@ -767,7 +767,7 @@ public sealed class ExportRunner : ControllerBase
 
         // nvarchar(256) matches the SUBSTRING(..., 1, 256) in
         // CreateRecordPermissionRedundantTriggerCommands. The two must be changed together.
-        AppendImportField(tableInfo, targetTable, fieldName, fieldName, "nvarchar(256)", "", "", "", true);
+        AppendImportField(tableInfo, targetTable, fieldName, fieldName, Definitions.READLIST_FIELD_TYPE, "", "", "", true);
     }
 
     /// <summary>
@@ -1034,7 +1034,7 @@ public sealed class ExportRunner : ControllerBase
         string updateExpression = ExportControllerBase.GetTableRecordPermPrq(targetTable, permissionType).get_SqlExpression(OrgDbSqlExpressionEnum.orgSqlExpressionSelectColumn) + debugTimeStamp;
         // The value is cut to 256 characters to fit the nvarchar(256) column created in
         // AppendRecordPermissionField.
-        updateExpression = $"SUBSTRING({updateExpression}, 1, 256)";
+        updateExpression = $"SUBSTRING({updateExpression}, 1, {Definitions.READLIST_FIELD_STRINGLENGTH_STRING})";
         // If the length of the string changes, also the type in AppendRecordPermissionField must be changed
 
         SqlExportControllerBase.GetRedundantFieldUpdateCommandAndCondition(redundantFieldName, updateExpression, out string commandPart, out string commandCondition);

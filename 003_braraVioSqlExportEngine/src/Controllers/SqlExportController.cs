@@ -259,7 +259,7 @@ SELECT * FROM (
                 ExecuteCommand(sCommand);
             }
 
-            CreateOrDropDocumentColumn("DocExtension", String.Format("nvarchar({0})", (short) 256), hasFulltextLicense);
+            CreateOrDropDocumentColumn("DocExtension", String.Format("nvarchar({0})", Definitions.DOCUMENT_EXTENSION_FIELD_LENGTH), hasFulltextLicense);
         }
 
         /// <summary>
