@@ -54,9 +54,7 @@ namespace braraVio.TextModule
             // The pattern removes anything from '<' to the next '>'. A lone '<' with no closing
             // '>' stays in the text.
             string stripped = System.Text.RegularExpressions.Regex.Replace(HTMLCode, "<[^>]*>", string.Empty);
-            string cleaned = WebUtility.HtmlDecode(stripped);
-
-            return cleaned;
+            return WebUtility.HtmlDecode(stripped);
         }
 
         /// <summary>
