@@ -127,8 +127,7 @@ namespace braraVio.SqlExport.Engine.Controllers
                     orgDbServer = new OrgDbDef.ServerClass();
                     // The version is read through the version-independent interface. The COM
                     // object is released in finally whether or not the read succeeds.
-                    var version = ((OrgDbDef._VersionIndependentServer)orgDbServer).Version;
-                    return version;
+                    return ((OrgDbDef._VersionIndependentServer)orgDbServer).Version;
                 }
                 catch (Exception ex)
                 {
