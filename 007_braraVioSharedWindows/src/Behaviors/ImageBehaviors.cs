@@ -35,8 +35,7 @@ namespace braraVio.Shared.Windows.Behaviors
 			// Uniform stretch scales the glyph to fit the square while keeping its proportions.
 			var brush = new VisualBrush { Visual = text, Stretch = Stretch.Uniform };
 			var geometry = new GeometryDrawing { Brush = brush, Geometry = new RectangleGeometry(new Rect(0, 0, SymbolSize, SymbolSize)) };
-			var image = new DrawingImage(geometry);
-			return image;
+			return new DrawingImage(geometry);
 		}
 
 		#endregion MarkupExtension
