@@ -34,9 +34,7 @@ namespace braraVio.Metadata.Entity
         
         protected override TContext CreateDataContext<TContext>()
         {
-            var context = Scope.Resolve<TContext>(new Autofac.TypedParameter(typeof(string), MetadataInstance.ConnectionString));
-
-            return context;
+            return Scope.Resolve<TContext>(new Autofac.TypedParameter(typeof(string), MetadataInstance.ConnectionString));
         }
 
         protected virtual void LoadFromDatastore(DbContext context) =>

@@ -306,9 +306,7 @@ namespace braraVio.Metadata.Entity
         {
             // Each call resolves a fresh context bound to the metadata connection string, and the
             // caller owns and disposes it.
-            var context = Scope.Resolve<TContext>( new TypedParameter( typeof( string ), MetadataInstance.ConnectionString ) );
-
-            return context;
+            return Scope.Resolve<TContext>( new TypedParameter( typeof( string ), MetadataInstance.ConnectionString ) );
         }
 
         /// <summary>
