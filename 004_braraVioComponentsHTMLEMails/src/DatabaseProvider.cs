@@ -251,10 +251,7 @@ namespace braraVio.Components.HTMLEMails
             {
                   // A property value that is not a recognised true/false word counts as external
                   // storage.
-                  var documentStorageLocation =
-                       ConvertToBool(targetTable.Properties[Resources.DocumentSaveLocationProperty].Value.ToString(), false);
-
-                  return documentStorageLocation;
+                  return ConvertToBool(targetTable.Properties[Resources.DocumentSaveLocationProperty].Value.ToString(), false);
             }
 
             private void SetDocumentIntern(string emailPath, FileInfo info, Table targetTable, string field)
