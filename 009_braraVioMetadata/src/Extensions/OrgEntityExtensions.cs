@@ -25,9 +25,8 @@ namespace braraVio.Metadata.Extensions
             {
                 // Matches on both owner ObjectId and exact name; with duplicates the first row
                 // wins, and null means no such property.
-                var property = context.Properties.FirstOrDefault(
+                return context.Properties.FirstOrDefault(
                     p => p.ReferenceObjectId == entity.ObjectId && p.Name == propertyName);
-                return property;
             }
         }
 
