@@ -11,7 +11,7 @@ using braraVio.Metadata.Contracts.ComponentModel;
 using braraVio.Metadata.Contracts.Diagnostics;
 using braraVio.Security.Contracts;
 using braraVio.Common.ComponentModel;
-using SELREREX.ComponentModel;
+using TB.ComponentModel;
 using System;
 using System.Globalization;
 using System.Net;
