@@ -54,7 +54,7 @@ internal sealed partial class ParserEventsDisp_EventProvider : global::braraVio.
 
 		((global::System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)
 			(m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref eventsGuid, out tmpConnectionPoint);
-		m_ConnectionPoint = (global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+		m_ConnectionPoint = tmpConnectionPoint;
 		m_aEventSinkHelpers = new ArrayList();
 	}
 	#endregion
@@ -307,7 +307,7 @@ internal sealed partial class ParserEventsDual_EventProvider : global::braraVio.
 
 		((global::System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)
 			(m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref eventsGuid, out tmpConnectionPoint);
-		m_ConnectionPoint = (global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+		m_ConnectionPoint = tmpConnectionPoint;
 		m_aEventSinkHelpers = new ArrayList();
 	}
 	#endregion
@@ -575,7 +575,7 @@ internal sealed partial class TableEventsDisp_EventProvider : global::braraVio.I
 
 		((global::System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)
 			(m_wkConnectionPointContainer.Target)).FindConnectionPoint(ref eventsGuid, out tmpConnectionPoint);
-		m_ConnectionPoint = (global::System.Runtime.InteropServices.ComTypes.IConnectionPoint)tmpConnectionPoint;
+		m_ConnectionPoint = tmpConnectionPoint;
 		m_aEventSinkHelpers = new ArrayList();
 	}
 	#endregion

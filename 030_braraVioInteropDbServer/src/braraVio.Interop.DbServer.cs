@@ -226,7 +226,7 @@ namespace braraVio.Interop.DbServer
             // through it.
             eventsInterfaceId = new System.Guid(new byte[] { 57, 91, 126, 170, 117, 7, 20, 73, 130, 124, 203, 174, 44, 182, 213, 217 });
             ((IConnectionPointContainer)this.m_wkConnectionPointContainer.Target).FindConnectionPoint(ref eventsInterfaceId, out connectionPoint);
-            this.m_ConnectionPoint = (IConnectionPoint)((IConnectionPoint)connectionPoint);
+            this.m_ConnectionPoint = connectionPoint;
             // Created here rather than in the constructor, so the list is recreated together with
             // the connection point after the last removal.
             this.m_aEventSinkHelpers = new global::System.Collections.ArrayList();
@@ -305,7 +305,7 @@ namespace braraVio.Interop.DbServer
                             // delegate built from the same instance method removes the earlier
                             // subscription. Sinks created for other events have this field null
                             // and are skipped.
-                            if (sinkHelper.m_ShutdownDelegate != null && ((((Delegate)sinkHelper.m_ShutdownDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_ShutdownDelegate != null && ((((Delegate)sinkHelper.m_ShutdownDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 // The sink leaves the list before Unadvise. If Unadvise throws,
                                 // the sink is already gone from the list and will not be matched
@@ -397,7 +397,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_DocumentCreatedDelegate != null && ((((Delegate)sinkHelper.m_DocumentCreatedDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_DocumentCreatedDelegate != null && ((((Delegate)sinkHelper.m_DocumentCreatedDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -480,7 +480,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_DocumentOpenDelegate != null && ((((Delegate)sinkHelper.m_DocumentOpenDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_DocumentOpenDelegate != null && ((((Delegate)sinkHelper.m_DocumentOpenDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -561,7 +561,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_DocumentClosedDelegate != null && ((((Delegate)sinkHelper.m_DocumentClosedDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_DocumentClosedDelegate != null && ((((Delegate)sinkHelper.m_DocumentClosedDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -642,7 +642,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_DocumentVerbDelegate != null && ((((Delegate)sinkHelper.m_DocumentVerbDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_DocumentVerbDelegate != null && ((((Delegate)sinkHelper.m_DocumentVerbDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -724,7 +724,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_ProgressDelegate != null && ((((Delegate)sinkHelper.m_ProgressDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_ProgressDelegate != null && ((((Delegate)sinkHelper.m_ProgressDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -805,7 +805,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_ShutdownWarningDelegate != null && ((((Delegate)sinkHelper.m_ShutdownWarningDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_ShutdownWarningDelegate != null && ((((Delegate)sinkHelper.m_ShutdownWarningDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -887,7 +887,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_AbortingDelegate != null && ((((Delegate)sinkHelper.m_AbortingDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_AbortingDelegate != null && ((((Delegate)sinkHelper.m_AbortingDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -968,7 +968,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_ErrorDelegate != null && ((((Delegate)sinkHelper.m_ErrorDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_ErrorDelegate != null && ((((Delegate)sinkHelper.m_ErrorDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -1049,7 +1049,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_SqlStructureConsistencyDelegate != null && ((((Delegate)sinkHelper.m_SqlStructureConsistencyDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_SqlStructureConsistencyDelegate != null && ((((Delegate)sinkHelper.m_SqlStructureConsistencyDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -1130,7 +1130,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_ShutdownExDelegate != null && ((((Delegate)sinkHelper.m_ShutdownExDelegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_ShutdownExDelegate != null && ((((Delegate)sinkHelper.m_ShutdownExDelegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -1212,7 +1212,7 @@ namespace braraVio.Interop.DbServer
                         do
                         {
                             DatabaseEventsDisp_SinkHelper sinkHelper = (DatabaseEventsDisp_SinkHelper)this.m_aEventSinkHelpers[index];
-                            if (sinkHelper.m_Progress2Delegate != null && ((((Delegate)sinkHelper.m_Progress2Delegate).Equals((object)((object)A_1)) ? 1 : 0) & 255) != 0)
+                            if (sinkHelper.m_Progress2Delegate != null && ((((Delegate)sinkHelper.m_Progress2Delegate).Equals((object)A_1) ? 1 : 0) & 255) != 0)
                             {
                                 this.m_aEventSinkHelpers.RemoveAt(index);
                                 this.m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
