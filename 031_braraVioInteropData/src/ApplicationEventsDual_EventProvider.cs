@@ -53,7 +53,7 @@ namespace braraVio.Interop.Data
             ((ComTypes.IConnectionPointContainer)m_wkConnectionPointContainer.Target).FindConnectionPoint(ref guid, out connectionPoint);
             // Reached only if FindConnectionPoint succeeded. A failing HRESULT is thrown as an
             // exception before either field is set, so the next add retries Init.
-            m_ConnectionPoint = (ComTypes.IConnectionPoint)connectionPoint;
+            m_ConnectionPoint = connectionPoint;
             m_aEventSinkHelpers = new ArrayList();
             return;
         }

@@ -38,7 +38,7 @@ namespace braraVio.Interop.Data
             // If the weak target has already been collected, MC is null and the next call throws.
             MC = (IConnectionPointContainer)m_wkConnectionPointContainer.Target;
             MC.FindConnectionPoint(ref MG, out MP);
-            m_ConnectionPoint = (IConnectionPoint)MP;
+            m_ConnectionPoint = MP;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }		
 		
