@@ -665,8 +665,7 @@ namespace braraVio.Preview
         private string GetTempFile(IViewModelBase pdfViewModel)
         {
             var filename = string.Format("{0}{1}", _attTmpFile, Guid.NewGuid().ToString());
-            var tmpFileName = pdfViewModel.SaveOnTempPath(pdfViewModel.FileExtension, _attTmpDir, filename);
-            return tmpFileName;
+            return pdfViewModel.SaveOnTempPath(pdfViewModel.FileExtension, _attTmpDir, filename);
         }
         #region COM-Help
 
