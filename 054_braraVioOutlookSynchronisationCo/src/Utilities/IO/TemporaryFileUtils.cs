@@ -90,8 +90,7 @@ public sealed class TemporaryFileUtils : IDisposable
         // folder and should remove it with DeleteTempDir.
         var tempDir = GetTempDirectory();
         var fileName = GetRandomFileName();
-        var file = Path.Combine(tempDir, fileName);
-        return file;
+        return Path.Combine(tempDir, fileName);
     }
 
     /// <summary>

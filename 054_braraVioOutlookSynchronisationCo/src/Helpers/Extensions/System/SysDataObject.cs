@@ -40,8 +40,7 @@ public static class SysDataObject
             return null;
         }
 
-        var managedDataObject = innerVoleInternalDataObjectInnerDataField.GetValue(innerVoleInternalDataObjectInstance);
-        return managedDataObject;
+        return innerVoleInternalDataObjectInnerDataField.GetValue(innerVoleInternalDataObjectInstance);
     }
 
     /// <summary>
