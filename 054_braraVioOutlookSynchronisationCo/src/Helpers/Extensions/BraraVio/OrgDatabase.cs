@@ -115,35 +115,35 @@ namespace braraVio.Outlook.Synchronisation.Common.Helpers.Extensions.BraraVio
                 throw new ArgumentException("database table type must be sql");
             }
 
-            string temp = database.ConnectionString;
+            string connectionString = database.ConnectionString;
             sb.Append("Pooling=True;");
-            foreach (string splitt in temp.Split(new char[] { ';' }))
+            foreach (string pair in connectionString.Split(new char[] { ';' }))
             {
-                if (!string.IsNullOrWhiteSpace(splitt))
+                if (!string.IsNullOrWhiteSpace(pair))
                 {
                     // Pairs that do not split into exactly two parts are dropped, including values
                     // that themselves contain '='.
-                    string[] splitt2 = splitt.Split(new char[] { '=' });
-                    if (splitt2.Length == 2 && !string.IsNullOrWhiteSpace(splitt2[0]) && !string.IsNullOrWhiteSpace(splitt2[1]))
+                    string[] keyAndValue = pair.Split(new char[] { '=' });
+                    if (keyAndValue.Length == 2 && !string.IsNullOrWhiteSpace(keyAndValue[0]) && !string.IsNullOrWhiteSpace(keyAndValue[1]))
                     {
                         // Keys are matched case-insensitively and written in a fixed spelling;
                         // unknown keys are left out.
-                        switch (splitt2[0].Trim().ToUpper())
+                        switch (keyAndValue[0].Trim().ToUpper())
                         {
                             case "PASSWORD":
-                                _ = sb.AppendFormat("Password={0};", splitt2[1]);
+                                _ = sb.AppendFormat("Password={0};", keyAndValue[1]);
                                 break;
                             case "USER ID":
-                                _ = sb.AppendFormat("User ID={0};", splitt2[1]);
+                                _ = sb.AppendFormat("User ID={0};", keyAndValue[1]);
                                 break;
                             case "INITIAL CATALOG":
-                                _ = sb.AppendFormat("Initial Catalog={0};", splitt2[1]);
+                                _ = sb.AppendFormat("Initial Catalog={0};", keyAndValue[1]);
                                 break;
                             case "DATA SOURCE":
-                                _ = sb.AppendFormat("Data Source={0};", splitt2[1]);
+                                _ = sb.AppendFormat("Data Source={0};", keyAndValue[1]);
                                 break;
                             case "INTEGRATED SECURITY":
-                                _ = sb.AppendFormat("Integrated Security={0};", splitt2[1]);
+                                _ = sb.AppendFormat("Integrated Security={0};", keyAndValue[1]);
                                 break;
                         }
                     }
