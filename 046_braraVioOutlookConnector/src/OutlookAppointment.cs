@@ -183,8 +183,7 @@ namespace braraVio.Outlook.Connector
                                               using (var releasePool = new ComReleasePool())
                                               {
                                                   var org = releasePool.Infuse(_appointment.Organizer);
-                                                  var s = org.GetSmtpAddress(_appointment.Application);
-                                                  return s;
+                                                  return org.GetSmtpAddress(_appointment.Application);
                                               }
                                           });
         }

@@ -303,8 +303,7 @@ namespace braraVio.Outlook.Connector
         {
             address = address.ToSmtpAddress(_mail.Application);
             var split = address.Split('@');
-            var domain = split.Length > 1 ? split.Last().Split('.').FirstOrDefault() : string.Empty;
-            return domain;
+            return split.Length > 1 ? split.Last().Split('.').FirstOrDefault() : string.Empty;
         }
 
         private void Dispose(bool disposing)

@@ -218,15 +218,13 @@ namespace braraVio.Outlook.Connector
             // an unknown key throws KeyNotFoundException.
             var lowerKey = key.ToLower();
             var function = Responses[lowerKey];
-            var result = function();
-            return result;
+            return function();
         }
 
         public override bool RespondsTo(string key)
         {
             var lowerKey = key.ToLower();
-            var result = Responses.ContainsKey(lowerKey);
-            return result;
+            return Responses.ContainsKey(lowerKey);
         }
 
         /// <summary>
