@@ -275,21 +275,21 @@ Public Class Form1
             ' Unlike the workspace sizes, these values are not floored, so fractions appear: 1520
             ' twips / 15 gives "101.333333333333px". Zero or negative values keep the defaults
             ' "0px" and "100%".
-            Dim top_twipps As Double = frmControl.Top / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Top = top_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
+            Dim topPixels As Double = frmControl.Top / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
+            Top = topPixels.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
 
         If frmControl.Left > 0 Then
-            Dim top_twipps As Double = frmControl.Left / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Left = top_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
+            Dim leftPixels As Double = frmControl.Left / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
+            Left = leftPixels.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
         If frmControl.Width > 0 Then
-            Dim width_twipps As Double = frmControl.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Width = width_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
+            Dim widthPixels As Double = frmControl.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
+            Width = widthPixels.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
         If frmControl.Height > 0 Then
-            Dim height_twipps As Double = frmControl.Height / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-            Height = height_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
+            Dim heightPixels As Double = frmControl.Height / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
+            Height = heightPixels.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
         End If
 
         ' Decimals is taken only for these types and only when positive. Every other control
@@ -711,8 +711,8 @@ Public Class Form1
 
 
                                 If lstColumn.Width > 0 Then
-                                    Dim width_twipps As Double = lstColumn.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
-                                    Width = width_twipps.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
+                                    Dim widthPixels As Double = lstColumn.Width / Global.braraVio.Web.Konfigurationstool.Gui1.Form1.TwipsToPixel
+                                    Width = widthPixels.ToString(System.Globalization.CultureInfo.InvariantCulture) & "px"
                                 End If
 
                                 If Not lstColumn.Field Is Nothing Then
@@ -809,12 +809,12 @@ Public Class Form1
         XMLobj.WriteAttributeString(Title, Value)
     End Sub
 
-#Region "ImageLists"
+#Region "OpenDatabaseInDesignMode"
     ''' <summary>
     ''' Opens the database in design mode only to test it. The Finally clause always drops the
     ''' Application reference, and btnGo is left disabled.
     ''' </summary>
-    Private Sub ImageLists()
+    Private Sub OpenDatabaseInDesignMode()
         _data = New braraVio.Interop.Data.Application()
         'Beschreibungstext ändern...
         Me.Cursor = Cursors.WaitCursor
@@ -882,16 +882,16 @@ Public Class Form1
 
     'Konvertiert Twips zu Pixel => Twips/15
     Private Function Twips2Pixel(Twips As Integer) As Integer
-        Dim tmp As Integer = 0
-        Dim country As Integer = TwipsToPixel
+        Dim pixels As Integer = 0
+        Dim twipsPerPixel As Integer = TwipsToPixel
         Try
             ' VB "/" gives a Double, so Floor is applied before the conversion: 29 twips gives 1,
             ' 14 gives 0. An exception returns 0.
-            tmp = CInt(Math.Floor(Twips / country))
+            pixels = CInt(Math.Floor(Twips / twipsPerPixel))
         Catch ex As System.Exception
 
         End Try
-        Return tmp
+        Return pixels
     End Function
 
 
@@ -1979,10 +1979,10 @@ Fehler2:
 
         Dim serial As New System.Xml.Serialization.XmlSerializer(GetType(T))
         Dim stream As New IO.FileStream(file, IO.FileMode.Open)
-        Dim tmp As Object = serial.Deserialize(stream)
+        Dim result As Object = serial.Deserialize(stream)
         stream.Close()
         IO.File.Delete(file)
-        Return tmp
+        Return result
     End Function
 
 
@@ -1991,13 +1991,13 @@ Fehler2:
     ''' the two must use the same T.
     ''' </summary>
     Public Function XMLSerialize(Of T)(ByVal Obj As Object) As String
-        Dim tmp As String = System.IO.Path.GetTempFileName
+        Dim tempFile As String = System.IO.Path.GetTempFileName
         Dim serial As New System.Xml.Serialization.XmlSerializer(GetType(T))
-        Dim stream As New IO.FileStream(tmp, IO.FileMode.Create)
+        Dim stream As New IO.FileStream(tempFile, IO.FileMode.Create)
         serial.Serialize(stream, Obj)
         stream.Close()
-        Dim str As String = IO.File.ReadAllText(tmp)
-        IO.File.Delete(tmp)
+        Dim str As String = IO.File.ReadAllText(tempFile)
+        IO.File.Delete(tempFile)
         Return str
     End Function
 
