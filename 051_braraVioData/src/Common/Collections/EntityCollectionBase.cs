@@ -432,9 +432,8 @@ namespace braraVio.Data.Common.Collections
                 // match by ObjectId, so a new element sharing an ObjectId with a stored row
                 // appears once, and removed elements are dropped even when they are separate
                 // instances.
-                var items = context.Set<T>().ToList().Union<T>(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
+                return context.Set<T>().ToList().Union<T>(CurrentElements.Where(p => p.UniqueId == 0), new ObjectIdEqualityComparer())
                     .Except<T>(DeletedElements, new ObjectIdEqualityComparer()).GetEnumerator();
-                return items;
             }
         }
 
