@@ -4,7 +4,7 @@ using System.Windows.Controls;
 namespace braraVio.Search.Application
 {
     /// <summary>
-    /// Interaction logic for ProfileConfigWindow.xaml
+    /// Interaction logic for ProfileWindow.xaml
     /// </summary>
     public partial class ProfileWindow : Window
     {
