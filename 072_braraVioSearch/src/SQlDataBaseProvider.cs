@@ -298,7 +298,7 @@ namespace braraVio.Search
                 PrintTimerBasedOutput(sw.Elapsed, $"{sw.Elapsed} org structure created");
                 Tables.ForEach(x =>
                 {
-                    x.PropertyChanged += X_PropertyChanged;
+                    x.PropertyChanged += Table_PropertyChanged;
                 });
             }
             catch (Exception ex)
@@ -385,7 +385,7 @@ namespace braraVio.Search
             ExecuteQuery(query2);
         }
 
-        private void X_PropertyChanged(object sender, PropertyChangedEventArgs e)
+        private void Table_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
             if (e.PropertyName == "IsFavorite")
             {
