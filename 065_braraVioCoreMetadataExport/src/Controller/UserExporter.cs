@@ -132,7 +132,7 @@ namespace braraVio.Core.MetadataExport.Controller
                     // Bit 65536 of AdminRights marks an administrator. A user with this bit is
                     // processed even when it has no granted permissions, so that the
                     // "Administratoren" permission can be added or kept.
-                    bool isAdmin = ((int)ksUser.AdminRights & 65536) == 65536;
+                    bool isAdmin = (ksUser.AdminRights & DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_DATABASE) == DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_DATABASE;
                     if (ksPermissions.Count == 0 && !isAdmin)
                     {
                         continue;
@@ -558,7 +558,7 @@ namespace braraVio.Core.MetadataExport.Controller
             // "Administratoren" while All requires none, so only the 65536 bit in AdminRights
             // decides whether the admin permission is saved here. Unlike the permission pass, this
             // saves a new UserPermission without first checking whether the user already has one.
-            if (((int)ksUser.AdminRights & 65536) == 65536
+            if ((ksUser.AdminRights & DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_DATABASE) == DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_DATABASE
                 || (ngUser.PermissionsEffective.Any(p => p.Name == "Administratoren")
                     && ngUser.PermissionsEffective.All(p => p.Name != "Administratoren")))
             {
@@ -569,7 +569,7 @@ namespace braraVio.Core.MetadataExport.Controller
             // Bit 131072 gives full access to the user, permission and authentication metadata
             // types. Without it, any such access is cleared, so a rerun removes rights that are no
             // longer set in the source.
-            if (((int)ksUser.AdminRights & 131072) == 131072)
+            if ((ksUser.AdminRights & DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_USERS) == DbServer.OrgDbAdminRightsEnum.ORGDB_ADMINRIGHTS_USERS)
             {
                 MetadataInstance.ChangeAccess(typeof(SecurityData.AuthenticationInfo).GUID, ngUser.ObjectId, AccessMode.Full, true);
                 MetadataInstance.ChangeAccess(typeof(DbServer.Permission).GUID, ngUser.ObjectId, AccessMode.Full, true);
