@@ -479,7 +479,7 @@ DoError:
                             bOk = True
                             ReDim Preserve aSampleAlarmDefs(0)
                             aSampleAlarmDefs(0) = sVal
-                            AStuff(oTable, mAlarmDefinitions, aSampleAlarmDefs)
+                            AddAlarmDefinitions(oTable, mAlarmDefinitions, aSampleAlarmDefs)
                         End If
                     End If
                 Next oProp
@@ -490,7 +490,7 @@ DoError:
         GetAlarmDefinitions = bOk
     End Function
 
-    Private Sub AStuff(ByVal pTable As Object, ByVal aSampleAlarmDefs() As AlarmDefinition, ByVal aAlarmDefStrings() As String)
+    Private Sub AddAlarmDefinitions(ByVal pTable As Object, ByVal aSampleAlarmDefs() As AlarmDefinition, ByVal aAlarmDefStrings() As String)
         Dim sing As AlarmDefinition
         Dim nADefCount As Integer
         Dim i As Integer
