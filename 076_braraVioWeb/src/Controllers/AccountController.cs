@@ -194,7 +194,7 @@ namespace braraVio.Web.Controllers
 			if (string.IsNullOrEmpty(model.Domain) || string.IsNullOrEmpty(model.SelectedProvider))
 			{
 				TraceLogin(model.Domain, model.SelectedProvider, model.LoginName, "Invalid route", false);
-				throw new HttpException(404, "Invalid route");
+				throw new HttpException(HttpWebCode.NotFound, "Invalid route");
 			}
 
 			try
@@ -225,7 +225,7 @@ namespace braraVio.Web.Controllers
 				var caps = GetDeviceCaps(Request);
 				if (caps == null)
 				{
-					throw new HttpException(500, "Could not retrieve browser capabilities!");
+					throw new HttpException(HttpWebCode.InternalServerError, "Could not retrieve browser capabilities!");
 				}
 
 				var license = WebConfigurationSectionHandler.Instance.ServiceType == "portal" ? "": caps.IsTouch || caps.IsTablet ? "OSMOBCL" : "OSWEBCL";
@@ -333,7 +333,7 @@ namespace braraVio.Web.Controllers
 			if (cache == null)
 			{
 				_logger.Fatal("FAILED retrieving the cache!");
-				throw new BraraVioWebException("FAILED retrieving the cache!", 500);
+				throw new BraraVioWebException("FAILED retrieving the cache!", HttpWebCode.InternalServerError);
 			}
 
 			var agentCookie = request.Cookies[BraraVioWebTags.braraVioAgentCaps.ToString()];
@@ -511,7 +511,7 @@ namespace braraVio.Web.Controllers
 			var cache = IoCConfig.Container.Resolve<IBraraVioCache>();
 			if (cache == null)
 			{
-				throw new BraraVioWebException("FAILED loading the web cache", 500);
+				throw new BraraVioWebException("FAILED loading the web cache", HttpWebCode.InternalServerError);
 			}
 
 			cache.Put(agentModel, tempKey);
@@ -554,7 +554,7 @@ namespace braraVio.Web.Controllers
 		{
 			if (Request.Url == null)
 			{
-				throw new BraraVioWebException("Internal error", 500);
+				throw new BraraVioWebException("Internal error", HttpWebCode.InternalServerError);
 			}
 
 			if (model == null)
@@ -571,7 +571,7 @@ namespace braraVio.Web.Controllers
 			var queries = Request.QueryDictionary();
 			if (!queries.ContainsKey(BraraVioWebTags.braraVioQuery.ToString()))
 			{
-				throw new BraraVioWebException("Invalid request", 403);
+				throw new BraraVioWebException("Invalid request", HttpWebCode.Forbidden);
 			}
 
 			// SAVE collected data
@@ -583,7 +583,7 @@ namespace braraVio.Web.Controllers
 			var caps = SaveDeviceCaps(model);
 			if (caps == null)
 			{
-				throw new BraraVioWebException("Failed saving the device caps", 500);
+				throw new BraraVioWebException("Failed saving the device caps", HttpWebCode.InternalServerError);
 			}
 
 			// SAVE new caps in cache + cookie
