@@ -736,8 +736,7 @@ namespace braraVio.ePost.Filing.Contexts
         private IEnumerable<IGrouping<string, SearchCategory>> CollectSearchCategories()
         {
             var searchTables = StructuredTableProvider.SearchTables;
-            var categories = searchTables.SelectMany(x => x.SearchConfig.SearchCategories).GroupBy(x => x.Name).ToList();
-            return categories;
+            return searchTables.SelectMany(x => x.SearchConfig.SearchCategories).GroupBy(x => x.Name).ToList();
         }
 
         /// <summary>

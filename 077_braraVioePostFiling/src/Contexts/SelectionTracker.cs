@@ -186,8 +186,7 @@ namespace braraVio.ePost.Filing.Contexts
 
             // The array returned here replaces the base records list; the constructor's empty list
             // is never used by this subclass.
-            var matches = recordsController.Select(x => new RootSeletion(x, this)).ToArray();
-            return matches;
+            return recordsController.Select(x => new RootSeletion(x, this)).ToArray();
         }
 
         /// <summary>
