@@ -775,8 +775,7 @@ namespace braraVio.CRM.OneNote
             }
             else
             {
-                var replacement = Properties.Resources.ActivityXmlPart;
-                _onContactsXml = string.Format(replacement, "<i>" + Strings.Card_ContactOutputOff + "</i>");
+                _onContactsXml = string.Format(Properties.Resources.ActivityXmlPart, "<i>" + Strings.Card_ContactOutputOff + "</i>");
             }
 
             // retrieve processes and activities for current address
@@ -797,8 +796,7 @@ namespace braraVio.CRM.OneNote
             }
             else
             {
-                var replacement = Properties.Resources.ActivityXmlPart;
-                _onActivitiesXml = string.Format(replacement, "<i>" + Strings.Card_ActivitiesOutputOff + "</i>");
+                _onActivitiesXml = string.Format(Properties.Resources.ActivityXmlPart, "<i>" + Strings.Card_ActivitiesOutputOff + "</i>");
             }
 
             _initializedPageRecords = true;
@@ -1163,8 +1161,7 @@ namespace braraVio.CRM.OneNote
                 if (fieldValues.GetUpperBound(1) > -1)
                 {
                     // read all attribute values
-                    var attributeValues = ReadContactAttributes(fieldValues);
-                    return attributeValues;
+                    return ReadContactAttributes(fieldValues);
                 }
 
                 return new List<model.Attribute>();
@@ -1417,8 +1414,7 @@ namespace braraVio.CRM.OneNote
                 if (fieldValues.GetUpperBound(1) > -1)
                 {
                     // read all attribute values
-                    var activityValues = ReadActivities(fieldValues);
-                    return activityValues;
+                    return ReadActivities(fieldValues);
                 }
 
                 return new List<model.Activity>();
