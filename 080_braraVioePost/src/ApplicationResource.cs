@@ -28,7 +28,6 @@ public sealed class ApplicationResource : MarkupExtension
 
         // TryFindResource returns null for an unknown key instead of throwing, so a missing
         // resource shows up as a null value.
-        object resource = Application.Current.TryFindResource(this.ResourceKey);
-        return resource;
+        return Application.Current.TryFindResource(this.ResourceKey);
     }
 }
