@@ -78,7 +78,7 @@ Partial Public Class generateFramePage
                 End If
 
                 Dim ltems As Tenants
-                ltems = CType(_database.Tenants, Tenants)
+                ltems = _database.Tenants
 
                 'Mandantenmenüeinträge aufbauen:
                 Dim tmnuItem As RadMenuItem

@@ -53,7 +53,7 @@ Public Class ctl_GoogleSearch
             _server = New Interop.DbServer.Server
             _database = CType(CType(_server, Interop.DbServer.Server).Open("C:\orgdb50\braraVioCRM2010-Professional.odb", "ADMIN", "", Interop.DbServer.OrgDbOpenEnum.dbOpenDefault), Database)
 
-            CType(_database.Tables("Adressen"), Interop.DbServer.Table).GoTop(Interop.DbServer.OrgDbNavEnum.dbNavDefault)
+            _database.Tables("Adressen").GoTop(Interop.DbServer.OrgDbNavEnum.dbNavDefault)
 
             SyncLock Session
                 Session("mServer") = _server
