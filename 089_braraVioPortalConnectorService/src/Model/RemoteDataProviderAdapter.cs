@@ -151,8 +151,7 @@ namespace braraVio.PortalConnector.Service.Model
                 _logger.Debug("Sending IsAlive({0}) to the portal", this.WebSessionId);
                 // Throws NullReferenceException if Connector was never set; the catch turns that
                 // into false.
-                var isAlive = this.Connector.IsAlive(this.WebSessionId);
-                return isAlive;
+                return this.Connector.IsAlive(this.WebSessionId);
             }
             catch(Exception e)
             {
