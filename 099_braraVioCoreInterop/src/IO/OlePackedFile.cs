@@ -151,8 +151,7 @@ namespace braraVio.Core.Interop.IO
 
         // now we only Read the amount of bytes in the document where this thing
         // should be found, otherwise we try to load something like  a 10+mb image
-        var result = SaveWithLength(targetFilepath, matchingBytePosition, (int)cb, stream);
-        return result;
+        return SaveWithLength(targetFilepath, matchingBytePosition, (int)cb, stream);
       }
       catch (Exception e)
       {
