@@ -179,7 +179,7 @@ namespace braraVio.PortalConnector.Service.Model
 
             // A link type with no payload is copied from LinkName; a missing source file throws,
             // so Add returns Guid.Empty.
-            if (document.DocType == 1 && document.DocData == null) // Link
+            if (document.DocType == (int)braraVio.Interop.DbServer.OrgDbDocTypesEnum.ORGDB_DOC_LINKED && document.DocData == null) // Link
             {
                 if (File.Exists(document.LinkName))
                 {

@@ -222,7 +222,7 @@ namespace braraVio.PortalConnector.Service.Model {
                 if (doc is null) {
                     return null;
                 }
-                if (doc.DocType == 1) {
+                if (doc.DocType == (int)braraVio.Interop.DbServer.OrgDbDocTypesEnum.ORGDB_DOC_LINKED) {
                     if (!File.Exists(doc.LinkName)) {
                         return null;
                     }
