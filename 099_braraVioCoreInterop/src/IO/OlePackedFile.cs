@@ -138,7 +138,7 @@ namespace braraVio.Core.Interop.IO
         if (matchingBytePosition >= 0)
         {
           // seek to the given byte location
-          stream.Seek(matchingBytePosition, 0 /*seek start*/, IntPtr.Zero);
+          stream.Seek(matchingBytePosition, (int)SeekOrigin.Begin, IntPtr.Zero);
         }
         else
         {
