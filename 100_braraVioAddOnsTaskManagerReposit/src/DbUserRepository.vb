@@ -96,7 +96,7 @@ Public Class DbUserRepository
         Catch ex As COMException
             ' This COM error code is handled like a name that was not found. Other COM errors
             ' are logged and rethrown; other exception types pass through unlogged.
-            If (ex.ErrorCode = -2147217344) Then
+            If (ex.ErrorCode = DbServer.OrgDbErrorEnum.ORGDB_E_OBJECTNOTFOUND) Then
                 Return New User(name, name)
             Else
                 _logger.Error("Exception at getting user by name", ex)
@@ -125,7 +125,7 @@ Public Class DbUserRepository
             Catch ex As COMException
                 ' Same handling as in GetUserByName: this code means "not found", and anything
                 ' else is rethrown.
-                If (ex.ErrorCode = -2147217344) Then
+                If (ex.ErrorCode = DbServer.OrgDbErrorEnum.ORGDB_E_OBJECTNOTFOUND) Then
                     Return New Group(name)
                 Else
                     _logger.Error("Exception at getting group by name", ex)
