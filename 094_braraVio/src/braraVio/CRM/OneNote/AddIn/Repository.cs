@@ -348,8 +348,7 @@ namespace braraVio.CRM.OneNote.AddIn
             OneApp.GetHierarchy(sectionId, HierarchyScope.hsSections, out content);
             var document = XDocument.Parse(content);
             // The first element of the hierarchy XML is the section itself.
-            XAttribute ss = document.Descendants().FirstOrDefault().Attribute("Name");
-            return ss.Value;
+            return document.Descendants().FirstOrDefault().Attribute("Name").Value;
         }
 
         private string GetActivePageContent()
