@@ -257,7 +257,7 @@ namespace braraVio.Core.Interop
                 var dbInstance = ServerInstance.Open(fileName, username, new NetworkCredential(username, password).Password, openOptions);
 
                 // create new LegacyDatabase instance
-                LegacyDatabase = new DatabaseProxy((Database)dbInstance, Scope);
+                LegacyDatabase = new DatabaseProxy(dbInstance, Scope);
 
                 // The getter returns the proxy that was just assigned.
                 return LegacyDatabase;
