@@ -41,7 +41,7 @@ namespace braraVio.Outlook.Managers
                 // old instance keep a disposed provider.
                 if (IoC._provider is IDisposable provider)
                     provider.Dispose();
-                IoC._provider = (IServiceProvider)null;
+                IoC._provider = null;
             }
         }
     }
