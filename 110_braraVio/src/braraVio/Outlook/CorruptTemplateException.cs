@@ -36,8 +36,7 @@ namespace braraVio.Outlook
 			get
 			{
 				// Only the file name, not the full path, is added to the message.
-				string message = Resources.CorruptTemplateExceptionMessage + " (" + _template.Name + ")";
-				return message;
+				return Resources.CorruptTemplateExceptionMessage + " (" + _template.Name + ")";
 			}
 		}
 	}
