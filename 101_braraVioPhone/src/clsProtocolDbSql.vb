@@ -126,7 +126,7 @@ Option Explicit On
 
                     aValues = oTable.GetValues(oFields, _
                                                -1, _
-                                               CType(16, Interop.DbServer.OrgDbGetValuesEnum), _
+                                               Interop.DbServer.OrgDbGetValuesEnum.ORGDB_GETVALUES_ALLRECORDS, _
                                                oRequest)
 
                     Dim oCall As TheCall

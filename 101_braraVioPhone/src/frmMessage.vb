@@ -102,22 +102,22 @@ Public Class frmMessage
 
     Private Sub SetIcon(ByVal _nType As Integer)
         Try
-            ' Types 2 and 4 share the error icon and differ only in caption. Any other value
+            ' enError and enCritical share the error icon and differ only in caption. Any other value
             ' leaves no icon and the designer caption.
             Select Case _nType
-                Case 1
+                Case enErrType.enInfo
                     Me.cLabImage.Image = Drawing.SystemIcons.Information.ToBitmap
                     Me.Text = csLangString02(0)
-                Case 2
+                Case enErrType.enError
                     Me.cLabImage.Image = Drawing.SystemIcons.Error.ToBitmap
                     Me.Text = csLangString02(1)
-                Case 3 'Warning
+                Case enErrType.enWarning 'Warning
                     Me.cLabImage.Image = Drawing.SystemIcons.Warning.ToBitmap
                     Me.Text = csLangString02(2)
-                Case 4
+                Case enErrType.enCritical
                     Me.cLabImage.Image = Drawing.SystemIcons.Error.ToBitmap
                     Me.Text = csLangString02(3)
-                Case 5
+                Case enErrType.enQuestion
                     Me.cLabImage.Image = Drawing.SystemIcons.Question.ToBitmap
                     Me.Text = csLangString02(4)
             End Select
