@@ -862,7 +862,7 @@ Imports System.Runtime.InteropServices
     Private Function GetConnectedTime(ByVal sBeginTime As String, ByVal sConnectedTime As String) As TimeSpan
         Try
             'NECESSARY BECAUSE SYMEMEX  WRITES CONNECTEDTIMESPAN INTO DB
-            Return CType(Date.FromOADate(CDbl(sBeginTime) + CDbl(sConnectedTime)) - GetBeginTime(sBeginTime), TimeSpan)
+            Return Date.FromOADate(CDbl(sBeginTime) + CDbl(sConnectedTime)) - GetBeginTime(sBeginTime)
         Catch ex As Exception
             modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod, ex.ToString, ex.Message, , False)
         End Try

@@ -66,7 +66,7 @@ Friend Class xfrmLineSetting
     ''' KeyPreview is on, so Escape reaches the form from any control and closes it with Cancel.
     ''' </summary>
     Private Sub frmLineSetting_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyUp
-        Select Case DirectCast(e.KeyCode, System.Windows.Forms.Keys)
+        Select Case e.KeyCode
             Case System.Windows.Forms.Keys.Escape
                 DialogResult = System.Windows.Forms.DialogResult.Cancel
                 Me.Close()
