@@ -123,9 +123,7 @@ Imports System.Data.OleDb
     End Property
     Private mConnectionOK As Boolean
     Friend Function TextS(ByVal ID As Long, Optional ByVal value As String = "") As String
-        Dim s As String
-        s = Replace(Replace(Text(ID), "%s", value), "%S", value)
-        Return s
+        Return Replace(Replace(Text(ID), "%s", value), "%S", value)
     End Function
     Friend Function Text(ByVal ID As Long, Optional ByVal defRes As String = "") As String
         Dim s As String = ""
@@ -167,9 +165,7 @@ Imports System.Data.OleDb
             Dim sql As String = "Select ControlName," & mCurrentLanguage & " from " & name
             Dim l As OleDbCommand = New OleDbCommand(sql, mConnection)
             Try
-                Dim myReader1 As OleDbDataReader
-                myReader1 = l.ExecuteReader()
-                Return myReader1
+                Return l.ExecuteReader()
             Catch ex As Exception
                 modError.ErrorAction(System.Reflection.MethodBase.GetCurrentMethod(), ex.ToString, ex.Message, "", False, True)
                 Return Nothing
