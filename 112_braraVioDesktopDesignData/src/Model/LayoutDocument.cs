@@ -12,7 +12,6 @@ using braraVio.Common.Data;
 using System;
 using braraVio.Desktop.Design.Contracts;
 
-using LayoutDocumentType = braraVio.Desktop.Design.Contracts.ComponentModel.LayoutElementType;
 using System.ComponentModel.DataAnnotations.Schema;
 
 namespace  braraVio.Desktop.Design.Data.Model
@@ -47,7 +46,7 @@ namespace  braraVio.Desktop.Design.Data.Model
         {
             // Every instance is tagged as a document element when it is created, whatever id it is
             // given.
-            this.ElementType = LayoutDocumentType.Document;
+            this.ElementType = LayoutElementType.Document;
         }
     }
 }
