@@ -314,7 +314,7 @@ Friend Class clsConfiguration
 			
 			Do While sSearchC <> ""
 				
-				Dim caParts() As String = Split(sSearchC, Chr(1))
+				Dim caParts() As String = Split(sSearchC, braraVio.Constants.csTabDelim)
 				
 				If UBound(caParts) = 3 Then
 					Dim oSearchRec As rSearchRecord
@@ -383,7 +383,7 @@ Friend Class clsConfiguration
 			
 			Do While sSearchC <> ""
 				
-				Dim caParts() As String = Split(sSearchC, Chr(1))
+				Dim caParts() As String = Split(sSearchC, braraVio.Constants.csTabDelim)
 				
 				' A stored rule must split into exactly four parts on Chr(1), for example
 				' "Adressen" & Chr(1) & "Telefon1" & Chr(1) & "Name()" & Chr(1) & "SR_0". Any
@@ -472,9 +472,9 @@ Friend Class clsConfiguration
 				Do While cCollection.Contains("SR_" & i)
 					
 					Dim oSearchRec As rSearchRecord = cCollection.Item("SR_" & i)
-					sSearchC = oSearchRec.table & Chr(1)
-					sSearchC = sSearchC & oSearchRec.field & Chr(1)
-					sSearchC = sSearchC & oSearchRec.display & Chr(1)
+					sSearchC = oSearchRec.table & braraVio.Constants.csTabDelim
+					sSearchC = sSearchC & oSearchRec.field & braraVio.Constants.csTabDelim
+					sSearchC = sSearchC & oSearchRec.display & braraVio.Constants.csTabDelim
 					sSearchC = sSearchC & "SR_" & i
 					
 					SetConfigValueC("SearchRecord_" & i, sSearchC)
@@ -520,7 +520,7 @@ Friend Class clsConfiguration
 				sSaveRecordC = CStr(GetConfigValueOld("SaveRecord_" & i & "." & j, ""))
 				
 				Do While sSaveRecordC <> ""
-					Dim caParts() As String = Split(sSaveRecordC, Chr(1))
+					Dim caParts() As String = Split(sSaveRecordC, braraVio.Constants.csTabDelim)
 					If UBound(caParts) = 0 Then
 						oSaveRecord.field_c = caParts(0) & ""
 						oSaveRecord.field_t = ""
@@ -665,7 +665,7 @@ Friend Class clsConfiguration
 				sSaveRecordC = CStr(GetConfigValueC("SaveRecord_" & i & "." & j, ""))
 				
 				Do While sSaveRecordC <> ""
-					Dim caParts() As String = Split(sSaveRecordC, Chr(1))
+					Dim caParts() As String = Split(sSaveRecordC, braraVio.Constants.csTabDelim)
 					' One part means a record with an empty field_t, and two parts are field_c and
 					' field_t, for example "Name" & Chr(1) & "Empfaenger". More parts drop the
 					' record but j still advances, which leaves a gap in the SAR_ keys.
@@ -696,7 +696,7 @@ Friend Class clsConfiguration
 				sSaveRecordC = CStr(GetConfigValueC("InputRecord_" & i & "." & j, ""))
 				
 				Do While sSaveRecordC <> ""
-					Dim caParts() As String = Split(sSaveRecordC, Chr(1))
+					Dim caParts() As String = Split(sSaveRecordC, braraVio.Constants.csTabDelim)
 					' An input record stored without a type part gets type "1".
 					If UBound(caParts) = 0 Then
 						oInputRecord.name = caParts(0) & ""
@@ -890,7 +890,7 @@ Friend Class clsConfiguration
 					For j = 1 To oSaveTable.cRecordsCollection.Count
 						oSaveRecord = oSaveTable.cRecordsCollection.Item(j)
 						
-						sSaveRecordC = oSaveRecord.field_c & Chr(1)
+						sSaveRecordC = oSaveRecord.field_c & braraVio.Constants.csTabDelim
 						sSaveRecordC = sSaveRecordC & oSaveRecord.field_t
 						
 						SetConfigValueC("SaveRecord_" & i - 1 & "." & j - 1, sSaveRecordC)
@@ -902,7 +902,7 @@ Friend Class clsConfiguration
 						For j = 1 To oSaveTable.cMasterTableFormCollection.Count
 							oInputRecord = oSaveTable.cMasterTableFormCollection.Item(j)
 							
-							sSaveRecordC = oInputRecord.name & Chr(1)
+							sSaveRecordC = oInputRecord.name & braraVio.Constants.csTabDelim
 							sSaveRecordC = sSaveRecordC & oInputRecord.type
 							
 							SetConfigValueC("InputRecord_" & i - 1 & "." & j - 1, sSaveRecordC)
@@ -930,7 +930,7 @@ Friend Class clsConfiguration
 			
 			Do While sIncomingDef <> ""
 				
-				Dim caParts() As String = Split(sIncomingDef, Chr(1))
+				Dim caParts() As String = Split(sIncomingDef, braraVio.Constants.csTabDelim)
 				
 				If UBound(caParts) = 2 Then
 					Dim oIncomingRec As rIncomingRecord
@@ -965,7 +965,7 @@ Friend Class clsConfiguration
 			
 			Do While sIncomingDef <> ""
 				
-				Dim caParts() As String = Split(sIncomingDef, Chr(1))
+				Dim caParts() As String = Split(sIncomingDef, braraVio.Constants.csTabDelim)
 				
 				If UBound(caParts) = 2 Then
 					Dim oIncomingRec As rIncomingRecord
@@ -1008,8 +1008,8 @@ Friend Class clsConfiguration
 				Do While cCollection.Contains("IR_" & i)
 					
 					Dim oIncomingRec As rIncomingRecord = cCollection.Item("IR_" & i)
-					sIncomingDef = oIncomingRec.activ & Chr(1)
-					sIncomingDef = sIncomingDef & oIncomingRec.number & Chr(1)
+					sIncomingDef = oIncomingRec.activ & braraVio.Constants.csTabDelim
+					sIncomingDef = sIncomingDef & oIncomingRec.number & braraVio.Constants.csTabDelim
 					sIncomingDef = sIncomingDef & oIncomingRec.name
 					
 					SetConfigValueA("IncomingDef_" & i, sIncomingDef)
