@@ -1,5 +1,5 @@
 // The message contracts of BriefManagerSoap that the generated client names and that the repo lacks
-// (the rest of the service reference's Reference.cs): one request and one response message per
+// (the rest of the generated service reference): one request and one response message per
 // operation, each wrapping its body; a request body holds the operation's parameters, a response
 // body the operation's reply, both in the service's namespace.
 using System.Runtime.Serialization;
