@@ -18,8 +18,7 @@ public class TextPreviewHandler : PreviewHandler
             return;
         }
 
-        var content = File.ReadAllText(pszFilePath);
-        PreviewTextBox.Text = content;
+        PreviewTextBox.Text = File.ReadAllText(pszFilePath);
     }
 
     public override void DoPreview()
