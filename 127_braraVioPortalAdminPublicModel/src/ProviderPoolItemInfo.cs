@@ -41,15 +41,13 @@ namespace braraVio.PortalAdmin.Public.Model
 
             foreach (var kvp in remoteItem.ActiveAdapters)
             {
-                ProviderAdapterInfo pai = new ProviderAdapterInfo(kvp.Value);
                 // Add throws on a duplicate key, so the source map's unique keys are relied on.
-                ActiveAdapters.Add(kvp.Key, pai);
+                ActiveAdapters.Add(kvp.Key, new ProviderAdapterInfo(kvp.Value));
             }
 
             foreach (var kvp in remoteItem.PendingAdapters)
             {
-                ProviderAdapterInfo pai = new ProviderAdapterInfo(kvp.Value);
-                PendingAdapters.Add(kvp.Key, pai);
+                PendingAdapters.Add(kvp.Key, new ProviderAdapterInfo(kvp.Value));
             }
 
             ServiceId = remoteItem.ServiceId;
