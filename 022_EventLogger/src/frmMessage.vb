@@ -144,19 +144,19 @@ Public Class frmMessage
     Private Sub SetIcon(ByVal _nType As Integer)
         Try
             Select Case _nType
-                Case 1
+                Case enErrType.enInfo
                     cLabImage.Image = SystemIcons.Information.ToBitmap
                     Me.Text = csLangString02(0)
-                Case 2
+                Case enErrType.enError
                     cLabImage.Image = SystemIcons.Error.ToBitmap
                     Me.Text = csLangString02(1)
-                Case 3
+                Case enErrType.enWarning
                     cLabImage.Image = SystemIcons.Warning.ToBitmap
                     Me.Text = csLangString02(2)
-                Case 4
+                Case enErrType.enCritical
                     cLabImage.Image = SystemIcons.Error.ToBitmap
                     Me.Text = csLangString02(3)
-                Case 5
+                Case enErrType.enQuestion
                     cLabImage.Image = SystemIcons.Question.ToBitmap
                     Me.Text = csLangString02(4)
 
