@@ -211,7 +211,7 @@ Friend Class frmMessage
 		Else
 			' In question mode this button means Yes and returns OK.
 			DialogResult = Windows.Forms.DialogResult.OK
-			Hide()
+			Close()
 		End If
 
 	End Sub
@@ -229,8 +229,8 @@ Friend Class frmMessage
 		Else
 			DialogResult = Windows.Forms.DialogResult.Cancel
 		End If
-		' Setting DialogResult ends ShowDialog. Hide also removes a form opened with Show.
-		Hide()
+		' Setting DialogResult ends ShowDialog. Close also removes and releases a form opened with Show.
+		Close()
 	End Sub
 
 #End Region

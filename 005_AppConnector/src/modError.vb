@@ -57,7 +57,6 @@ Module modError
 
 				Else
 
-					AddHandler oForm.VisibleChanged, AddressOf MessageForm_VisibleChanged
 					oForm.Show()
 
 				End If
@@ -83,14 +82,6 @@ Module modError
 		End Try
 
 	End Function
-
-	' Releases a modeless message form once it has been hidden.
-	Friend Sub MessageForm_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
-		Dim oFrm As System.Windows.Forms.Form = DirectCast(sender, System.Windows.Forms.Form)
-		If Not oFrm.Visible AndAlso Not oFrm.IsDisposed AndAlso oFrm.IsHandleCreated Then
-			oFrm.BeginInvoke(New System.Windows.Forms.MethodInvoker(AddressOf oFrm.Dispose))
-		End If
-	End Sub
 
 #End Region
 

@@ -50,7 +50,6 @@ Module modMessage
 
             Else
 
-               AddHandler oForm.VisibleChanged, AddressOf MessageForm_VisibleChanged
                oForm.Show()
 
             End If
