@@ -80,13 +80,11 @@ Public Class Form1
                 If currentFrame.Height > 0 Then
                     ' Twips to pixels, floored: a height of 1520 twips gives Floor(101.33) =
                     ' "101px". Zero or negative keeps "100%".
-                    Dim TempHeight As Double = Math.Floor(workSpaceFrame.Height / TwipsToPixel)
-                    Height = TempHeight.ToString & "px"
+                    Height = Twips2Pixel(workSpaceFrame.Height).ToString & "px"
                 End If
                 Try
                     If currentFrame.TableLayout.FormDefaultHeight > 0 Then
-                        Dim TempHeight As Double = Math.Floor(workSpaceFrame.TableLayout.FormDefaultHeight / TwipsToPixel)
-                        FormDefaultHeight = TempHeight.ToString & "px"
+                        FormDefaultHeight = Twips2Pixel(workSpaceFrame.TableLayout.FormDefaultHeight).ToString & "px"
                     End If
                 Catch ex As Exception
                     Debug.WriteLine("TableLayout.FormDefaultHeight => " & ex.Message)
@@ -137,8 +135,7 @@ Public Class Form1
             If workSpaceColumn.Width > 0 Then
                 ' Same conversion as frame heights: 3000 twips gives "200px". Zero or negative
                 ' keeps "100%".
-                Dim TempWidth As Double = Math.Floor(workSpaceColumn.Width / TwipsToPixel)
-                Width = TempWidth.ToString & "px"
+                Width = Twips2Pixel(workSpaceColumn.Width).ToString & "px"
             End If
             XMLStartElement("WorkSpaceColumn")
             XMLAttribute("Width", Width)
