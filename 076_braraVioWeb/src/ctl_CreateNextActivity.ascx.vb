@@ -81,7 +81,7 @@ Public Class ctl_CreateNextActivity
                 End SyncLock
             End If
 
-            If Page.IsPostBack AndAlso Not String.IsNullOrEmpty(Request.QueryString("table")) Then _activeTable = Request.QueryString("table")
+            If Not String.IsNullOrEmpty(Request.QueryString("table")) Then _activeTable = Request.QueryString("table")
             If Not Page.IsPostBack Then GetOldActivity()
 
             'Check for under control parameters 
@@ -164,7 +164,6 @@ Public Class ctl_CreateNextActivity
     End Sub
 
     Private Sub GetOldActivity()
-        If Not String.IsNullOrEmpty(Request.QueryString("table")) Then _activeTable = Request.QueryString("table")
         If Not String.IsNullOrEmpty(Request.QueryString("recordoid")) Then _recordOid = Request.QueryString("recordoid")
         If Not String.IsNullOrEmpty(_activeTable) AndAlso Not String.IsNullOrEmpty(_recordOid) Then
             With _database.Tables(_activeTable)
