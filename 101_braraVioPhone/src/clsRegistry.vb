@@ -25,20 +25,11 @@ Imports Microsoft.Win32
 		Dim i As clsConfiguration.rConfigurationRecord
 		
 		Try
+			' Deleting every value of the key means the saved set is exactly the non-empty
+			' pairs in colConf. Names missing from colConf, or with an empty value, do not
+			' survive the save. The typed subkeys are kept.
+			If Not DeleteRegKeyValues(Registry.CurrentUser, PHONE_REG_KEY) Then Return False
 			''  Create the registry key
-			k = Registry.CurrentUser.OpenSubKey(PHONE_REG_KEY, True)
-			If Not k Is Nothing Then
-				' Deleting every value of the key means the saved set is exactly the non-empty
-				' pairs in colConf. Names missing from colConf, or with an empty value, do not
-				' survive the save. The typed subkeys are kept.
-				For Each sOldName As String In k.GetValueNames()
-					k.DeleteValue(sOldName)
-				Next
-				If Not k Is Nothing Then
-					k.Close()
-				End If
-				k = Nothing
-			End If
 			k = Registry.CurrentUser.OpenSubKey(PHONE_REG_KEY, True)
 			If k Is Nothing Then
 				k = Registry.CurrentUser.CreateSubKey(PHONE_REG_KEY)
