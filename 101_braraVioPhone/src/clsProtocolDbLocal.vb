@@ -278,15 +278,13 @@ Imports System.Data.OleDb
                 End If
             Loop
 
-            reader.Close()
-            coCommand.Connection.Close()
-
             Return True
         Catch ex As Exception
             ErrorAction(GetCurrentMethod, ex.ToString, ex.Message, "", False, True)
+            Return False
+        Finally
             If reader IsNot Nothing Then reader.Close()
             If oConnection IsNot Nothing Then oConnection.Close()
-            Return False
         End Try
     End Function
 #End Region
