@@ -348,7 +348,7 @@ public abstract class
             return true;
         }
 
-        if (_suppressRefresh)
+        if (_suppressRefresh || DeletedElements.Any(p => p.ObjectId == objectId))
         {
             return false;
         }
@@ -359,7 +359,7 @@ public abstract class
             T obj = set.FirstOrDefault(p =>
                 p.ReferenceObjectId == ReferenceObjectId &&
                 p.ObjectId == objectId);
-            if (obj == null || DeletedElements.Any(p => p.ObjectId == objectId))
+            if (obj == null)
             {
                 return false;
             }

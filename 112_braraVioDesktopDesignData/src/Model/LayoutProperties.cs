@@ -56,23 +56,9 @@ namespace braraVio.Desktop.Design.Data.Model
                     return property;
                 if (!this._suppressRefresh)
                 {
-                    using (var context = this.CreateSafeDataContext())
-                    {
-                        // This also fills the list with every other row of the element, not only
-                        // the one asked for.
-                        foreach (var prop in context.Set<DataProperty>()
-                            .Where(p => p.ReferenceObjectId == ReferenceObjectId))
-                        {
-                            // Rows already held are skipped so the stored instance stays the one
-                            // in use, and rows removed earlier are skipped so a reload does not
-                            // bring them back.
-                            if (this.PropertyElements.Any(p => p.ObjectId == prop.ObjectId))
-                                continue;
-                            if (this._deletedElements?.Any(p => p.ObjectId == prop.ObjectId) == true)
-                                continue;
-                            this.PropertyElements.Add(prop);
-                        }
-                    }
+                    // This also fills the list with every other row of the element, not only
+                    // the one asked for; rows already held or removed earlier are skipped.
+                    Refresh();
 
                     property = this.PropertyElements.FirstOrDefault(p => p.ObjectId == objectId);
                     if (property != null)
