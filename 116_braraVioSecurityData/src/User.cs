@@ -181,8 +181,6 @@ namespace braraVio.Security.Data
 				{
 					_privatePropertiesInstances = LoadProperties(PrivatePropertiesId);
 					((ObservableCollection<DataProperty>)_privatePropertiesInstances).CollectionChanged += OnCollectionChanged;
-					foreach (var item in _privatePropertiesInstances)
-						item.PropertyChanged += ElementOnPropertyChanged;
 				}
 				return _privatePropertiesInstances;
 			}
@@ -215,8 +213,6 @@ namespace braraVio.Security.Data
 				{
 					_publicPropertiesInstances = LoadProperties(PublicPropertiesId);
 					((ObservableCollection<DataProperty>)_publicPropertiesInstances).CollectionChanged += OnCollectionChanged;
-					foreach (var item in _publicPropertiesInstances)
-						item.PropertyChanged += ElementOnPropertyChanged;
 				}
 				return _publicPropertiesInstances;
 			}
@@ -233,9 +229,14 @@ namespace braraVio.Security.Data
 				return new ObservableCollection<DataProperty>();
 
 			var entity = SecurityFacade?.GetPropertyGroup(propertiesGroupId.Value, true);
-			return entity == null 
+			var properties = entity == null 
 				? new ObservableCollection<DataProperty>() 
 				: new ObservableCollection<DataProperty>(entity.Properties.OfType<DataProperty>());
+			// Loaded items are watched from the start; items added later are subscribed in
+			// OnCollectionChanged.
+			foreach (var item in properties)
+				item.PropertyChanged += ElementOnPropertyChanged;
+			return properties;
 		}
 
 		private void OnCollectionChanged(object sender, NotifyCollectionChangedEventArgs args)
