@@ -133,17 +133,12 @@ namespace braraVio.Core.Interop.IO
         stream.Read(cbuf, (int)length, pointer);
 
         var matchingBytePosition = SearchBinaryPatternInArray(cbuf, matchingMediaType.Value);
+        if (matchingBytePosition == -1) return false;
+
         // Any match, including one at position 0, needs a seek, because the 4096-byte read above
         // has already moved the stream forward past the signature.
-        if (matchingBytePosition >= 0)
-        {
-          // seek to the given byte location
-          stream.Seek(matchingBytePosition, (int)SeekOrigin.Begin, IntPtr.Zero);
-        }
-        else
-        {
-          if (matchingBytePosition == -1) return false;
-        }
+        // seek to the given byte location
+        stream.Seek(matchingBytePosition, (int)SeekOrigin.Begin, IntPtr.Zero);
 
         // For example, a content size of 10000 with the signature at 38 leaves 9962 bytes to copy
         // from the signature onward.
