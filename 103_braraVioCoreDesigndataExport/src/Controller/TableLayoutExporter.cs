@@ -530,8 +530,9 @@ public class TableLayoutExporter : ExporterBase2
     /// </summary>
     private static void ParseTranslations(DesignDataContext context, LayoutElement element)
     {
-        if (!string.IsNullOrEmpty(element.Expression) &&
-            element.Expression.StartsWith("translation", StringComparison.OrdinalIgnoreCase))
+        bool hasTranslatedExpression = !string.IsNullOrEmpty(element.Expression) &&
+            element.Expression.StartsWith("translation", StringComparison.OrdinalIgnoreCase);
+        if (hasTranslatedExpression)
         {
             string identifier = ExporterBase2.ParseLegacyIdentifier(element.Expression);
 
@@ -548,6 +549,13 @@ public class TableLayoutExporter : ExporterBase2
             /* Translation group (Design-time), e.g. 'translations.L123' */
             ParseTooltipTranslationsGroup(
                 context, element, tooltipIdentifier);
+
+            // When the element has no translated expression of its own, the same identifier is
+            // then also applied to the element's design-time translations.
+            if (!hasTranslatedExpression)
+            {
+                ParseDesignTranslationsGroup(context, element, tooltipIdentifier);
+            }
         }
     }
 
@@ -861,14 +869,6 @@ public class TableLayoutExporter : ExporterBase2
                     }
                 }
             }
-        }
-
-        // When the element has no translated expression of its own, the same identifier is then
-        // also applied to the element's design-time translations.
-        if (string.IsNullOrEmpty(element.Expression) ||
-            !element.Expression.StartsWith("translation", StringComparison.OrdinalIgnoreCase))
-        {
-            ParseDesignTranslationsGroup(context, element, identifier);
         }
     }
 
