@@ -93,24 +93,11 @@ namespace braraVio.PortalConnector.Service.Model
                 var document = _dictionary[docOid];
                 document.UpdateTime();    
                 // The returned object is the same cached instance each time, so its DocData holds
-                // only the most recent block read.
-                document.Document.DocData = GetBytes(docOid, block);
+                // only the most recent block read. Block n starts at n * 40960; the last block
+                // returns only the remaining bytes.
+                document.Document.DocData = document.GetData(block * Blocksize, Blocksize);
                 return document.Document;
             }
-        }
-
-        private byte[] GetBytes(Guid reqGuid, int block)
-        {
-            if (!_dictionary.ContainsKey(reqGuid))
-            {
-                return new byte[0];
-            }
-
-            var document = _dictionary[reqGuid];
-            document.UpdateTime();
-
-            // Block n starts at n * 40960; the last block returns only the remaining bytes.
-            return document.GetData(block * Blocksize, Blocksize);
         }
 
         public void Dispose()
