@@ -28,15 +28,8 @@ namespace braraVio.OrgDataFacade.Public.Model
 
 		public static new ListQueryResult<T> CreateFrom(byte[] byteArray)
         {
-            try
-            {
-                return ListQueryResult.CreateFrom(byteArray) as ListQueryResult<T>;
-            }
-            catch (Exception ex)
-            {
-                _logger.Error(ex, "FAILED de-serializing from byte array string!");
-                throw;
-            }
+            // The base logs a failure and rethrows it.
+            return ListQueryResult.CreateFrom(byteArray) as ListQueryResult<T>;
         }
 
 		public static new ListQueryResult<T> CreateFrom(string jsonString)
