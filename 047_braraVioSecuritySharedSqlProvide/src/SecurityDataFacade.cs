@@ -339,7 +339,7 @@ namespace braraVio.Security.Shared.SqlProvider
         /// <param name="user">The user object the password are to be changed</param>
         /// <param name="oldPassword">The old password in plain text!</param>
         /// <param name="newPassword">The desired new password</param>
-        /// <param name="suspendValidation">It is possible to suspend the password complexity validation 
+        /// <param name="suspendValidation">It is possible to suspend the validation of the old password
         /// with this parameter. However this requires another privilege handled by permission validation</param>
         /// <exception cref="InvalidOperationException">This action cannot not be part of a transaction</exception>
         public async Task ChangePasswordAsync(IUser user, SecureString oldPassword, SecureString newPassword, bool suspendValidation)
@@ -360,8 +360,8 @@ namespace braraVio.Security.Shared.SqlProvider
                   new AuthenticationDataContext(AuthenticationConnectionString) :
                   new AuthenticationDataContext(AuthenticationConnectionString, UserObjectId);
 
-            // The validation flag is inverted here. suspendValidation true means complexity
-            // validation is skipped.
+            // The validation flag is inverted here. suspendValidation true means the old password
+            // is not verified.
             await UserBehavior.ChangePasswordAsync(user, context, userContext, oldPassword, newPassword,
                     !suspendValidation);
         }

@@ -16,6 +16,7 @@ using braraVio.Data.Contracts.ComponentModel;
 using braraVio.Data.Contracts.Entity;
 using braraVio.Data.Shared;
 using braraVio.Data.SqlProvider.Extensions;
+using braraVio.Security.Contracts.Diagnostics;
 using braraVio.Security.Data;
 using TB.ComponentModel;
 
@@ -126,6 +127,18 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
                     if (oldPassword == null)
                     {
                         throw new InvalidOperationException("No password found to validate");
+                    }
+                }
+
+                if (validateOld)
+                {
+                    // The old password must match the stored hash and its salt from the
+                    // authentication store, as at login.
+                    var storedAuth = authContext.Authentications.FirstOrDefault(p => p.ObjectId == user.ObjectId);
+                    if (storedAuth == null || !PasswordHashProvider.VerifyPassword(oldPassword,
+                            new PasswordHashInfo { Hash = user.Password, Salt = storedAuth.HashValue }))
+                    {
+                        throw new InvalidCredentialsException(InvalidCredentialReason.Authentication);
                     }
                 }
 
