@@ -613,7 +613,7 @@ DoError:
                                                             End If
 
                                                             Dim address As String = Request.Url.AbsoluteUri.Replace("Library/Plugin/Alarm.aspx", "generateFrames.aspx?WorkspaceGroup=" & currentWorkspaceGroupName & "&Layout=" & currentWorkspaceName)
-                                                            ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "ShowAlarm", "top.location.href='" + address + "';", True)
+                                                            ScriptManager.RegisterClientScriptBlock(Me.Page, GetType(String), "ShowAlarm", "top.location.href='" + HttpUtility.JavaScriptStringEncode(address) + "';", True)
                                                             redirected = True
                                                             Return
                                                         End If
@@ -639,7 +639,7 @@ DoError:
                         If tab.FindOid(activityRecordOid) Then
                             Dim address2 As String = Request.Url.AbsoluteUri.Replace("Library/Plugin/Alarm.aspx", "generateFrames.aspx?WorkspaceGroup=Kontakte&Layout=Vorgaenge")
                             If Not Me.Page.ClientScript.IsStartupScriptRegistered("ShowAlarm") Then
-                                Me.Page.ClientScript.RegisterStartupScript(Me.[GetType](), "ShowAlarm", "<script language=""JavaScript"">opener.top.location.href = '" + address2 + "'; self.close();</script>")
+                                Me.Page.ClientScript.RegisterStartupScript(Me.[GetType](), "ShowAlarm", "<script language=""JavaScript"">opener.top.location.href = '" + HttpUtility.JavaScriptStringEncode(address2) + "'; self.close();</script>")
                             End If
                         End If
                     End If

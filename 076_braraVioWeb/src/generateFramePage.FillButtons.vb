@@ -334,7 +334,7 @@ Partial Class generateFramePage
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
-                                        tButton.OnClientClick = "location.href='" & telephonieString & ConvertPhoneNumber(originNum) & "';return false;"
+                                        tButton.OnClientClick = "location.href='" & HttpUtility.JavaScriptStringEncode(telephonieString & ConvertPhoneNumber(originNum)) & "';return false;"
                                     Else
                                         dialerStatus = False
                                     End If
@@ -345,7 +345,7 @@ Partial Class generateFramePage
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
-                                        tButton.OnClientClick = "location.href='" & telephonieString & ConvertPhoneNumber(originNum) & "';return false;"
+                                        tButton.OnClientClick = "location.href='" & HttpUtility.JavaScriptStringEncode(telephonieString & ConvertPhoneNumber(originNum)) & "';return false;"
                                     Else
                                         dialerStatus = False
                                     End If
@@ -356,7 +356,7 @@ Partial Class generateFramePage
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
-                                        tButton.OnClientClick = "location.href='" & telephonieString & ConvertPhoneNumber(originNum) & "';return false;"
+                                        tButton.OnClientClick = "location.href='" & HttpUtility.JavaScriptStringEncode(telephonieString & ConvertPhoneNumber(originNum)) & "';return false;"
                                     Else
                                         dialerStatus = False
                                     End If
@@ -367,7 +367,7 @@ Partial Class generateFramePage
                                 If Not String.IsNullOrEmpty(originNum) Then
                                     dialerStatus = True
                                     If Not String.IsNullOrEmpty(telephonieString) Then
-                                        tButton.OnClientClick = "location.href='" & telephonieString & ConvertPhoneNumber(originNum) & "';return false;"
+                                        tButton.OnClientClick = "location.href='" & HttpUtility.JavaScriptStringEncode(telephonieString & ConvertPhoneNumber(originNum)) & "';return false;"
                                     Else
                                         dialerStatus = False
                                     End If
