@@ -319,7 +319,7 @@ namespace braraVio.Metadata.Entity
 				if (ValueEntry == null)
 					return null;
 
-				var formatter = new BinaryFormatter();
+				var formatter = new BinaryFormatter { Binder = new ValueTypeBinder() };
 				using (var memory = new MemoryStream())
 				{
 					memory.Write(ValueEntry, 0, ValueEntry.Length);
@@ -711,5 +711,30 @@ namespace braraVio.Metadata.Entity
 		private Array _valuesArray;
 
 		#endregion
+
+		/// <summary>
+		/// Restricts reading a stored value to the types the setter accepts: the types of
+		/// <see cref="DataProperty.DefaultValueTypes"/>, arrays of them, and the framework's collections of them
+		/// with their comparers.
+		/// </summary>
+		private sealed class ValueTypeBinder : SerializationBinder
+		{
+			private static bool IsAllowedType(Type type)
+			{
+				while (type.IsArray)
+					type = type.GetElementType();
+				return DataProperty.DefaultValueTypes.ContainsKey(type) ||
+				       ((type.Namespace == "System.Collections.Generic" || type.Namespace == "System.Collections.ObjectModel") &&
+				        type.GetGenericArguments().All(IsAllowedType));
+			}
+
+			public override Type BindToType(string assemblyName, string typeName)
+			{
+				var type = Type.GetType(string.IsNullOrEmpty(assemblyName) ? typeName : typeName + ", " + assemblyName, false);
+				if (type == null || !IsAllowedType(type))
+					throw new SerializationException("Type not permitted: " + typeName);
+				return type;
+			}
+		}
 	}
 }
