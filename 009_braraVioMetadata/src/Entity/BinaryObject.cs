@@ -481,7 +481,7 @@ namespace braraVio.Metadata.Entity
 
         /// <summary>
         /// _syncObject serialises Lock and Unlock on this instance. The Find check makes both throw
-        /// when the row is missing from the store.
+        /// when the row is missing from the store; Lock also throws when another writer holds the row.
         /// </summary>
         private void Lock(DataContext context)
         {
@@ -492,8 +492,9 @@ namespace braraVio.Metadata.Entity
                     throw new EntityNotFoundException(ObjectId, Resources.Error_BinObjectMustExistForWriting);
                 #endregion
 
-                SqlHelper.ExecuteCommand( "UPDATE [org].[BinaryObjects] SET [LockedBy] = N'" + context.CurrentUser.ObjectId + "'"
-                                        + " WHERE [ObjectId] = N'" + ObjectId + "'", context);
+                if (SqlHelper.ExecuteCommand( "UPDATE [org].[BinaryObjects] SET [LockedBy] = N'" + context.CurrentUser.ObjectId + "'"
+                                        + " WHERE [ObjectId] = N'" + ObjectId + "' AND [LockedBy] IS NULL", context) == 0)
+                    throw new InvalidOperationException(string.Format("BinaryObject {0} is locked by another writer.", ObjectId));
                 IsLocked = true;
             }
         }
