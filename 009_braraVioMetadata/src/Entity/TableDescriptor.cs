@@ -766,7 +766,7 @@ namespace braraVio.Metadata.Entity
         /// Removes from datastore asynchronous.
         /// </summary>
         /// <param name="context">The context.</param>
-        public async void RemoveFromDatastoreAsync(DataContext context) {
+        public async Task RemoveFromDatastoreAsync(DataContext context) {
             _ = await context.Database.ExecuteSqlCommandAsync("Exec [org].[spDeleteTableDescriptor] @p0", ObjectId);
         }
 
