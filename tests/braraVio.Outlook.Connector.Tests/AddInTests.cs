@@ -9,6 +9,7 @@ using braraVio.Outlook.Synchronisation.API.Enums.Outlook;
 using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
+using braraVio.Outlook.Synchronisation.API.Interfaces.Models.DTO.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Factories;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.Contexts;
 using braraVio.Outlook.Synchronisation.API.Interfaces.UIInfrastructure.ViewModels.NotificationArea;
@@ -141,6 +142,24 @@ namespace braraVio.Outlook.Connector.Tests
         {
             Search(3, "searchrecipientbutton");
             WaitUntil(() => _client.ActiveTable?.RecordOid == "a2");
+        }
+
+        /// <summary>
+        /// A match in a detail table, a contact person, names its root by the label of its master
+        /// record: the address it belongs to (its first field, the ID).
+        /// </summary>
+        [Fact]
+        public void A_match_in_a_detail_table_reads_its_master_records_label_as_root_expression()
+        {
+            Register();
+            var record = Bootstrapper.Provider.GetRequiredService<IInstanceFactory>().Create<IRecordInfo<GroupInfo>>();
+            record.TableName = "Ansprechpartner";
+            record.RecordOid = "p1";
+            var context = ThisAddIn.FilingContext;
+
+            var root = _office.Run(() => context.ContextFactory.CreateMatchSelector(new[] { record }, (IStepComposer)context).Matches.Single().RootItemExpression);
+
+            Assert.Equal("3", root);
         }
 
         /// <summary>

@@ -30,6 +30,23 @@ namespace braraVio.ePost.Filing.Tests
         }
 
         /// <summary>
+        /// A match in a detail table names its root by the label of its master record, the
+        /// address the case belongs to, whichever address the session shows.
+        /// </summary>
+        [Fact]
+        public void A_match_in_a_detail_table_reads_its_master_records_label_as_root_expression()
+        {
+            using var host = new Host();
+            host.Container.GetExportedValue<StructuredTableProvider>().TakeSnapshot();
+            var cases = host.Client.Database.Tables["Vorgaenge"];
+            Assert.True(cases.FindOid("v1"));
+            var step = host.Container.GetExportedValue<ContextFactory>().CreateMatchSelector(new[] { new RecordInfo(cases) });
+            Assert.True(host.Client.Database.Tables["Adressen"].FindOid("a1"));
+
+            Assert.Equal("Cord", step.Matches.Single().RootItemExpression);
+        }
+
+        /// <summary>
         /// A mail selected in Outlook is filed as a new case of the address: its fields by the
         /// table's ImportConfiguration, the mail itself as the case's document.
         /// </summary>

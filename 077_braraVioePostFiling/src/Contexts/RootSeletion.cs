@@ -9,6 +9,7 @@ using braraVio.ePost.Contracts;
 using braraVio.ePost.Filing.Commands;
 using braraVio.ePost.Filing.Models;
 using braraVio.Interop.DbServer;
+using braraVio.Interop.Extensions;
 
 namespace braraVio.ePost.Filing.Contexts
 {
@@ -194,8 +195,8 @@ namespace braraVio.ePost.Filing.Contexts
             [SuppressMessage("Microsoft.Design", "CA1031:DoNotCatchGeneralExceptionTypes", Justification = "AS RECORD OID DOES NOT WORK")]
             get
             {
-                // The value is cached after the first lookup, but null is also the state when the
-                // root record is found, so that case runs the lookup again on every access.
+                // The value is cached after the first lookup: the root record's label, or the empty
+                // string when the table is already the root or the record is gone.
                 if (_rootItemExpression == null)
                 {
                     var provider = _rootSelectionStep.ContextFactory.StructuredTableProvider;
@@ -221,7 +222,9 @@ namespace braraVio.ePost.Filing.Contexts
                         // locate root record
                         if (found)
                         {
+                            // Finding the record has moved the master tables onto its masters.
                             var rootTable = pool.Infuse(tables[rootInfo.Name]);
+                            _rootItemExpression = pool.Infuse(rootTable.GetRecordLabelPrq()).Evaluate() as string;
                         }
                         else
                         {

@@ -9,6 +9,7 @@ using API.Interfaces.Models.DTO.BraraVio;
 using API.Interfaces.Services.Factories;
 using API.Interfaces.UIInfrastructure.Commands.Filing;
 using API.Interfaces.UIInfrastructure.ViewModels.Contexts;
+using Common.Helpers.Extensions.BraraVio;
 using Interop.DbServer;
 using Models.DTO.Serialization;
 
@@ -139,9 +140,9 @@ internal sealed class RootSeletion : SelectionObject, IRootSeletion<GroupInfo>
 				var records = pool.Infuse (tables[table.Name]);
 				if (records.FindOid (this._record.RecordOid))
 				{
-					// When the record is found the cache is left null, so this branch is evaluated
-					// again on every read.
-					pool.Infuse (tables[root.Name]);
+					// Finding the record has moved the master tables onto its masters, so the root
+					// table stands on the root record.
+					this._rootItemExpression = pool.Infuse (pool.Infuse (tables[root.Name]).GetRecordLabelPrq ()).Evaluate (default (OrgDbFieldEvalModesEnum)) as string;
 				}
 				else
 				{
