@@ -130,13 +130,17 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
                     }
                 }
 
+                //
+                // Get the authentication info
+                //
+                var authInfo = authContext.Authentications.FirstOrDefault(p => p.ObjectId == user.ObjectId);
+
                 if (validateOld)
                 {
                     // The old password must match the stored hash and its salt from the
                     // authentication store, as at login.
-                    var storedAuth = authContext.Authentications.FirstOrDefault(p => p.ObjectId == user.ObjectId);
-                    if (storedAuth == null || !PasswordHashProvider.VerifyPassword(oldPassword,
-                            new PasswordHashInfo { Hash = user.Password, Salt = storedAuth.HashValue }))
+                    if (authInfo == null || !PasswordHashProvider.VerifyPassword(oldPassword,
+                            new PasswordHashInfo { Hash = user.Password, Salt = authInfo.HashValue }))
                     {
                         throw new InvalidCredentialsException(InvalidCredentialReason.Authentication);
                     }
@@ -144,10 +148,6 @@ namespace braraVio.Security.Shared.SqlProvider.Behaviors
 
                 var passwordHash = PasswordHashProvider.CreateHashInfo(newPassword, false);
             
-                //
-                // Get the authentication info
-                //
-                var authInfo = authContext.Authentications.FirstOrDefault(p => p.ObjectId == user.ObjectId);
                 if (authInfo == null)
                 {
                     authInfo = new AuthenticationInfo { ObjectId = user.ObjectId,
