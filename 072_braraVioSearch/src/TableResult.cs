@@ -14,7 +14,7 @@ namespace braraVio.Search
     public class TableResult : INotifyPropertyChanged
     {
         private bool _isBusy;
-        private ManualResetEvent _mre = new ManualResetEvent(false);
+        private ManualResetEvent _mre = new ManualResetEvent(true);
         private string _query;
         private int _recordCount = 0;
         private int _visibleRecordsCount;
@@ -170,12 +170,13 @@ namespace braraVio.Search
                 {
 
                     IsBusy = true;
+                    _mre.Reset();
                 }
             }
             if (blocked)
             {
-                // The event is set and immediately reset after each batch, so a waiter that has
-                // not reached WaitOne before the Set stays blocked until a later batch.
+                // The event stays set while no batch runs, so a waiter that reaches WaitOne after
+                // the batch has ended goes on at once.
                 _mre.WaitOne();
                 await LoadRecordsAsync(count);
                 return;
@@ -211,12 +212,9 @@ namespace braraVio.Search
                 lock (this)
                 {
                     IsBusy = false;
+                    _mre.Set();
                 }
             }
-            // Runs only on success; an exception skips the Set, leaving blocked callers waiting
-            // until a later batch completes.
-            _mre.Set();
-            _mre.Reset();
         }
     }
 }

@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.Reflection;
 using System.Runtime.Serialization;
+using System.Threading;
+using System.Threading.Tasks;
 using braraVio.Interop.Data;
 using braraVio.Search;
 using braraVio.Search.Config;
@@ -111,5 +113,41 @@ public class SearchTests
         var query = (string)Call(provider, "GenerateDocumentQuery", table, "\"Hans Peter\"");
 
         Assert.Contains("and DocText like '%Hans Peter%'", query);
+    }
+
+    // Relations that the primary-key query reads: the first read holds the batch until the gate
+    // opens, and every read then fails, as a lost connection to the server would.
+    private sealed class GatedRelations : List<RelationModel>, IEnumerable<RelationModel>
+    {
+        public readonly ManualResetEventSlim Entered = new ManualResetEventSlim(), Gate = new ManualResetEventSlim();
+
+        IEnumerator<RelationModel> IEnumerable<RelationModel>.GetEnumerator()
+        {
+            Entered.Set();
+            Gate.Wait();
+            throw new InvalidOperationException("connection lost");
+        }
+    }
+
+    [Fact]
+    public void LoadRecords_ACallerWaitingOnAFailedBatchGoesOnWhenItEnds()
+    {
+        var provider = Provider();
+        var relations = new GatedRelations();
+        typeof(SQlDataBaseProvider).GetProperty("Relations").SetValue(provider, relations);
+        var table = new TableModel { Name = "Projekte", CanRead = true, Search = true };
+        table.Columns.Add(new ColumnModel { Name = "ID", Table = "Projekte", Type = SQLFieldType.Text, CanRead = true, Select = true, IsPrimaryKey = true });
+        var result = new TableResult("", table, provider, null);
+
+        Task first = result.LoadRecordsAsync(10);
+        relations.Entered.Wait();
+        var second = new Thread(() => { try { result.LoadRecords(10); } catch (AggregateException) { } }) { IsBackground = true };
+        second.Start();
+        while (second.IsAlive && (second.ThreadState & ThreadState.WaitSleepJoin) == 0) Thread.Sleep(1);
+        relations.Gate.Set();
+
+        Assert.Throws<AggregateException>(() => first.Wait());
+        Assert.True(second.Join(5000));
+        Assert.False(result.IsBusy);
     }
 }
