@@ -259,7 +259,7 @@ namespace braraVio.Core.Interop
         {
             // NetworkCredential turns the SecureString into a plain managed string for the engine
             // call.
-            Instance.OpenDatabase(fileName, userName, new NetworkCredential("", password).Password, default(OrgDbAdminRightsEnum));
+            Instance.OpenDatabase(fileName, userName, new NetworkCredential("", password).Password, rights);
             // This is set only after OpenDatabase returns, so if the open throws, the flag keeps
             // its old value.
             HasDatabaseInstance = true;
