@@ -238,7 +238,7 @@ namespace braraVio.Core.Interop
                 _instance?.Quit();
 
                 // release any COM objects
-                if (Marshal.IsComObject(_instance))
+                if (_instance != null && Marshal.IsComObject(_instance))
                     Marshal.ReleaseComObject(_instance);
 
                 // Once this is cleared, a later read of Instance creates a new application object.
