@@ -441,6 +441,8 @@ Partial Friend Class frmMain
 
                             '-- Enable/disable menu and toolbar elements according to call-protocol selection
                             SetEnableDisableMenuAfterListSelection()
+                        Else
+                            Exit While
                         End If
                     End If
                 End While

@@ -235,4 +235,26 @@ Public Class PhoneTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub JournalLimit_StopsAtTheRowOfACallStillOn()
+        ' A limit of 0 while a call is on: the older rows go; the active call's row cannot be deleted.
+        Dim oConf As clsConfiguration = f.App.oConfiguration
+        Dim sFlag As String = oConf.GetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimitFlag", "1")
+        Dim sLimit As String = oConf.GetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimit", "100")
+        oConf.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimitFlag", "1")
+        oConf.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimit", "0")
+        Dim oTrim As New Thread(Sub() GetType(frmMain).GetMethod("CheckLimit", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.App.mainForm, Nothing)) With {.IsBackground = True}
+        Try
+            Assert.True(f.App.MakeCall("0301234567"))
+            oTrim.Start()
+            Assert.True(oTrim.Join(10000), "CheckLimit did not return")
+            Assert.Equal(1, f.App.mainForm.LVProtocol.Items.Count)
+        Finally
+            If oTrim.IsAlive Then oTrim.Abort()
+            f.App.DropCall()
+            oConf.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimitFlag", sFlag)
+            oConf.SetConfigValueA("PELDEVEX_UserSettings.PELDEVEX_RecordLimit", sLimit)
+        End Try
+    End Sub
+
 End Class
