@@ -35,9 +35,9 @@ namespace braraVio.DMS_DirectScanWPF.Commands
         {
             if (viewModel.ScanFromSource.CanExecute(null))
             {
-                // The handler is attached for each run and removed only after a save, so a
-                // finished scan whose save cannot run leaves it attached and the next scan then
-                // saves more than once.
+                // The handler is attached for each run and removed when the scan finishes, saved
+                // or not; a run whose scan never started is replaced, not added to.
+                viewModel.ScanFromSource.ScanFromSource_Finished -= ScanFromSourceAndSaveToBraravio_ScanFromSource_Finished;
                 viewModel.ScanFromSource.ScanFromSource_Finished += ScanFromSourceAndSaveToBraravio_ScanFromSource_Finished;
                 viewModel.ScanFromSource.Execute(null);
                 // Forces WPF to query CanExecute again so buttons lock while the scan thread runs.
@@ -47,11 +47,10 @@ namespace braraVio.DMS_DirectScanWPF.Commands
 
         void ScanFromSourceAndSaveToBraravio_ScanFromSource_Finished(object sender, EventArgs e)
         {
+            this.viewModel.ScanFromSource.ScanFromSource_Finished -= ScanFromSourceAndSaveToBraravio_ScanFromSource_Finished;
             if (this.viewModel.SaveToBraravio.CanExecute(null))
             {
                     this.viewModel.SaveToBraravio.Execute(null);
-                
-                this.viewModel.ScanFromSource.ScanFromSource_Finished -= ScanFromSourceAndSaveToBraravio_ScanFromSource_Finished;
             }
         }
     }
