@@ -66,6 +66,23 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
         }
 
         /// <summary>
+        /// Filing a contact: a mapped user property that is not one of the contact's named
+        /// properties (a text field) is answered with its text.
+        /// </summary>
+        [Fact]
+        public async Task A_contacts_text_user_property_is_answered_with_its_text()
+        {
+            using var engine = new Engine("crm.xml");
+            var item = (ContactItem)engine.Outlook.CreateItem(OlItemType.olContactItem);
+            item.UserProperties.Add("Abteilung", OlUserPropertyType.olText).Value = "Vertrieb";
+            var contact = engine.Factory.Create<IOutlookContact>().CreateItem(item);
+
+            await contact.BeginQuery(new ImportType { DataType = contact.DataType, FieldMappings = new List<FieldMapping> { new FieldMapping { Target = "Abteilung", Query = "Abteilung" } } });
+
+            Assert.Equal("Vertrieb", await contact.Query("Abteilung"));
+        }
+
+        /// <summary>
         /// Each sync and filing call first sets the background session on the user's tenant
         /// (MatchActiveTenant); on a database without tenants (crm.xml) both stand on its one tenant.
         /// </summary>

@@ -316,9 +316,9 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
                             // Get Value
                             var queryValue = _contact.GetValue(query);
                             object finalValue;
-                            // Null and empty strings pass through unchanged; any other value is
-                            // kept only when it parses as a date, and a default date becomes null,
-                            // so non-date custom fields always answer null.
+                            // Null and empty strings pass through unchanged; a value that parses
+                            // as a date is answered as that date (a default date as null), any
+                            // other value as it is.
                             if (queryValue == null || Equals(queryValue, string.Empty))
                             {
                                 finalValue = queryValue;
@@ -331,7 +331,7 @@ namespace braraVio.Outlook.Synchronisation.Gateways.Capabilities
                                 }
                                 else
                                 {
-                                    finalValue = null;
+                                    finalValue = queryValue;
                                 }
                             }
                             Responses[key] = () => Task.FromResult(finalValue);
