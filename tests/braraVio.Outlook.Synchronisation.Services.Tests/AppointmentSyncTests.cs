@@ -1,9 +1,12 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using System.Threading;
 using System.Threading.Tasks;
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Synchronisation.API.Enums.Syncing;
+using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.BraraVio;
 using braraVio.Outlook.Synchronisation.API.Interfaces.DataAccess.Repositories.Outlook;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Gateways.Selections;
 using braraVio.Outlook.Synchronisation.API.Interfaces.Services.Filing;
@@ -87,6 +90,22 @@ namespace braraVio.Outlook.Synchronisation.Services.Tests
             var activities = new ServerClass().Open(engine.DatabaseFile, "ADMIN", "secret").Tables["Aktivitaeten"];
             Assert.True(activities.FindOid("t2"));
             Assert.Equal("3.12", activities.Fields["Ort"].Value);
+        }
+
+        /// <summary>
+        /// A sync that the user has cancelled reads no activities: the repository's read ends as
+        /// cancelled and gives back no slot of its lock that it never took.
+        /// </summary>
+        [Fact]
+        public async Task A_cancelled_read_of_activities_ends_as_cancelled()
+        {
+            using var engine = new Engine("crm.xml");
+            var activities = engine.Factory.Create<IOrgActivityRepository>();
+            using var cancel = new CancellationTokenSource();
+            cancel.Cancel();
+
+            await Assert.ThrowsAnyAsync<OperationCanceledException>(() =>
+                activities.QueryAsync(new KeyValuePair<string, string[,]>("Aktivitaeten", new string[0, 5]), cancel.Token));
         }
     }
 }

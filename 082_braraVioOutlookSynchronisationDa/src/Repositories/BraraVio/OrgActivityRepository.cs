@@ -86,12 +86,9 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 
         private async Task<IEnumerable<object[]>> GetRecordsAsync(KeyValuePair<string, string[,]> fieldMappingsPair, CancellationToken token)
         {
+            await _semaphore.WaitAsync(token);
             try
             {
-                // Waiting inside the try means a cancelled wait still reaches the finally and
-                // releases a slot that was never taken, which can lift the count above one.
-                await _semaphore.WaitAsync(token);
-
                 var columns = new[] {fieldMappingsPair.Key};
 
                 var read = GetOrgRead(null, columns);
@@ -155,10 +152,9 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 
         private async Task<object[]> GetRecordAsync(KeyValuePair<string, string[,]> fieldMappingsPair, KeyValuePair<string, string>? idPair, CancellationToken token)
         {
+            await _semaphore.WaitAsync(token);
             try
             {
-                await _semaphore.WaitAsync(token);
-
                 // Returns an empty record rather than null when the ID pair belongs to another
                 // table; a null pair also takes this path.
                 if (!string.Equals(fieldMappingsPair.Key, idPair?.Key))
@@ -212,10 +208,9 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 
         private async Task<int> SaveRecords(ICollection<object[]> records, KeyValuePair<string, string[,]> fieldMappingsPair, CancellationToken token)
         {
+            await _semaphore.WaitAsync(token);
             try
             {
-                await _semaphore.WaitAsync(token);
-
                 var table = _braraVioRepository.GetTable(fieldMappingsPair.Key);
 
                 foreach (var record in records)
