@@ -40,4 +40,12 @@ public sealed class ProviderPoolTests
         Assert.Equal("crm", providers.DefaultProvider);
         Assert.Equal(new[] { ("crm", "crm.odb"), ("archiv", "archiv.odb") }, providers.Cast<ProviderInstance>().Select(p => (p.Name, p.Path)));
     }
+
+    [Fact]
+    public void AProvider_IsFoundByItsNameAndByItsPosition()
+    {
+        var providers = WebConfigurationSectionHandler.Instance.OrgDataProviderInstances;
+
+        Assert.Equal(("archiv.odb", "crm.odb"), (Assert.IsType<ProviderInstance>((object)providers["archiv"]).Path, Assert.IsType<ProviderInstance>((object)providers[0]).Path));
+    }
 }

@@ -7,9 +7,9 @@ namespace braraVio.Web.Configuration
 {
     public class ProviderInstanceCollection : ConfigurationElementCollection
     {
-        public ProviderInstanceCollection this[int index]
+        public ProviderInstance this[int index]
         {
-            get { return (ProviderInstanceCollection)BaseGet(index); }
+            get { return (ProviderInstance)BaseGet(index); }
             // The existing entry is removed first so that the new one takes its place at the same
             // index instead of pushing the later entries down by one.
             set
@@ -25,9 +25,9 @@ namespace braraVio.Web.Configuration
         /// <summary>
         /// This looks an entry up by its key name and returns null when no entry has that name.
         /// </summary>
-        new public ProviderInstanceCollection this[string name]
+        new public ProviderInstance this[string name]
         {
-            get { return (ProviderInstanceCollection)BaseGet(name); }
+            get { return (ProviderInstance)BaseGet(name); }
         }
 
         /// <summary>
@@ -89,13 +89,13 @@ namespace braraVio.Web.Configuration
             return ((ProviderInstance)element).Name;
         }
 
-        public int IndexOf(ProviderInstanceCollection orgDataProviderInstance)
+        public int IndexOf(ProviderInstance orgDataProviderInstance)
         {
             return BaseIndexOf(orgDataProviderInstance);
         }
-        public void Remove(ProviderInstanceCollection item)
+        public void Remove(ProviderInstance item)
         {
-            BaseRemove(item);
+            BaseRemove(item.Name);
         }
 
         public void RemoveAt(int index)
