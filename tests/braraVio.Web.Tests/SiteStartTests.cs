@@ -79,6 +79,12 @@ public sealed class SiteStartTests : IClassFixture<SiteStartTests.HostedSite>
         Assert.Contains(HttpUtility.HtmlEncode(Resources.OrgDataErrorCodes_ErrorLicenseFeatureMissing), answer);
     }
 
+    [Fact]
+    public void TheSessionFailedPage_IsShownOnTheBrowsersGet()
+    {
+        Assert.Contains("Die Sitzung ist ungültig", Get(_site.Browser(), "Account/SessionFailed"));
+    }
+
     private static string Get(HttpClient browser, string url)
     {
         var response = browser.GetAsync(url).Result;

@@ -539,7 +539,6 @@ namespace braraVio.Web.Controllers
 		/// <returns>The redirection to the login view.</returns>
 		[HttpGet]
 		[AllowAnonymous]
-		[ValidateAntiForgeryToken]
 		public ActionResult SessionFailed()
 		{
 			return View();
