@@ -47,6 +47,19 @@ public sealed class RecordTests
     }
 
     [Fact]
+    public async Task AnActivitysAndAProcesssRelations_AreNamedAsTheirTables()
+    {
+        SignIn("entryrelations");
+        var request = HttpContext.Current;
+
+        var activity = await Site.Json(request, () => Site.Controller<ActivityController>().GetEntry("4b2c3d4e-5f60-4172-8293-0a1b2c3d4e01", true));
+        var process = await Site.Json(request, () => Site.Controller<ProcessController>().GetEntry("3b2c3d4e-5f60-4172-8293-0a1b2c3d4e01", true));
+
+        Assert.Equal(new[] { "Adressen", "Ansprechpartner" }, activity["relations"].Select(r => (string)r["Name"]));
+        Assert.Equal(new[] { "Adressen", "Ansprechpartner" }, process["Relations"].Select(r => (string)r["Name"]));
+    }
+
+    [Fact]
     public void ATooLongName_IsRefusedWithTheLengthMessage()
     {
         SignIn("length");

@@ -240,16 +240,15 @@ namespace braraVio.Web.Controllers
         var result = new AjaxQueryResult(true) { Data = act };
         if (includeRelations)
         {
-          // These relations are built locally and resolved against the contact type, so changes to
-          // _classRelations do not reach this action; note the key "AnsprechPartner" is spelled
-          // differently from the shared map.
+          // These relations are built locally, so changes to _classRelations do not reach this
+          // action.
           var relations = new Dictionary<string, string>
                           {
                             { "Adressen", "Name()" }
-                            , { "AnsprechPartner", "NamePerson()" }
+                            , { "Ansprechpartner", "NamePerson()" }
                             , { "Vorgaenge", "Vorgaenge->Betreff" }
                           };
-          var rel = await Task.Run(() => provider.GetCurrentRelationsResolved<IOrgDataContact>(relations));
+          var rel = await Task.Run(() => provider.GetCurrentRelationsResolved<IOrgDataActivity>(relations));
           result.Add("relations", rel);
         }
         return Json(result, JsonRequestBehavior.AllowGet);

@@ -168,14 +168,14 @@ namespace braraVio.Web.Controllers {
 
      Dictionary<string, string> relations = new Dictionary<string, string> {
       {"Adressen", "Name()"},
-      {"AnsprechPartner", "NamePerson()"}
+      {"Ansprechpartner", "NamePerson()"}
      };
 
      await Task.Run(() => {
 
       try {
 
-       result.Relations = provider.GetCurrentRelationsResolved<IOrgDataContact>(relations);
+       result.Relations = provider.GetCurrentRelationsResolved<IOrgDataProcess>(relations);
 
       }
       catch (Exception error) {
