@@ -62,6 +62,16 @@ public sealed class DataControllerTests
     }
 
     [Fact]
+    public async Task TheStatus_AnswersTheNumberOfSessions()
+    {
+        Site.SignInBehindTheLicenceCheck("status");
+
+        var status = await Site.Json(HttpContext.Current, () => Site.Controller<InsightController>().GetStatus(null));
+
+        Assert.Equal((true, Site.Cache.GetCount<braraVio.Web.ComponentModel.IBraraVioWebSession>()), ((bool)status["Success"], (int)status["Data"]["CurrentSessions"]));
+    }
+
+    [Fact]
     public async Task AnUnknownKeyAndASessionWithoutAProvider_AreAnsweredWithTheirErrors()
     {
         Site.SignInBehindTheLicenceCheck("keys");

@@ -26,8 +26,8 @@ namespace braraVio.Web.Controllers {
   public async Task<ActionResult> GetStatus(string key) {
    AjaxQueryResult result = new AjaxQueryResult(true);
 
-   // The status object is filled but only the result goes back to the client; failures show up as
-   // Success false plus the exception type name.
+   // The status object goes back to the client as Data; failures show up as Success false plus
+   // the exception type name.
    OrgDataPoolStatus status = new OrgDataPoolStatus();
 
    try {
@@ -36,6 +36,7 @@ namespace braraVio.Web.Controllers {
 
     // Counts the web sessions currently held in the shared cache.
     status.CurrentSessions = cache.GetCount<IBraraVioWebSession>();
+    result.Data = status;
 
     IProviderPool pool = DependencyResolver.Current.GetService<IProviderPool>();
 
