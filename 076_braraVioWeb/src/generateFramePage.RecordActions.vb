@@ -138,10 +138,10 @@ Partial Public Class generateFramePage
             If NewRecord OrElse _table.DetailRecords Then ReloadDetailTables()
 
         Catch ex As Exception
-            If _logger.IsErrorEnabled Then _logger.Error(String.Format("Exception in RecordSave => Table: {0}", _table.Name), ex)
+            If _logger.IsErrorEnabled Then _logger.Error(String.Format("Exception in RecordSave => Table: {0}", If(_table Is Nothing, String.Empty, _table.Name)), ex)
 
             'Feldspezifischer Fehler....
-            If _table.LastSaveErrorField IsNot Nothing Then
+            If _table IsNot Nothing AndAlso _table.LastSaveErrorField IsNot Nothing Then
                 Dim TechMsg As String = String.Empty
                 Dim NiceMsg As String = String.Empty
                 ' When the failing field is not found in Fields, NiceMsg stays empty and the user

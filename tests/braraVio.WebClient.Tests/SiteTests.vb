@@ -80,6 +80,16 @@ Public Class SiteTests
     End Sub
 
     <Fact>
+    Public Sub FormPage_SavedWithoutATable_SaysThatNoTableIsSelected()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Const url As String = "generateFramePage.aspx?layout=Unbekannt&view=FormControls&Workspace=Adressen"
+
+        Dim saved As String = TestSite.PostBack(client, url, TestSite.GetPage(client, url), New Dictionary(Of String, String) From {{"btnSaveDS", "Speichern"}})
+
+        Assert.Contains("alert(""Fehler beim speichern des Datensatzes:\r\nEs ist keine Tabelle ausgewählt."")", saved)
+    End Sub
+
+    <Fact>
     Public Sub FormPage_OfALayoutOutsideTheTemplate_IsRefused()
         Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "generateFramePage.aspx?layout=..%2F..%2F..%2Fweb&view=FormControls&Workspace=Adressen")
 
