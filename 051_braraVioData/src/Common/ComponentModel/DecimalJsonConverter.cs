@@ -58,9 +58,10 @@ namespace braraVio.Data.Common.ComponentModel
         nullableDecimal = null;
       if ( value != null ) {
         nullableDecimal = value as decimal?;
-        // Writes decimals as strings with an m suffix, for example 1.5 becomes "1.5m". Non-decimal
-        // values, strings included, write nothing.
+        // Writes decimals as strings with an m suffix, for example 1.5 becomes "1.5m". Strings are
+        // written as they are.
         if ( nullableDecimal.HasValue ) writer.WriteValue(Convert.ToString(nullableDecimal) + "m");
+        else writer.WriteValue(value);
       }
     }
 

@@ -1,0 +1,24 @@
+using braraVio.Data.Common.ComponentModel;
+using Newtonsoft.Json;
+using Xunit;
+
+namespace braraVio.Data.Tests
+{
+    public class ConverterTests
+    {
+        public class Priced
+        {
+            public string Name { get; set; }
+
+            public decimal Price { get; set; }
+        }
+
+        [Fact]
+        public void DecimalJsonConverter_WritesTheStringsBesideTheDecimals()
+        {
+            var json = JsonConvert.SerializeObject(new Priced { Name = "Tee", Price = 42m }, new DecimalJsonConverter());
+
+            Assert.Equal("{\"Name\":\"Tee\",\"Price\":\"42m\"}", json);
+        }
+    }
+}
