@@ -13,12 +13,25 @@ namespace braraVio.Data.Tests
             public decimal Price { get; set; }
         }
 
+        public class Amount
+        {
+            public decimal Value { get; set; }
+        }
+
         [Fact]
         public void DecimalJsonConverter_WritesTheStringsBesideTheDecimals()
         {
             var json = JsonConvert.SerializeObject(new Priced { Name = "Tee", Price = 42m }, new DecimalJsonConverter());
 
             Assert.Equal("{\"Name\":\"Tee\",\"Price\":\"42m\"}", json);
+        }
+
+        [Fact]
+        public void DecimalJsonConverter_ReadsBackADecimalWithSignAndFraction()
+        {
+            var json = JsonConvert.SerializeObject(new Amount { Value = -1.5m }, new DecimalJsonConverter());
+
+            Assert.Equal(-1.5m, JsonConvert.DeserializeObject<Amount>(json, new DecimalJsonConverter()).Value);
         }
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using System.Globalization;
 using System.Text.RegularExpressions;
 
 using Newtonsoft.Json;
@@ -11,10 +12,10 @@ namespace braraVio.Data.Common.ComponentModel
     #region Fields
 
     /// <summary>
-    /// Matches only unsigned whole numbers of 1 to 29 digits with an m suffix, for example "42m".
-    /// "1.5m" and "-3m" stay strings.
+    /// Matches numbers of 1 to 29 whole digits, with sign and fraction, and an m suffix, as
+    /// WriteJson writes them, for example "42m", "1.5m" and "-3m".
     /// </summary>
-    private readonly Regex _decimalFilter = new Regex(@"^\d{1,29}m$");
+    private readonly Regex _decimalFilter = new Regex(@"^-?\d{1,29}(\.\d+)?m$");
 
     #endregion
 
@@ -40,7 +41,7 @@ namespace braraVio.Data.Common.ComponentModel
           // Drops the trailing m, so "42m" becomes "42" and then 42m.
           stringValue = stringValue.Remove(stringValue.Length - 1);
 
-          return Convert.ToDecimal(stringValue);
+          return Convert.ToDecimal(stringValue, CultureInfo.InvariantCulture);
         }
 
         // Strings without the suffix pass through unchanged, even when the target type is decimal.
@@ -60,7 +61,7 @@ namespace braraVio.Data.Common.ComponentModel
         nullableDecimal = value as decimal?;
         // Writes decimals as strings with an m suffix, for example 1.5 becomes "1.5m". Strings are
         // written as they are.
-        if ( nullableDecimal.HasValue ) writer.WriteValue(Convert.ToString(nullableDecimal) + "m");
+        if ( nullableDecimal.HasValue ) writer.WriteValue(Convert.ToString(nullableDecimal, CultureInfo.InvariantCulture) + "m");
         else writer.WriteValue(value);
       }
     }
