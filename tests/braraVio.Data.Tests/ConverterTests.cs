@@ -18,6 +18,13 @@ namespace braraVio.Data.Tests
             public decimal Value { get; set; }
         }
 
+        public class Label
+        {
+            public string Size { get; set; }
+
+            public string Note { get; set; }
+        }
+
         [Fact]
         public void DecimalJsonConverter_WritesTheStringsBesideTheDecimals()
         {
@@ -32,6 +39,16 @@ namespace braraVio.Data.Tests
             var json = JsonConvert.SerializeObject(new Amount { Value = -1.5m }, new DecimalJsonConverter());
 
             Assert.Equal(-1.5m, JsonConvert.DeserializeObject<Amount>(json, new DecimalJsonConverter()).Value);
+        }
+
+        [Fact]
+        public void DecimalJsonConverter_ReadsBackStringsAsStrings()
+        {
+            var json = JsonConvert.SerializeObject(new Label { Size = "5m" }, new DecimalJsonConverter());
+
+            var label = JsonConvert.DeserializeObject<Label>(json, new DecimalJsonConverter());
+
+            Assert.Equal(("5m", null), (label.Size, label.Note));
         }
     }
 }

@@ -23,7 +23,7 @@ namespace braraVio.Data.Common.ComponentModel
 
     public override bool CanConvert(Type objectType)
     {
-      // Claiming string lets the reader turn suffixed strings back into decimals.
+      // Claiming string sends strings through WriteJson and ReadJson, which keep string tokens strings.
       return objectType == typeof(decimal) ||
              objectType == typeof(decimal ?) ||
              objectType == typeof(string);
@@ -36,7 +36,7 @@ namespace braraVio.Data.Common.ComponentModel
       if ( jToken.Type == JTokenType.Float || jToken.Type == JTokenType.Integer )
         return jToken.ToObject<decimal>();
       if ( jToken.Type == JTokenType.String ) {
-        if ( _decimalFilter.IsMatch(jToken.ToString()) ) {
+        if ( objectType != typeof(string) && _decimalFilter.IsMatch(jToken.ToString()) ) {
           var stringValue = jToken.ToString();
           // Drops the trailing m, so "42m" becomes "42" and then 42m.
           stringValue = stringValue.Remove(stringValue.Length - 1);
@@ -48,7 +48,7 @@ namespace braraVio.Data.Common.ComponentModel
         return jToken.ToString();
       }
 
-      if ( jToken.Type == JTokenType.Null && objectType == typeof(decimal ?) ) return null;
+      if ( jToken.Type == JTokenType.Null && objectType != typeof(decimal) ) return null;
 
       throw new JsonSerializationException("Unexpected token type: " + jToken.Type);
     }
