@@ -1,4 +1,5 @@
 using System;
+using System.Threading.Tasks;
 using System.ComponentModel.DataAnnotations.Schema;
 using System.Data;
 using Autofac;
@@ -49,6 +50,20 @@ namespace braraVio.Data.Tests
                 Assert.Equal("text", rows[1].Comment);
                 Assert.Equal(5, rows[1].Options);
                 Assert.False(rows[1].IsModified);
+            }
+        }
+
+        [Fact]
+        public async Task SetValuesOnAsync_ReportsTheEndOfTheReader()
+        {
+            var table = new DataTable();
+            table.Columns.Add("Name", typeof(string));
+            table.Rows.Add("first");
+
+            using (var reader = table.CreateDataReader())
+            {
+                Assert.Equal("first", (await reader.SetValuesOnAsync(new Row())).Name);
+                await Assert.ThrowsAsync<InvalidOperationException>(() => reader.SetValuesOnAsync(new Row()));
             }
         }
     }

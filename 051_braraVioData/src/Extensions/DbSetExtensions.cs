@@ -221,9 +221,9 @@ public static class DbSetExtensions
   public static async Task<T> SetValuesOnAsync<T>(this DbDataReader reader, T instance)
   {
     var fieldCount = reader.FieldCount;
-    // Advances the reader first, so each call consumes one row. The result of ReadAsync is not
-    // checked, so reaching the end is not reported here.
-    await reader.ReadAsync();
+    // Advances the reader first, so each call consumes one row. Past the last row it throws, as
+    // the synchronous caller does when Read finds no row.
+    if (!await reader.ReadAsync()) throw new InvalidOperationException("Reader has no data");
 
     var values = new object[fieldCount];
     reader.GetValues(values);
