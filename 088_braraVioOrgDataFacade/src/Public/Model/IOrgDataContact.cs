@@ -93,12 +93,8 @@ namespace braraVio.OrgDataFacade.Public.Model {
     [Column("TelefonMobil")]
     string PhoneMobile { get; set; }
 
-    /// <summary>
-    /// PhoneMobile and PhoneMobilePrivate both carry Column("TelefonMobil"), and so does
-    /// TelefonPrivat in IOrgDataShortContact.
-    /// </summary>
     [DataMember]
-    [Column("TelefonMobil")]
+    [Column("TelefonMobilPrivat")]
     string PhoneMobilePrivate { get; set; }
 
     /// <summary>

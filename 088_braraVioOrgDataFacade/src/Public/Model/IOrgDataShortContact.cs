@@ -47,11 +47,8 @@ namespace braraVio.OrgDataFacade.Public.Model
     [Column("TelefonIP")]
     string TelefonIp { get; set; }
 
-    /// <summary>
-    /// Maps to TelefonMobil, the same column as PhoneMobile in IOrgDataContact.
-    /// </summary>
     [DataMember]
-    [Column("TelefonMobil")]
+    [Column("TelefonPrivat")]
     string TelefonPrivat { get; set; }
 
     [DataMember]
