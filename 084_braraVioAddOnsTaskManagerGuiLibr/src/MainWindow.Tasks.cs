@@ -358,8 +358,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         {
             CheckDirtyAskToSave(() => { e.Cancel = true; });
             // The callback from CheckDirtyAskToSave also sets Cancel, but this line cancels every
-            // close anyway, so the window is only hidden and stays alive for the tray icon;
-            // Shutdown is the path that really ends it.
+            // close anyway, Shutdown's included, so the window is only hidden and stays alive for
+            // the tray icon; the application's own shutdown is the path that really ends it.
             e.Cancel = true;
             Visibility = Visibility.Hidden;
 
