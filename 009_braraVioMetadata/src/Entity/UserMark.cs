@@ -439,13 +439,15 @@ namespace braraVio.Metadata.Entity
         {
           context.Entry(removedEntry).State = EntityState.Deleted;
         }
+        _removedEntries.Clear();
       }
 
       // Unchanged entries need no statement; Added and Deleted states are copied from State to the
-      // context.
+      // context, which now holds them, so State goes back to Unchanged for the next save.
       foreach (var markedEntry in _markedRecords.Where(p => p.State != EntityState.Unchanged))
       {
         context.Entry(markedEntry).State = markedEntry.State;
+        markedEntry.State = EntityState.Unchanged;
       }
     }
 
