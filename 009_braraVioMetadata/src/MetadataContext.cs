@@ -980,7 +980,6 @@ namespace braraVio.Metadata
 				// it commits.
 				_tempContext.SaveChanges();
 				transaction.Commit();
-				_pendingTransactions.TryRemove(cookie, out transaction);
 			}
 			catch (TransactionException)
 			{
@@ -993,6 +992,8 @@ namespace braraVio.Metadata
 			}
 			finally
 			{
+				// The context and its connection end here either way, so the cookie goes too.
+				_pendingTransactions.TryRemove(cookie, out _);
 				_tempContext?.Dispose();
 				_tempContext = null;
 			}
@@ -1009,7 +1010,6 @@ namespace braraVio.Metadata
 					throw new TransactionException();
 
 				transaction.Rollback();
-				_pendingTransactions.TryRemove(cookie, out transaction);
 			}
 			catch (Exception e)
 			{
@@ -1018,6 +1018,8 @@ namespace braraVio.Metadata
 			}
 			finally
 			{
+				// The context and its connection end here either way, so the cookie goes too.
+				_pendingTransactions.TryRemove(cookie, out _);
 				_tempContext?.Dispose();
 				_tempContext = null;
 			}
