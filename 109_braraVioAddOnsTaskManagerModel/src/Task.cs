@@ -1333,12 +1333,14 @@ namespace braraVio.AddOns.TaskManager.Model
         {
             // The copy gets an empty Id, so Update inserts it. Initializers run in order through
             // the setters, so later values can change earlier ones. StartDate moves EndDate by the
-            // span that existed before; Status and DoneInPercent adjust each other; a named group
-            // replaces the responsible user. The copy is also marked dirty.
+            // span that existed before, so it is set before EndDate; Status and DoneInPercent
+            // adjust each other; a named group replaces the responsible user. The copy is also
+            // marked dirty.
             return new Task(DateTime.Now)
             {
                 Description = currentTask.Description,
                 DoneInPercent = currentTask.DoneInPercent,
+                StartDate = currentTask.StartDate,
                 EndDate = currentTask.EndDate,
                 Importance = currentTask.Importance,
                 LinkedRecord = currentTask.LinkedRecord,
@@ -1346,7 +1348,6 @@ namespace braraVio.AddOns.TaskManager.Model
                 ResponsibleGroup = currentTask.ResponsibleGroup,
                 CreatedBy = currentTask.CreatedBy,
                 DoneBy = currentTask.DoneBy,
-                StartDate = currentTask.StartDate,
                 Status = currentTask.Status,
                 Subject = currentTask.Subject,
                 TaskType = currentTask.TaskType,

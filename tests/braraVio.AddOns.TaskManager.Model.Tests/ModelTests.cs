@@ -57,6 +57,19 @@ namespace braraVio.AddOns.TaskManager.Model.Tests
         }
 
         [Fact]
+        public void Duplicate_KeepsTheStartAndEndDates()
+        {
+            var task = NewTask("Messe", Admin, Admin);
+            task.StartDate = new DateTime(2020, 3, 1);
+            task.EndDate = new DateTime(2020, 3, 4);
+
+            var copy = task.Duplicate(task);
+
+            Assert.Equal(new DateTime(2020, 3, 1), copy.StartDate);
+            Assert.Equal(new DateTime(2020, 3, 4), copy.EndDate);
+        }
+
+        [Fact]
         public void Alarm_KeepsAChosenRemindTimeDaysBeforeItsEnd()
         {
             var alarm = new Alarm(true, true, true, true, true, true, true, true, true, true, true, true, true, null) { EndDate = new DateTime(2030, 3, 14, 10, 0, 0) };
