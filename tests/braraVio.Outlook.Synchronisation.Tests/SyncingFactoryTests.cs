@@ -97,5 +97,45 @@ namespace braraVio.Outlook.Synchronisation.Tests
                 File.Delete(file);
             }
         }
+
+        /// <summary>
+        /// 1,500 favourite markers are read in three batches of 500 keys that run side by side (most
+        /// of them mark addresses deleted since): each batch reads its own keys, so every read gives
+        /// the user's four favourite addresses once each. The batches' timing varies, so the read is
+        /// repeated as successive syncs would repeat it.
+        /// </summary>
+        [Fact]
+        public async Task More_than_500_favourite_markers_give_each_favourite_once()
+        {
+            var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
+            var xml = System.Xml.Linq.XDocument.Load(DataFile("crm.xml"));
+            System.Xml.Linq.XElement Table(string name) => xml.Descendants("table").Single(t => (string)t.Attribute("name") == name);
+            System.Xml.Linq.XElement Record(string oid, params (string field, object value)[] values) =>
+                new System.Xml.Linq.XElement("record", new System.Xml.Linq.XAttribute("oid", oid),
+                    values.Select(v => new System.Xml.Linq.XElement("value", new System.Xml.Linq.XAttribute("field", v.field), v.value)));
+            for (var i = 1000; i < 2496; i++)
+                Table("Adressmerkmale").Add(Record("m" + i, ("ID", 10000 + i), ("AdressID", i), ("Wert", "ADMIN"), ("Merkmal", "OutlookFavorit")));
+            xml.Save(file);
+            var db = new ServerClass().Open(file, "ADMIN", "secret").NewSession();
+            ISyncingFactory factory = new SyncingFactory(parameter => { });
+            try
+            {
+                var repository = factory.Instantiate<IOrgFeatureRepository>();
+                repository.Database = db;
+                repository.Table = db.Tables["Adressen"];
+                var mappings = new KeyValuePair<string, string[,]>("Adressen", new[,] { { "LastName", "Default", "Name", "dbvarchar", "30" } });
+
+                for (var read = 0; read < 150; read++)
+                {
+                    var names = (await repository.QueryAsync(mappings, "ADMIN", false, default)).Select(record => (string)record[0]);
+                    Assert.Equal(new[] { "Alt", "Berg", "Cord", "Ernst" }, names.OrderBy(n => n));
+                }
+            }
+            finally
+            {
+                ((IDisposable)factory).Dispose();
+                File.Delete(file);
+            }
+        }
     }
 }

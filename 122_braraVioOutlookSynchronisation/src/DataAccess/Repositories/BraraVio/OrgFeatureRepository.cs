@@ -113,9 +113,6 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
                 // ["Adressen", "ID", "17", "42", ...].
                 string[] prefixes = [fieldMappingsPair.Key, "ID"];
                 List<Task<IEnumerable<object[]>>> batchTasks = new List<Task<IEnumerable<object[]>>>();
-                // One transformer instance is shared by every batch task, and each task sets its
-                // OrgRead before reading.
-                IOrgTransformArray<IEnumerable<object[]>> transformToObjects = _container.Resolve<IOrgTransformArray<IEnumerable<object[]>>>();
 
                 // Keys go out in batches of 500, so 1,200 keys give three parallel reads of 500,
                 // 500 and 200.
@@ -125,6 +122,8 @@ namespace braraVio.Outlook.Synchronisation.DataAccess.Repositories.BraraVio
 
                     Task<IEnumerable<object[]>> task = Task.Run( async () =>
                     {
+                        // Each batch task resolves its own transformer, so no task reads another's OrgRead.
+                        IOrgTransformArray<IEnumerable<object[]>> transformToObjects = _container.Resolve<IOrgTransformArray<IEnumerable<object[]>>>();
                         const string separator = " OR ";
                         IOrgRead orgReadRecords = GetOrgRead(null, args2);
                         orgReadRecords.Fields = _braraVioRepository.GetFields(orgReadRecords.Table, fieldMappingsPair.Value, isStartedSyncOnOutlook);
