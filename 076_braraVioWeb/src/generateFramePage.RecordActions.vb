@@ -51,45 +51,50 @@ Partial Public Class generateFramePage
                 ' Insert or Write and the following Read run inside this transaction, which is
                 ' committed only after one of them returns.
                 acc.BeginTransaction(False)
+                Try
 
-                ' The default record and the search defaults are set before the control values are
-                ' copied, so values from the controls overwrite the defaults.
-                If ViewState("isNew") = "True" Then
-                    .Record = .DefaultRecord
-                    Call SetSearchNewDefaultValues()
-                End If
-                ' A duplicate is also inserted as a new row, but its record is not reset to the
-                ' default record here; only isNew does that.
-                If ViewState("isNew") = "True" Then NewRecord = True
-                If ViewState("isDuplicate") = "True" Then NewRecord = True
+                    ' The default record and the search defaults are set before the control values are
+                    ' copied, so values from the controls overwrite the defaults.
+                    If ViewState("isNew") = "True" Then
+                        .Record = .DefaultRecord
+                        Call SetSearchNewDefaultValues()
+                    End If
+                    ' A duplicate is also inserted as a new row, but its record is not reset to the
+                    ' default record here; only isNew does that.
+                    If ViewState("isNew") = "True" Then NewRecord = True
+                    If ViewState("isDuplicate") = "True" Then NewRecord = True
 
-                ' Starts each save with an empty list.
-                _fieldAlready = New List(Of String)
+                    ' Starts each save with an empty list.
+                    _fieldAlready = New List(Of String)
 
-                If _logger.IsDebugEnabled Then _logger.DebugFormat("Try to save control values to orgDbServer")
+                    If _logger.IsDebugEnabled Then _logger.DebugFormat("Try to save control values to orgDbServer")
 
-                Call SaveControlsToField(pnlPage, FieldListForEvaluation, NewRecord)
+                    Call SaveControlsToField(pnlPage, FieldListForEvaluation, NewRecord)
 
-                If _logger.IsDebugEnabled Then _logger.DebugFormat("Save control values to orgDbServer finished")
+                    If _logger.IsDebugEnabled Then _logger.DebugFormat("Save control values to orgDbServer finished")
 
-                If NewRecord Then
-                    'new record
-                    If _logger.IsDebugEnabled Then _logger.DebugFormat("Try inserting new record")
-                    .Insert()
-                    .Read()
-                    If _logger.IsDebugEnabled Then _logger.DebugFormat("New record created with oid... {0}", .RecordOid)
+                    If NewRecord Then
+                        'new record
+                        If _logger.IsDebugEnabled Then _logger.DebugFormat("Try inserting new record")
+                        .Insert()
+                        .Read()
+                        If _logger.IsDebugEnabled Then _logger.DebugFormat("New record created with oid... {0}", .RecordOid)
 
-                    ' The session entry "dt_" plus the layout is cleared only after an insert; an
-                    ' update keeps it.
-                    WriteSession("dt_" & _activeLayout, Nothing)
-                Else
-                    'update record
-                    If _logger.IsDebugEnabled Then _logger.DebugFormat("Trying updating current record with oid... {0}", .RecordOid)
-                    .Write()
-                    .Read()
-                    If _logger.IsDebugEnabled Then _logger.DebugFormat("Record successfully updated with oid... {0}", .RecordOid)
-                End If
-                acc.Commit()
+                        ' The session entry "dt_" plus the layout is cleared only after an insert; an
+                        ' update keeps it.
+                        WriteSession("dt_" & _activeLayout, Nothing)
+                    Else
+                        'update record
+                        If _logger.IsDebugEnabled Then _logger.DebugFormat("Trying updating current record with oid... {0}", .RecordOid)
+                        .Write()
+                        .Read()
+                        If _logger.IsDebugEnabled Then _logger.DebugFormat("Record successfully updated with oid... {0}", .RecordOid)
+                    End If
+                    acc.Commit()
+                Catch
+                    acc.Rollback()
+                    Throw
+                End Try
 
 
                 ' The value is cleared on the server and in the browser, so the next postback no
