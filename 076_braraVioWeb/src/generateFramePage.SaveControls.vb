@@ -176,11 +176,15 @@ Partial Public Class generateFramePage
                     RadioButton_SelectedIndexChanged(anRadioButton, Nothing)
                 End If
 
-                ' The button's Text is the stored value and must decode to a number, or CInt
-                ' throws and the outer handler rethrows. The cached row below gets the decoded
-                ' text, not this integer.
-                Dim internalValue As Integer = CInt(HttpUtility.HtmlDecode(anRadioButton.Text))
-                WriteValueToField(fieldId, internalValue)
+                ' The button's Text is the stored value: a string field gets the decoded text, any
+                ' other field its number, which the text must decode to, or CInt throws and the
+                ' outer handler rethrows. The cached row below gets the decoded text.
+                If .Fields(fieldId).Type = OrgDbFieldTypesEnum.CXSTRING Then
+                    WriteValueToField(fieldId, HttpUtility.HtmlDecode(anRadioButton.Text))
+                Else
+                    Dim internalValue As Integer = CInt(HttpUtility.HtmlDecode(anRadioButton.Text))
+                    WriteValueToField(fieldId, internalValue)
+                End If
 
 
                 Try
