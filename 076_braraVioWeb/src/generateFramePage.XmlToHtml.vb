@@ -369,6 +369,7 @@ Partial Public Class generateFramePage
 
         Catch ex As ApplicationException
             If _logger.IsErrorEnabled Then _logger.Error("Layout or configuration could not be loaded", ex)
+            WebSupport.ShowError(ex.Message, Page, False, False)
         Catch ex As Exception
             If _logger.IsFatalEnabled Then _logger.Fatal("Exception", ex)
         End Try

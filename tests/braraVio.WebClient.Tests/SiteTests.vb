@@ -72,17 +72,19 @@ Public Class SiteTests
     End Sub
 
     <Fact>
-    Public Sub FormPage_OfAnUnknownLayout_StaysEmpty()
+    Public Sub FormPage_OfAnUnknownLayout_StaysEmptyAndSaysThatItsFileIsMissing()
         Dim page As String = TestSite.GetPage(_site.LoggedInClient(), "generateFramePage.aspx?layout=Unbekannt&view=FormControls&Workspace=Adressen")
 
         Assert.DoesNotContain("fieldId=", page)
         Assert.Contains("<span id=""lblPageTitle""></span>", page)
+        Assert.Contains("alert(""Die Layout-Datei \""Unbekannt.xml\"" wurde nicht gefunden."")", page)
     End Sub
 
     <Fact>
     Public Sub FormPage_SavedWithoutATable_SaysThatNoTableIsSelected()
         Dim client As HttpClient = _site.LoggedInClient()
-        Const url As String = "generateFramePage.aspx?layout=Unbekannt&view=FormControls&Workspace=Adressen"
+        ' The workspace is in no group of config.xml, so the layout's table is not opened.
+        Const url As String = "generateFramePage.aspx?layout=Adressen&view=FormControls&Workspace=Unbekannt"
 
         Dim saved As String = TestSite.PostBack(client, url, TestSite.GetPage(client, url), New Dictionary(Of String, String) From {{"btnSaveDS", "Speichern"}})
 
