@@ -447,7 +447,7 @@ Partial Class generateFramePage
                 control.Enabled = False
             End If
 
-            If _newRecord = True Or override Then
+            If _newRecord = True Or (override And ViewState.Item("isNew") = "True") Then
 
                 If _table.Fields(fieldId).DefaultValuePrq Is Nothing = False Then
                     Dim prq As String = _table.Fields(fieldId).DefaultValuePrq.Expression

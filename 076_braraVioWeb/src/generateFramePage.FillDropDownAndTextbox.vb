@@ -141,7 +141,7 @@ Partial Public Class generateFramePage
                         End If
                     End If
                     'set default value for new record
-                    If _newRecord OrElse [override] Then
+                    If _newRecord OrElse ([override] AndAlso Me.ViewState("isNew") = "True") Then
                         ' The evaluated default must equal an item value already in the list.
                         ' Otherwise the setter throws, and the rest of the fill, including
                         ' enabling and rights, is skipped.
@@ -443,8 +443,8 @@ Partial Public Class generateFramePage
                 End If
 
                 'set default value for new record
-                If [override] OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
-                    ' This applies on override, or on the first load of a new record.
+                If ([override] AndAlso Me.ViewState("isNew") = "True") OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
+                    ' This applies to a new record on override, or on its first load.
                     If Not Me._table.Fields(fieldid).DefaultValuePrq Is Nothing Then
                         Dim _default As String = Me._table.Fields(fieldid).DefaultValuePrq.Expression
                         If Not String.IsNullOrEmpty(_default) Then
@@ -554,9 +554,9 @@ Partial Public Class generateFramePage
                 End If
 
                 'set default value for new record
-                If [override] = True OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
-                    ' As in the textbox, this applies on override, or on the first load of a new
-                    ' record.
+                If ([override] = True AndAlso Me.ViewState("isNew") = "True") OrElse (Not Me.Page.IsPostBack AndAlso Me._newRecord = True) Then
+                    ' As in the textbox, this applies to a new record on override, or on its first
+                    ' load.
                     If Not Me._table.Fields(fieldid).DefaultValuePrq Is Nothing Then
                         Dim _default As String = Me._table.Fields(fieldid).DefaultValuePrq.Expression
                         If Not String.IsNullOrEmpty(_default) Then

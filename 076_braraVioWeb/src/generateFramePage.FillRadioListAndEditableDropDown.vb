@@ -107,9 +107,9 @@ Partial Public Class generateFramePage
                     control.AutoPostBack = True
                 End If
 
-                ' On override or for a new record, a configured default replaces the record value
+                ' For a new record (also on override), a configured default replaces the value
                 ' chosen above. Without a default, a new record starts with nothing selected.
-                If [override] = True Or _newRecord Then
+                If ([override] = True And ViewState("isNew") = "True") Or _newRecord Then
                     If Not _table.Fields(fieldId).DefaultValuePrq Is Nothing Then
                         Dim defvalue As String = HttpUtility.HtmlEncode(_table.Fields(fieldId).DefaultValuePrq.Evaluate(valueMode).ToString)
                         control.SelectedValue = defvalue
