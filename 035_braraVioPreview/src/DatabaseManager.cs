@@ -148,6 +148,7 @@ namespace braraVio.Preview
         private Table _selectedTable;
         private braraVio.Preview.ExternalDocuments.ExternalDocumentProvider _sqlProvider = null;
         private TableChangedWrapper _tableChangedWrapper = null;
+        private TableChangedWrapper _masterTableWrapper = null;
 
         private readonly string ProgId = "braraVio.Tools.Pdf";        
         private const string BADTYPESPROPERTY = "OSDPR_DiskPreviewTypes";
@@ -316,6 +317,8 @@ namespace braraVio.Preview
         }
         private void IgnoreTableChanges()
         {
+            _masterTableWrapper?.Dispose();
+            _masterTableWrapper = null;
             _tableChangedWrapper?.Dispose();
             _tableChangedWrapper = null;
         }
@@ -360,7 +363,9 @@ namespace braraVio.Preview
             _currentFields = GetDocumentFieldsFromCurrentWrapper();
             // When the active table has no OLE document fields, the visible detail table is tried
             // instead, and it replaces the current wrapper only if it has document fields. That
-            // wrapper gets no RecordChanged handler.
+            // wrapper gets no RecordChanged handler: the active table's wrapper keeps its own, so
+            // moves in the active table refresh the preview, until the next activation, Sleep or
+            // ShutDown disposes it.
             if (_currentFields.Count == 0)
             {
                 string relatedTableName = RequestRelatedTableNameFromActiveTable();
@@ -370,6 +375,7 @@ namespace braraVio.Preview
                     List<string> fields = GetDocumentFieldsFromWrapper(newWrapper);
                     if (fields.Any())
                     {
+                        _masterTableWrapper = _tableChangedWrapper;
                         _tableChangedWrapper = newWrapper;
                         ObservableCollection<IViewModelBase> docFields = RequestDocumentsFromWrapper(fields, newWrapper);
                         NotifyTableLayoutChanged(docFields);
@@ -521,6 +527,8 @@ namespace braraVio.Preview
         /// </summary>
         public void ActivateTableWrapper(string tableName)
         {
+            _masterTableWrapper?.Dispose();
+            _masterTableWrapper = null;
             if (_tableChangedWrapper != null)
             {
                 _tableChangedWrapper.Dispose();
@@ -558,6 +566,8 @@ namespace braraVio.Preview
         public void ShutDown()
         {
             SaveUserLayoutProperities();
+            _masterTableWrapper?.Dispose();
+            _masterTableWrapper = null;
             _tableChangedWrapper?.Dispose();
             _tableChangedWrapper = null;
             _log.InfoIfEnabled(()=> "Databasemanager is down");

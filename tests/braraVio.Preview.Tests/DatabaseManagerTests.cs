@@ -94,6 +94,27 @@ namespace braraVio.Preview.Tests
         }
 
         [Fact]
+        public void TheActiveTableLeadsItsDetailTablesDocuments_UntilTheManagerSleeps()
+        {
+            var manager = NewDatabaseManager();
+            var records = new List<PreviewChangedEventArgs>();
+            manager.RecordChanged += (sender, e) => records.Add(e);
+            manager.WakeUp();
+            _application.Workspaces.ActiveWorkspace = _application.Workspaces["Customers"];
+            _application.TableLayouts.ActiveTableLayout = _application.TableLayouts["Company"];
+            _application.ShowTable(_application.Database.Tables["Company"]);
+
+            // The addresses' documents are listed, and a move in the company table refreshes them.
+            _application.ActiveTable.Skip();
+            Assert.Single(records);
+
+            // Asleep, the manager follows no table.
+            manager.Sleep();
+            _application.ActiveTable.Skip();
+            Assert.Single(records);
+        }
+
+        [Fact]
         public void SavesAStoredDocumentOfTheCurrentRecord()
         {
             _application.ShowTable(_application.Database.Tables["Address"]);
