@@ -161,8 +161,8 @@ namespace braraVio.Security.Data
             {
                 retVal.Translations = new ObservableCollection<Translation>(this.Translations);
             }
-            // Clears the modified flag on this instance, not on the returned clone.
-            ClearIsModified();
+            // The clone starts unmodified; this instance keeps its pending changes.
+            retVal.ClearIsModified();
             return retVal;
         }
 

@@ -1,0 +1,21 @@
+using System;
+using braraVio.Security.Data;
+using Xunit;
+
+namespace braraVio.Security.Data.Tests;
+
+public class PermissionTests
+{
+    [Fact]
+    public void Clone_KeepsTheSourcesPendingChangesAndStartsUnchanged()
+    {
+        var permission = new Permission(Guid.NewGuid(), "Vertrieb") { IsEntryTracked = true };
+        permission.Comment = "Außendienst";
+
+        var clone = (Permission)permission.Clone();
+
+        Assert.True(permission.IsModified);
+        Assert.False(clone.IsModified);
+        Assert.Equal("Außendienst", clone.Comment);
+    }
+}
