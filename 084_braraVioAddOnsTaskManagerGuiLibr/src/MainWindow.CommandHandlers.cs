@@ -270,7 +270,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
 					TextBlockRepeatTaskTitle.Text = Library.Resources.Globalization.Strings.Label_SettingsForFutureRecurringTasks;
 
 					var recurringParentTask = _taskRepository.GetById(CurrentTask.RecurringParentId);
-					RepeatTaskEditControl.Initialize(recurringParentTask, _userRepository, _recordLinkService, _persistVarRepository);
+					RepeatTaskEditControl.Initialize(recurringParentTask, _userRepository, _recordLinkService, _persistVarRepository, _taskRepository, _alarmRepository);
 					RepeatTaskEditControl.UpdateRecurringTask -= RepeatTaskEditControl_UpdateRecurringTask;
 					RepeatTaskEditControl.UpdateRecurringTask += RepeatTaskEditControl_UpdateRecurringTask;
 					RepeatTaskEditControl.Visibility = Visibility.Visible;

@@ -23,6 +23,9 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         RepeatUserControl _repeatControl;
 
         IRecordLinkService _recordLinkService;
+        IUserRepository _userRepository;
+        ITaskRepository _taskRepository;
+        IAlarmRepository _alarmRepository;
         #endregion
 
         #region Properties
@@ -103,7 +106,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         /// The task and user repository must not be null; the record link service may be null,
         /// which keeps the link command disabled.
         /// </summary>
-        public void Initialize(ITask task, IUserRepository userRepository, IRecordLinkService recordLinkService, IPersistVarRepository persistVarRepository)
+        public void Initialize(ITask task, IUserRepository userRepository, IRecordLinkService recordLinkService, IPersistVarRepository persistVarRepository, ITaskRepository taskRepository, IAlarmRepository alarmRepository)
         {
             if (task == null)
             {
@@ -115,6 +118,9 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                 throw new ArgumentNullException("userRepository", "userRepository is null.");
             }
             _recordLinkService = recordLinkService;
+            _userRepository = userRepository;
+            _taskRepository = taskRepository;
+            _alarmRepository = alarmRepository;
             // Clearing first makes bindings refresh even when the same task instance is passed
             // again.
             DataContext = null; // Force revalidation of used bindings
@@ -298,6 +304,7 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                     // In Outlook the window cannot be dynamically set as owner
                     delegateTaskWindow.WindowStartupLocation = WindowStartupLocation.CenterScreen;
                 }
+                delegateTaskWindow.Initialize(CurrentTask, _userRepository, _taskRepository, _alarmRepository);
                 // Modal; blocks until the delegate dialog is closed.
                 delegateTaskWindow.ShowDialog();
 
