@@ -391,6 +391,7 @@ namespace braraVio.SqlExport.Gui.ViewModels
             }
           }
         }, this._cancelationSource.Token);
+        this.NotifyExportComplete(true);
       }
       catch (Exception ex)
       {
