@@ -527,13 +527,7 @@ namespace braraVio.Preview
         /// </summary>
         public void ActivateTableWrapper(string tableName)
         {
-            _masterTableWrapper?.Dispose();
-            _masterTableWrapper = null;
-            if (_tableChangedWrapper != null)
-            {
-                _tableChangedWrapper.Dispose();
-                _tableChangedWrapper = null;
-            }
+            IgnoreTableChanges();
             _tableChangedWrapper = GetTableWrapper(tableName);
             _tableChangedWrapper.RecordChanged += OnCurrentTableRecordChanged;
             _log.InfoIfEnabled(()=> String.Format("Table \"{0}\" registered", tableName));
@@ -566,10 +560,7 @@ namespace braraVio.Preview
         public void ShutDown()
         {
             SaveUserLayoutProperities();
-            _masterTableWrapper?.Dispose();
-            _masterTableWrapper = null;
-            _tableChangedWrapper?.Dispose();
-            _tableChangedWrapper = null;
+            IgnoreTableChanges();
             _log.InfoIfEnabled(()=> "Databasemanager is down");
         }
 
