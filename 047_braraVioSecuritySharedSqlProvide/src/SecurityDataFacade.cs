@@ -1016,7 +1016,7 @@ namespace braraVio.Security.Shared.SqlProvider
         {            
             using (SecurityDataContext context = CreateDataContext())
             {
-                return context.GetPermissionsForUser(userObjectId, true);
+                return context.GetPermissionsForUser(userObjectId, false);
             }
         }
 
