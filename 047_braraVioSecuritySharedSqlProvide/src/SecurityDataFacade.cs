@@ -1030,7 +1030,7 @@ namespace braraVio.Security.Shared.SqlProvider
         public async Task<IEnumerable<IPermission>> GetExpicitPermissionsForUserAsync(Guid userObjectId)
         {
             await using var context = CreateDataContext();
-            return await context.GetPermissionsForUserAsync(userObjectId, true);
+            return await context.GetPermissionsForUserAsync(userObjectId, false);
         }
 
         /// <summary>
