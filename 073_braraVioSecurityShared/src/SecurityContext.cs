@@ -573,9 +573,11 @@ namespace braraVio.Security.Shared
                 SessionInfo.UserObjectId = Guid.Empty;
                 SessionInfo.SecurityDenialReason = InvalidCredentialReason.UserUnknown;
 
-                // The facade is not reset here, so a cached facade keeps the previous user's
-                // UserObjectId until something else replaces it.
+                // The facade was created for the logged-off user. Dropping it, as Login does, means
+                // the next access resolves a new one bound to no user.
                 CurrentUser = null;
+                _dataFacade?.Dispose();
+                _dataFacade = null;
 
                 OnUserLoggedOff(new SessionInfoEventArgs(SessionInfo));
             }

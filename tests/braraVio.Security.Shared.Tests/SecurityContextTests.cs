@@ -38,6 +38,8 @@ public class SecurityContextTests
     private readonly Mock<ISecurityDataFacade> _facade = new();
     private readonly List<IUser> _users = new();
     private readonly List<IAuthenticationInfo> _authentications = new();
+    /// <summary>The user id each resolved facade was bound to (null for none).</summary>
+    private readonly List<object> _facadeUsers = new();
 
     public SecurityContextTests()
     {
@@ -66,7 +68,11 @@ public class SecurityContextTests
         var context = new SecurityContext("Data Source=security", "Data Source=authentication");
         context.Scope = ComponentFactory.CurrentScope.BeginLifetimeScope(b =>
         {
-            b.RegisterInstance(_facade.Object).As<ISecurityDataFacade>();
+            b.Register((_, p) =>
+            {
+                _facadeUsers.Add(p.OfType<NamedParameter>().FirstOrDefault(n => n.Name == "userObjectId")?.Value);
+                return _facade.Object;
+            }).As<ISecurityDataFacade>();
             b.RegisterInstance(authentication.Object).As<IAuthenticationContext>();
         });
         return context;
@@ -94,6 +100,23 @@ public class SecurityContextTests
         Assert.Null(context.CurrentUser);
         Assert.Equal(Guid.Empty, context.SessionInfo.UserObjectId);
         Assert.Same(session, loggedOff);
+    }
+
+    [Fact]
+    public void Logoff_LeavesTheStoreBoundToNoUser_UntilTheNextLogin()
+    {
+        using var context = CreateContext();
+        var bob = _users[0];
+        context.Login(new NetworkCredential("bob", "secret"));
+        Assert.NotEmpty(context.AllUsers);
+        context.Logoff();
+
+        Assert.NotNull(context.SecurityDataFacade);
+        Assert.Null(_facadeUsers.Last());
+
+        context.Login(new NetworkCredential("bob", "secret"));
+        Assert.NotNull(context.SecurityDataFacade);
+        Assert.Equal(bob.ObjectId, _facadeUsers.Last());
     }
 
     [Theory]
