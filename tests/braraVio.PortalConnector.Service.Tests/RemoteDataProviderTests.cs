@@ -174,4 +174,14 @@ public sealed class RemoteDataProviderTests : IDisposable
         Assert.Equal(("ADMIN", "1.0", new Version(7, 0, 0, 0)), (adapter.Username, adapter.ProviderVersion, adapter.ServerVersion));
         pool.Clear();
     }
+
+    [Fact]
+    public void RemotePersistedVariable_IsReadBackFromItsBinaryArray()
+    {
+        var variable = new RemotePersistedVariable { Name = "Mandant", Type = OrgDataValueTypes.Long, Value = 42 };
+
+        var read = RemotePersistedVariable.CreateFrom(variable.ToBinaryArray());
+
+        Assert.Equal(("Mandant", OrgDataValueTypes.Long, (object)42), (read.Name, read.Type, read.Value));
+    }
 }

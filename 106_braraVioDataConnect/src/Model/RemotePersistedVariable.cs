@@ -11,6 +11,7 @@ using braraVio.OrgDataFacade.Public.Model;
 
 namespace braraVio.DataConnect.Model
 {
+   [Serializable]
    public class RemotePersistedVariable : Common.ServiceModel.MessageBodyBase<RemotePersistedVariable>,
                                           IOrgDataPersistedVariable
    {
