@@ -526,7 +526,7 @@ Partial Public Class generateFramePage
     Private Sub radList_ItemCommand(ByVal source As Object, ByVal e As GridCommandEventArgs) Handles radList.ItemCommand
         Dim sCommand As String = String.Empty
 
-        ' A row click selects the row and resets the isWrite and isNew flags kept in ViewState.
+        ' A row click selects the row and resets the isWrite, isNew and isDuplicate flags kept in ViewState.
         If e.CommandName = "RowClick" Then
             _override = True
             e.Item.Selected = True
@@ -534,6 +534,7 @@ Partial Public Class generateFramePage
             SyncLock Me.ViewState
                 Me.ViewState.Item("isWrite") = Nothing
                 Me.ViewState.Item("isNew") = "False"
+                Me.ViewState.Item("isDuplicate") = Nothing
             End SyncLock
 
         End If

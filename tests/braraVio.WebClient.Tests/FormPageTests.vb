@@ -65,8 +65,8 @@ End Class
 ''' The address form page of the web client and the navigation bar above it: the bar's index choice orders
 ''' the form's list; a text box shows the stored value, not its field's default; a row click or Markieren shows the
 ''' record's lists, which a save then keeps; Neu empties
-''' the form; Kopieren inserts the copy once; the date and the radio buttons in columns show the stored value and
-''' save the one entered; "Detaildatensatz löschen" deletes the address's contacts; after a row click the document
+''' the form; Kopieren inserts the copy once, and a row click after it leaves the copy, so a save updates the
+''' clicked record; the date and the radio buttons in columns show the stored value and save the one entered; "Detaildatensatz löschen" deletes the address's contacts; after a row click the document
 ''' button's menu downloads the clicked record's document.
 ''' </summary>
 Public Class FormPageTests
@@ -187,6 +187,18 @@ Public Class FormPageTests
         Save(client, page, "Vorname", "Karl")
 
         Assert.Equal({"Karl"}, Records("Adressen").Where(Function(r) Value(r, "Name") = "Kopie").Select(Function(r) Value(r, "Vorname")).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub Copy_ThenRowClickAndSave_UpdatesTheClickedRecord()
+        Dim client As HttpClient = _site.LoggedInClient()
+        Dim page As String = Post(client, TestSite.GetPage(client, Form), New Dictionary(Of String, String) From {{"__EVENTTARGET", "menuPage"}, {"__EVENTARGUMENT", "copy"}})
+        page = Post(client, page, New Dictionary(Of String, String) From {{"__EVENTTARGET", "radList"}, {"__EVENTARGUMENT", "RowClick$1"}})
+        Assert.Equal({"Weber"}, Values(page, "Name"))
+
+        Save(client, page, "Telefon1", "0221 777")
+
+        Assert.Equal({"0221 777"}, Records("Adressen").Where(Function(r) Value(r, "Name") = "Weber").Select(Function(r) Value(r, "Telefon1")).ToArray())
     End Sub
 
     <Fact>
