@@ -136,8 +136,8 @@ namespace braraVio.Security.Data
         }
 
         /// <summary>
-        /// Collections are copied into new containers only when non-empty; empty ones stay shared
-        /// with the source, so changing one in the clone also changes it in the source.
+        /// Collections are copied into new containers, so changing one in the clone leaves the
+        /// source unchanged; the clone's translations mark the clone dirty.
         /// </summary>
         public override object Clone()
         {
@@ -145,22 +145,17 @@ namespace braraVio.Security.Data
             retVal._comment = _comment;
             retVal._isBuiltIn = _isBuiltIn;
             retVal._windowsSid = _windowsSid;
-            if (OwnerInstances != null && OwnerInstances.Any())
+            if (OwnerInstances != null)
             {
                 retVal.OwnerInstances = new List<PermissionsMap>(this.OwnerInstances);
             }
-            if (this.PermissionUserInstances.Any())
-            {
-                retVal.PermissionUserInstances = new ObservableCollection<User>(this.PermissionUserInstances);
-            }
-            if (SubPermissionInstances != null && SubPermissionInstances.Any())
+            retVal.PermissionUserInstances = new ObservableCollection<User>(this.PermissionUserInstances);
+            if (SubPermissionInstances != null)
             {
                 retVal.SubPermissionInstances = new List<PermissionsMap>(this.SubPermissionInstances);
             }
-            if (Translations.Any())
-            {
-                retVal.Translations = new ObservableCollection<Translation>(this.Translations);
-            }
+            retVal.Translations = new ObservableCollection<Translation>(this.Translations);
+            ((ObservableCollection<Translation>)retVal.Translations).CollectionChanged += retVal.OnCollectionChanged_SetDirty;
             // The clone starts unmodified; this instance keeps its pending changes.
             retVal.ClearIsModified();
             return retVal;

@@ -18,4 +18,19 @@ public class PermissionTests
         Assert.False(clone.IsModified);
         Assert.Equal("Außendienst", clone.Comment);
     }
+
+    [Fact]
+    public void Clone_GetsItsOwnTranslationsAndUsersThatMarkOnlyTheCloneChanged()
+    {
+        var permission = new Permission(Guid.NewGuid(), "Vertrieb") { IsEntryTracked = true };
+        var clone = (Permission)permission.Clone();
+
+        clone.AddTranslation("de-DE", "Vertrieb Süd");
+        clone.PermissionUserInstances.Add(new User());
+
+        Assert.Empty(permission.Translations);
+        Assert.Empty(permission.PermissionUserInstances);
+        Assert.False(permission.IsModified);
+        Assert.True(clone.IsModified);
+    }
 }
