@@ -39,12 +39,11 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         /// <param name="message">Message to be displayed</param>
         public void ShowHandlerDialog(string message)
         {
-            //Set Wait cursor
-            this.Cursor = Cursors.Wait;
-
             //Check if this needs to be dispatched to main Dispatcher.
             if (this.MessageTextBlock.Dispatcher.CheckAccess())
             {
+                //Set Wait cursor
+                this.Cursor = Cursors.Wait;
                 this.MessageTextBlock.Text = message;
                 this.Visibility = Visibility.Visible;
 
@@ -72,6 +71,8 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                 this.Visibility = Visibility.Collapsed;
                 //Invalidate Visual, to prompt UI to re-draw, if container control is not redrawing.
                 this.InvalidateVisual();
+                //Reset Cursor.
+                this.Cursor = Cursors.Arrow;
             }
             else
             {
@@ -79,9 +80,6 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
                 // returns.
                 this.Dispatcher.Invoke(DispatcherPriority.Normal, new System.Action(() => { this.HideHandlerDialog(); }));
             }
-
-            //Reset Cursor.
-            this.Cursor = Cursors.Arrow;
         }
     }
 }
