@@ -242,15 +242,14 @@ namespace braraVio.AddOns.TaskManager.Gui.Library
         if(Logger.IsDebugEnabled)
           Logger.Debug("Saving private user properties.");
 
-        // Note that the user will never enter a value which does not parse to integer.
-        // This is ensured by the PreviewTextInput eventhandler
+        // The PreviewTextInput eventhandler lets only digits in. An empty box, or digits too large
+        // for an int, make TryParse fail and keep the stored value.
         int val;
-        // An empty box, or digits too large for an int, make TryParse fail and store 0.
-        int.TryParse(txtTasksRefreshPeriod.Text, out val);
-        TasksRefreshPeriod = val;
+        if(int.TryParse(txtTasksRefreshPeriod.Text, out val))
+          TasksRefreshPeriod = val;
 
-        int.TryParse(txtReminderCheckPeriod.Text, out val);
-        ReminderCheckPeriod = val;
+        if(int.TryParse(txtReminderCheckPeriod.Text, out val))
+          ReminderCheckPeriod = val;
 
         // When neither radio button is checked the stored location stays unchanged.
         if(rbEmbedded.IsChecked == true)
