@@ -66,8 +66,9 @@ End Class
 ''' the form's list; a text box shows the stored value, not its field's default; a row click or Markieren shows the
 ''' record's lists, which a save then keeps; Neu empties
 ''' the form; Kopieren inserts the copy once, and a row click after it leaves the copy, so a save updates the
-''' clicked record; the date and the radio buttons in columns show the stored value and save the one entered; "Detaildatensatz löschen" deletes the address's contacts; after a row click the document
-''' button's menu downloads the clicked record's document.
+''' clicked record; the date and the radio buttons in columns show the stored value and save the one entered;
+''' "Detaildatensatz löschen" deletes the address's contacts; after a row click the document button's menu downloads
+''' the clicked record's document.
 ''' </summary>
 Public Class FormPageTests
     Implements IClassFixture(Of FormSite)
@@ -111,16 +112,8 @@ Public Class FormPageTests
         Return Post(client, page, New Dictionary(Of String, String) From {{box, value}, {"changedFields", "##" & box & "##"}, {"btnSaveDS", "Speichern"}})
     End Function
 
-    Private Function Records(table As String) As IEnumerable(Of XElement)
-        Return XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb"))...<table>.Single(Function(t) t.@name = table).<record>
-    End Function
-
-    Private Shared Function Value(record As XElement, field As String) As String
-        Return record.<value>.Where(Function(v) v.@field = field).Select(Function(v) v.Value).SingleOrDefault()
-    End Function
-
     Private Function Schmidt(field As String) As String
-        Return Value(Records("Adressen").Single(Function(r) Value(r, "Name") = "Schmidt"), field)
+        Return TestSite.Value(_site.Records("Adressen").Single(Function(r) TestSite.Value(r, "Name") = "Schmidt"), field)
     End Function
 
     <Fact>
@@ -161,8 +154,8 @@ Public Class FormPageTests
         Assert.Equal({"Weber", "Lieferant", "ADMIN", "inaktiv", "1"}, Values(page, "Name", "Kategorie", "Betreuer", "Status", "Stufe"))
         Save(client, page, "Telefon1", "0221 999")
 
-        Dim weber As XElement = Records("Adressen").Single(Function(r) Value(r, "Name") = "Weber")
-        Assert.Equal({"0221 999", "Lieferant", "ADMIN", "inaktiv", "1"}, {"Telefon1", "Kategorie", "Betreuer", "Status", "Stufe"}.Select(Function(f) Value(weber, f)).ToArray())
+        Dim weber As XElement = _site.Records("Adressen").Single(Function(r) TestSite.Value(r, "Name") = "Weber")
+        Assert.Equal({"0221 999", "Lieferant", "ADMIN", "inaktiv", "1"}, {"Telefon1", "Kategorie", "Betreuer", "Status", "Stufe"}.Select(Function(f) TestSite.Value(weber, f)).ToArray())
     End Sub
 
     <Fact>
@@ -174,8 +167,8 @@ Public Class FormPageTests
         ' No level is checked, so the browser posts none.
         Save(client, page, "Name", "Neumann")
 
-        Dim created As XElement = Records("Adressen").Single(Function(r) Value(r, "Name") = "Neumann")
-        Assert.Equal({"", "", ""}, {"Vorname", "Telefon1", "Betreuer"}.Select(Function(f) Value(created, f)).ToArray())
+        Dim created As XElement = _site.Records("Adressen").Single(Function(r) TestSite.Value(r, "Name") = "Neumann")
+        Assert.Equal({"", "", ""}, {"Vorname", "Telefon1", "Betreuer"}.Select(Function(f) TestSite.Value(created, f)).ToArray())
     End Sub
 
     <Fact>
@@ -186,7 +179,7 @@ Public Class FormPageTests
 
         Save(client, page, "Vorname", "Karl")
 
-        Assert.Equal({"Karl"}, Records("Adressen").Where(Function(r) Value(r, "Name") = "Kopie").Select(Function(r) Value(r, "Vorname")).ToArray())
+        Assert.Equal({"Karl"}, _site.Records("Adressen").Where(Function(r) TestSite.Value(r, "Name") = "Kopie").Select(Function(r) TestSite.Value(r, "Vorname")).ToArray())
     End Sub
 
     <Fact>
@@ -198,7 +191,7 @@ Public Class FormPageTests
 
         Save(client, page, "Telefon1", "0221 777")
 
-        Assert.Equal({"0221 777"}, Records("Adressen").Where(Function(r) Value(r, "Name") = "Weber").Select(Function(r) Value(r, "Telefon1")).ToArray())
+        Assert.Equal({"0221 777"}, _site.Records("Adressen").Where(Function(r) TestSite.Value(r, "Name") = "Weber").Select(Function(r) TestSite.Value(r, "Telefon1")).ToArray())
     End Sub
 
     <Fact>
@@ -235,7 +228,7 @@ Public Class FormPageTests
 
         page = Post(client, page, New Dictionary(Of String, String) From {{"__EVENTTARGET", "menuPage"}, {"__EVENTARGUMENT", "deletedetail"}})
 
-        Assert.Equal({"Tom"}, Records("Ansprechpartner").Select(Function(r) Value(r, "Vorname")).ToArray())
+        Assert.Equal({"Tom"}, _site.Records("Ansprechpartner").Select(Function(r) TestSite.Value(r, "Vorname")).ToArray())
         Assert.Equal({"Schmidt"}, Values(page, "Name"))
     End Sub
 

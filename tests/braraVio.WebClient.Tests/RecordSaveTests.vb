@@ -51,14 +51,6 @@ Public Class RecordSaveTests
         _site = site
     End Sub
 
-    Private Function Addresses() As IEnumerable(Of XElement)
-        Return XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb"))...<table>.Single(Function(t) t.@name = "Adressen").<record>
-    End Function
-
-    Private Shared Function Value(record As XElement, field As String) As String
-        Return record.<value>.Where(Function(v) v.@field = field).Select(Function(v) v.Value).SingleOrDefault()
-    End Function
-
     ''' <summary>The posted value of the field's radio button that shows the text.</summary>
     Private Shared Function Radio(page As String, field As String, text As String) As String
         Return Regex.Match(page, "type=""radio"" name=""" & field & """ value=""([^""]+)""(?: checked=""checked"")? /><label[^>]*>" & text & "<").Groups(1).Value
@@ -73,7 +65,7 @@ Public Class RecordSaveTests
         page = TestSite.PostBack(client, Form, page, New Dictionary(Of String, String) From {{"Status", Radio(page, "Status", "inaktiv")}, {"btnSaveDS", "Speichern"}})
 
         Assert.DoesNotContain("alert(", page)
-        Assert.Equal("inaktiv", Value(Addresses().Single(Function(r) Value(r, "Name") = name), "Status"))
+        Assert.Equal("inaktiv", TestSite.Value(_site.Records("Adressen").Single(Function(r) TestSite.Value(r, "Name") = name), "Status"))
     End Sub
 
     <Fact>
@@ -85,7 +77,7 @@ Public Class RecordSaveTests
         Assert.Contains("alert(""Fehler beim speichern des Datensatzes:", page)
         TestSite.PostBack(client, Form, page, New Dictionary(Of String, String) From {{"__EVENTTARGET", "menuPage"}, {"__EVENTARGUMENT", "delete"}})
 
-        Assert.Equal({"Weber"}, Addresses().Select(Function(r) Value(r, "Name")).ToArray())
+        Assert.Equal({"Weber"}, _site.Records("Adressen").Select(Function(r) TestSite.Value(r, "Name")).ToArray())
     End Sub
 
 End Class

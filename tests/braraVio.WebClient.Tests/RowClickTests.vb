@@ -93,8 +93,8 @@ Public Class RowClickTests
         fields("btnSaveDS") = "Speichern"
         TestSite.PostBack(client, Form, page, fields)
 
-        Dim weber As XElement = XDocument.Load(Path.Combine(_site.Root, "App_Data", "crm.odb"))...<table>.Single(Function(t) t.@name = "Adressen").<record>.Single(Function(r) r.<value>.Any(Function(v) v.@field = "Name" AndAlso v.Value = "Weber"))
-        Dim stored = Function(field As String) weber.<value>.Where(Function(v) v.@field = field).Select(Function(v) v.Value).SingleOrDefault()
+        Dim weber As XElement = _site.Records("Adressen").Single(Function(r) TestSite.Value(r, "Name") = "Weber")
+        Dim stored = Function(field As String) TestSite.Value(weber, field)
         Assert.Equal({"Julia-Marie", "Köln", "Privat", "14:30:00"}, {stored("Vorname"), stored("Ort"), stored("Kundenart"), DateTime.Parse(stored("Rueckruf")).ToString("HH:mm:ss")})
         Assert.False(CBool(stored("Newsletter")))
     End Sub

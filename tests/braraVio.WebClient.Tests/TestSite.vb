@@ -88,6 +88,16 @@ Public Class TestSite
         Return GetPage(client, Regex.Match(frameset, "<frame src=""([^""]+)"" name=""__OSWEBCL_Plugin""").Groups(1).Value)
     End Function
 
+    ''' <summary>The records of a table of the site's database, as stored now.</summary>
+    Public Function Records(table As String) As IEnumerable(Of XElement)
+        Return XDocument.Load(Path.Combine(Root, "App_Data", "crm.odb"))...<table>.Single(Function(t) t.@name = table).<record>
+    End Function
+
+    ''' <summary>A stored record's value of the field (Nothing when it holds none).</summary>
+    Public Shared Function Value(record As XElement, field As String) As String
+        Return record.<value>.Where(Function(v) v.@field = field).Select(Function(v) v.Value).SingleOrDefault()
+    End Function
+
     ''' <summary>Posts the page back with its hidden fields and the given fields (a button's name and text among them).</summary>
     Public Shared Function PostBack(client As HttpClient, url As String, page As String, fields As IDictionary(Of String, String)) As String
         Dim form As New Dictionary(Of String, String)
