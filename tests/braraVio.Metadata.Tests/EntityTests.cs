@@ -78,7 +78,6 @@ namespace braraVio.Metadata.Tests
             }
         }
 
-
         [Fact]
         public void OrgSetting_OfAProgramsOwnType_KeepsThatTypeAndItsSection()
         {

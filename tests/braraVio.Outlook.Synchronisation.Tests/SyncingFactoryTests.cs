@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Threading.Tasks;
+using System.Xml.Linq;
 using braraVio.Interop.DbServer;
 using braraVio.Outlook.Synchronisation.Contracts.DataAccess.Repositories.BraraVio;
 using braraVio.Outlook.Synchronisation.Contracts.DataAccess.Repositories.Outlook;
@@ -108,11 +109,11 @@ namespace braraVio.Outlook.Synchronisation.Tests
         public async Task More_than_500_favourite_markers_give_each_favourite_once()
         {
             var file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".odb");
-            var xml = System.Xml.Linq.XDocument.Load(DataFile("crm.xml"));
-            System.Xml.Linq.XElement Table(string name) => xml.Descendants("table").Single(t => (string)t.Attribute("name") == name);
-            System.Xml.Linq.XElement Record(string oid, params (string field, object value)[] values) =>
-                new System.Xml.Linq.XElement("record", new System.Xml.Linq.XAttribute("oid", oid),
-                    values.Select(v => new System.Xml.Linq.XElement("value", new System.Xml.Linq.XAttribute("field", v.field), v.value)));
+            var xml = XDocument.Load(DataFile("crm.xml"));
+            XElement Table(string name) => xml.Descendants("table").Single(t => (string)t.Attribute("name") == name);
+            XElement Record(string oid, params (string field, object value)[] values) =>
+                new XElement("record", new XAttribute("oid", oid),
+                    values.Select(v => new XElement("value", new XAttribute("field", v.field), v.value)));
             for (var i = 1000; i < 2496; i++)
                 Table("Adressmerkmale").Add(Record("m" + i, ("ID", 10000 + i), ("AdressID", i), ("Wert", "ADMIN"), ("Merkmal", "OutlookFavorit")));
             xml.Save(file);
